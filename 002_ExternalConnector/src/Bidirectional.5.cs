@@ -1,0 +1,812 @@
+using System;
+using System.Data;
+using System.IO;
+using System.Windows.Forms;
+using System.Xml.Linq;
+using Microsoft.VisualBasic;
+
+namespace ExternalConnector
+{
+    public partial class Bidirectional : Form
+    {
+
+        private void SetDataOption(string sampleText)
+        {
+            switch (sampleText.ToLower())
+            {
+                case "skip the list item if already exists":
+                    V1If3.SelectedIndex = 0;
+                    break;
+                case "overwrite the existing list item":
+                    V1If3.SelectedIndex = 1;
+                    break;
+                case "update the existing list item":
+                    V1If3.SelectedIndex = 2;
+                    break;
+                case "add as new list item":
+                    V1If3.SelectedIndex = 3;
+                    break;
+                default:
+                    V1If3.SelectedIndex = 4;
+                    break;
+            }
+
+        }
+
+        private void ShowScheduleDetails(GetScheduleDetails obj)
+        {
+            int scheduleIndex = aab.Items.IndexOf(obj.ScheduleType);
+            aab.SelectedIndex = scheduleIndex;
+            zx.Visible = false;
+            zm.Visible = false;
+            zr.Visible = false;
+            zk.Visible = false;
+            AiZokZ.Visible = false;
+            aaf.Text = obj.TaskName;
+            zf.Checked = true;
+            aRtfPZ.Enabled = true;
+            zg.Enabled = true;
+            T0rKR.Value = DateTime.Parse(obj.StartTime);
+
+            switch (obj.ScheduleType)
+            {
+                case "Daily":
+                    zx.Visible = true;
+                    zx.Dock = DockStyle.Fill;
+                    zx.BringToFront();
+                    zy.Value = decimal.Parse(obj.DaysInterval);
+                    break;
+                case "Weekly":
+                    zq.Checked = false;
+                    ArHZx.Checked = false;
+                    zo.Checked = false;
+                    yXepuZ.Checked = false;
+                    zp.Checked = false;
+                    vWG0nZ.Checked = false;
+                    UlUCKZ.Checked = false;
+                    string[] SelectedValues = null;
+                    SelectedValues = Strings.Split(obj.SelectedWeekDays, " | ", -1, CompareMethod.Binary);
+                    for (int dayIndex = 0; dayIndex <= Information.UBound(SelectedValues, 1); dayIndex++)
+                    {
+                        switch (SelectedValues[dayIndex])
+                        {
+                            case "MONDAY":
+                                zq.Checked = true;
+                                break;
+                            case "TUESDAY":
+                                ArHZx.Checked = true;
+                                break;
+                            case "WEDNESDAY":
+                                zo.Checked = true;
+                                break;
+                            case "THURSDAY":
+                                yXepuZ.Checked = true;
+                                break;
+                            case "FRIDAY":
+                                zp.Checked = true;
+                                break;
+                            case "SATURDAY":
+                                vWG0nZ.Checked = true;
+                                break;
+                            case "SUNDAY":
+                                UlUCKZ.Checked = true;
+                                break;
+                        }
+
+                    }
+                    zm.Visible = true;
+                    zm.Dock = DockStyle.Fill;
+                    zm.BringToFront();
+                    zn.Value = decimal.Parse(obj.WeeksInterval);
+                    break;
+                case "Monthly":
+                    zr.Visible = true;
+                    zr.Dock = DockStyle.Fill;
+                    zr.BringToFront();
+                    if (obj.ScheduleType.ToLower() == "runmonthlydayofweek")
+                    {
+                        zt.Checked = true;
+                        zu.Text = obj.WeekPart;
+                        zw.Text = obj.WeekDays;
+                        SelectMonths selectMonths = new SelectMonths(obj.SelectedMonths);
+                    }
+                    else
+                    {
+                        zy.Value = decimal.Parse(obj.DayOfMonth);
+                    }
+                    break;
+                case "Once":
+                    zk.Visible = true;
+                    zk.Dock = DockStyle.Fill;
+                    zk.BringToFront();
+                    flb9MZ.Value = DateTime.Parse(obj.StartDate);
+                    break;
+                case "When idle":
+                    AiZokZ.Visible = true;
+                    AiZokZ.Dock = DockStyle.Fill;
+                    AiZokZ.BringToFront();
+                    break;
+                case "At System startup":
+                    break;
+                case "At Logon":
+                    break;
+                default:
+                    zx.Visible = true;
+                    zx.Dock = DockStyle.Fill;
+                    zx.BringToFront();
+                    zy.Value = decimal.Parse(obj.DaysInterval);
+                    break;
+            }
+        }
+
+        public void TempTaskCreation()
+        {
+            try
+            {
+                String serviceLocation = string.Empty;
+                var folderLocation = String.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
+                if (!Directory.Exists(folderLocation))
+                {
+                    Directory.CreateDirectory(folderLocation);
+                }
+                var folderFilePath = String.Format(@"{0}\settings.xml", folderLocation);
+                if (!File.Exists(folderFilePath))
+                {
+                    serviceLocation = String.Format("{0}\\{1}\\{2}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x", "RunnowTasks");
+                }
+                else
+                {
+                    var xDoc = XDocument.Load(folderFilePath);
+                    var serProp = xDoc.Descendants("AppdataFolder");
+                    foreach (var attrib in serProp)
+                    {
+                        try
+                        {
+                            serviceLocation = String.Format(@"{0}\{1}", attrib.Element("Location").Value, "RunnowTasks");
+                        }
+                        catch (Exception ex)
+                        {
+                            new ProcessEvents().WriteToLog("frmSPDetails", "AppDataFolderRead", ex.Message);
+                        }
+                    }
+                }
+
+                DataTable taskTable;
+                DataRow taskRow;
+                string[] Users;
+                ColumnMappingList mappings;
+                int i;
+                ColumnMapping mapObj;
+
+                if (aaf.Text.Trim() == string.Empty)
+                {
+                    MessageBox.Show("Connection name cannot be empty", "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                }
+                else
+                {
+                    if (taskExists(string.Format("{0}\\{1}", serviceLocation, aaf.Text.Trim())) && !(isEditMode))
+                    {
+                        MessageBox.Show("Connection with the same name already exists. Create a Connection with an unique name", "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                    }
+                    else
+                    {
+                        string taskNameToCreate = aaf.Text.Trim();
+                        if (!Directory.Exists(serviceLocation))
+                        {
+                            Directory.CreateDirectory(serviceLocation);
+                        }
+
+                        taskTable = new DataTable("TaskProperties");
+                        taskTable.Columns.Add("TaskType");
+                        taskTable.Columns.Add("DestinationUrl");
+                        taskTable.Columns.Add("DestSpAuthenticationType");
+                        taskTable.Columns.Add("DestWndUserName");
+                        taskTable.Columns.Add("WndCredType");
+                        taskTable.Columns.Add("FedAuthUrl");
+                        taskTable.Columns.Add("DataSourceProvider");
+                        taskTable.Columns.Add("DataSource");
+                        taskTable.Columns.Add("OdbcDriver");
+                        taskTable.Columns.Add("DbAuthType");
+                        taskTable.Columns.Add("DbUserName");
+                        taskTable.Columns.Add("DataBaseName");
+                        taskTable.Columns.Add("TableName");
+                        taskTable.Columns.Add("SrcSPUrl");
+                        taskTable.Columns.Add("SrcSpAuthType");
+                        taskTable.Columns.Add("SrcWndUserName");
+                        taskTable.Columns.Add("SrcWndCredType");
+                        taskTable.Columns.Add("SrcFedAuthUrl");
+                        taskTable.Columns.Add("DestList");
+                        taskTable.Columns.Add("ListCreated");
+                        taskTable.Columns.Add("ListTemplateType");
+                        taskTable.Columns.Add("SrcList");
+                        taskTable.Columns.Add("QueryType");
+                        taskTable.Columns.Add("SelectStatement");
+                        taskTable.Columns.Add("OverWriteConditions");
+                        taskTable.Columns.Add("RdbDestination");
+                        taskTable.Columns.Add("RdbPublish");
+                        taskTable.Columns.Add("PublishUrl");
+                        taskTable.Columns.Add("PublishListName");
+                        taskTable.Columns.Add("PublishFileName");
+                        taskTable.Columns.Add("PublishFileFormat");
+                        taskTable.Columns.Add("PublishWndCredType");
+                        taskTable.Columns.Add("PublishOverwriteConditions");
+                        taskTable.Columns.Add("PublishAuthType");
+                        taskTable.Columns.Add("PublishUsername");
+                        taskTable.Columns.Add("AutoSync");
+                        taskTable.Columns.Add("ExportChecked");
+                        taskTable.Columns.Add("ExportPath");
+                        taskTable.Columns.Add("CompleteAction");
+
+                        taskRow = taskTable.NewRow();
+                        taskRow["TaskType"] = "bidirectional";
+                        taskRow["RdbDestination"] = xw.Checked;
+                        taskRow["RdbPublish"] = tVjtMZ.Checked;
+                        taskRow["AutoSync"] = yg.Checked;
+                        taskRow["TableName"] = string.Empty;
+                        taskRow["ExportChecked"] = xp.Text.Trim();
+
+                        if (ze.Text.Trim() == string.Empty)
+                        {
+                            taskRow["CompleteAction"] = string.Empty;
+                        }
+
+                        try
+                        {
+                            if (File.Exists(ze.Text.Trim()))
+                            {
+                                taskRow["CompleteAction"] = ze.Text.Trim();
+                            }
+                            else
+                            {
+                                taskRow["CompleteAction"] = string.Empty;
+                            }
+                        }
+                        catch (Exception ex)
+                        {
+                            new ProcessEvents().WriteToLog("frmSPDetails", "CompleteAction", ex.Message);
+                        }
+
+                        if (xv.Checked)
+                        {
+                            taskRow["ExportPath"] = xu.Text.Trim();
+                        }
+
+                        if (!(xv.Checked))
+                        {
+                            taskRow["ExportPath"] = string.Empty;
+                        }
+
+                        if (tVjtMZ.Checked)
+                        {
+                            taskRow["PublishUrl"] = ye.Text.Trim();
+                            taskRow["PublishListName"] = yc.Text;
+                            taskRow["PublishFileName"] = yb.Text.Trim();
+                            taskRow["PublishFileFormat"] = ya.Text;
+                            taskRow["PublishOverwriteConditions"] = xz.Text;
+                            taskRow["PublishAuthType"] = authSettings.AuthType;
+                            taskRow["PublishWndCredType"] = authSettings.PublishWndCredType;
+                            if (authSettings.AuthType == AuthenticationMode.WndCookieAuth)
+                            {
+                                taskRow["PublishUsername"] = "Use Federated Authentication";
+                            }
+                            else
+                            {
+                                taskRow["PublishUsername"] = authSettings.UserName;
+                            }
+                        }
+                        else
+                        {
+                            taskRow["PublishUrl"] = string.Empty;
+                            taskRow["PublishListName"] = string.Empty;
+                            taskRow["PublishFileName"] = string.Empty;
+                            taskRow["PublishFileFormat"] = string.Empty;
+                            taskRow["PublishOverwriteConditions"] = string.Empty;
+                            taskRow["PublishAuthType"] = string.Empty;
+                            taskRow["PublishUsername"] = string.Empty;
+                            taskRow["PublishWndCredType"] = string.Empty;
+                        }
+
+                        taskRow["DestinationUrl"] = tltru.Text.Trim();
+                        if (ws.SelectedIndex == 0)
+                        {
+                            taskRow["DestSpAuthenticationType"] = "WindowsAuthentication";
+                            taskRow["DestWndUserName"] = iQYILZ.Text.Trim();
+                            if (wv.Text.ToLower() == "storedcredentials")
+                            {
+                                taskRow["WndCredType"] = "Default";
+                            }
+                            else
+                            {
+                                taskRow["WndCredType"] = "Entered";
+                                ProfileManager profileManager = new ProfileManager();
+                                Users = profileManager.GetProfiles();
+                                if (!(profileManager.IsProfileExists(xh.Text.Trim())))
+                                {
+                                    try
+                                    {
+                                        profileManager.AddProfile(xh.Text.Trim(), xi.Text.Trim());
+                                    }
+                                    catch (Exception ex)
+                                    {
+                                        new ProcessEvents().WriteToLog("frmSPDetails", "TempTaskCreation()", ex.Message);
+                                    }
+
+                                }
+                            }
+                            taskRow["FedAuthUrl"] = string.Empty;
+                            aad.Text = iQYILZ.Text.Trim();
+                        }
+                        if (ws.SelectedIndex == 1)
+                        {
+                            taskRow["DestSpAuthenticationType"] = "FormsAuthentication";
+                            taskRow["DestWndUserName"] = iQYILZ.Text.Trim();
+                            if (wv.Text.ToLower() == "storedcredentials")
+                            {
+                                taskRow["WndCredType"] = "Default";
+                            }
+                            else
+                            {
+                                taskRow["WndCredType"] = "Entered";
+                                ProfileManager profileManager = new ProfileManager();
+                                Users = profileManager.GetProfiles();
+                                if (!(profileManager.IsProfileExists(xh.Text.Trim())))
+                                {
+                                    try
+                                    {
+                                        profileManager.AddProfile(xh.Text.Trim(), xi.Text.Trim());
+                                    }
+                                    catch (Exception ex)
+                                    {
+                                        new ProcessEvents().WriteToLog("frmSPDetails", "TempTaskCreation()", ex.Message);
+                                    }
+
+                                }
+                            }
+                            taskRow["FedAuthUrl"] = string.Empty;
+                            aad.Text = iQYILZ.Text.Trim();
+                        }
+                        if (ws.SelectedIndex == 2)
+                        {
+                            taskRow["DestSpAuthenticationType"] = "CloudAuthentication";
+                            taskRow["DestWndUserName"] = iQYILZ.Text.Trim();
+                            if (wv.Text.ToLower() == "storedcredentials")
+                            {
+                                taskRow["WndCredType"] = "Default";
+                            }
+                            else
+                            {
+                                taskRow["WndCredType"] = "Entered";
+                                ProfileManager profileManager = new ProfileManager();
+                                Users = profileManager.GetProfiles();
+                                if (!(profileManager.IsProfileExists(xh.Text.Trim())))
+                                {
+                                    try
+                                    {
+                                        profileManager.AddProfile(xh.Text.Trim(), xi.Text.Trim());
+                                    }
+                                    catch (Exception ex)
+                                    {
+                                        new ProcessEvents().WriteToLog("frmSPDetails", "TempTaskCreation()", ex.Message);
+                                    }
+
+                                }
+                            }
+                            taskRow["FedAuthUrl"] = string.Empty;
+                            aad.Text = iQYILZ.Text.Trim();
+                        }
+                        if (ws.SelectedIndex == 3)
+                        {
+                            taskRow["DestSpAuthenticationType"] = "FederatedAuthentication";
+                            taskRow["DestWndUserName"] = string.Empty;
+                            taskRow["FedAuthUrl"] = tltru.Text.Trim();
+                            aad.Text = "Use Federated Authentication";
+                            taskRow["WndCredType"] = string.Empty;
+                        }
+
+
+                        taskRow["DataSourceProvider"] = LdOQr.SelectedIndex;
+
+                        if (LdOQr.SelectedIndex != 4)
+                        {
+                            taskRow["DataSource"] = xp.Text.Trim();
+                            if (LdOQr.SelectedIndex == 5)
+                            {
+                                taskRow["OdbcDriver"] = wz.SelectedItem;
+                            }
+                            else
+                            {
+                                taskRow["OdbcDriver"] = string.Empty;
+                            }
+                        }
+                        else
+                        {
+                            taskRow["DataSource"] = string.Empty;
+                            taskRow["OdbcDriver"] = string.Empty;
+                        }
+
+                        if ((LdOQr.SelectedIndex != 4))
+                        {
+                            if (xo.Checked)
+                            {
+                                taskRow["DbAuthType"] = "WindowsAuthentication";
+                                taskRow["DbUserName"] = Environment.UserDomainName + "\\" + Environment.UserName;
+                                aae.Text = Environment.UserDomainName + "\\" + Environment.UserName;
+                            }
+                            else if ((SGg0YZ.Checked))
+                            {
+                                taskRow["DbAuthType"] = "SqlAuthentication";
+                                taskRow["DbUserName"] = su3w1.Text.Trim();
+                                aae.Text = su3w1.Text.Trim();
+                            }
+                            else
+                            {
+                                taskRow["DbAuthType"] = string.Empty;
+                                taskRow["DbUserName"] = string.Empty;
+                            }
+                        }
+                        else
+                        {
+                            taskRow["DbAuthType"] = string.Empty;
+                            taskRow["DbUserName"] = string.Empty;
+                        }
+
+                        taskRow["DataBaseName"] = W90IGZ.Text.Trim();
+
+                        if ((LdOQr.SelectedIndex == 4 || LdOQr.SelectedIndex == 2 || LdOQr.SelectedIndex == 3))
+                        {
+                            taskRow["DataBaseName"] = string.Empty;
+                        }
+                        if (W90IGZ.Text.Trim() == "")
+                        {
+                            taskRow["DataBaseName"] = string.Empty;
+                        }
+
+                        taskRow["SrcSPUrl"] = AX6cAZ.Text.Trim();
+
+                        if ((LdOQr.SelectedIndex == 4))
+                        {
+                            if (xf.SelectedIndex == 0)
+                            {
+                                taskRow["SrcSpAuthType"] = "WindowsAuthentication";
+                                taskRow["SrcWndUserName"] = xh.Text.Trim();
+                                aae.Text = xh.Text.Trim();
+                                taskRow["SrcList"] = xc.SelectedItem.ToString();
+                                if (xi.Text.ToLower() == "storedcredentials")
+                                {
+                                    taskRow["SrcWndCredType"] = "Default";
+                                }
+                                else
+                                {
+                                    taskRow["SrcWndCredType"] = "Entered";
+                                    ProfileManager profileManager = new ProfileManager();
+                                    Users = profileManager.GetProfiles();
+                                    if (!(profileManager.IsProfileExists(xh.Text.Trim())))
+                                    {
+                                        try
+                                        {
+                                            profileManager.AddProfile(xh.Text.Trim(), xi.Text.Trim());
+                                        }
+                                        catch (Exception ex)
+                                        {
+                                            new ProcessEvents().WriteToLog("frmSPDetails", "TempTaskCreation()", ex.Message);
+                                        }
+
+                                    }
+                                }
+                            }
+                            if (xf.SelectedIndex == 1)
+                            {
+                                taskRow["SrcSpAuthType"] = "FormsAuthentication";
+                                taskRow["SrcWndUserName"] = xh.Text.Trim();
+                                aae.Text = xh.Text.Trim();
+                                taskRow["SrcList"] = xc.SelectedItem.ToString();
+                                if (xi.Text.Trim() == "storedcredentials")
+                                {
+                                    taskRow["SrcWndCredType"] = "Default";
+                                }
+                                else
+                                {
+                                    taskRow["SrcWndCredType"] = "Entered";
+                                    ProfileManager profileManager = new ProfileManager();
+                                    Users = profileManager.GetProfiles();
+                                    if (!(profileManager.IsProfileExists(xh.Text.Trim())))
+                                    {
+                                        try
+                                        {
+                                            profileManager.AddProfile(xh.Text.Trim(), xi.Text.Trim());
+                                        }
+                                        catch (Exception ex)
+                                        {
+                                            new ProcessEvents().WriteToLog("frmSPDetails", "TempTaskCreation()", ex.Message);
+                                        }
+
+                                    }
+                                }
+                            }
+                            if (xf.SelectedIndex == 2)
+                            {
+                                taskRow["SrcSpAuthType"] = "CloudAuthentication";
+                                taskRow["SrcWndUserName"] = xh.Text.Trim();
+                                aae.Text = xh.Text.Trim();
+                                taskRow["SrcList"] = xc.SelectedItem.ToString();
+                                if (xi.Text.Trim() == "storedcredentials")
+                                {
+                                    taskRow["SrcWndCredType"] = "Default";
+                                }
+                                else
+                                {
+                                    taskRow["SrcWndCredType"] = "Entered";
+                                    ProfileManager profileManager = new ProfileManager();
+                                    Users = profileManager.GetProfiles();
+                                    if (!(profileManager.IsProfileExists(xh.Text.Trim())))
+                                    {
+                                        try
+                                        {
+                                            profileManager.AddProfile(xh.Text.Trim(), xi.Text.Trim());
+                                        }
+                                        catch (Exception ex)
+                                        {
+                                            new ProcessEvents().WriteToLog("frmSPDetails", "TempTaskCreation()", ex.Message);
+                                        }
+
+                                    }
+                                }
+                            }
+                            if (xf.SelectedIndex == 3)
+                            {
+                                taskRow["SrcSpAuthType"] = "FederatedAuthentication";
+                                taskRow["SrcFedAuthUrl"] = AX6cAZ.Text.Trim();
+                                taskRow["SrcWndUserName"] = string.Empty;
+                                aae.Text = "Use Federated Authentication";
+                                taskRow["SrcList"] = xc.SelectedItem.ToString();
+                                taskRow["SrcWndCredType"] = string.Empty;
+                            }
+                        }
+                        else
+                        {
+                            taskRow["SrcSpAuthType"] = string.Empty;
+                            taskRow["SrcWndUserName"] = string.Empty;
+                            taskRow["SrcList"] = string.Empty;
+                            taskRow["SrcWndCredType"] = string.Empty;
+                        }
+
+                        if (ym.Checked)
+                        {
+                            taskRow["DestList"] = yj.SelectedItem.ToString();
+                            taskRow["ListCreated"] = "false";
+                            taskRow["ListTemplateType"] = string.Empty;
+                        }
+                        if (yl.Checked)
+                        {
+                            checkforSuffix(yk.Text.Trim());
+                            taskRow["DestList"] = yk.Text.Trim();
+                            taskRow["ListCreated"] = "true";
+                            taskRow["ListTemplateType"] = yh.Text;
+                        }
+
+                        taskRow["QueryType"] = "QueryBuilder";
+                        taskRow["SelectStatement"] = Bz5b4Z.Text.Trim();
+                        taskRow["OverWriteConditions"] = V1If3.Text;
+
+
+                        if ((xw.Checked))
+                        {
+                            mappings = new ColumnMappingList();
+
+
+                            for (i = 0; i <= (ti0Mn.Rows.Count - 1); i++)
+                            {
+                                mapObj = new ColumnMapping();
+                                try
+                                {
+                                    string ListColumn;
+                                    string TaskColumn;
+                                    string referenceFlag;
+                                    if (yl.Checked)
+                                    {
+                                        DataGridViewTextBoxCell listBox = ti0Mn.Rows[i].Cells[0] as DataGridViewTextBoxCell;
+                                        DataGridViewComboBoxCell listBox1 = ti0Mn.Rows[i].Cells[1] as DataGridViewComboBoxCell;
+                                        DataGridViewComboBoxCell flyout = ti0Mn.Rows[i].Cells[2] as DataGridViewComboBoxCell;
+                                        DataGridViewCheckBoxCell token = ti0Mn.Rows[i].Cells[3] as DataGridViewCheckBoxCell;
+                                        if (listBox.Value != null && flyout.Value != null)
+                                        {
+                                            ListColumn = String.Format("{0 } ({1})", listBox.Value.ToString(), dataTypeToSend(listBox1.Value.ToString()));
+                                            TaskColumn = flyout.Value.ToString();
+                                            if (token.Value != null)
+                                            {
+                                                referenceFlag = token.Value.ToString();
+                                            }
+                                            else
+                                            {
+                                                referenceFlag = "false";
+                                            }
+                                        }
+                                        else
+                                        {
+                                            ListColumn = null;
+                                            TaskColumn = null;
+                                            referenceFlag = null;
+                                        }
+                                    }
+                                    else
+                                    {
+                                        DataGridViewComboBoxCell AutoCompleteCombo = ti0Mn.Rows[i].Cells[0] as DataGridViewComboBoxCell;
+                                        DataGridViewComboBoxCell flyout = ti0Mn.Rows[i].Cells[1] as DataGridViewComboBoxCell;
+                                        DataGridViewCheckBoxCell token = ti0Mn.Rows[i].Cells[2] as DataGridViewCheckBoxCell;
+                                        if (AutoCompleteCombo.Value != null && flyout.Value != null)
+                                        {
+                                            ListColumn = AutoCompleteCombo.Value.ToString();
+                                            TaskColumn = flyout.Value.ToString();
+                                            if (token.Value != null)
+                                            {
+                                                referenceFlag = token.Value.ToString();
+                                            }
+                                            else
+                                            {
+                                                referenceFlag = "false";
+                                            }
+                                        }
+                                        else
+                                        {
+                                            ListColumn = null;
+                                            TaskColumn = null;
+                                            referenceFlag = null;
+                                        }
+                                    }
+
+                                    if ((ListColumn != null) && (TaskColumn != null))
+                                    {
+                                        mapObj.listColumn = ListColumn;
+                                        mapObj.dbColumn = TaskColumn;
+                                        mapObj.refColumn = referenceFlag;
+                                        mappings.mappingDetails.Add(mapObj);
+
+                                    }
+
+                                }
+                                catch (Exception ex)
+                                {
+                                    new ProcessEvents().WriteToLog("TaskSchedule", "Schedule_Save()", ex.Message);
+                                }
+
+
+                            }
+                            Directory.CreateDirectory(string.Format("{0}\\{1}", serviceLocation, taskNameToCreate));
+                            System.Xml.Serialization.XmlSerializer writer = new System.Xml.Serialization.XmlSerializer(typeof(ColumnMappingList));
+                            System.IO.StreamWriter file = new System.IO.StreamWriter(serviceLocation + @"\" + taskNameToCreate + @"\" + "Mappings.xml");
+                            writer.Serialize(file, mappings);
+                            file.Close();
+                            if (joinPreviewDetails.Count > 0)
+                            {
+                                try
+                                {
+                                    Directory.CreateDirectory(string.Format("{0}\\{1}", serviceLocation, taskNameToCreate));
+                                    System.Xml.Serialization.XmlSerializer joinWriter = new System.Xml.Serialization.XmlSerializer(typeof(JoinMappingList));
+                                    System.IO.StreamWriter joinFile = new System.IO.StreamWriter(serviceLocation + @"\" + taskNameToCreate + @"\" + "JoinMappings.xml");
+                                    JoinMappingList joinMappList = new JoinMappingList();
+                                    foreach (JoinMapping joinObj in joinPreviewDetails)
+                                    {
+                                        try
+                                        {
+                                            joinMappList.mappingDetails.Add(joinObj);
+                                        }
+                                        catch (Exception ex)
+                                        {
+                                            new ProcessEvents().WriteToLog("frmSPDetails", "WriteJoinMappings", ex.Message);
+                                        }
+                                    }
+
+                                    joinWriter.Serialize(joinFile, joinMappList);
+                                    joinFile.Close();
+                                    DataTable tbl = new DataTable("JoinMappings");
+                                    tbl.Columns.Add("WhereQuery");
+                                    tbl.Columns.Add("ColumnConditions");
+                                    tbl.Columns.Add("SelectedTables");
+                                    tbl.Columns.Add("SelectedColumns");
+                                    tbl.Columns.Add("FinalQuery");
+                                    DataRow row = tbl.NewRow();
+
+                                    row["WhereQuery"] = where;
+                                    if (columnconditionlist.Count > 0)
+                                    {
+                                        foreach (string colValue in columnconditionlist)
+                                        {
+                                            try
+                                            {
+                                                if (colValue != "")
+                                                {
+                                                    row["ColumnConditions"] += colValue + "|";
+                                                }
+                                            }
+                                            catch (Exception ex)
+                                            {
+                                                new ProcessEvents().WriteToLog("frmSPDetails", "WriteJoinMappings", ex.Message);
+                                            }
+                                        }
+                                        row["ColumnConditions"] = row["ColumnConditions"].ToString().TrimEnd('|');
+                                    }
+
+                                    if (tables.Count > 0)
+                                    {
+                                        foreach (string colValue in tables)
+                                        {
+                                            try
+                                            {
+                                                row["SelectedTables"] += colValue + ",";
+                                            }
+                                            catch (Exception ex)
+                                            {
+                                                new ProcessEvents().WriteToLog("frmSPDetails", "WriteJoinMappings", ex.Message);
+                                            }
+                                        }
+                                        row["SelectedTables"] = row["SelectedTables"].ToString().TrimEnd(',');
+                                    }
+
+                                    if (selectedcolumns.Count > 0)
+                                    {
+                                        foreach (string colValue in selectedcolumns)
+                                        {
+                                            try
+                                            {
+                                                row["SelectedColumns"] += colValue + ",";
+                                            }
+                                            catch (Exception ex)
+                                            {
+                                                new ProcessEvents().WriteToLog("frmSPDetails", "WriteJoinMappings", ex.Message);
+                                            }
+                                        }
+                                        row["SelectedColumns"] = row["SelectedColumns"].ToString().TrimEnd(',');
+                                    }
+                                    else
+                                    {
+                                        row["SelectedColumns"] = string.Empty;
+                                    }
+
+                                    row["FinalQuery"] = FinalQuery;
+                                    tbl.Rows.Add(row);
+                                    tbl.WriteXml(serviceLocation + @"\" + taskNameToCreate + @"\" + "JoinProperties.xml");
+                                }
+                                catch (Exception ex)
+                                {
+                                    new ProcessEvents().WriteToLog("frmSPDetails", "WriteJoinMappings", ex.Message);
+                                }
+                            }
+                        }
+
+
+                        if (!Directory.Exists(string.Format("{0}\\{1}", serviceLocation, taskNameToCreate)))
+                        {
+                            Directory.CreateDirectory(string.Format("{0}\\{1}", serviceLocation, taskNameToCreate));
+                        }
+
+                        taskTable.Rows.Add(taskRow);
+                        taskTable.WriteXml(serviceLocation + @"\" + taskNameToCreate + @"\" + taskNameToCreate + ".xml");
+
+                        new ProcessEvents().WriteToLog("frmSPDetails", "TempTaskCreation()", "Task " + taskNameToCreate + " is scheduled");
+
+                        TempTaskRunner startConnector = new TempTaskRunner(aaf.Text.Trim());
+                        startConnector.Show();
+                        this.Close();
+                    }
+                }
+            }
+            catch (Exception ex)
+            {
+                new ProcessEvents().WriteToLog("TaskSchedule", "TaskScheduler()", ex.Message);
+
+            }
+
+        }
+
+        #region Public Methods
+        public bool taskExists(string filePath)
+        {
+            if (Directory.Exists(filePath))
+                return true;
+            else
+                return false;
+
+        }
+        #endregion
+    }
+}

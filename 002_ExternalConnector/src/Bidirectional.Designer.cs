@@ -1,0 +1,227 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Diagnostics;
+using System.Data;
+using System.IO;
+using System.Windows.Forms;
+using System.Xml.Linq;
+
+namespace ExternalConnector
+{
+	public partial class Bidirectional : Form
+	{
+		[DebuggerNonUserCode]
+		protected override void Dispose(bool disposing)
+		{
+			if (disposing && this.components != null)
+			{
+				this.components.Dispose();
+			}
+			base.Dispose(disposing);
+		}
+
+        private Pelvera.Windows.Application.Schedule.ScheduleTaskSettings CreateSchedule(string taskName, string userName, string password)
+        {
+            Pelvera.Windows.Application.Schedule.ScheduleTaskSettings schedule_TaskSettings = new Pelvera.Windows.Application.Schedule.ScheduleTaskSettings();
+            try
+            {
+                string text = null;
+                string applicationPath = Application.StartupPath + "\\EDCTaskRunner.exe";
+                schedule_TaskSettings.SpecifyTaskExecutable(applicationPath);
+                schedule_TaskSettings.SpecifyTaskExecutableArguments("EDCSCHEDULEMGR.JobScheduler", "EDCScheduleMgrLIB_1286");
+                schedule_TaskSettings.ScheduleTaskName = taskName;
+                schedule_TaskSettings.UserName = userName;
+                schedule_TaskSettings.Password = password;
+                schedule_TaskSettings.EnableSchedule = true;
+                string text2 = this.aab.Text;
+                if (text2 != null)
+                {
+                    if (!(text2 == "Daily"))
+                    {
+                        if (!(text2 == "Weekly"))
+                        {
+                            if (!(text2 == "Monthly"))
+                            {
+                                if (text2 == "Once")
+                                {
+                                    schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.Once;
+                                    schedule_TaskSettings.StartDate = this.flb9MZ.Value.ToString();
+                                }
+                                else if (text2 == "At System startup")
+                                {
+                                    schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.AtSystemStartup;
+                                }
+                                else if (text2 == "At Logon")
+                                {
+                                    schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.AtLogon;
+                                }
+                                else if (text2 == "When idle")
+                                {
+                                    schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.WhenIdle;
+                                    schedule_TaskSettings.IdleInterval = int.Parse(this.Bki0lZ.Value.ToString());
+                                }
+                            }
+                            else
+                            {
+                                if (this.zs.Checked)
+                                {
+                                    schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.OnDayOfMonth;
+                                    schedule_TaskSettings.DayOfMonth = int.Parse(this.zv.Value.ToString());
+                                }
+                                else
+                                {
+                                    schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.OnSelectedDayOfMonth;
+                                    schedule_TaskSettings.WeekPart = (Pelvera.Windows.Application.Schedule.ScheduleTaskWeekPart)this.zu.SelectedIndex;
+                                    schedule_TaskSettings.WeekDays = (Pelvera.Windows.Application.Schedule.ScheduleTaskWeekDays)this.zw.SelectedIndex;
+                                }
+                                schedule_TaskSettings.SelectedMonths = this.selectedMonths;
+                            }
+                        }
+                        else
+                        {
+                            schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.Weekly;
+                            schedule_TaskSettings.WeeksInterval = int.Parse(this.zn.Value.ToString());
+                            text = string.Empty;
+                            text += this.UlUCKZ.Checked ? "Sunday" : "";
+                            text += this.zq.Checked ? ((text != string.Empty) ? " | " : "") + "Monday" : "";
+                            text += this.ArHZx.Checked ? ((text != string.Empty) ? " | " : "") + "Tuesday" : "";
+                            text += this.zo.Checked ? ((text != string.Empty) ? " | " : "") + "Wednesday" : "";
+                            text += this.yXepuZ.Checked ? ((text != string.Empty) ? " | " : "") + "Thursday" : "";
+                            text += this.zp.Checked ? ((text != string.Empty) ? " | " : "") + "Friday" : "";
+                            text += this.vWG0nZ.Checked ? ((text != string.Empty) ? " | " : "") + "Saturday" : "";
+                            schedule_TaskSettings.SelectedWeekDays = text.ToUpper();
+                        }
+                    }
+                    else
+                    {
+                        schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.Daily;
+                        schedule_TaskSettings.DaysInterval = int.Parse(this.zy.Value.ToString());
+                    }
+                }
+                switch (this.aab.SelectedIndex)
+                {
+                    case 0:
+                    case 1:
+                    case 2:
+                    case 3:
+                        schedule_TaskSettings.StartTime = this.T0rKR.Value.ToString("HH:mm");
+                        break;
+                }
+                if (this.isEditMode)
+                {
+                    Pelvera.Windows.Application.Schedule.ScheduleTaskSettings.DeleteScheduleTask(schedule_TaskSettings.ScheduleTaskName);
+                }
+                schedule_TaskSettings.SaveScheduleSettings();
+            }
+            catch (Exception ex)
+            {
+                LogWriter.GetInstance().WriteToLog("ScheduleCreation", "CreateSchedule", ex.Message);
+            }
+            return schedule_TaskSettings;
+        }
+
+        private void WriteScheduleSettingsXml(Pelvera.Windows.Application.Schedule.ScheduleTaskSettings settings)
+        {
+            try
+            {
+                string text = string.Empty;
+                string text3 = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", new object[]
+                {
+                    Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData),
+                    "SampleVendor",
+                    "ExternalDataConnector",
+                    "2x",
+                    "Config"
+                });
+                if (!Directory.Exists(text3))
+                {
+                    Directory.CreateDirectory(text3);
+                }
+                string text4 = string.Format("{0}\\settings.xml", text3);
+                if (!File.Exists(text4))
+                {
+                    text = string.Format("{0}\\{1}\\{2}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x", "TaskSettings");
+                }
+                else
+                {
+                    XDocument xdocument = XDocument.Load(text4);
+                    IEnumerable<XElement> enumerable = xdocument.Descendants("AppdataFolder");
+                    using (IEnumerator<XElement> enumerator = enumerable.GetEnumerator())
+                    {
+                        while (enumerator.MoveNext())
+                        {
+                            XElement xelement = enumerator.Current;
+                            try
+                            {
+                                text = string.Format("{0}\\{1}", xelement.Element("Location").Value, "TaskSettings");
+                            }
+                            catch (Exception ex2)
+                            {
+                                LogWriter.GetInstance().WriteToLog("frmSPDetails", "AppDataFolderRead", ex2.Message);
+                            }
+                        }
+                    }
+                }
+                DataTable dataTable = new DataTable("ScheduleProperties");
+                dataTable.Columns.Add("TaskName");
+                dataTable.Columns.Add("EnableDefaultScheduleParameter");
+                dataTable.Columns.Add("ScheduleTaskDescription");
+                dataTable.Columns.Add("StopTaskIfStillRunning");
+                dataTable.Columns.Add("RepeatedDuration");
+                dataTable.Columns.Add("RepeatedCount");
+                dataTable.Columns.Add("IsRepeated");
+                dataTable.Columns.Add("HasEndDate");
+                dataTable.Columns.Add("StartDate");
+                dataTable.Columns.Add("IdleInterval");
+                dataTable.Columns.Add("WeeksInterval");
+                dataTable.Columns.Add("StartTime");
+                dataTable.Columns.Add("DaysInterval");
+                dataTable.Columns.Add("DayOfMonth");
+                dataTable.Columns.Add("UserName");
+                dataTable.Columns.Add("EnableSchedule");
+                dataTable.Columns.Add("ScheduleTaskType");
+                dataTable.Columns.Add("ScheduleParameter");
+                dataTable.Columns.Add("ScheduleRunType");
+                dataTable.Columns.Add("SelectedWeekDays");
+                dataTable.Columns.Add("WeekDays");
+                dataTable.Columns.Add("WeekPart");
+                dataTable.Columns.Add("SelectedMonths");
+                dataTable.Columns.Add("OptDayChecked");
+                dataTable.Columns.Add("ScheduleType");
+                DataRow dataRow = dataTable.NewRow();
+                dataRow["TaskName"] = settings.ScheduleTaskName;
+                dataRow["EnableDefaultScheduleParameter"] = settings.GetEnableDefaultScheduleParameter();
+                dataRow["ScheduleTaskDescription"] = settings.ScheduleTaskDescription;
+                dataRow["StopTaskIfStillRunning"] = settings.StopTaskIfStillRunning;
+                dataRow["RepeatedDuration"] = settings.RepeatedDuration;
+                dataRow["RepeatedCount"] = settings.RepeatedCount;
+                dataRow["IsRepeated"] = settings.IsRepeated.ToString();
+                dataRow["HasEndDate"] = settings.HasEndDate.ToString();
+                dataRow["StartDate"] = settings.StartDate;
+                dataRow["IdleInterval"] = settings.IdleInterval.ToString();
+                dataRow["WeeksInterval"] = settings.WeeksInterval;
+                dataRow["StartTime"] = settings.StartTime;
+                dataRow["DaysInterval"] = settings.DaysInterval.ToString();
+                dataRow["DayOfMonth"] = settings.DayOfMonth;
+                dataRow["UserName"] = settings.UserName;
+                dataRow["EnableSchedule"] = settings.EnableSchedule.ToString();
+                dataRow["ScheduleTaskType"] = settings.ScheduleTaskType.ToString();
+                dataRow["ScheduleParameter"] = settings.ScheduleParameter;
+                dataRow["ScheduleRunType"] = settings.ScheduleRunType;
+                dataRow["SelectedWeekDays"] = settings.SelectedWeekDays;
+                dataRow["WeekDays"] = settings.WeekDays;
+                dataRow["WeekPart"] = settings.WeekPart;
+                dataRow["SelectedMonths"] = settings.SelectedMonths;
+                dataRow["OptDayChecked"] = this.zs.Checked;
+                dataRow["ScheduleType"] = this.aab.Text;
+                dataTable.Rows.Add(dataRow);
+                dataTable.WriteXml(text + "\\" + this.aaf.Text.Trim() + "\\ScheduleDetails.xml");
+            }
+            catch (Exception ex3)
+            {
+                LogWriter.GetInstance().WriteToLog("frmSPDetails", "ScheduleSettingsXml", ex3.Message);
+            }
+        }
+	}
+}

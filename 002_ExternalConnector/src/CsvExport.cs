@@ -1,0 +1,10 @@
+namespace ExternalConnector
+{
+    public class CsvExport
+    {
+        public CsvExport()
+        {
+
+        }
+    }
+}

@@ -1,0 +1,503 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Windows.Forms;
+using System.Xml.Linq;
+using System.IO;
+using System.Data;
+using System.Net;
+using System.ServiceModel;
+using System.Security;
+using System.Security.Cryptography;
+using Microsoft.SharePoint.Client;
+using System.Management;
+using System.Collections;
+using System.Management.Automation;
+using System.Management.Automation.Runspaces;
+using Microsoft.Win32;
+
+namespace ExternalConnector
+{
+    public partial class DBtoSPLibrary : System.Windows.Forms.Form
+    {
+        private void validateSite()
+        {
+            isSiteValid = false;
+            if (tltru.Text != "")
+            {
+                try
+                {
+                    ClientContext clt = new ClientContext(tltru.Text.Trim());
+
+                    if (ccv.SelectedIndex == 0)
+                    {
+                        try
+                        {
+                            if (iQYILZ.Text == "")
+                            {
+                                MessageBox.Show("Enter a valid user name", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                            }
+                            else
+                            {
+                                if (ccy.Text == "StoredCredentials")
+                                {
+                                    clt.Credentials = CredentialCache.DefaultCredentials;
+                                }
+                                else
+                                {
+                                    if (iQYILZ.Text.Trim().Contains("\\"))
+                                    {
+                                        string[] userID = (iQYILZ.Text.Trim()).Split('\\');
+                                        clt.Credentials = new NetworkCredential(userID[1], ccy.Text, userID[0]);
+                                    }
+                                    else
+                                    {
+                                        clt.Credentials = new NetworkCredential(iQYILZ.Text.Trim(), ccy.Text.Trim());
+                                    }
+                                    // SSL Certificate Error Check code
+                                    ServicePointManager.ServerCertificateValidationCallback = new System.Net.Security.RemoteCertificateValidationCallback(OnRemoteCertificateValidationCallback);
+                                    //End SSL Certificate Error Check code
+                                    try
+                                    {
+                                        clt.ExecutingWebRequest += (objsender, obje) =>
+                                        {
+                                            obje.WebRequestExecutor.WebRequest.Headers.Add("X-FORMS_BASED_AUTH_ACCEPTED", "f");
+                                        };
+                                    }
+                                    catch (Exception err)
+                                    {
+                                        ErrMsg.CreateErrorLog().WriteToLog("SPToDataSource", "editModeSrcList()", err.Message);
+                                    }
+
+                                    ProfileManager obj = new ProfileManager();
+                                    string[] profiles = obj.GetProfiles();
+
+                                    if (!obj.IsProfileExists(iQYILZ.Text.Trim()))
+                                    {
+                                        try
+                                        {
+                                            obj.AddProfile(iQYILZ.Text.Trim(), ccy.Text.Trim());
+                                        }
+                                        catch (Exception err)
+                                        {
+                                            ErrMsg.CreateErrorLog().WriteToLog("fldValidation_SrcProfileAdd", "TabIndex2", err.Message);
+                                        }
+                                    }
+                                }
+                                Web web = clt.Web;
+                                ListCollection lstColl = web.Lists;
+                                clt.Load(lstColl);
+                                clt.ExecuteQuery();
+                                cez.Items.Clear();
+                                foreach (List lst in lstColl)
+                                {
+                                    try
+                                    {
+                                        if (lst.BaseType == BaseType.DocumentLibrary && !lst.IsApplicationList && lst.BaseTemplate != 600 && !lst.Hidden)
+                                        {
+                                            cez.Items.Add(lst.Title);
+                                        }
+                                    }
+                                    catch (Exception err)
+                                    {
+                                        ErrMsg.CreateErrorLog().WriteToLog("fldValidation_drpSrcListColl_Add", "TabIndex2", err.Message);
+                                    }
+                                }
+                                if (isEditMode == false)
+                                {
+                                    cez.SelectedIndex = 0;
+                                }
+                                isSiteValid = true;
+                            }
+                        }
+                        catch (NullReferenceException err)
+                        {
+                            isSiteValid = false;
+                            ErrMsg.CreateErrorLog().WriteToLog("fldValidation_FedAuth", "TabIndex0", err.Message);
+                            MessageBox.Show("Cannot connect to SharePoint server. See error log for more information.", "Login", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                        }
+                        catch (Exception err)
+                        {
+                            ErrMsg.CreateErrorLog().WriteToLog("fldValidation_rdbSrcWnd", "TabIndex2", err.Message);
+                            MessageBox.Show(err.Message, "Login", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                            isSiteValid = false;
+                        }
+                    }
+                    else if (ccv.SelectedIndex == 1)
+                    {
+                        try
+                        {
+                            if (iQYILZ.Text == "")
+                            {
+                                MessageBox.Show("Enter a valid user name", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                            }
+                            else
+                            {
+                                if (ccy.Text == "StoredCredentials")
+                                {
+                                    clt.Credentials = CredentialCache.DefaultCredentials;
+                                }
+                                else
+                                {
+                                    clt.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
+                                    clt.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(iQYILZ.Text.Trim(), ccy.Text.Trim());
+
+                                    ProfileManager obj = new ProfileManager();
+                                    string[] profiles = obj.GetProfiles();
+
+                                    if (!obj.IsProfileExists(iQYILZ.Text.Trim()))
+                                    {
+                                        try
+                                        {
+                                            obj.AddProfile(iQYILZ.Text.Trim(), ccy.Text.Trim());
+                                        }
+                                        catch (Exception err)
+                                        {
+                                            ErrMsg.CreateErrorLog().WriteToLog("fldValidation_SrcProfileAdd", "TabIndex2", err.Message);
+                                        }
+                                    }
+                                }
+                                Web web = clt.Web;
+                                ListCollection lstColl = web.Lists;
+                                clt.Load(lstColl);
+                                clt.ExecuteQuery();
+                                cez.Items.Clear();
+                                foreach (List lst in lstColl)
+                                {
+                                    try
+                                    {
+                                        if (lst.BaseType == BaseType.DocumentLibrary && !lst.IsApplicationList && lst.BaseTemplate != 600 && !lst.Hidden)
+                                        {
+                                            cez.Items.Add(lst.Title);
+                                        }
+                                    }
+                                    catch (Exception err)
+                                    {
+                                        ErrMsg.CreateErrorLog().WriteToLog("fldValidation_drpSrcListColl_Add", "TabIndex2", err.Message);
+                                    }
+                                }
+                                if (isEditMode == false)
+                                {
+                                    cez.SelectedIndex = 0;
+                                }
+                                isSiteValid = true;
+                            }
+                        }
+                        catch (NullReferenceException err)
+                        {
+                            ErrMsg.CreateErrorLog().WriteToLog("fldValidation_FedAuth", "TabIndex0", err.Message);
+                            MessageBox.Show("Cannot connect to SharePoint server. See error log for more information.", "Login", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                            isSiteValid = false;
+                        }
+                        catch (Exception err)
+                        {
+                            ErrMsg.CreateErrorLog().WriteToLog("fldValidation_rdbSrcWnd", "TabIndex2", err.Message);
+                            MessageBox.Show(err.Message, "Login", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                            isSiteValid = false;
+                        }
+                    }
+                    else if (ccv.SelectedIndex == 2)
+                    {
+                        try
+                        {
+                            if (iQYILZ.Text == "")
+                            {
+                                MessageBox.Show("Enter a valid user name", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                            }
+                            else
+                            {
+                                if (ccy.Text == "StoredCredentials")
+                                {
+                                    clt.Credentials = CredentialCache.DefaultCredentials;
+                                }
+                                else
+                                {
+                                    SecureString secPassword = new SecureString();
+                                    string originalPassword = ccy.Text.Trim();
+                                    
+                                    foreach (Char c in originalPassword)
+                                        secPassword.AppendChar(c);
+                                   
+                                    clt.Credentials = new SharePointOnlineCredentials(iQYILZ.Text.Trim(), secPassword);
+                                    ProfileManager obj = new ProfileManager();
+                                    string[] profiles = obj.GetProfiles();
+
+                                    if (!obj.IsProfileExists(iQYILZ.Text.Trim()))
+                                    {
+                                        try
+                                        {
+                                            obj.AddProfile(iQYILZ.Text.Trim(), ccy.Text.Trim());
+                                        }
+                                        catch (Exception err)
+                                        {
+                                            ErrMsg.CreateErrorLog().WriteToLog("fldValidation_SrcProfileAdd", "TabIndex2", err.Message);
+                                        }
+                                    }
+                                }
+                                Web web = clt.Web;
+                                ListCollection lstColl = web.Lists;
+                                clt.Load(lstColl);
+                                clt.ExecuteQuery();
+                                
+                                cez.Items.Clear();
+                                foreach (List lst in lstColl)
+                                {
+                                    try
+                                    {
+                                        if (lst.BaseType == BaseType.DocumentLibrary && !lst.IsApplicationList && lst.BaseTemplate != 600 && !lst.Hidden)
+                                        {
+                                            cez.Items.Add(lst.Title);
+                                        }
+                                    }
+                                    catch (Exception err)
+                                    {
+                                        ErrMsg.CreateErrorLog().WriteToLog("fldValidation_drpSrcListColl_Add", "TabIndex2", err.Message);
+                                    }
+                                }
+                                if (isEditMode == false)
+                                {
+                                    cez.SelectedIndex = 0;
+                                }
+                                isSiteValid = true;
+                            }
+                        }
+                        catch (NullReferenceException err)
+                        {
+                            ErrMsg.CreateErrorLog().WriteToLog("fldValidation_FedAuth", "TabIndex0", err.Message);
+                            MessageBox.Show("Cannot connect to SharePoint server. See error log for more information.", "Login", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                        }
+                        catch (Exception err)
+                        {
+                            ErrMsg.CreateErrorLog().WriteToLog("fldValidation_rdbSrcWnd", "TabIndex2", err.Message);
+                            MessageBox.Show(err.Message, "Login", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                            isSiteValid = false;
+                        }
+                    }
+                    else if (ccv.SelectedIndex == 3)
+                    {
+                        try
+                        {
+                            string targetSite = tltru.Text.Trim();
+                            coll = GetAuthenticatedCookies(targetSite);
+                            if (coll == null) coll = GetAuthenticatedCookies(targetSite, targetSite, this,false);
+                            clt.ExecutingWebRequest += delegate(object srcsender, WebRequestEventArgs reqe)
+                            {
+                                reqe.WebRequestExecutor.WebRequest.CookieContainer = new CookieContainer();
+                                reqe.WebRequestExecutor.WebRequest.Proxy.Credentials = CredentialCache.DefaultNetworkCredentials;
+
+                                foreach (Cookie c in coll)
+                                {
+                                    reqe.WebRequestExecutor.WebRequest.CookieContainer.Add(c);
+                                }
+                            };
+
+                            Web web = clt.Web;
+                            ListCollection lstColl = web.Lists;
+                            clt.Load(lstColl);
+                            clt.ExecuteQuery();
+
+                            cez.Items.Clear();
+                            foreach (List lst in lstColl)
+                            {
+                                try
+                                {
+                                    if (lst.BaseType == BaseType.DocumentLibrary && !lst.IsApplicationList && lst.BaseTemplate != 600 && !lst.Hidden)
+                                    {
+                                        cez.Items.Add(lst.Title);
+                                    }
+                                }
+                                catch (Exception err)
+                                {
+                                    ErrMsg.CreateErrorLog().WriteToLog("fldVal_drpSrcListCollection_Add", "TabIndex2", err.Message);
+                                }
+                            }
+
+                            if (isEditMode == false)
+                            {
+                                cez.SelectedIndex = 0;
+                            }
+                            isSiteValid = true;
+                        }
+                        catch (NullReferenceException err)
+                        {
+                            ErrMsg.CreateErrorLog().WriteToLog("fldValidation_FedAuth", "TabIndex0", err.Message);
+                            MessageBox.Show("Cannot connect to SharePoint server. See error log for more information.", "Login", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                            isSiteValid = false;
+                        }
+                        catch (Exception err)
+                        {
+                            ErrMsg.CreateErrorLog().WriteToLog("fldValidation_rdbFedAuth", "TabIndex2", err.Message);
+                            MessageBox.Show(err.Message, "Login", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                            isSiteValid = false;
+                        }
+                    }
+
+                    try
+                    {
+                        if (isSiteValid)
+                        {
+                            if (Product.EvalType == Product.EvalTypeEnum.Eval)
+                            {
+                                string evalpath = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Fabrikam", "ExternalDataConnector", "2x", "Config");
+                                if (!Directory.Exists(evalpath))
+                                {
+                                    Directory.CreateDirectory(evalpath);
+                                }
+                                string evalfile = string.Format(@"{0}\\eval.xml", evalpath);
+                                if (!System.IO.File.Exists(evalfile))
+                                {
+                                    try
+                                    {
+                                        if (MessageBox.Show("You have selected " + tltru.Text.Trim() + " for evaluation. Evaluation license allows only a single site Collection for integration between data source and SharePoint, you cannot change this site during the 30-day trial period. Do you wish to continue?", "Evaluation", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == System.Windows.Forms.DialogResult.Yes)
+                                        {
+                                            DataTable evaldetails = new DataTable("EvalDetail");
+                                            // Create new DataColumn, set DataType,ColumnName
+                                            // and add to DataTable.
+                                            evaldetails.Columns.Add("Site");
+                                            // Create new DataRow objects and add to DataTable.
+                                            DataRow row = evaldetails.NewRow();
+                                            clt.Load(clt.Site, s => s.Url);
+                                            clt.ExecuteQuery();
+                                            row["Site"] = Utility.Encrypt(clt.Site.Url);
+                                            evaldetails.Rows.Add(row);
+                                            evaldetails.WriteXml(evalfile);
+                                        }
+                                        else
+                                        {
+                                            isSiteValid = false;
+                                        }
+                                    }
+                                    catch (Exception err)
+                                    {
+                                        ErrMsg.CreateErrorLog().WriteToLog("DbToSPLibrary", "EvalSiteWrite", err.Message);
+                                    }
+                                }
+                                else
+                                {
+                                    try
+                                    {
+                                        XDocument xdoc = XDocument.Load(evalfile);
+                                        IEnumerable<XElement> EvalDetails = xdoc.Descendants("EvalDetail");
+                                        foreach (var eval in EvalDetails)
+                                        {
+                                            try
+                                            {
+                                                string evalsiteURL = eval.Element("Site").Value;
+                                                string str = Utility.Decrypt(evalsiteURL);
+                                                string siteURL = str.TrimEnd('/');
+                                                clt.Load(clt.Site, s => s.Url);
+                                                clt.ExecuteQuery();
+                                                if (string.Equals((clt.Site.Url).TrimEnd('/'), siteURL, StringComparison.InvariantCultureIgnoreCase))
+                                                {
+                                                    isSiteValid = true;
+                                                }
+                                                else
+                                                {
+                                                    isSiteValid = false;
+                                                    MessageBox.Show("You have already selected a site collection " + siteURL + " for evaluation. Evaluation license allows only a single site collection for integration between data source and SharePoint, you cannot change this site during the 30-day trial period.", "Evaluation Limit", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                                                }
+                                            }
+                                            catch (Exception err)
+                                            {
+                                                ErrMsg.CreateErrorLog().WriteToLog("DbToSPLibrary", "EvalSiteRead", err.Message);
+                                            }
+                                        }
+
+                                    }
+                                    catch (Exception err)
+                                    {
+                                        ErrMsg.CreateErrorLog().WriteToLog("DbToSPLibrary", "EvalSiteRead", err.Message);
+                                    }
+                                }
+                            }
+                        }
+                        if (isSiteValid)
+                        {
+                            clt.Load(clt.Web, s => s.Title);
+                            clt.ExecuteQuery();
+                        }
+                    }
+                    catch (Exception err)
+                    {
+                        ErrMsg.CreateErrorLog().WriteToLog("fldValidation_SrcContextLoad", "TabIndex2", err.Message);
+                    }
+                }
+                catch (Exception err)
+                {
+                    ErrMsg.CreateErrorLog().WriteToLog("fldValidation_SrcContextLoad", "TabIndex2", err.Message);
+                    MessageBox.Show("Enter a valid site URL", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                }
+            }
+            else
+            {
+                MessageBox.Show("Enter a valid site URL", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+            }
+        }
+
+        // Display login modal dialog and return true CookieCollection value.
+        public static CookieCollection GetAuthenticatedCookies(string targetSiteUrl, string loginPageUrl, System.Windows.Forms.Form parentWindow, bool isSecondAttempt)
+        {
+            using (ClaimsWebAuth w = new ClaimsWebAuth(targetSiteUrl, loginPageUrl))
+            {
+                if (parentWindow == null)
+                {
+                    cfm = w.Show(isSecondAttempt);
+                }
+                else
+                {
+                    cfm = w.Show(parentWindow, isSecondAttempt);
+                }
+                oUKutZ = w.CookieString;
+            }
+            return cfm;
+        }
+
+        public static ClientContext GetAuthenticatedContext(string targetSiteUrl)
+        {
+            if (cfm == null)
+            {
+                return null;
+            }
+            else
+            {
+                ClientContext ctx = new ClientContext(targetSiteUrl);
+                try
+                {
+                    ctx.ExecutingWebRequest += delegate(object sender, WebRequestEventArgs e)
+                    {
+                        System.Net.CookieContainer cc = new System.Net.CookieContainer();
+                        e.WebRequestExecutor.WebRequest.CookieContainer = cc;
+                        e.WebRequestExecutor.WebRequest.Proxy.Credentials = CredentialCache.DefaultNetworkCredentials;
+                        foreach (Cookie c in cfm)
+                        {
+                            cc.Add(c);
+                        }
+                    };
+                }
+                catch
+                {
+                    if (ctx != null)
+                        ctx.Dispose();
+                    throw;
+                }
+                return ctx;
+            }
+        }
+
+        public static CookieCollection GetAuthenticatedCookies(string url)
+        {
+            using (ClaimsWebAuth w = new ClaimsWebAuth())
+            {
+                cfm = w.ExtractAuthCookiesFromUrl(url);
+                oUKutZ = w.CookieString;
+            }
+            return cfm;
+        }
+
+        private bool OnRemoteCertificateValidationCallback(object sender, System.Security.Cryptography.X509Certificates.X509Certificate cert, System.Security.Cryptography.X509Certificates.X509Chain chain, System.Net.Security.SslPolicyErrors sslPolicyErrors)
+        {
+            return sslPolicyErrors == System.Net.Security.SslPolicyErrors.None;
+        }
+        //End Certificate Validation
+}
+}

@@ -1,0 +1,510 @@
+namespace ExternalConnector
+{
+    using Microsoft.SharePoint.Client;
+    using System;
+    using System.Collections.Generic;
+    using System.Data;
+    using System.Data.Odbc;
+    using System.Data.OracleClient;
+    using System.Data.SqlClient;
+    using System.Linq;
+    using System.Linq.Expressions;
+    using System.Net;
+    using System.Net.Security;
+    using System.Security;
+    using System.Windows.Forms;
+
+    public partial class DBtoSPLibrary : System.Windows.Forms.Form
+    {
+        private string ValidateColumnMappings()
+        {
+            string s = string.Empty;
+            List<string> list = new List<string>();
+            List<string> list2 = new List<string>();
+            for (int i = 0; i <= (ti0Mn.Rows.Count - 1); i++)
+            {
+                try
+                {
+                    DataGridViewComboBoxCell value = ti0Mn.Rows[i].Cells[0] as DataGridViewComboBoxCell;
+                    DataGridViewComboBoxCell cell2 = ti0Mn.Rows[i].Cells[1] as DataGridViewComboBoxCell;
+                    if ((cell2.Value != null) && (value.Value != null))
+                    {
+                        if (cell2.Value.ToString() != string.Empty)
+                        {
+                            list.Add(cell2.Value.ToString());
+                        }
+                        if (value.Value.ToString() != string.Empty)
+                        {
+                            list2.Add(value.Value.ToString());
+                        }
+                    }
+                }
+                catch (Exception ex)
+                {
+                    PassportHelper.GetInstance().WriteToLog("MappingColumns", "Tab7_ColumnMappings", ex.Message + " i=" + i);
+                }
+            }
+            if ((list.Count == 0) && (list2.Count == 0))
+            {
+                s = "Select at least one column for mapping";
+            }
+            if (list.Count != list2.Count)
+            {
+                s = "Specified mappings not valid";
+            }
+            if (list.Distinct<string>().Count<string>() != list.Count<string>())
+            {
+                s = "Specified mappings contains duplicate values";
+            }
+            if (list2.Distinct<string>().Count<string>() != list2.Count<string>())
+            {
+                s = "Specified mappings contains duplicate values";
+            }
+            return s;
+        }
+
+        public DataTable PullData(string connString, string selectStatement, int sourceIndex)
+        {
+            DataTable dt = new DataTable();
+            try
+            {
+                if (sourceIndex == 0)
+                {
+                    SqlConnection selectConnection = new SqlConnection(connString);
+                    SqlCommand selectCommand = new SqlCommand(selectStatement, selectConnection);
+                    selectConnection.Open();
+                    SqlDataAdapter da = new SqlDataAdapter(selectCommand);
+                    da.Fill(dt);
+                    selectConnection.Close();
+                    da.Dispose();
+                }
+                else if (sourceIndex == 1)
+                {
+                    OracleConnection connection2 = new OracleConnection(connString);
+                    OracleCommand command2 = new OracleCommand(selectStatement, connection2);
+                    connection2.Open();
+                    OracleDataAdapter adapter2 = new OracleDataAdapter(command2);
+                    adapter2.Fill(dt);
+                    connection2.Close();
+                    adapter2.Dispose();
+                }
+                else if (sourceIndex == 2)
+                {
+                    CsvToTable table = new CsvToTable();
+                    dt = table.csvImport(connString);
+                }
+                else if (sourceIndex == 3)
+                {
+                    XlsxToTable table2 = new XlsxToTable();
+                    dt = table2.xlsUpdate(connString);
+                }
+                else if (sourceIndex == 4)
+                {
+                    OdbcConnection connection3 = new OdbcConnection(connString);
+                    OdbcCommand command3 = new OdbcCommand(selectStatement, connection3);
+                    connection3.Open();
+                    OdbcDataAdapter adapter3 = new OdbcDataAdapter(command3);
+                    adapter3.Fill(dt);
+                    connection3.Close();
+                    adapter3.Dispose();
+                }
+            }
+            catch (Exception ex)
+            {
+                PassportHelper.GetInstance().WriteToLog("PullData", "PullData()", ex.Message);
+            }
+            return dt;
+        }
+
+        private void LoadTaskSettings()
+        {
+            try
+            {
+                if (isEditMode)
+                {
+                    cew.Text = treeSelectedNode;
+                    cew.Enabled = false;
+                }
+                else
+                {
+                    cew.Text = "";
+                }
+                if (ccv.SelectedIndex == 0)
+                {
+                    ceu.Text = iQYILZ.Text.Trim();
+                }
+                if (ccv.SelectedIndex == 1)
+                {
+                    ceu.Text = iQYILZ.Text.Trim();
+                }
+                if (ccv.SelectedIndex == 2)
+                {
+                    ceu.Text = iQYILZ.Text.Trim();
+                }
+                if (ccv.SelectedIndex == 3)
+                {
+                    ceu.Text = "Use Federated Authentication";
+                }
+                if (cco.Checked)
+                {
+                    cev.Text = iQYILZ.Text.Trim();
+                }
+                if (SGg0YZ.Checked)
+                {
+                    cev.Text = su3w1.Text.Trim();
+                }
+            }
+            catch (Exception exception)
+            {
+                PassportHelper.GetInstance().WriteToLog("FldValidation", "LoadTaskSettings()", exception.Message);
+            }
+        }
+
+        public void loadMappings()
+        {
+            Loading loading = new Loading();
+            try
+            {
+                yW8wx.Checked = false;
+                ClientContext _clientContext = null;
+                ti0Mn.Columns.Clear();
+                cfc.Columns.Clear();
+                string connectionString = string.Empty;
+                string selectStatement = string.Empty;
+                if (LdOQr.SelectedIndex <= 1)
+                {
+                    try
+                    {
+                        if (cco.Checked)
+                        {
+                            connectionString = string.Format("Data Source={0}; Initial Catalog={1}; Integrated Security=True;", ccp.Text, W90IGZ.Text.Trim());
+                            if (LdOQr.SelectedIndex == 1)
+                            {
+                                connectionString = string.Format("Data Source={0}; Integrated Security=yes;", ccp.Text);
+                            }
+                        }
+                        else if (SGg0YZ.Checked)
+                        {
+                            connectionString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2}; Password={3};", new object[] { ccp.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text, ccl.Text });
+                            if (LdOQr.SelectedIndex == 1)
+                            {
+                                connectionString = string.Format("Data Source={0}; User ID={1}; Password={2};", ccp.Text.Trim(), su3w1.Text, ccl.Text);
+                            }
+                            ProfileManager manager = new ProfileManager();
+                            string[] profiles = manager.GetProfiles();
+                            if (!manager.IsProfileExists(su3w1.Text.Trim()))
+                            {
+                                try
+                                {
+                                    manager.AddProfile(su3w1.Text.Trim(), ccl.Text.Trim());
+                                }
+                                catch (Exception exception)
+                                {
+                                    PassportHelper.GetInstance().WriteToLog("LoadMappings", "LoadMappings_AddProfile", exception.Message + " User: " + su3w1.Text);
+                                }
+                            }
+                        }
+                        if (cde.Checked)
+                        {
+                            selectStatement = hFj3oZ.Text.Trim();
+                        }
+                        else
+                        {
+                            selectStatement = Bz5b4Z.Text.Trim();
+                        }
+                    }
+                    catch (Exception exception2)
+                    {
+                        PassportHelper.GetInstance().WriteToLog("LoadMappings", "LoadMappings_Index<=1", exception2.Message);
+                    }
+                }
+                else if (LdOQr.SelectedIndex == 4)
+                {
+                    if (cde.Checked)
+                    {
+                        selectStatement = hFj3oZ.Text.Trim();
+                    }
+                    else
+                    {
+                        selectStatement = Bz5b4Z.Text.Trim();
+                    }
+                    connectionString = cgh(cch.Text);
+                }
+                DataTable dataTable = new DataTable();
+                if ((LdOQr.SelectedIndex == 2) || (LdOQr.SelectedIndex == 3))
+                {
+                    connectionString = ccp.Text.Trim();
+                    dataTable = PullData(connectionString, selectStatement, LdOQr.SelectedIndex);
+                }
+                if (LdOQr.SelectedIndex == 0)
+                {
+                    this.r6RAKZ = new SqlConnection(connectionString);
+                    SqlCommand command = new SqlCommand(selectStatement, this.r6RAKZ);
+                    this.r6RAKZ.Open();
+                    command.CommandTimeout = 0;
+                    this.cfh = command.ExecuteReader();
+                }
+                if (LdOQr.SelectedIndex == 1)
+                {
+                    this.cfk = new OracleConnection(connectionString);
+                    OracleCommand command2 = new OracleCommand(selectStatement, this.cfk);
+                    this.cfk.Open();
+                    command2.CommandTimeout = 0;
+                    this.cfi = command2.ExecuteReader();
+                }
+                if (LdOQr.SelectedIndex == 4)
+                {
+                    connectionString = cgh(cch.Text.Trim());
+                    this.cfl = new OdbcConnection(connectionString);
+                    OdbcCommand command3 = new OdbcCommand(selectStatement, this.cfl);
+                    this.cfl.Open();
+                    command3.CommandTimeout = 0;
+                    this.cfj = command3.ExecuteReader();
+                }
+                _clientContext = new ClientContext(tltru.Text);
+                if (ccv.SelectedIndex == 3)
+                {
+                    _clientContext.ExecutingWebRequest += delegate(object sender, WebRequestEventArgs e) {
+                        e.WebRequestExecutor.WebRequest.CookieContainer = new CookieContainer();
+                        e.WebRequestExecutor.WebRequest.Proxy.Credentials = CredentialCache.DefaultNetworkCredentials;
+                        foreach (Cookie cookie in coll)
+                        {
+                            e.WebRequestExecutor.WebRequest.CookieContainer.Add(cookie);
+                        }
+                    };
+                }
+                else if (ccv.SelectedIndex == 2)
+                {
+                    SecureString str2 = new SecureString();
+                    string str3 = ccy.Text.Trim();
+                    for (int i = 0; i < str3.Length; i++)
+                    {
+                        char ch = str3[i];
+                        str2.AppendChar(ch);
+                    }
+                    _clientContext.Credentials = new SharePointOnlineCredentials(iQYILZ.Text.Trim(), str2);
+                }
+                else if (ccv.SelectedIndex == 1)
+                {
+                    _clientContext.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
+                    _clientContext.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(iQYILZ.Text.Trim(), ccy.Text.Trim());
+                }
+                else if (ccv.SelectedIndex == 0)
+                {
+                    if (ccy.Text == "StoredCredentials")
+                    {
+                        _clientContext.Credentials = CredentialCache.DefaultCredentials;
+                    }
+                    else
+                    {
+                        if (iQYILZ.Text.Trim().Contains(@"\"))
+                        {
+                            string[] strArray3 = iQYILZ.Text.Trim().Split(new char[] { '\\' });
+                            _clientContext.Credentials = new NetworkCredential(strArray3[1], ccy.Text.Trim(), strArray3[0]);
+                        }
+                        else
+                        {
+                            _clientContext.Credentials = new NetworkCredential(iQYILZ.Text.Trim(), ccy.Text.Trim());
+                        }
+                        ServicePointManager.ServerCertificateValidationCallback = new RemoteCertificateValidationCallback(this.cgm);
+                        try
+                        {
+                            _clientContext.ExecutingWebRequest += new EventHandler<WebRequestEventArgs>((objsender, obje) => {
+                                obje.WebRequestExecutor.WebRequest.Headers.Add("X-FORMS_BASED_AUTH_ACCEPTED", "f");
+                            });
+                        }
+                        catch (Exception exception5)
+                        {
+                            PassportHelper.GetInstance().WriteToLog("DbToSPLibrary", "loadMappings()", exception5.Message);
+                        }
+                        ProfileManager manager3 = new ProfileManager();
+                        string[] strArray4 = manager3.GetProfiles();
+                        if (!manager3.IsProfileExists(iQYILZ.Text.Trim()))
+                        {
+                            try
+                            {
+                                manager3.AddProfile(iQYILZ.Text.Trim(), ccy.Text.Trim());
+                            }
+                            catch (Exception exception6)
+                            {
+                                PassportHelper.GetInstance().WriteToLog("LoadMappings", "LoadMappings_AddProfile", exception6.Message + " User: " + iQYILZ.Text);
+                            }
+                        }
+                    }
+                }
+                ListCollection lists = _clientContext.Web.Lists;
+                _clientContext.Load<ListCollection>(lists, new Expression<Func<ListCollection, object>>[0]);
+                _clientContext.ExecuteQuery();
+                List list2 = null;
+                list2 = lists.GetByTitle(cez.Text.Trim());
+                _clientContext.Load<List>(list2, new Expression<Func<List, object>>[0]);
+                _clientContext.ExecuteQuery();
+                DataGridViewComboBoxColumn column = new DataGridViewComboBoxColumn();
+                DataGridViewComboBoxColumn column2 = new DataGridViewComboBoxColumn();
+                DataGridViewCheckBoxColumn column3 = new DataGridViewCheckBoxColumn();
+                column.HeaderText = "SharePoint Library Columns";
+                column2.HeaderText = "Data Source Columns";
+                column3.HeaderText = "Reference column";
+                column.Name = "SPColumn";
+                column2.Name = "DBColumn";
+                List<string> list = new List<string>();
+                List<string> list3 = new List<string>();
+                _clientContext.Load<FieldCollection>(list2.Fields, new Expression<Func<FieldCollection, object>>[0]);
+                _clientContext.ExecuteQuery();
+                foreach (Microsoft.SharePoint.Client.Field field in list2.Fields)
+                {
+                    try
+                    {
+                        if (((!field.Hidden && (field.InternalName != "ID")) && (field.InternalName.ToLower() != "attachments")) && ((!field.ReadOnlyField && (field.TypeAsString != "BusinessData")) && (field.FieldTypeKind != FieldType.Computed) && (field.FieldTypeKind != FieldType.ModStat)))
+                        {
+                            list.Add(string.Format("{0} ({1})", field.Title, field.TypeAsString));
+                            column.ValueMember = field.Title;
+                        }
+                    }
+                    catch (Exception exception7)
+                    {
+                        PassportHelper.GetInstance().WriteToLog("SPFieldsAdd", "rdbExistingList_FieldsAdd", exception7.Message + " Field: " + field.Title);
+                    }
+                }
+                if ((LdOQr.SelectedIndex == 2) || (LdOQr.SelectedIndex == 3))
+                {
+                    foreach (DataColumn column4 in dataTable.Columns)
+                    {
+                        try
+                        {
+                            list3.Add(string.Format("{0} ({1})", column4.ColumnName, column4.DataType.FullName));
+                        }
+                        catch (Exception exception8)
+                        {
+                            PassportHelper.GetInstance().WriteToLog("DbColumnsAdd", "DbColumnsAdd_drpDatabases!=4", exception8.Message + " Name: " + column4);
+                        }
+                    }
+                }
+                if (LdOQr.SelectedIndex == 0)
+                {
+                    for (int i = 0; i <= (this.cfh.FieldCount - 1); i++)
+                    {
+                        list3.Add(string.Format("{0} ({1})", this.cfh.GetName(i), this.cfh.GetDataTypeName(i)));
+                    }
+                }
+                if (LdOQr.SelectedIndex == 1)
+                {
+                    for (int i = 0; i <= (this.cfi.FieldCount - 1); i++)
+                    {
+                        list3.Add(string.Format("{0} ({1})", this.cfi.GetName(i), this.cfi.GetDataTypeName(i)));
+                    }
+                }
+                if (LdOQr.SelectedIndex == 4)
+                {
+                    for (int i = 0; i <= (this.cfj.FieldCount - 1); i++)
+                    {
+                        list3.Add(string.Format("{0} ({1})", this.cfj.GetName(i), this.cfj.GetDataTypeName(i)));
+                    }
+                }
+                foreach (string str4 in list)
+                {
+                    column.Items.Add(str4);
+                }
+                foreach (string str5 in list3)
+                {
+                    string str6 = str5;
+                    column2.Items.Add(str6);
+                }
+                column.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter;
+                column2.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter;
+                column3.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter;
+                column.Width = 250;
+                column2.Width = 250;
+                column3.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill;
+                ti0Mn.Columns.Add(column);
+                ti0Mn.Columns.Add(column2);
+                ti0Mn.Columns.Add(column3);
+                if (isEditMode)
+                {
+                    DO8RC(treeSelectedNode);
+                }
+                DataGridViewTextBoxColumn column5 = new DataGridViewTextBoxColumn();
+                DataGridViewComboBoxColumn column6 = new DataGridViewComboBoxColumn();
+                DataGridViewComboBoxColumn column7 = new DataGridViewComboBoxColumn();
+                column5.HeaderText = "SharePoint Library Columns";
+                column6.HeaderText = "Field Type";
+                column7.HeaderText = "Data Source Columns";
+                column5.Name = "SPColumn";
+                column6.Name = "SPColumnType";
+                column7.Name = "DBColumn";
+                List<string> list4 = new List<string>();
+                List<string> list5 = new List<string>();
+                string[] strArray5 = new string[] { "Single line of text", "Multiple line of text", "Number", "Date and Time", "Yes/No", "Person Or Group" };
+                list5.AddRange(strArray5);
+                if ((LdOQr.SelectedIndex == 2) || (LdOQr.SelectedIndex == 3))
+                {
+                    foreach (DataColumn column8 in dataTable.Columns)
+                    {
+                        try
+                        {
+                            list4.Add(string.Format("{0} ({1})", column8.ColumnName, column8.DataType.FullName));
+                        }
+                        catch (Exception exception9)
+                        {
+                            PassportHelper.GetInstance().WriteToLog("DbColumnsAdd", "DbColumnsAdd_drpDatabases!=4", exception9.Message + " Name: " + column8);
+                        }
+                    }
+                }
+                if (LdOQr.SelectedIndex == 0)
+                {
+                    for (int i = 0; i <= (this.cfh.FieldCount - 1); i++)
+                    {
+                        list4.Add(string.Format("{0} ({1})", this.cfh.GetName(i), this.cfh.GetDataTypeName(i)));
+                    }
+                }
+                if (LdOQr.SelectedIndex == 1)
+                {
+                    for (int i = 0; i <= (this.cfi.FieldCount - 1); i++)
+                    {
+                        list4.Add(string.Format("{0} ({1})", this.cfi.GetName(i), this.cfi.GetDataTypeName(i)));
+                    }
+                }
+                if (LdOQr.SelectedIndex == 4)
+                {
+                    for (int i = 0; i <= (this.cfj.FieldCount - 1); i++)
+                    {
+                        list4.Add(string.Format("{0} ({1})", this.cfj.GetName(i), this.cfj.GetDataTypeName(i)));
+                    }
+                }
+                foreach (string str7 in list4)
+                {
+                    string str8 = str7;
+                    try
+                    {
+                        column7.Items.Add(str8);
+                    }
+                    catch (Exception exception10)
+                    {
+                        PassportHelper.GetInstance().WriteToLog("NewList_DbColumns", "NewList_DbCOlumnsAdd", exception10.Message + " Column: " + str8);
+                    }
+                }
+                foreach (string str9 in list5)
+                {
+                    try
+                    {
+                        column6.Items.Add(str9);
+                    }
+                    catch
+                    {
+                    }
+                }
+                cfc.Columns.Add(column5);
+                cfc.Columns.Add(column6);
+                cfc.Columns.Add(column7);
+                column5.Width = 250;
+                column6.Width = 150;
+                column7.Width = 250;
+                column7.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill;
+            }
+            catch (Exception exception11)
+            {
+                PassportHelper.GetInstance().WriteToLog("LoadMappings", "LoadColumnMappings", exception11.Message);
+            }
+        }
+    }
+}

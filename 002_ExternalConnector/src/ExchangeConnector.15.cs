@@ -1,0 +1,529 @@
+namespace ExternalConnector
+{
+    using System;
+    using System.Collections.Generic;
+    using System.Data;
+    using System.Linq;
+    using System.Windows.Forms;
+    using Microsoft.Exchange.WebServices.Data;
+
+    public partial class ExchangeConnector : Form
+    {
+        #region Events Related
+
+        # region ExchangeConnector Events
+
+        // Select or unselect all items when the first item is checked
+        private void tvAllTypes_ItemCheck(object sender, ItemCheckEventArgs e)
+        {
+            CheckedListBox chkboxList = (CheckedListBox)sender;
+            if (chkboxList.SelectedIndex == 0)
+            {
+                CheckItems(chkboxList, chkboxList.GetItemChecked(0));
+            }
+        }
+
+        // Check or uncheck all check boxes
+        private void CheckItems(CheckedListBox chkboxList, bool isChecked)
+        {
+            for (int i = 0; i <= chkboxList.Items.Count - 1; i++)
+            {
+                chkboxList.SetItemChecked(i, isChecked);
+            }
+        }
+
+        // Expand the entire tree
+        private void treeViewExchangeStructure_BeforeCheck(object sender, EventArgs e)
+        {
+            L0pht.Dock = DockStyle.Fill;
+            L0pht.ExpandAll();
+        }
+
+        private void treeViewExchangeStructure_AfterCheck(object sender, TreeViewEventArgs e)
+        {
+            try
+            {
+                if (e.Action != TreeViewAction.Unknown)
+                {
+                    if (e.Node.Nodes.Count > 0)
+                    {
+                        CheckAllChild_Nodes(e.Node, e.Node.Checked);
+                    }
+                }
+            }
+            catch (Exception er)
+            {
+                new DefaultSettings().WriteToLog("ExchangeConnector", "tvexchangestructure_aftercheck", er.Message);
+            }
+        }
+
+        private void treeListAllTypes_AfterCheck(object sender, TreeViewEventArgs e)
+        {
+            try
+            {
+                if (e.Node != null)
+                {
+                    if (e.Node.Nodes.Count > 0)
+                    {
+                        CheckAllChild_Nodes(e.Node, e.Node.Checked);
+                    }
+                }
+            }
+            catch (Exception er)
+            {
+                new DefaultSettings().WriteToLog("ExchangeConnector", "treeListAllTypes_AfterCheck", er.Message);
+            }
+        }
+
+        private void rdbServer_CheckedChanged(object sender, EventArgs e)
+        {
+            w4cWMZ.Visible = true;
+            aqj.Visible = true;
+            aqi.Visible = true;
+            aqp.Visible = true;
+            aqo.Visible = true;
+            aqn.Text = System.Environment.UserDomainName + "\\" + System.Environment.UserName;
+            aqk.Text = "storedcredentials";
+            MKsMZ.Text = "(contoso\\johndoe)";
+            if (awx.Checked)
+            {
+                w4cWMZ.Visible = false;
+                aqj.Visible = false;
+                aqi.Visible = false;
+                aqp.Visible = false;
+                aqo.Visible = false;
+                aqn.Text = "";
+                aqk.Text = "";
+                MKsMZ.Text = "(user@company.onmicrosoft.com)";
+            }
+        }
+
+        #region Date Ranges
+        private void btndaterange_Click(object sender, EventArgs e)
+        {
+            DateRangeFilter dateRangeFilter = new DateRangeFilter();
+            DialogResult result = dateRangeFilter.ShowDialog();
+
+            if (result == DialogResult.OK)
+            {
+                foreach (DateRangeFilter.RowMapping oRow in DateRangeFilter.dgRowCollection)
+                {
+                    try
+                    {
+                        string lvItemKey = string.Format("{0}{1}{2}", oRow.itemFieldValue,oRow.itemoperatorValue, oRow.advValue);
+                        IEnumerable<DataGridViewRow> query = from DataGridViewRow tb in Nemgf.Rows.Cast<DataGridViewRow>() where tb.Tag.Equals(lvItemKey) select tb;
+
+                        if (query.ToList().Count == 0)
+                        {
+                            int index = Nemgf.Rows.Add(oRow.itemFieldValue, oRow.itemoperatorValue, oRow.advValue, oRow.exclude, auq.Images[1]);
+                            Nemgf.Rows[index].Tag = lvItemKey;
+                        }
+                    }
+                    catch (Exception er)
+                    {
+                        new DefaultSettings().WriteToLog("exchangeconnector", "btndaterange_click", er.Message);
+                    }
+                }
+            }
+        }
+
+        private void btncontentfilter_Click(object sender, EventArgs e)
+        {
+            ContentFilter contentFilter = new ContentFilter();
+            DialogResult result = contentFilter.ShowDialog();
+
+            if (result == DialogResult.OK)
+            {
+                foreach (ContentFilter.RowMapping oRow in ContentFilter.dgRowCollection)
+                {
+                    try
+                    {
+                        string lvItemKey = string.Format("{0}{1}{2}", oRow.itemFieldValue, oRow.itemoperatorValue, oRow.advValue);
+                        IEnumerable<DataGridViewRow> query = from DataGridViewRow tb in axg.Rows.Cast<DataGridViewRow>() where tb.Tag.Equals(lvItemKey) select tb;
+
+                        if (query.ToList().Count == 0)
+                        {
+                            int index = axg.Rows.Add(oRow.itemFieldValue, oRow.itemoperatorValue, oRow.advValue, oRow.exclude, auq.Images[1]);
+                            axg.Rows[index].Tag = lvItemKey;
+                        }
+                    }
+                    catch (Exception er)
+                    {
+                        new DefaultSettings().WriteToLog("exchangeconnector", "btndaterange_click", er.Message);
+                    }
+                }
+            }
+        }
+        private void btnrecipientfilter_Click(object sender, EventArgs e)
+        {
+            RecipientFilter recipientFilter = new RecipientFilter(adusers);
+            DialogResult result = recipientFilter.ShowDialog();
+
+            if (result == DialogResult.OK)
+            {
+                foreach (RecipientFilter.RowMapping oRow in RecipientFilter.dgRowCollection)
+                {
+                    try
+                    {
+                        string lvItemKey = string.Format("{0}{1}{2}", oRow.itemFieldValue, oRow.itemoperatorValue, oRow.advValue);
+                        IEnumerable<DataGridViewRow> query = from DataGridViewRow tb in gnfz9.Rows.Cast<DataGridViewRow>() where tb.Tag.Equals(lvItemKey) select tb;
+
+                        if (query.ToList().Count == 0)
+                        {
+                            int index = gnfz9.Rows.Add(oRow.itemFieldValue, oRow.itemoperatorValue, oRow.advValue, oRow.exclude, auq.Images[1]);
+                            gnfz9.Rows[index].Tag = lvItemKey;
+                        }
+                    }
+                    catch (Exception er)
+                    {
+                        new DefaultSettings().WriteToLog("exchangeconnector", "btndaterange_click", er.Message);
+                    }
+                }
+            }
+        }
+        private void btnMessageheaderfilter_Click(object sender, EventArgs e)
+        {
+            HeaderFilter headerFilter = new HeaderFilter();
+            DialogResult result = headerFilter.ShowDialog();
+
+            if (result == DialogResult.OK)
+            {
+                foreach (HeaderFilter.RowMapping oRow in HeaderFilter.dgRowCollection)
+                {
+                    try
+                    {
+                        string lvItemKey = string.Format("{0}{1}{2}", oRow.itemFieldValue, oRow.itemoperatorValue, oRow.advValue);
+                        IEnumerable<DataGridViewRow> query = from DataGridViewRow tb in ZKyqZZ.Rows.Cast<DataGridViewRow>() where tb.Tag.Equals(lvItemKey) select tb;
+
+                        if (query.ToList().Count == 0)
+                        {
+                            int index = ZKyqZZ.Rows.Add(oRow.itemFieldValue, oRow.itemoperatorValue, oRow.advValue, oRow.exclude, auq.Images[1]);
+                            ZKyqZZ.Rows[index].Tag = lvItemKey;
+                        }
+                    }
+                    catch (Exception er)
+                    {
+                        new DefaultSettings().WriteToLog("exchangeconnector", "btndaterange_click", er.Message);
+                    }
+                }
+            }
+        }
+
+        private void dataGridView2_CellContentDoubleClick(object sender, DataGridViewCellEventArgs e)
+        {
+            if (gnfz9.CurrentCell.ColumnIndex == 4 && gnfz9.CurrentCell.RowIndex >= 0)
+            {
+                gnfz9.Rows.Remove(gnfz9.CurrentRow);
+            }
+        }
+
+        private void dataGridView3_CellContentDoubleClick(object sender, DataGridViewCellEventArgs e)
+        {
+            if (axg.CurrentCell.ColumnIndex == 4 && axg.CurrentCell.RowIndex >= 0)
+            {
+                axg.Rows.Remove(axg.CurrentRow);
+            }
+        }
+
+        private void dataGridView1_CellContentDoubleClick(object sender, DataGridViewCellEventArgs e)
+        {
+            if (Nemgf.CurrentCell.ColumnIndex == 4 && Nemgf.CurrentCell.RowIndex >= 0)
+            {
+                Nemgf.Rows.Remove(Nemgf.CurrentRow);
+            }
+        }
+
+        private void dataGridView4_CellContentDoubleClick(object sender, DataGridViewCellEventArgs e)
+        {
+            if (ZKyqZZ.CurrentCell.ColumnIndex == 4 && ZKyqZZ.CurrentCell.RowIndex >= 0)
+            {
+                ZKyqZZ.Rows.Remove(ZKyqZZ.CurrentRow);
+            }
+        }
+
+        #endregion
+
+        #region Message Filter Events
+        private void rdbGetAllWithoutFilter_CheckedChanged(object sender, EventArgs e)
+        {
+            axi.Enabled = false;
+            axc.Enabled = false;
+            if (G0r0h.Checked)
+            {
+                axi.Enabled = true;
+            }
+
+            if (xsd1K.Checked)
+            {
+                if (axc.Items.Count > 0 && axc.SelectedIndex == -1)
+                {
+                    axc.SelectedIndex = 0;
+                }
+
+                axc.Enabled = true;
+                axb.Enabled = true;
+            }
+        }
+
+        private void btnSave_Click(object sender, EventArgs e)
+        {
+            NewQueryName dateRangeFilter = new NewQueryName();
+            dateRangeFilter.ShowDialog();
+            SearchQueryName = dateRangeFilter.SearchQueryName;
+        }
+        #endregion
+
+        #region EmailFilterEvents
+
+        // Validates the Impersonation
+        private bool TestImpersonation(ExchangeService service, string mlid)
+        {
+            try
+            {
+                // Connect to the mailbox via impersonation
+                service.ImpersonatedUserId = new ImpersonatedUserId(ConnectingIdType.SmtpAddress, mlid);
+                Folder testFolder = Folder.Bind(service, WellKnownFolderName.JunkEmail);
+                return true;
+            }
+            catch
+            {
+                return false;
+            }
+        }
+
+        private void rdbShowSpecificFolders_CheckedChanged(object sender, EventArgs e)
+        {
+            w542PZ.Enabled = false;
+            NKbSK.Visible = true;
+
+            if (axm.Checked)
+            {
+                axp.Items.Clear();
+                w542PZ.Enabled = true;
+            }
+            else
+            {
+                axp.Items.Clear();
+                SMQS3.Checked = true;
+                NKbSK.Visible = false;
+                w542PZ.Enabled = false;
+            }
+        }
+
+        /// <summary>
+        /// Load Specific Folders
+        /// </summary>
+        private void rdbSepcificFolders_Click(object sender, EventArgs e)
+        {
+            if (!atq.IsBusy)
+            {
+                atq.RunWorkerAsync();
+            }
+        }
+        #endregion
+
+        #region Email Folder Events
+        private void rdbSpecificFolders_Checked(object sender, EventArgs e)
+        {
+            try
+            {
+                skz1lZ.Visible = false;
+                aym.Visible = false;
+
+                if (ayl.Checked)
+                {
+                    skz1lZ.Visible = true;
+                    aym.Visible = true;
+
+                    if (!isSpecificFoldersLoaded)
+                    {
+                        processStatus = new ProcessStatus(false);
+                        processStatus.ProcessStart += ProcessStatus_ProcessStart;
+                        processStatus.RunProcess(null, "LoadFolders", null);
+                    }
+                }
+            }
+            catch (Exception er)
+            {
+                new DefaultSettings().WriteToLog("exchangeconnector", "rdbRootFolder_CheckedChanged", er.Message);
+            }
+        }
+
+        private void rdbRootFolder_CheckedChanged(object sender, EventArgs e)
+        {
+
+        }
+        #endregion
+
+        #endregion
+        private void chkAll_CheckedChanged(object sender, EventArgs e)
+        {
+            if (!axw.Checked)
+            {
+                HLPls.CheckedChanged -= chkSelectAll_CheckedChanged;
+                HLPls.Checked = false;
+                HLPls.CheckedChanged += chkSelectAll_CheckedChanged;
+            }
+            else if (ava.Checked && enUpqZ.Checked && avd.Checked && auz.Checked && auy.Checked && ROIMa.Checked && XtVWH.Checked &&
+                ave.Checked && aux.Checked && axw.Checked)
+            {
+                HLPls.Checked = true;
+            }
+        }
+
+        private void combo_KeyDown(object sender, KeyEventArgs e)
+        {
+            try
+            {
+                if ((sender as ComboBox).DroppedDown)
+                    (sender as ComboBox).DroppedDown = false;
+            }
+            catch
+            {
+            }
+        }
+
+        private void combo_KeyDown_1(object sender, KeyEventArgs e)
+        {
+            try
+            {
+                if ((sender as ComboBox).DroppedDown)
+                    (sender as ComboBox).DroppedDown = false;
+            }
+            catch
+            {
+            }
+        }
+
+        private void combo_KeyDown_2(object sender, KeyEventArgs e)
+        {
+            try
+            {
+                if ((sender as ComboBox).DroppedDown)
+                    (sender as ComboBox).DroppedDown = false;
+            }
+            catch
+            {
+            }
+        }
+
+        private void ProcessStatus_ProcessStart(object sender, ProcessStatusEventArgs e)
+        {
+            try
+            {
+                processStatus.ShowProgress = true;
+                processStatus.ShowCancel = true;
+                processStatus.ShowStatus = true;
+
+                switch (e.ProcessName)
+                {
+                    case "LoadFolders":
+                        isSpecificFoldersLoaded = true;
+                        if (this.InvokeRequired)
+                        {
+                            this.Invoke(new MethodInvoker(() =>
+                            {
+                                ProcssUpdater = new UpdateCallback(updateprocessbar);
+                                GetAllFolders();
+                            }));
+                        }
+                        else
+                        {
+                            ProcssUpdater = new UpdateCallback(updateprocessbar);
+                            GetAllFolders();
+                        }
+                        break;
+                    case "LoadSubFolders":
+                        isSpecificFoldersLoaded = true;
+                        if (this.InvokeRequired)
+                        {
+                            this.Invoke(new MethodInvoker(() =>
+                            {
+                                ProcssUpdater = new UpdateCallback(updateprocessbar);
+                                LoadSubFolders(treeViewNode, selectedNodeName);
+                            }));
+                        }
+                        else
+                        {
+                            ProcssUpdater = new UpdateCallback(updateprocessbar);
+                            LoadSubFolders(treeViewNode, selectedNodeName);
+                        }
+                        break;
+                }
+            }
+            catch (Exception ex)
+            {
+                new DefaultSettings().WriteToLog("exchangeconnector", "ProcessStatus_ProcessStart", ex.Message);
+            }
+        }
+
+        private void btnRefreshSpecificFolders_Click(object sender, EventArgs e)
+        {
+            try
+            {
+                if (ayl.Checked)
+                {
+                    skz1lZ.Visible = true;
+                    aym.Visible = true;
+
+                    processStatus = new ProcessStatus(false);
+                    processStatus.ProcessStart += ProcessStatus_ProcessStart;
+                    processStatus.RunProcess(null, "LoadFolders", null);
+                }
+            }
+            catch (Exception ex)
+            {
+                new DefaultSettings().WriteToLog("exchangeconnector", "btnRefreshSpecificFolders_Click", ex.Message);
+            }
+        }
+
+        #region Load Specific Folders Events
+        private void treeSpecificFolders_BeforeExpand(object sender, TreeViewCancelEventArgs e)
+        { }
+
+        private void treeSpecificFolders_AfterExpand(object sender, TreeViewEventArgs e)
+        { }
+
+        private void treeSpecificFolders_BeforeExpand_1(object sender, TreeViewCancelEventArgs e)
+        {
+            string methodName = "treeSpecificFolders_BeforeExpand_1";
+            try
+            {
+                //Lets load the subfolders if the node is for folders else lets not do it again
+                if (e.Node.Name != "root")
+                {
+                    treeViewFolder = e.Node.Text;
+                    selectedNodeName = e.Node.Name;
+                    treeViewNode = e.Node;
+                    processStatus = new ProcessStatus(false);
+                    processStatus.ProcessStart += ProcessStatus_ProcessStart;
+                    processStatus.RunProcess(null, "LoadSubFolders", null);
+                }
+            }
+            catch (Exception ex)
+            {
+                new DefaultSettings().WriteToLog(classNameExchConnector, methodName, ex.Message);
+            }
+        }
+
+        /// <summary>
+        /// Updating the user interface in the thread
+        /// </summary>
+        private void updateprocessbar()
+        {
+            processStatus.UpdateResult("loading the list of folders...");
+        }
+        #endregion
+
+        #endregion
+
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing && components != null)
+            {
+                components.Dispose();
+            }
+            base.Dispose(disposing);
+        }
+    }
+}

@@ -1,0 +1,376 @@
+using System;
+using System.ServiceModel;
+using System.Windows.Forms;
+using System.Management.Automation;
+using System.Web.Services;
+using System.Management.Automation.Runspaces;
+using System.Collections.ObjectModel;
+using System.Security.Cryptography;
+using Microsoft.Exchange.WebServices.Data;
+
+
+namespace ExternalConnector
+{
+	public partial class ExchangeConnector : Form
+	{
+		private void drpScheduleType_SelectedIndexChanged(object e, System.EventArgs g)
+		{
+			try
+			{
+				ari.Visible = false;
+				aqx.Visible = false;
+				arc.Visible = false;
+				aqv.Visible = false;
+				AiZokZ.Visible = false;
+				string m = arm.Text;
+				if ((object)m != null)
+				switch (m)
+				{
+				case "Daily":
+					ari.Visible = true;
+					ari.Dock = DockStyle.Fill;
+					ari.BringToFront();
+				break;
+
+				case "Weekly":
+					aqx.Visible = true;
+					aqx.Dock = DockStyle.Fill;
+					aqx.BringToFront();
+				break;
+
+				case "Monthly":
+					arc.Visible = true;
+					arc.Dock = DockStyle.Fill;
+					arc.BringToFront();
+				break;
+
+				case "Once":
+					aqv.Visible = true;
+					aqv.Dock = DockStyle.Fill;
+					aqv.BringToFront();
+				break;
+
+				case "When idle":
+					AiZokZ.Visible = true;
+					AiZokZ.Dock = DockStyle.Fill;
+					AiZokZ.BringToFront();
+				break;
+
+				}
+				switch (arm.SelectedIndex)
+				{
+				case 0:
+				case 1:
+				case 2:
+				case 3:
+					T0rKR.Enabled = true;
+				break;
+
+				case 4:
+				case 5:
+				case 6:
+					T0rKR.Enabled = false;
+				break;
+
+				}
+			}
+			catch (System.Exception i)
+			{
+				Logger.GetInstance().WriteToLog("ExchangeConnector", "drpScheduleType_SelectedIndexChanged"
+				, i.Message);
+			}
+			Refresh();
+		}
+		private void DisableScheduleOptions(object e, System.EventArgs g)
+		{
+			aqs.Enabled = false;
+		}
+		private void EnableScheduleOptions(object e, System.EventArgs g)
+		{
+			aqs.Enabled = true;
+		}
+		private void IdleMinutes_KeyPress(object e, KeyPressEventArgs g)
+		{
+			if (!char.IsNumber(g.KeyChar) & !(Microsoft.VisualBasic.Strings.Asc(g.KeyChar)== 8))
+			{
+				g.Handled = true;
+			}
+			else
+			{
+				if (Microsoft.VisualBasic.Strings.Len(Bki0lZ.Text)== 3 & char.IsNumber(g.KeyChar))
+				{
+					g.Handled = true;
+				}
+			}
+		}
+		private void WeeklyInterval_KeyPress(object e, KeyPressEventArgs g)
+		{
+			if (!char.IsNumber(g.KeyChar) & !(Microsoft.VisualBasic.Strings.Asc(g.KeyChar)== 8))
+			{
+				g.Handled = true;
+			}
+			else
+			{
+				if (Microsoft.VisualBasic.Strings.Len(aqy.Text)== 4 & char.IsNumber(g.KeyChar))
+				{
+					g.Handled = true;
+				}
+			}
+		}
+		private void MonthlyDayOption_CheckedChanged(object e, System.EventArgs g)
+		{
+			arg.Enabled = ard.Checked;
+			H6gwsZ.Enabled = ard.Checked;
+		}
+		private void MonthlyWeekdayOption_CheckedChanged(object e, System.EventArgs g)
+		{
+			arf.Enabled = are.Checked;
+			arh.Enabled = are.Checked;
+			H65UrZ.Enabled = are.Checked;
+		}
+		private void MonthlyDay_KeyPress(object e, KeyPressEventArgs g)
+		{
+			if (!char.IsNumber(g.KeyChar) & !(Microsoft.VisualBasic.Strings.Asc(g.KeyChar)== 8))
+			{
+				g.Handled = true;
+			}
+			else
+			{
+				if (Microsoft.VisualBasic.Strings.Len(arg.Text)== 2 & char.IsNumber(g.KeyChar))
+				{
+					g.Handled = true;
+				}
+			}
+		}
+		private void cmdMonths_Click(object e, System.EventArgs g)
+		{
+			SelectMonths i = new SelectMonths(selectedMonths);
+			i.StartPosition = FormStartPosition.CenterScreen;
+			i.ShowDialog();
+			try
+			{
+				using (i) {
+					if (i.DialogResult == DialogResult.OK)
+					{
+						selectedMonths = i._selectedMonths;
+					}
+				}
+			}
+			catch (System.Exception m)
+			{
+				Logger.GetInstance().WriteToLog("ScheduleSettings", "cmdMonths_Click()"
+				, m.Message);
+			}
+		}
+		private void DailyInterval_KeyPress(object e, KeyPressEventArgs g)
+		{
+			if (!char.IsNumber(g.KeyChar) & !(Microsoft.VisualBasic.Strings.Asc(g.KeyChar)== 8))
+			{
+				g.Handled = true;
+			}
+			else
+			{
+				if (Microsoft.VisualBasic.Strings.Len(arj.Text)== 4 & char.IsNumber(g.KeyChar))
+				{
+					g.Handled = true;
+				}
+			}
+		}
+		private Collection<Folder> GetSubFolders(Folder e, Collection<Folder> g)
+		{
+			FolderView i;
+			FindFoldersResults m;
+			System.Exception t;
+			try
+			{
+				i = new FolderView(int.MaxValue);
+				m = e.FindFolders(i);
+				foreach (Folder s in m.Folders)
+				{
+					try
+					{
+						g.Add(s);
+						if (s.FindFolders(i).TotalCount > 0)
+						{
+							GetSubFolders(s, g);
+						}
+					}
+					catch (System.Exception @if)
+					{
+						t = @if;
+						Logger.GetInstance().WriteToLog("ExchangeConnector", "GetSubFOlders"
+						, t.Message);
+					}
+				}
+			}
+			catch (System.Exception @in)
+			{
+				t = @in;
+				Logger.GetInstance().WriteToLog("ExchangeConnector", "GetSubFOlders"
+				, t.Message);
+			}
+			return g;
+		}
+		private ExchangeVersion GetExchangeVersion(string e)
+		{
+			string g = e.ToLower();
+			if ((object)g != null) switch (g) {
+			case "exchange 2010":
+				return ExchangeVersion.Exchange2010_SP2;
+
+			case "exchange 2013":
+				return ExchangeVersion.Exchange2013;
+
+			case "exchange 2007":
+				return ExchangeVersion.Exchange2007_SP1;
+
+			}
+			return ExchangeVersion.Exchange2010;
+		}
+		private void btnBack_Click(object e, System.EventArgs g)
+		{
+			try
+			{
+				bool i = false;
+				axi.Visible = false;
+				if (JbBUqZ.SelectedIndex == 5)
+				{
+					axi.Visible = true;
+				}
+				if (!awy.Checked && JbBUqZ.SelectedIndex == 2 && !i)
+				{
+					JbBUqZ.SelectedIndex = 0;
+					i = true;
+				}
+				if (JbBUqZ.SelectedIndex == 11 && multipleList && !i)
+				{
+					JbBUqZ.SelectedIndex = 9;
+					i = true;
+				}
+				if (JbBUqZ.SelectedIndex == 10 && !multipleList && auh.Checked && !i)
+				{
+					JbBUqZ.SelectedIndex = 8;
+					i = true;
+				}
+				if (JbBUqZ.SelectedIndex == 10 && !multipleList && aug.Checked && !i)
+				{
+					JbBUqZ.SelectedIndex = 7;
+					i = true;
+				}
+				if (JbBUqZ.SelectedIndex == 9 && !i)
+				{
+					JbBUqZ.SelectedIndex = 6;
+					i = true;
+				}
+				if (JbBUqZ.SelectedIndex == 2 && exchgConnType == "publicfolders" && !i)
+				{
+					i = true;
+					JbBUqZ.SelectedIndex = 0;
+				}
+				if (!i)
+				{
+					JbBUqZ.SelectedIndex -= 1;
+				}
+				ShowTab(JbBUqZ.SelectedIndex);
+				if (JbBUqZ.SelectedIndex == JbBUqZ.TabCount - 1)
+				{
+					auo.Enabled = false;
+					kGm06.Enabled = true;
+					AbDta.Enabled = true;
+				}
+				else if (JbBUqZ.SelectedIndex == 0)
+				{
+					kGm06.Enabled = false;
+					AbDta.Enabled = false;
+				}
+				else
+				{
+					kGm06.Enabled = false;
+					AbDta.Enabled = true;
+					auo.Enabled = true;
+				}
+			}
+			catch (System.Exception m)
+			{
+				Logger.GetInstance().WriteToLog("ExchangeConnector", "btnBack_Click"
+				, m.Message);
+			}
+		}
+		private void btnNext_Click(object e, System.EventArgs g)
+		{
+			try
+			{
+				Cursor = Cursors.WaitCursor;
+				bool i = ValidateTab(JbBUqZ.SelectedIndex);
+				bool m = false;
+				if (i)
+				{
+					if (JbBUqZ.SelectedIndex == 6 && multipleList)
+					{
+						JbBUqZ.SelectedIndex = 9;
+						m = true;
+					}
+					if (JbBUqZ.SelectedIndex == 7 && !multipleList && auh.Checked)
+					{
+						JbBUqZ.SelectedIndex = 8;
+						m = true;
+					}
+					if (JbBUqZ.SelectedIndex == 7 && !multipleList && aug.Checked)
+					{
+						JbBUqZ.SelectedIndex = 10;
+						m = true;
+					}
+					if (JbBUqZ.SelectedIndex == 8 && !m)
+					{
+						JbBUqZ.SelectedIndex = 10;
+						m = true;
+					}
+					if (JbBUqZ.SelectedIndex == 9 && !m)
+					{
+						JbBUqZ.SelectedIndex = 11;
+						m = true;
+					}
+					if (JbBUqZ.SelectedIndex == 0 && exchgConnType == "publicfolders")
+					{
+						m = true;
+						JbBUqZ.SelectedIndex = 2;
+					}
+					if (!m)
+					{
+						JbBUqZ.SelectedIndex += 1;
+					}
+					ShowTab(JbBUqZ.SelectedIndex);
+					if (JbBUqZ.SelectedIndex == JbBUqZ.TabCount - 1)
+					{
+						auo.Enabled = false;
+						kGm06.Enabled = true;
+						AbDta.Enabled = true;
+					}
+					else if (JbBUqZ.SelectedIndex == 0)
+					{
+						kGm06.Enabled = false;
+						AbDta.Enabled = false;
+					}
+					else
+					{
+						kGm06.Enabled = false;
+						AbDta.Enabled = true;
+					}
+				}
+				Cursor = Cursors.Default;
+			}
+			catch (System.Exception s)
+			{
+				Logger.GetInstance().WriteToLog("ExchangeConnector", "btnNext_Click"
+				, s.Message);
+			}
+		}
+		private void btnCancel_Click(object e, System.EventArgs g)
+		{
+			if (MessageBox.Show("Are you sure you want to close this wizard?", "Connection Wizard", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
+			{
+				Close();
+			}
+		}
+	}
+}

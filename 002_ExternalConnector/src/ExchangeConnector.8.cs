@@ -1,0 +1,586 @@
+using System;
+using System.IO;
+using System.Collections.Generic;
+using System.Linq;
+using System.Windows.Forms;
+using System.Net;
+using System.Net.Security;
+using System.Security;
+using System.Xml.Linq;
+using Microsoft.SharePoint.Client;
+using System.Data;
+using Microsoft.VisualBasic;
+using Pelvera.ReportServices;
+using Pelvera.Windows.Management;
+using Pelvera.Windows.Application;
+
+using Pelvera.Windows.Application.Log;
+using Pelvera.Windows.Application.Schedule;
+
+
+namespace ExternalConnector
+{
+
+    public partial class ExchangeConnector : System.Windows.Forms.Form
+    {
+        public List<TreeNode> GetAllNodes(TreeNode oParentNode)
+        {
+            List<TreeNode> nodesList = new List<TreeNode>();
+            try
+            {
+                foreach (TreeNode node in oParentNode.Nodes)
+                {
+                    nodesList.Add(node);
+                    nodesList.AddRange(GetAllNodes(node));
+                }
+            }
+            catch(Exception ex) 
+            {
+                Pelvera.Windows.Application.Log.Log.GetInstance().WriteToLog(apz, "GetAllNodes", ex.Message);
+            }
+            return nodesList;
+        }
+
+
+
+
+        public bool taskExists(string filePath)
+        {
+            
+            if (Directory.Exists(filePath))
+            
+            {
+                
+                return true;
+                
+            }
+            
+            else
+            
+            {
+                
+                return false;
+                
+            }
+            
+        }
+
+
+        private void LstCreate_RunScheduledOperation(string createList)
+        {
+            var clientContext = new ClientContext(tltru.Text);
+            if (atu.SelectedIndex == 3)
+            {
+                clientContext.ExecutingWebRequest += delegate (object sender, WebRequestEventArgs e)
+                {
+                    e.WebRequestExecutor.WebRequest.CookieContainer = new CookieContainer();
+                    e.WebRequestExecutor.WebRequest.Proxy.Credentials = System.Net.CredentialCache.DefaultNetworkCredentials;
+                    foreach (System.Net.Cookie cookie in coll)
+                    {
+                        e.WebRequestExecutor.WebRequest.CookieContainer.Add(cookie);
+                    }
+                };
+            }
+            else if (atu.SelectedIndex == 2)
+            {
+                SecureString secPassword = new SecureString();
+                string password = this.atx.Text.Trim();
+                for (int i = 0; i < password.Length; i++)
+                {
+                    char readChar = password[i];
+                    secPassword.AppendChar(readChar);
+                }
+                clientContext.Credentials = new SharePointOnlineCredentials((this.iQYILZ.Text.Trim()), secPassword);
+            }
+            else if (atu.SelectedIndex == 1)
+            {
+                clientContext.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
+                clientContext.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(iQYILZ.Text.Trim(), atx.Text.Trim());
+            }
+            else if (atu.SelectedIndex == 0)
+            {
+                if (atx.Text == "StoredCredentials")
+                {
+                    clientContext.Credentials = CredentialCache.DefaultCredentials;
+                }
+                else
+                {
+                    if (iQYILZ.Text.Trim().Contains("\\"))
+                    {
+                        string[] logdet = iQYILZ.Text.Trim().Split('\\');
+                        clientContext.Credentials = new NetworkCredential(logdet[1], atx.Text.Trim(), logdet[0]);
+                    }
+                    else
+                    {
+                        clientContext.Credentials = new NetworkCredential(iQYILZ.Text.Trim(), atx.Text.Trim());
+                    }
+                    ServicePointManager.ServerCertificateValidationCallback = new System.Net.Security.RemoteCertificateValidationCallback(bah);
+
+                    try
+                    {
+                        clientContext.ExecutingWebRequest += new EventHandler<WebRequestEventArgs>(delegate (Object objsender, WebRequestEventArgs obje)
+                        {
+                            obje.WebRequestExecutor.WebRequest.Headers.Add("X-FORMS_BASED_AUTH_ACCEPTED", "f");
+                        });
+                    }
+                    catch (Exception ex)
+                    {
+                        Pelvera.Windows.Application.Log.Log.GetInstance().WriteToLog("ExchangeConnector", "loadMappings()", ex.Message);
+                    }
+                    string[] profiles;
+                    var profileManager = new ProfileManager();
+                    profiles = profileManager.GetProfiles();
+                    if (!profileManager.IsProfileExists(iQYILZ.Text.Trim()))
+                    {
+                        try
+                        {
+                            profileManager.AddProfile(iQYILZ.Text.Trim(), atx.Text.Trim());
+                        }
+                        catch (Exception ex)
+                        {
+                            Pelvera.Windows.Application.Log.Log.GetInstance().WriteToLog("LoadMappings",
+                               "LoadMappings_AddProfile", ex.Message + " User: " + iQYILZ.Text);
+                        }
+                    }
+                }
+            }
+            var lists = clientContext.Web.Lists;
+            clientContext.Load(lists);
+            clientContext.ExecuteQuery();
+            IEnumerable<List> existlist = clientContext.LoadQuery(lists.Where(list => list.Title == createList));
+            clientContext.ExecuteQuery();
+            try
+            {
+                if (existlist.ToList().Count == 0)
+                {
+                    try
+                    {
+                        ListCreationInformation creationInfo = new ListCreationInformation();
+                        creationInfo.Title = createList;
+                        creationInfo.TemplateType = lstTemplateType(auc.SelectedItem.ToString());
+                        var newlist = clientContext.Web.Lists.Add(creationInfo);
+
+                        Pelvera.Windows.Application.Log.Log.GetInstance().WriteToLog("NewList_add", "TempTaskRUnner", "List " + createList + " added");
+                    }
+                    catch (Exception ex)
+                    {
+                        Pelvera.Windows.Application.Log.Log.GetInstance().WriteToLog("NewList_add", "TempTaskRUnner", ex.Message);
+                    }
+                }
+            }
+            catch (Exception ex2)
+            {
+                Pelvera.Windows.Application.Log.Log.GetInstance().WriteToLog("ExchangeCOnnector", "LstCreate_RunScheduledOperation", ex2.Message);
+            }
+
+            List getList = null;
+            getList = lists.GetByTitle(createList);
+            clientContext.Load(getList);
+            clientContext.ExecuteQuery();
+            return;
+        }
+
+
+        private string fieldTypesMapping(string ftype)
+        {
+            switch (ftype.ToLower())
+            {
+                case "single line of text":
+                    return "Text";
+                case "multiple line of text":
+                    return "Note";
+                case "date and time":
+                    return "DateTime";
+                case "number":
+                    return "Number";
+                case "yes/no":
+                    return "Boolean";
+                case "person or group":
+                    return "User";
+                default:
+                    return "Text";
+            }
+        }
+
+        private void DuplicateSetting(string duplicate)
+        {
+            switch (duplicate.ToLower())
+            {
+                case "skip the list item if already exists":
+                    V1If3.SelectedIndex = 0;
+                    gRKPA.SelectedIndex = 0;
+                    break;
+                case "overwrite the existing list item":
+                    V1If3.SelectedIndex = 1;
+                    gRKPA.SelectedIndex = 1;
+                    break;
+                case "update the existing list item":
+                    V1If3.SelectedIndex = 2;
+                    gRKPA.SelectedIndex = 2;
+                    break;
+                case "add as new list item":
+                    V1If3.SelectedIndex = 3;
+                    gRKPA.SelectedIndex = 3;
+                    break;
+                default:
+                    V1If3.SelectedIndex = 4;
+                    gRKPA.SelectedIndex = 4;
+                    break;
+
+            }
+
+        }
+        public int lstTemplateType(string selectTemplate)
+        {
+            int selectedTempId = 0;
+            switch (selectTemplate)
+            {
+                case "GenericList":
+                    selectedTempId = 100;
+                    break;
+                case "Announcements":
+                    selectedTempId = 104;
+                    break;
+                case "Contacts":
+                    selectedTempId = 105;
+                    break;
+                case "Tasks":
+                    selectedTempId = 107;
+                    break;
+                case "DocumentLibrary":
+                    selectedTempId = 101;
+                    break;
+                default:
+                    selectedTempId = 100;
+                    break;
+            }
+            return selectedTempId;
+        }
+        private void ScheduleDetailsEdit(GetScheduleDetails getScheduleDetails)
+        {
+            int scheduleIndex = arm.Items.IndexOf(getScheduleDetails.ScheduleType);
+            arm.SelectedIndex = scheduleIndex;
+            ari.Visible = false;
+            aqx.Visible = false;
+            arc.Visible = false;
+            aqv.Visible = false;
+            AiZokZ.Visible = false;
+            arq.Text = getScheduleDetails.TaskName;
+            aqr.Checked = true;
+            aRtfPZ.Enabled = true;
+            aqs.Enabled = true;
+            this.T0rKR.Value = DateTime.Parse(getScheduleDetails.StartTime);
+            switch (getScheduleDetails.ScheduleType)
+            {
+                case "Daily":
+                    {
+                        ari.Visible = true;
+                        ari.Dock = DockStyle.Fill;
+                        ari.BringToFront();
+                        arj.Value = Decimal.Parse(getScheduleDetails.DaysInterval);
+                        break;
+                    }
+                case "Monthly":
+                    {
+                        arc.Visible = true;
+                        arc.Dock = DockStyle.Fill;
+                        arc.BringToFront();
+                        if (getScheduleDetails.ScheduleType.ToLower() == "runmonthlydayofweek")
+                        {
+                            are.Checked = true;
+                            arf.Text = getScheduleDetails.WeekPart;
+                            arh.Text = getScheduleDetails.WeekDays;
+                            SelectMonths selmonth = new SelectMonths(getScheduleDetails.SelectedMonths);
+                        }
+                        else
+                        {
+                            arg.Value = Decimal.Parse(getScheduleDetails.DayOfMonth);
+                        }
+                        break;
+                    }
+                case "Weekly":
+                    {
+
+                        arb.Checked = false;
+                        ArHZx.Checked = false;
+                        aqz.Checked = false;
+                        yXepuZ.Checked = false;
+                        ara.Checked = false;
+                        vWG0nZ.Checked = false;
+                        UlUCKZ.Checked = false;
+
+                        string[] SplitDays = null;
+                        SplitDays = Strings.Split(getScheduleDetails.SelectedWeekDays, " | ", -1, Microsoft.VisualBasic.CompareMethod.Binary);
+                        int jj = 0;
+                        for (jj = 0; jj <= Information.UBound(SplitDays, 1); jj++)
+                        {
+                            switch (SplitDays[jj].ToString())
+                            {
+                                case "MONDAY":
+                                    arb.Checked = true;
+                                    break;
+                                case "TUESDAY":
+                                    ArHZx.Checked = true;
+                                    break;
+                                case "WEDNESDAY":
+                                    aqz.Checked = true;
+                                    break;
+                                case "THURSDAY":
+                                    yXepuZ.Checked = true;
+                                    break;
+                                case "FRIDAY":
+                                    ara.Checked = true;
+                                    break;
+                                case "SATURDAY":
+                                    vWG0nZ.Checked = true;
+                                    break;
+                                case "SUNDAY":
+                                    UlUCKZ.Checked = true;
+                                    break;
+
+                            }
+
+
+                        }
+                        aqx.Visible = true;
+                        aqx.Dock = DockStyle.Fill;
+                        aqx.BringToFront();
+                        aqy.Value = Decimal.Parse(getScheduleDetails.WeeksInterval);
+                        break;
+                    }
+                case "Once":
+                    {
+
+                        aqv.Visible = true;
+                        aqv.Dock = DockStyle.Fill;
+                        aqv.BringToFront();
+                        this.flb9MZ.Value = DateTime.Parse(getScheduleDetails.StartDate);
+                        break;
+                    }
+                case "When idle":
+                    {
+
+                        AiZokZ.Visible = true;
+                        AiZokZ.Dock = DockStyle.Fill;
+                        AiZokZ.BringToFront();
+                        break;
+                    }
+                case "At System startup":
+                    {
+                        break;
+                    }
+                case "At Logon":
+                    {
+                        break;
+                    }
+                default:
+                    {
+                        ari.Visible = true;
+                        ari.Dock = DockStyle.Fill;
+                        ari.BringToFront();
+                        arj.Value = Decimal.Parse(getScheduleDetails.DaysInterval);
+                        break;
+                    }
+            }
+
+        }
+
+
+        private void ScheduleSettingsXml(ScheduleTaskSettings newSchedule)
+        {
+            try
+            {
+                string taskSettingsFolder =string.Empty;
+                 string FolderPath = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
+                if (!System.IO.Directory.Exists(FolderPath))
+                {
+                    System.IO.Directory.CreateDirectory(FolderPath);
+                }
+                string settingsConfigSp365 = string.Format("{0}\\settings.xml", FolderPath);
+                if (!System.IO.File.Exists(settingsConfigSp365))
+                {
+                    taskSettingsFolder = string.Format("{0}\\{1}\\{2}", Environment.GetFolderPath(System.Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x", "TaskSettings");
+                }
+                else {
+                    XDocument xmldoc = XDocument.Load(settingsConfigSp365);
+                    var candidates = from candidate in xmldoc.Descendants("AppdataFolder")
+                                     select candidate;
+                    foreach (var candidate in candidates)
+                    {
+                        try
+                        {
+                            taskSettingsFolder = string.Format("{0}\\{1}", candidate.Element("Location").Value, "TaskSettings");
+                        }
+                        catch (Exception ex)
+                        {
+                            Pelvera.Windows.Application.Log.Log.GetInstance().WriteToLog("ExchangeConnector", "AppDataFolderRead", ex.Message);
+                        }
+
+                    }
+                }
+                DataTable xmlDT = new DataTable("ScheduleProperties");
+                xmlDT.Columns.Add("TaskName");
+                xmlDT.Columns.Add("EnableDefaultScheduleParameter");
+                xmlDT.Columns.Add("ScheduleTaskDescription");
+                xmlDT.Columns.Add("StopTaskIfStillRunning");
+                xmlDT.Columns.Add("RepeatedDuration");
+                xmlDT.Columns.Add("RepeatedCount");
+                xmlDT.Columns.Add("IsRepeated");
+                xmlDT.Columns.Add("HasEndDate");
+                xmlDT.Columns.Add("StartDate");
+                xmlDT.Columns.Add("IdleInterval");
+                xmlDT.Columns.Add("WeeksInterval");
+                xmlDT.Columns.Add("StartTime");
+                xmlDT.Columns.Add("DaysInterval");
+                xmlDT.Columns.Add("DayOfMonth");
+                xmlDT.Columns.Add("UserName");
+                xmlDT.Columns.Add("EnableSchedule");
+                xmlDT.Columns.Add("ScheduleTaskType");
+                xmlDT.Columns.Add("ScheduleParameter");
+                xmlDT.Columns.Add("ScheduleRunType");
+                xmlDT.Columns.Add("SelectedWeekDays");
+                xmlDT.Columns.Add("WeekDays");
+                xmlDT.Columns.Add("WeekPart");
+                xmlDT.Columns.Add("SelectedMonths");
+                xmlDT.Columns.Add("OptDayChecked");
+                xmlDT.Columns.Add("ScheduleType");
+                DataRow newRow = xmlDT.NewRow();
+                newRow["TaskName"] = newSchedule.ScheduleTaskName;
+                newRow["EnableDefaultScheduleParameter"] = newSchedule.__n2665371e43aba2c1ba706901();
+                newRow["ScheduleTaskDescription"] = newSchedule.ScheduleTaskDescription;
+                newRow["StopTaskIfStillRunning"] = newSchedule.StopTaskIfStillRunning;
+                newRow["RepeatedDuration"] = newSchedule.RepeatedDuration;
+                newRow["RepeatedCount"] = newSchedule.RepeatedCount;
+                newRow["IsRepeated"] = newSchedule.IsRepeated.ToString();
+                newRow["HasEndDate"] = newSchedule.HasEndDate.ToString();
+                newRow["StartDate"] = newSchedule.StartDate;
+                newRow["IdleInterval"] = newSchedule.IdleInterval.ToString();
+                newRow["WeeksInterval"] = newSchedule.WeeksInterval;
+                newRow["StartTime"] = newSchedule.StartTime;
+                newRow["DaysInterval"] = newSchedule.DaysInterval.ToString();
+                newRow["DayOfMonth"] = newSchedule.DayOfMonth;
+                newRow["UserName"] = newSchedule.UserName;
+
+                newRow["EnableSchedule"] = newSchedule.EnableSchedule.ToString();
+                newRow["ScheduleTaskType"] = newSchedule.ScheduleTaskType.ToString();
+                newRow["ScheduleParameter"] = newSchedule.ScheduleParameter;
+                newRow["ScheduleRunType"] = newSchedule.ScheduleRunType;
+                newRow["SelectedWeekDays"] = newSchedule.SelectedWeekDays;
+                newRow["WeekDays"] = newSchedule.WeekDays;
+                newRow["WeekPart"] = newSchedule.WeekPart;
+                newRow["SelectedMonths"] = newSchedule.SelectedMonths;
+                newRow["OptDayChecked"] = ard.Checked;
+                newRow["ScheduleType"] = arm.Text;
+                xmlDT.Rows.Add(newRow);
+                xmlDT.WriteXml(taskSettingsFolder + "\\" + this.arq.Text.Trim() + "\\ScheduleDetails.xml");
+
+            }
+            catch (Exception ex)
+            {
+                Pelvera.Windows.Application.Log.Log.GetInstance().WriteToLog("ExchangeConnector", "ScheduleSettingsXml", ex.Message);
+            }
+        }
+
+
+        private ScheduleTaskSettings CreateSchedule(string scheduleName, string username, string password)
+        {
+            ScheduleTaskSettings newSchedule = new ScheduleTaskSettings();
+            try
+            {
+                string selectedDays = null;
+
+                ScheduleTaskSettings.__n02c417124d8d019ed1042cf5(Application.StartupPath + "\\EDCTaskRunner.exe");
+
+                ScheduleTaskSettings.__n634351abc6ec27ef4ef82465("EDCSCHEDULEMGR.JobScheduler", "EDCScheduleMgrLIB_1286");
+
+
+
+                newSchedule.ScheduleTaskName = scheduleName;
+                newSchedule.UserName = username;
+                newSchedule.Password = password;
+                newSchedule.EnableSchedule = true;
+                switch (arm.Text)
+                {
+                    case "Daily":
+                        newSchedule.ScheduleRunType = ScheduleTaskRunType.Daily;
+                        newSchedule.DaysInterval = int.Parse(arj.Value.ToString());
+                        break;
+                    case "Weekly":
+                        newSchedule.ScheduleRunType = ScheduleTaskRunType.Weekly;
+                        newSchedule.WeeksInterval = int.Parse(aqy.Value.ToString());
+                        selectedDays = string.Empty;
+
+                        selectedDays = UlUCKZ.Checked ? "Sunday" : "";
+                        selectedDays += (arb.Checked ? (selectedDays != string.Empty ? " | " : "") + "Monday" : "");
+                        selectedDays += (ArHZx.Checked ? (selectedDays != string.Empty ? " | " : "") + "Tuesday" : "");
+                        selectedDays += (aqz.Checked ? (selectedDays != string.Empty ? " | " : "") + "Wednesday" : "");
+                        selectedDays += (yXepuZ.Checked ? (selectedDays != string.Empty ? " | " : "") + "Thursday" : "");
+                        selectedDays += (ara.Checked ? (selectedDays != string.Empty ? " | " : "") + "Friday" : "");
+                        selectedDays += (vWG0nZ.Checked ? (selectedDays != string.Empty ? " | " : "") + "Saturday" : "");
+
+                       
+                        newSchedule.SelectedWeekDays = selectedDays.ToUpper();
+
+                        break;
+                    case "Monthly":
+                        if (ard.Checked)
+                        {
+                            newSchedule.ScheduleRunType = ScheduleTaskRunType.Monthly;
+                            newSchedule.DayOfMonth = int.Parse(arg.Value.ToString());
+                        }
+                        else
+                        {
+                            newSchedule.ScheduleRunType = ScheduleTaskRunType.MonthlyDayOfWeek;
+                            newSchedule.WeekPart = (ScheduleTaskWeekPart)arf.SelectedIndex;
+                            newSchedule.WeekDays = (ScheduleTaskWeekDays)arh.SelectedIndex;
+                        }
+                        newSchedule.SelectedMonths = aI2gy;
+                        break;
+                    case "Once":
+                        newSchedule.ScheduleRunType = ScheduleTaskRunType.Once;
+                        newSchedule.StartDate = this.flb9MZ.Value.ToString();
+                        newSchedule.StartTime = this.T0rKR.Value.ToString("HH:mm");
+                        break;
+                    case "At System startup":
+                        newSchedule.ScheduleRunType = ScheduleTaskRunType.OnSystemBoot;
+                        break;
+                    case "At Logon":
+                        newSchedule.ScheduleRunType = ScheduleTaskRunType.OnLogon;
+                        break;
+                    case "When idle":
+                        newSchedule.ScheduleRunType = ScheduleTaskRunType.OnIdle;
+                        newSchedule.IdleInterval = int.Parse(Bki0lZ.Value.ToString());
+                        break;
+                    default:
+                        break;
+                }
+                switch (arm.SelectedIndex)
+                {
+                    case 0:
+                        newSchedule.StartTime = this.T0rKR.Value.ToString("HH:mm");
+                        break;
+                    case 1:
+                        newSchedule.StartTime = this.T0rKR.Value.ToString("HH:mm");
+                        break;
+                    case 2:
+                        newSchedule.StartTime = this.T0rKR.Value.ToString("HH:mm");
+                        break;
+                    case 3:
+                        newSchedule.StartTime = this.T0rKR.Value.ToString("HH:mm");
+                        break;
+                }
+                if (isEditMode)
+                {
+                    ScheduleTaskSettings.ayan2(newSchedule.ScheduleTaskName);
+                }
+                newSchedule.SaveScheduleSettings();
+            }
+            catch (Exception ex)
+            {
+                Pelvera.Windows.Application.Log.Log.GetInstance().WriteToLog("ScheduleCreation", "CreateSchedule", ex.Message);
+            }
+            return newSchedule;
+        }
+
+    }
+}

@@ -1,0 +1,461 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Windows.Forms;
+using System.Xml.Linq;
+using Pelvera.Windows.Application.Logging;
+
+namespace ExternalConnector
+{
+    public partial class SPToDataSource : Form
+    {
+        #region "  List of local/global varaibles "
+        private System.ComponentModel.IContainer components = null;
+
+        public string fldTypeAsString { get { return io; } set { io = value; } }//Get type of sharepoint field to handle choice,multichoice & lookup field only while mapping
+        //Variables for authentication settings
+        public PublishAuthTypes authSettings { get { return ip; } set { ip = value; } }
+        public string CommonDocumentsFolder { get { return iq; } set { iq = value; } }
+        public string logFolder { get { return ir; } set { ir = value; } }
+        public string logPath { get { return it; } set { it = value; } }//Path where logs are to be stored
+        public string historyPath { get { return iu; } set { iu = value; } }//Path wherehistory of the tasks allocated to this group of pc will be stored
+        public bool isEditMode { get { return iv; } set { iv = value; } }//To identify if the tasks is new or it is being edited.
+        public string treeSelectedNode { get { return iw; } set { iw = value; } }//Selected Tree node in the main form.(represents taskname)
+        public int nodeIndex { get { return ix; } set { ix = value; } }//Node associated with the search result
+        public string QueryStatement { get { return iy; } set { iy = value; } }//Query statement created using queryBuilder
+        public string ConnectionString { get { return iz; } set { iz = value; } }//Contains the connection string needed for DB connection-User Created
+        public GetXmlDetails taskDetails { get { return ja; } set { ja = value; } }//For holding the all the details of the task which is being edited.
+        public string evalUrl { get { return jb; } set { jb = value; } }//trial license url
+        public bool isSiteValid { get { return jc; } set { jc = value; } }// check for site certificate validity while export
+        public string DataBaseName { get { return jd; } set { jd = value; } }
+        #endregion
+        public SPToDataSource(string taskText, bool EditMode, int treeIndex)
+        {
+            InitializeComponent();
+
+            nodeIndex = treeIndex;
+            ge.SelectedIndex = 0;
+            treeSelectedNode = taskText;
+            isEditMode = EditMode;
+            HUnUU.Enabled = true;
+            bannerText(JbBUqZ.SelectedIndex);
+            //Load App.data folder location, if config exists.
+            string DestPath = string.Format(@"{0}\{1}\{2}\{3}\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Fabrikam", "ExternalDataConnector", "2x", "Config");
+            if (!Directory.Exists(DestPath))
+            {
+                Directory.CreateDirectory(DestPath);
+            }
+            string settingsPath = string.Format(@"{0}\settings.xml", DestPath);
+            if (!File.Exists(settingsPath))
+            {
+                logFolder = string.Format(@"{0}\{1}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x");
+            }
+            else
+            {
+                XDocument xDocument = XDocument.Load(settingsPath);
+                var foldermapping = xDocument.Descendants("AppdataFolder");
+                foreach (XElement compDetail in foldermapping)
+                {
+                    try
+                    {
+                        logFolder = string.Format(@"{0}", compDetail.Element("Location").Value);
+                    }
+                    catch (Exception ex)
+                    {
+                        Utilities.LogService().WriteToLog("SPToDataSource", "AppDataFolderRead", ex.Message);
+                    }
+                }
+            }
+            if (isEditMode)
+                historyPath = FrmSelectTaskLocation();
+            if (!Directory.Exists(logFolder))
+            {
+                Directory.CreateDirectory(logFolder);
+            }
+            Utilities.SetLogFileType(LogFileType.Text);
+            Utilities.LogService().ProductLongName = "External Data Connector for SharePoint";
+            Utilities.LogService().ProductName = "ExternalDataConnector";
+            Utilities.LogService().GatewaySignalName = "External Data Connector Gateway";
+            Utilities.LogService().ProductVersion = Product.Version;
+            Utilities.LogService().ErrorLogPath = logFolder + @"\ErrorLog";
+            Utilities.LogService().WriteToLog("App Start", "", "");
+
+            LdOQr.SelectedIndex = 0;
+
+            //To get the version , path and current machine's GUID/ID
+            string WritePath = string.Format(@"{0}\{1}\{2}\{3}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Fabrikam", "ExternalDataConnector", "2x");
+            LicensesUtility L = new LicensesUtility();
+            L.ApplicationDataDirectory = WritePath;
+            L.ProductKey = Product.FullName;
+            L.ProductName = "External Data Connector";
+            L.ProductVersion = Product.Version;
+            int EvalType = (int)L.ValidateLicense("EDC", Product.Version, 1);
+            Product.EvalType = (Product.EvalTypeEnum)EvalType;
+            if (Product.EvalType != Product.EvalTypeEnum.Expired)
+            {
+                if (isEditMode)
+                {
+                    //If user is editing a task can add\update|remove data to data source.
+                    //So these two controls will be initialised to not be considered as deletion
+                    hk.SelectedIndex = 0;
+                    flb9MZ.Value = DateTime.Now;
+                    T0rKR.Value = DateTime.Now.AddMinutes(5);
+
+                    Utilities.LogService().WriteToLog("NewTaskInitialize", "frmSPDetails()", "Edit task Initialized");
+                    //Loads task info selected node
+                    taskDetails = GetTaskDetails(treeSelectedNode);
+                    //Restricting user to change name of the existing task. So name is disabled.
+                    ho.Enabled = false;
+                    //Cant go beyond last tab
+                    if (JbBUqZ.SelectedIndex == (JbBUqZ.TabCount - 1))
+                    {
+                        fv.Enabled = false;
+                        kGm06.Enabled = true;
+                        AbDta.Enabled = true;
+                    }
+                    else if (JbBUqZ.SelectedIndex == 0)
+                    {
+                        kGm06.Enabled = false;
+                        AbDta.Enabled = false;
+                    }
+                    else
+                    {
+                        kGm06.Enabled = false;
+                        AbDta.Enabled = true;
+                    }
+                }
+                else
+                {
+                    ///To ensure if there is any item selected in the combo box from the previous operation
+                    LdOQr.SelectedIndex = 0;
+                    hk.SelectedIndex = 0;
+                    hg.Dock = DockStyle.Fill;
+                    //to get all the authentication profile names
+                    ProfileManager profileMGR = new ProfileManager();
+                    string[] profileNames = profileMGR.GetProfiles();
+                    iQYILZ.Items.AddRange(profileNames);
+                    su3w1.Items.AddRange(profileNames);
+                    flb9MZ.Value = DateTime.Now;
+                    T0rKR.Value = DateTime.Now.AddMinutes(5);
+                    UnAuthenticated();
+                    bannerText(JbBUqZ.SelectedIndex);
+                    iQYILZ.Text = Environment.UserDomainName + "\\" + Environment.UserName;
+
+                    if (JbBUqZ.SelectedIndex == (JbBUqZ.TabCount - 1))
+                    {
+                        fv.Enabled = false;
+                        kGm06.Enabled = true;
+                        AbDta.Enabled = true;
+                    }
+                    else if (JbBUqZ.SelectedIndex == 0)
+                    {
+                        kGm06.Enabled = false;
+                        AbDta.Enabled = false;
+                    }
+                    else
+                    {
+                        kGm06.Enabled = false;
+                        AbDta.Enabled = true;
+                    }
+                    LdOQr.SelectedIndex = 0;
+                    Utilities.LogService().WriteToLog("NewTaskInitialize", "frmSPDetails()", "Initialized");
+                }
+            }
+            else
+            {
+                MessageBox.Show("You have reached Day 30 in this 30-day evaluation version. Please purchase and register the product for further use", "External Data Connector license expired", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                Close();
+            }
+        }
+        private string val = "JANUARY | FEBRUARY | MARCH | APRIL | MAY | JUNE | JULY | AUGUST | SEPTEMBER | OCTOBER | NOVEMBER | DECEMBER";
+        public System.Net.CookieCollection coll = null;
+        public List<ColumnMapping> mappingcolumnsDetails = new List<ColumnMapping>();//Binds Sharepoint and external Data source columns 
+        /// <summary>
+        /// Populate the controls once the tasktype is selected
+        /// </summary>
+        /// <param name="sender"></param>
+        /// <param name="e"></param>
+        private void cmbConfigType_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            fz.Text = string.Empty;
+            HUnUx.Visible = false;
+            HUnUX.Visible = false;
+            fx.Visible = false;
+            id.Visible = false;
+            ic.Enabled = true;
+            HUnUx.Enabled = true;
+            W90IGZ.Enabled = true;
+            fy.Visible = false;
+            fx.Items.Clear();
+            if (LdOQr.SelectedIndex == 4)
+            {
+                bV2XuZ.Visible = false;
+                fy.Visible = true;
+                ga.Text = "Server name:";
+                HUnUx.Visible = true;
+                HUnUX.Visible = true;
+                fz.Visible = true;
+                fx.Visible = true;
+                String[] allDrivers = GetOdbcDriverNames();
+                if (allDrivers != null && allDrivers.Length > 0)
+                {
+                    foreach (string name in allDrivers)
+                    {
+                        fx.Items.Add(name);
+                    }
+                    fx.SelectedIndex = 0;
+                }
+            }
+            if (LdOQr.SelectedIndex == 0 || LdOQr.SelectedIndex == 1)
+            {
+                bV2XuZ.Visible = false;
+                ga.Text = "Server name:";
+                HUnUx.Visible = true;
+                HUnUX.Visible = true;
+                fz.Visible = true;
+            }
+            else if (LdOQr.SelectedIndex == 2 || LdOQr.SelectedIndex == 3)
+            {
+                bV2XuZ.Visible = true;
+                ga.Text = @"Export Path:";
+                HUnUx.Visible = false;
+                HUnUX.Visible = false;
+                fz.Visible = true;
+            }
+        }
+        /// <summary>
+        /// Get the odbc driver
+        /// </summary>
+        /// <returns></returns>
+        private static String[] GetOdbcDriverNames()
+        {
+            String[] values = null;
+            try
+            {
+                using (Microsoft.Win32.RegistryKey localMachine = Microsoft.Win32.Registry.LocalMachine)
+                {
+                    using (Microsoft.Win32.RegistryKey odbcDriverNames = localMachine.OpenSubKey(@"SOFTWARE\ODBC\ODBCINST.INI\ODBC Drivers"))
+                    {
+                        if (odbcDriverNames != null)
+                        {
+                            values = odbcDriverNames.GetValueNames();
+                        }
+                    }
+                }
+            }
+            catch (Exception ex)
+            {
+                Utilities.LogService().WriteToLog("SPToDataSource", "GetOdbcDriverNames()", ex.Message);
+            }
+            return values;
+        }
+        /// <summary>
+        /// To handle the Next button click event
+        /// </summary>
+        /// <param name="sender"></param>
+        /// <param name="e"></param>
+        private void BtnNext_Click(object sender, EventArgs e)
+        {
+            Cursor = Cursors.WaitCursor;
+            bool nxt = PreviousTabExit(JbBUqZ.SelectedIndex);
+            if (nxt)
+                hw.Visible = false;
+            if (nxt)
+            {
+                if (JbBUqZ.SelectedIndex == 1 && LdOQr.SelectedIndex >= 2 && LdOQr.SelectedIndex <= 3)
+                {
+                    JbBUqZ.SelectedIndex = 4;
+                }
+                if (JbBUqZ.SelectedIndex == 1 && LdOQr.SelectedIndex != 2 && LdOQr.SelectedIndex != 3)
+                {
+                    loadMappings();
+                    hw.Visible = true;
+                }
+                if (JbBUqZ.SelectedIndex == 1 && (fx.Text.ToLower().Contains("*.xlsx") || fx.Text.ToLower().Contains("*.xls") || fx.Text.ToLower().Contains("*.csv")))
+                {
+                    JbBUqZ.SelectedIndex = 4;
+                    hw.Visible = false;
+                }
+                else
+                {
+                    JbBUqZ.SelectedIndex = JbBUqZ.SelectedIndex + 1;
+                }
+                bannerText(JbBUqZ.SelectedIndex);
+            }
+            //Not to allow the tab to go beyond exisiting tabs
+            if (JbBUqZ.SelectedIndex == (JbBUqZ.TabCount - 1))
+            {
+                fv.Enabled = false;
+                kGm06.Enabled = true;
+                AbDta.Enabled = true;
+            }
+            else if (JbBUqZ.SelectedIndex == 0)
+            {
+                kGm06.Enabled = false;
+                AbDta.Enabled = false;
+            }
+            else
+            {
+                kGm06.Enabled = false;
+                AbDta.Enabled = true;
+            }
+            Cursor = Cursors.Default;
+        }
+        /// <summary>
+        /// To handle the Back button click event
+        /// </summary>
+        /// <param name="sender"></param>
+        /// <param name="e"></param>
+        private void btn_Back_Click(object sender, EventArgs e)
+        {
+            hw.Visible = false;
+            if (JbBUqZ.SelectedIndex == 4 && LdOQr.SelectedIndex >= 2 && LdOQr.SelectedIndex <= 3)
+            {
+                JbBUqZ.SelectedIndex = 1;
+            }
+            else if (JbBUqZ.SelectedIndex == 4 && (fx.Text.ToLower().Contains("*.xls") || fx.Text.ToLower().Contains("*.xlsx") || fx.Text.ToLower().Contains("*.xls") || fx.Text.ToLower().Contains("*.csv")))
+            {
+                JbBUqZ.SelectedIndex = 1;
+                hw.Visible = false;
+            }
+            else
+            {
+                JbBUqZ.SelectedIndex = JbBUqZ.SelectedIndex - 1;
+            }
+            bannerText(JbBUqZ.SelectedIndex);
+            if (JbBUqZ.SelectedIndex == 2)
+            {
+                hw.Visible = true;
+            }
+            //Not to allow the tab to exceed the existing tab numbers
+            if (JbBUqZ.SelectedIndex == (JbBUqZ.TabCount - 1))
+            {
+                fv.Enabled = false;
+                kGm06.Enabled = true;
+                AbDta.Enabled = true;
+            }
+            else if (JbBUqZ.SelectedIndex == 0)
+            {
+                kGm06.Enabled = false;
+                AbDta.Enabled = false;
+            }
+            else
+            {
+                kGm06.Enabled = false;
+                AbDta.Enabled = true;
+                fv.Enabled = true;
+            }
+        }
+        /// <summary>
+        /// Method to Assign Banner Information
+        /// </summary>
+        public void bannerText(int tabindex)
+        {
+            try
+            {
+                if (tabindex == 0)
+                {
+                    fr.Text = "Select source SharePoint location";
+                    fq.Text = "Specify the URL of a SharePoint site to create/update records in external data source";
+                }
+                else if (tabindex == 1)
+                {
+                    fr.Text = "Select the external data source";
+                    fq.Text = "Specify the data source in which the records has to be added";
+                }
+                else if (tabindex == 2)
+                {
+                    fr.Text = "Column mapping";
+                    fq.Text = "Select column from SharePoint list to match with a column in external data source";
+                }
+                else if (tabindex == 3)
+                {
+                    fr.Text = "Operations to perform";
+                    fq.Text = "Select the options to perform during synchronization";
+                }
+                else if (tabindex == 4)
+                {
+                    fr.Text = "Configure Connection startup";
+                    fq.Text = "Enter an unique name for the connection and specify trigger settings.";
+                }
+            }
+            catch (Exception ex)
+            {
+                Utilities.LogService().WriteToLog("BannerText", "AssignBannerText", ex.Message);
+            }
+        }
+        private void btnCancel_Click(object sender, EventArgs e)
+        {
+            if (MessageBox.Show("Are you sure you want to close this wizard?", "Connection Wizard", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
+            {
+                Close();
+            }
+        }
+
+        #region Authentication
+        /// <summary>
+        /// To initial set while Configurig authentication
+        /// </summary>
+        private void UnAuthenticated()
+        {
+            HUnUx.Visible = false;
+            HUnUX.Visible = false;
+            id.Visible = false;
+            ic.Enabled = true;
+            HUnUx.Enabled = true;
+            W90IGZ.Enabled = true;
+            bV2XuZ.Text = "Save As";
+            if (fx.Text.ToLower().Contains("*.xlsx") || fx.Text.ToLower().Contains("*.xls"))//Excel Without mDAC
+            {
+                HUnUx.Visible = false;
+                HUnUX.Visible = false;
+                bV2XuZ.Visible = true;
+                ga.Text = "Export Path:";
+                ga.Visible = true;
+                fz.Visible = true;
+            }
+            else if (fx.Text.ToLower().Contains("*.csv"))
+            {
+                HUnUx.Visible = false;
+                HUnUX.Visible = false;
+                bV2XuZ.Visible = true;
+                ga.Text = "Export Path:";
+                ga.Visible = true;
+                fz.Visible = true;
+            }
+            else if (fx.Text.ToLower().Contains("*.mdb") || fx.Text.ToLower().Contains("*.accdb") || fx.Text.ToLower().Contains("*.dbf") || fx.Text.ToLower().Contains("*.db"))
+            {
+                bV2XuZ.Text = "Save As";
+                HUnUx.Visible = true;
+                HUnUx.Enabled = false;
+                HUnUX.Visible = true;
+                HUnUX.Enabled = true;
+                id.Visible = true;
+                W90IGZ.Enabled = false;
+                ic.Enabled = false;
+                bV2XuZ.Visible = true;
+                ga.Text = "Select a Database:";
+                ga.Visible = true;
+                fz.Visible = true;
+            }
+            else if (fx.Text.ToLower().Contains("oracle"))//Oracle
+            {
+                HUnUx.Visible = true;
+                HUnUX.Visible = true;
+                bV2XuZ.Visible = false;
+                ga.Text = "Server name:";
+                W90IGZ.Enabled = false;
+                id.Visible = true;
+                ic.Enabled = false;
+            }
+            else
+            {
+                HUnUx.Visible = true;
+                HUnUX.Visible = true;
+                bV2XuZ.Visible = false;
+                ga.Text = "Server name:";
+            }
+        }
+        #endregion
+    }
+}

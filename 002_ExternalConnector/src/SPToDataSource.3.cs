@@ -1,0 +1,682 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Windows.Forms;
+using System.IO;
+using Pelvera.Win.UI;
+using System.Data.OleDb;
+using System.Data.Odbc;
+using System.Security;
+using System.Security.Cryptography;
+using System.Security.Cryptography.X509Certificates;
+using System.Security.Authentication;
+using System.Net;
+using Microsoft.SharePoint.Client;
+using Microsoft.SharePoint.Client.Taxonomy;
+using SP = Microsoft.SharePoint.Client;
+using IWIN = System.Security.Principal.WindowsIdentity;
+using Microsoft.IdentityModel;
+using System.Web;
+using System.Net.Security;
+using System.Runtime.Serialization.Json;
+using System.Xml.Linq;
+
+namespace ExternalConnector
+{
+    public partial class SPToDataSource : System.Windows.Forms.Form
+    {
+        private void fldValidation_SrcContextLoad()
+        {
+            isSiteValid = false;
+            if (tltru.Text != "")
+            {
+                try
+                {
+                    var srcContext = new ClientContext(tltru.Text.Trim());
+
+                    if (ge.SelectedIndex == 0)
+                    {
+                        #region Validation for SP On-premises
+
+                        try
+                        {
+                            if (iQYILZ.Text == "")
+                            {
+                                MessageBox.Show("Enter a valid user name", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                            }
+                            else
+                            {
+                                if (gh.Text == "StoredCredentials")
+                                {
+                                    srcContext.Credentials = CredentialCache.DefaultCredentials;
+                                }
+                                else
+                                {
+                                    //Network domain name\user name and password
+                                    if (iQYILZ.Text.Trim().Contains("\\"))
+                                    {
+                                        string[] credentials = iQYILZ.Text.Trim().Split('\\');
+                                        srcContext.Credentials = new NetworkCredential(credentials[1], gh.Text, credentials[0]);
+                                    }
+                                    else
+                                    {
+                                        srcContext.Credentials = new NetworkCredential(iQYILZ.Text.Trim(), gh.Text.Trim());
+                                    }
+
+                                    ServicePointManager.ServerCertificateValidationCallback = new RemoteCertificateValidationCallback(Config.ValidateRemoteCertificate);
+                                    try
+                                    {
+                                        srcContext.ExecutingWebRequest +=
+                                            delegate(object objsender, WebRequestEventArgs obje)
+                                            {
+                                                obje.WebRequestExecutor.WebRequest.Headers.Add("X-FORMS_BASED_AUTH_ACCEPTED", "f");
+                                            };
+                                    }
+                                    catch (Exception exp)
+                                    {
+                                        Util ut = Util.getInstance();
+                                        ut.WriteToLog("SPToDataSource", "editModeSrcList()", exp.Message);
+                                    }
+
+                                    ProfileManager profMgr = new ProfileManager();
+                                    string[] str = profMgr.GetProfiles();
+
+                                    if (!(profMgr.IsProfileExists(iQYILZ.Text.Trim())))
+                                    {
+                                        try
+                                        {
+                                            profMgr.AddProfile(iQYILZ.Text.Trim(), gh.Text.Trim());
+                                        }
+                                        catch (Exception exp)
+                                        {
+                                            Util ut = Util.getInstance();
+                                            ut.WriteToLog("fldValidation_SrcProfileAdd", "TabIndex2", exp.Message);
+                                        }
+                                    }
+                                }
+
+                                Microsoft.SharePoint.Client.Web web = srcContext.Web;
+                                ListCollection lstColl = web.Lists;
+                                srcContext.Load(lstColl);
+                                srcContext.ExecuteQuery();
+                                gd.Items.Clear();
+                                foreach (Microsoft.SharePoint.Client.List lst in lstColl)
+                                {
+                                    try
+                                    {
+                                        if (lst.BaseType == Microsoft.SharePoint.Client.BaseType.GenericList && lst.BaseTemplate != 600 && !lst.Hidden)
+                                        {
+                                            gd.Items.Add(lst.Title);
+                                        }
+
+                                    }
+                                    catch (Exception exp)
+                                    {
+                                        Util ut = Util.getInstance();
+                                        ut.WriteToLog("fldValidation_drpSrcListColl_Add", "TabIndex2", exp.Message);
+                                        return;
+                                    }
+
+                                }
+                                if (isEditMode)
+                                {
+                                }
+                                else
+                                {
+                                    gd.SelectedIndex = 0;
+                                }                                
+                                isSiteValid = true;
+                            }
+
+                        }
+
+                        catch (System.NullReferenceException nre)
+                        {
+                            isSiteValid = false;
+                            Util ut = Util.getInstance();
+                            ut.WriteToLog("fldValidation_FedAuth", "TabIndex0", nre.Message);
+                            MessageBox.Show("Cannot connect to SharePoint server. See error log for more information.", "Login", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                        }
+                        catch (Exception exp)
+                        {
+                            Util ut = Util.getInstance();
+                            ut.WriteToLog("fldValidation_rdbSrcWnd", "TabIndex2", exp.Message);
+                            MessageBox.Show(exp.Message, "Login", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                            isSiteValid = false;
+                        }
+
+                        #endregion
+                    }
+                    else if (ge.SelectedIndex == 1)
+                    {
+                        #region Validation for SP on Cloud
+
+                        try
+                        {
+                            if (iQYILZ.Text == "")
+                            {
+                                MessageBox.Show("Enter a valid user name", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                            }
+                            else
+                            {
+                                if (gh.Text == "StoredCredentials")
+                                {
+                                    srcContext.Credentials = CredentialCache.DefaultCredentials;
+                                }
+                                else
+                                {
+                                    srcContext.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
+                                    srcContext.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(iQYILZ.Text.Trim(), gh.Text.Trim());
+
+                                    ProfileManager profMgr = new ProfileManager();
+                                    string[] str = profMgr.GetProfiles();
+
+                                    if (!(profMgr.IsProfileExists(iQYILZ.Text.Trim())))
+                                    {
+                                        try
+                                        {
+                                            profMgr.AddProfile(iQYILZ.Text.Trim(), gh.Text.Trim());
+                                        }
+                                        catch (Exception exp)
+                                        {
+                                            Util ut = Util.getInstance();
+                                            ut.WriteToLog("fldValidation_SrcProfileAdd", "TabIndex2", exp.Message);
+                                        }
+                                    }
+                                }
+
+                                Microsoft.SharePoint.Client.Web web = srcContext.Web;
+                                ListCollection lstColl = web.Lists;
+                                srcContext.Load(lstColl);
+                                srcContext.ExecuteQuery();
+                                gd.Items.Clear();
+                                foreach (Microsoft.SharePoint.Client.List lst in lstColl)
+                                {
+                                    try
+                                    {
+                                        if (lst.BaseType == Microsoft.SharePoint.Client.BaseType.GenericList && lst.BaseTemplate != 600 && !lst.Hidden)
+                                        {
+                                            gd.Items.Add(lst.Title);
+                                        }
+
+                                    }
+                                    catch (Exception exp)
+                                    {
+                                        Util ut = Util.getInstance();
+                                        ut.WriteToLog("fldValidation_drpSrcListColl_Add", "TabIndex2", exp.Message);
+                                        return;
+                                    }
+
+                                }
+                                if (isEditMode)
+                                {
+                                }
+                                else
+                                {
+                                    gd.SelectedIndex = 0;
+                                }                                
+                                isSiteValid = true;
+                            }
+
+                        }
+
+                        catch (System.NullReferenceException nre)
+                        {
+                            Util ut = Util.getInstance();
+                            ut.WriteToLog("fldValidation_FedAuth", "TabIndex0", nre.Message);
+                            MessageBox.Show("Cannot connect to SharePoint server. See error log for more information.", "Login", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                            isSiteValid = false;
+                        }
+                        catch (Exception exp)
+                        {
+                            Util ut = Util.getInstance();
+                            ut.WriteToLog("fldValidation_rdbSrcWnd", "TabIndex2", exp.Message);
+                            MessageBox.Show(exp.Message, "Login", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                            isSiteValid = false;
+                        }
+                        #endregion
+                    }
+                    else if (ge.SelectedIndex == 2)
+                    {
+                        #region Validation for Sp On Cloud(Office 365)
+                        try
+                        {
+
+                            if (iQYILZ.Text == "")
+                            {
+                                MessageBox.Show("Enter a valid user name", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                            }
+                            else
+                            {
+                                if (gh.Text == "StoredCredentials")
+                                {
+                                    srcContext.Credentials = CredentialCache.DefaultCredentials;
+                                }
+                                else
+                                {
+                                    SecureString securedPassword = new SecureString();
+                                    string pwd = gh.Text.Trim();
+                                    for (int i = 0; i < pwd.Length; i++)
+                                    {
+                                        char passwordChar = pwd[i];
+                                        securedPassword.AppendChar(passwordChar);
+                                    }
+                                    srcContext.Credentials = new SharePointOnlineCredentials(iQYILZ.Text.Trim(), securedPassword);
+
+                                    ProfileManager profMgr = new ProfileManager();
+                                    string[] str = profMgr.GetProfiles();
+
+                                    if (!(profMgr.IsProfileExists(iQYILZ.Text.Trim())))
+                                    {
+                                        try
+                                        {
+                                            profMgr.AddProfile(iQYILZ.Text.Trim(), gh.Text.Trim());
+                                        }
+                                        catch (Exception exp)
+                                        {
+                                            Util ut = Util.getInstance();
+                                            ut.WriteToLog("fldValidation_SrcProfileAdd", "TabIndex2", exp.Message);
+                                        }
+                                    }
+                                }
+
+                                Microsoft.SharePoint.Client.Web web = srcContext.Web;
+                                ListCollection lstColl = web.Lists;
+                                srcContext.Load(lstColl);
+                                srcContext.ExecuteQuery();
+                                gd.Items.Clear();
+                                foreach (Microsoft.SharePoint.Client.List lst in lstColl)
+                                {
+                                    try
+                                    {
+                                        if (lst.BaseType == Microsoft.SharePoint.Client.BaseType.GenericList && lst.BaseTemplate != 600 && !lst.Hidden)
+                                        {
+                                            gd.Items.Add(lst.Title);
+                                        }
+
+                                    }
+                                    catch (Exception exp)
+                                    {
+                                        Util ut = Util.getInstance();
+                                        ut.WriteToLog("fldValidation_drpSrcListColl_Add", "TabIndex2", exp.Message);
+                                        return;
+                                    }
+
+                                }
+                                if (isEditMode)
+                                {
+                                }
+                                else
+                                {
+                                    gd.SelectedIndex = 0;
+                                }                                
+                                isSiteValid = true;
+                            }
+
+                        }
+                        catch (System.NullReferenceException nre)
+                        {
+                            Util ut = Util.getInstance();
+                            ut.WriteToLog("fldValidation_FedAuth", "TabIndex0", nre.Message);
+                            MessageBox.Show("Cannot connect to SharePoint server. See error log for more information.", "Login", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                            isSiteValid = false;
+                        }
+                        catch (Exception exp)
+                        {
+                            Util ut = Util.getInstance();
+                            ut.WriteToLog("fldValidation_rdbSrcWnd", "TabIndex2", exp.Message);
+                            MessageBox.Show(exp.Message, "Login", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                            isSiteValid = false;
+                        }
+                        #endregion
+                    }
+                    else if (ge.SelectedIndex == 3)
+                    {
+                        #region Validation for SP Online (claims-based URL)
+
+                        try
+                        {
+                            string cookieURL = tltru.Text.Trim();
+                            im = GetAuthenticatedCookies(cookieURL);
+                            if (im == null)
+                            {
+                                im = GetAuthenticatedCookies(cookieURL, cookieURL, this, false);
+                            }
+
+                            srcContext.ExecutingWebRequest +=
+                                delegate(object srcsender, WebRequestEventArgs reqe)
+                                {
+                                    reqe.WebRequestExecutor.WebRequest.CookieContainer = new CookieContainer();
+                                    reqe.WebRequestExecutor.WebRequest.Proxy.Credentials = CredentialCache.DefaultNetworkCredentials;
+
+                                    foreach (Cookie cookie in im)
+                                    {
+                                        reqe.WebRequestExecutor.WebRequest.CookieContainer.Add(cookie);
+                                    }
+                                };
+
+                            var web = srcContext.Web;
+                            var lstColl = web.Lists;
+                            srcContext.Load(lstColl);
+                            srcContext.ExecuteQuery();
+                            gd.Items.Clear();
+                            foreach (Microsoft.SharePoint.Client.List lst in lstColl)
+                            {
+                                try
+                                {
+                                    if (lst.BaseType == Microsoft.SharePoint.Client.BaseType.GenericList && lst.BaseTemplate != 600 && !lst.Hidden)
+                                    {
+                                        gd.Items.Add(lst.Title);
+                                    }
+
+                                }
+                                catch (Exception exp)
+                                {
+                                    Util ut = Util.getInstance();
+                                    ut.WriteToLog("fldVal_drpSrcListCollection_Add", "TabIndex2", exp.Message);
+                                    return;
+                                }
+
+                            }
+                            if (isEditMode)
+                            {
+                            }
+                            else
+                            {
+                                gd.SelectedIndex = 0;
+                            }                          
+                            isSiteValid = true;
+                        }
+
+                        catch (System.NullReferenceException nre)
+                        {
+                            Util ut = Util.getInstance();
+                            ut.WriteToLog("fldValidation_FedAuth", "TabIndex0", nre.Message);
+                            MessageBox.Show("Cannot connect to SharePoint server. See error log for more information.", "Login", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                            isSiteValid = false;
+                        }
+                        catch (Exception exp)
+                        {
+                            Util ut = Util.getInstance();
+                            ut.WriteToLog("fldValidation_rdbFedAuth", "TabIndex2", exp.Message);
+                            MessageBox.Show(exp.Message, "Login", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                            isSiteValid = false;
+                        }
+
+                        #endregion
+                    }
+
+                    #region Evaluation Limitation
+                    try
+                    {
+                        if (isSiteValid)
+                        {
+                            if (Product.EvalType == Product.EvalTypeEnum.Eval)
+                            {
+                                string daFolderPath = string.Format("{0}\\{1}\\{2}\\{3}\\{4}",
+                                                                        System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData),
+                                                                        "Pelvera", "ExternalDataConnector", "2x", "Config");
+
+                                if (!Directory.Exists(daFolderPath))
+                                {
+                                    Directory.CreateDirectory(daFolderPath);
+                                }
+                                string daFilePath = daFolderPath + "\\" + "eval.xml";
+
+                                if (!(System.IO.File.Exists(daFilePath)))
+                                {
+                                    try
+                                    {
+                                        if (MessageBox.Show(string.Format("You have selected {0} for evaluation. Evaluation license allows only a single site Collection for integration between data source and SharePoint, you cannot change this site during the 30-day trial period. Do you wish to continue?", tltru.Text.Trim()), "Evaluation", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
+                                        {
+                                            DataTable dtEval = new DataTable("EvalDetail");
+                                            dtEval.Columns.Add("Site");
+
+                                            DataRow drEval = dtEval.NewRow();
+
+                                            srcContext.Load(srcContext.Site, s => s.Url);
+                                            srcContext.ExecuteQuery();
+                                            drEval["Site"] = Utility.Encrypt(srcContext.Site.Url);
+
+                                            dtEval.Rows.Add(drEval);
+                                            dtEval.WriteXml(daFilePath);
+                                        }
+                                        else
+                                        {
+                                            isSiteValid = false;
+                                        }
+
+                                    }
+                                    catch (Exception exp)
+                                    {
+                                        Util ut = Util.getInstance();
+                                        ut.WriteToLog("frmSPDetails", "EvalSiteWrite", exp.Message);
+                                    }
+                                }
+                                else
+                                {
+                                    try
+                                    {
+                                        XDocument xdo = XDocument.Load(daFilePath);
+                                        IEnumerable<XElement> daSource = xdo.Descendants("EvalDetail");
+
+                                        foreach (XElement el in daSource)
+                                        {
+                                            try
+                                            {
+                                                string str = el.Element("Site").Value as string;
+                                                string net = Utility.Decrypt(str);
+                                                string netSrc = net.TrimEnd(new char[] { '/' });
+                                                srcContext.Load(srcContext.Site, s => s.Url);
+                                                srcContext.ExecuteQuery();
+                                                if (String.Equals(srcContext.Site.Url.TrimEnd(new char[] { '/' }), netSrc, StringComparison.InvariantCultureIgnoreCase))
+                                                {
+                                                    isSiteValid = true;
+                                                }
+                                                else
+                                                {
+                                                    isSiteValid = false;
+                                                    System.Windows.Forms.MessageBox.Show(string.Format("You have already selected a site collection {0} for evaluation. Evaluation license allows only a single site collection for integration between data source and SharePoint, you cannot change this site during the 30-day trial period.", netSrc), "Evaluation Limit", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning);
+                                                }
+                                            }
+                                            catch (Exception exp)
+                                            {
+                                                Util ut = Util.getInstance();
+                                                ut.WriteToLog("frmSPDetails", "EvalSiteRead", exp.Message);
+                                            }
+                                        }
+                                    }
+                                    catch (Exception exp)
+                                    {
+                                        Util ut = Util.getInstance();
+                                        ut.WriteToLog("frmSPDetails", "EvalSiteRead", exp.Message);
+                                    }
+                                }
+                            }
+                        }
+
+                        if (isSiteValid)
+                        {
+                            srcContext.Load(srcContext.Web, sPrprop => sPrprop.Title);
+                            srcContext.ExecuteQuery();
+                        }
+                    }
+                    catch (Exception exp)
+                    {
+                        Util ut = Util.getInstance();
+                        ut.WriteToLog("fldValidation_SrcContextLoad", "TabIndex2", exp.Message);
+                    }
+
+
+                    #endregion
+                }
+
+                catch (Exception exp)
+                {
+                    Util ut = Util.getInstance();
+                    ut.WriteToLog("fldValidation_SrcContextLoad", "TabIndex2", exp.Message);
+                    MessageBox.Show("Enter a valid site URL", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                }
+            }
+            else
+            {
+                MessageBox.Show("Source site URL cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+            }
+        }
+
+        # region Code To Authenticate against ADFS Application
+
+        /// <summary>
+        /// Obtan the SharePoint cookies using the given URL
+        /// </summary>
+        /// <param name="targetSiteUrl">SharePoint site URL to authenicate the user's credentials</param>
+        /// <param name="loginPageUrl">SharePoint login page URL to obtain user defined credentials</param>
+        /// <param name="parentWindow">User interface window used for hosting the login web page</param>
+        /// <param name="isSecondAttempt">true - indicates any existing cached user credentials should be removed;false - indicates user will be using default cached credentials</param>
+        /// <returns>SharePoint cookies for the given URL</returns>
+        public static CookieCollection GetAuthenticatedCookies(string targetSiteUrl, string loginPageUrl, System.Windows.Forms.Form parentWindow, bool isSecondAttempt)
+        {
+            using (ClaimsWebAuth claimsAuth = new ClaimsWebAuth(targetSiteUrl, loginPageUrl))
+            {
+                //we want to block until the response comes back from our method so....
+                if (parentWindow == null)
+                {
+                    im = claimsAuth.Show(isSecondAttempt);
+                }
+                else
+                {
+                    im = claimsAuth.Show(parentWindow, isSecondAttempt);
+                }
+                oUKutZ = claimsAuth.CookieString;
+                return im;
+
+            }
+        }
+
+        /// <summary>
+        /// Get the authenticated Client SPO context using the group of passed in cookies
+        /// </summary>
+        /// <param name="targetSiteUrl">SharePoint target url to establish client context</param>
+        /// <returns>Authenticated client context object</returns>
+        public static ClientContext GetAuthenticatedContext(string targetSiteUrl)
+        {
+            if (im == null) return null;
+            //attempt to connect to site with no auth
+            ClientContext clientContext = new ClientContext(targetSiteUrl);
+            
+            try
+            {
+                //add custom event handler which will attach the cookie to the request
+                clientContext.ExecutingWebRequest +=
+                    delegate(object sender, WebRequestEventArgs e)
+                    {
+                        e.WebRequestExecutor.WebRequest.CookieContainer = new CookieContainer();
+                        e.WebRequestExecutor.WebRequest.Proxy.Credentials = CredentialCache.DefaultNetworkCredentials;
+                        foreach (Cookie cookie in im)
+                            e.WebRequestExecutor.WebRequest.CookieContainer.Add(cookie);
+                    };
+            }
+            catch
+            {
+                if (clientContext != null) clientContext.Dispose();
+                throw;
+            }
+
+            return clientContext;
+        }
+        /// <summary>
+        /// Obtain the SharePoint cookies using the given URL
+        /// </summary>
+        /// <param name="url">SharePoint URL to authenticate $user's credentials</param>
+        /// <returns>SharePoint cookies for the given URL</returns>
+        public static CookieCollection GetAuthenticatedCookies(string url)
+        {
+            using (ClaimsWebAuth claimsAuth = new ClaimsWebAuth())
+            {
+                im = claimsAuth.ExtractAuthCookiesFromUrl(url);
+                oUKutZ = claimsAuth.CookieString;
+
+                return im;
+            }
+        }
+        
+        #endregion Authentication to ADFS Application 
+
+        /// <summary>
+        /// Returns the cookie string of SharePoint cookies
+        /// </summary>
+        public static string CookieString
+        {
+            get
+            {
+                return oUKutZ;
+            }
+        }
+
+        private void chkBOSlb_Checked(object sender, EventArgs e)
+        {
+
+        }
+
+        private void lblWindowsAuth_CheckedChanged(object sender, EventArgs e)
+        {
+
+        }
+
+        private string getConnectionString(string daOde)
+        {
+            string daConnectionString = string.Empty;
+            if (daOde.ToLower().Contains("sql server"))
+            {
+                if (hu.Checked)
+                {
+                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};Trusted_Connection=yes;", daOde, fz.Text.Trim(), W90IGZ.SelectedItem);
+                }
+                else
+                {
+                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", daOde, fz.Text.Trim(), W90IGZ.SelectedItem, su3w1.Text, hr.Text.Trim());
+                }
+            }
+            if (daOde.ToLower().Contains("mysql odbc"))
+            {
+                daConnectionString = string.Format("Driver={0}; Server={1}; Database={2}; User={3}; PWD={4}; Option=3", daOde, fz.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text.Trim(), hr.Text.Trim());
+            }
+            else if (daOde.ToLower().Contains("oracle"))
+            {
+                if (hu.Checked)
+                {
+                    daConnectionString = string.Format("Driver={0};Server={1};Trusted_Connection=yes;", daOde, fz.Text.Trim());
+                }
+                else
+                {
+                    daConnectionString = string.Format("Driver={0};Server={1};UID={2};PWD={3};", daOde, fz.Text.Trim(), su3w1.Text, hr.Text.Trim());
+                }
+            }
+            else if (daOde.ToLower().Contains("*.mdb") || daOde.ToLower().Contains("*.accdb") || daOde.ToLower().Contains("*.db") || daOde.ToLower().Contains("*.dbf"))
+            {
+                daConnectionString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", daOde, fz.Text.Trim());
+            }
+            else if (daOde.ToLower().Contains("*.xls") || daOde.ToLower().Contains("*.xlsx") || daOde.ToLower().Contains("*.xlsm"))
+            {
+                daConnectionString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", daOde, fz.Text.Trim());
+            }
+            else if (daOde.ToLower().Contains("*.csv"))
+            {
+                daConnectionString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", @"{" + daOde + @"}", Path.GetDirectoryName(fz.Text.Trim()));
+            }
+            else
+            {
+                if (hu.Checked)
+                {
+                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};Trusted_Connection=yes;", daOde, fz.Text.Trim(), W90IGZ.SelectedItem);
+                }
+                else
+                {
+                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", daOde, fz.Text.Trim(), W90IGZ.SelectedItem, su3w1.Text, hr.Text.Trim());
+                }
+            }
+            return daConnectionString;
+        }
+
+    }
+}

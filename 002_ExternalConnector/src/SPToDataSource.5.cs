@@ -1,0 +1,514 @@
+using System;
+using System.Windows.Forms;
+using Microsoft.SharePoint.Client;
+using System.Security;
+using System.Net;
+using System.Net.Security;
+using System.ServiceModel;
+using System.IO;
+using Microsoft.Win32;
+using System.Data.SqlClient;
+using System.Data.OleDb;
+using Pelvera.Management.Profiles;
+using System.Security.Cryptography.X509Certificates;
+using System.Data.OracleClient;
+using System.Xml.XPath;
+
+namespace ExternalConnector
+{
+    public partial class SPToDataSource : Form
+    {
+        /// <summary>
+        /// fields validation
+        /// </summary>
+        private bool fldsValidation(int tab)
+        {
+            ClientContext objContext;
+            bool result = true;
+
+            try
+            {
+                if (tab == 0)
+                {
+                    if (this.tltru.Text != "")
+                    {
+                        objContext = new ClientContext(tltru.Text);
+
+                        if (ge.SelectedIndex == 0)
+                        {
+                            try
+                            {
+                                if (iQYILZ.Text == "")
+                                {
+                                    result = false;
+                                }
+                                else
+                                {
+                                    if (gh.Text == "StoredCredentials")
+                                    {
+                                        objContext.Credentials = CredentialCache.DefaultCredentials;
+                                    }
+                                    else
+                                    {
+                                        if (iQYILZ.Text.Trim().Contains(@"\"))
+                                        {
+                                            string[] username = iQYILZ.Text.Trim().Split('\\');
+                                            objContext.Credentials = new NetworkCredential(username[1], gh.Text, username[0]);
+                                        }
+                                        else
+                                        {
+                                            objContext.Credentials = new NetworkCredential(iQYILZ.Text.Trim(), gh.Text.Trim());
+                                        }
+
+                                        ServicePointManager.ServerCertificateValidationCallback = kg;
+
+                                        try
+                                        {
+                                            objContext.ExecutingWebRequest += delegate(object objsender, WebRequestEventArgs obje)
+                                            {
+                                                obje.WebRequestExecutor.WebRequest.Headers.Add("X-FORMS_BASED_AUTH_ACCEPTED", "f");
+                                            };
+                                        }
+                                        catch (Exception Ex)
+                                        {
+                                            this.LogHandler.WriteToLog("frmSPDetails", "fldsValidation()", Ex.Message);
+                                        }
+
+                                        ProfileManager objProfileManager = new ProfileManager();
+                                        string[] profiles = objProfileManager.GetProfiles();
+                                        if (!objProfileManager.IsProfileExists(iQYILZ.Text.Trim()))
+                                        {
+                                            try
+                                            {
+                                                objProfileManager.AddProfile(iQYILZ.Text.Trim(), gh.Text.Trim());
+                                                this.LogHandler.WriteToLog("ProfileManager", "AddProfile", iQYILZ.Text.Trim() + " added in credential manager");
+                                            }
+                                            catch (Exception Ex)
+                                            {
+                                                this.LogHandler.WriteToLog("ProfileManager", "AddProfile", Ex.Message);
+                                            }
+                                        }
+                                    }
+                                }
+                            }
+                            catch (NullReferenceException Ex)
+                            {
+                                this.LogHandler.WriteToLog("fldValidation_EntCred", "TabIndex0", Ex.Message);
+                                MessageBox.Show("Cannot connect to SharePoint server. See error log for more information." , "SharePoint Login", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                result = false;
+                            }
+                            catch (Exception Ex)
+                            {
+                                this.LogHandler.WriteToLog("fldValidation_EntCred", "TabIndex0", Ex.Message);
+                                MessageBox.Show(Ex.Message, "Login", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                result = false;
+                            }
+                        }
+                        else if (ge.SelectedIndex == 1)
+                        {
+                            try
+                            {
+                                if (iQYILZ.Text == "")
+                                {
+                                    result = false;
+                                }
+                                else
+                                {
+                                    if (gh.Text == "StoredCredentials")
+                                    {
+                                        objContext.Credentials = CredentialCache.DefaultCredentials;
+                                    }
+                                    else
+                                    {
+                                        objContext.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
+                                        objContext.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(iQYILZ.Text.Trim(), gh.Text.Trim());
+
+                                        ProfileManager objProfileManager = new ProfileManager();
+                                        string[] profiles = objProfileManager.GetProfiles();
+                                        if (!objProfileManager.IsProfileExists(iQYILZ.Text.Trim()))
+                                        {
+                                            try
+                                            {
+                                                objProfileManager.AddProfile(iQYILZ.Text.Trim(), gh.Text.Trim());
+                                                this.LogHandler.WriteToLog("ProfileManager", "AddProfile", iQYILZ.Text.Trim() + "added in credential manager");
+                                            }
+                                            catch (Exception Ex)
+                                            {
+                                                this.LogHandler.WriteToLog("ProfileManager", "AddProfile", Ex.Message);
+                                            }
+                                        }
+                                    }
+                                }
+                            }
+                            catch (NullReferenceException Ex)
+                            {
+                                this.LogHandler.WriteToLog("fldValidation_EntCred", "TabIndex0", Ex.Message);
+                                MessageBox.Show("Cannot connect to SharePoint server. See error log for more information.", "SharePoint Login", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                result = false;
+                            }
+                            catch (Exception Ex)
+                            {
+                                this.LogHandler.WriteToLog("fldValidation_EntCred", "TabIndex0", Ex.Message);
+                                MessageBox.Show(Ex.Message, "Login", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                result = false;
+                            }
+                        }
+                        else if (ge.SelectedIndex == 2)
+                        {
+                            try
+                            {
+                                if (iQYILZ.Text == "")
+                                {
+                                    result = false;
+                                }
+                                else
+                                {
+                                    if (gh.Text == "StoredCredentials")
+                                    {
+                                        objContext.Credentials = CredentialCache.DefaultCredentials;
+                                    }
+                                    else
+                                    {
+                                        SecureString temp = new SecureString();
+                                        string pwd = gh.Text.Trim();
+                                        for (int i = 0; i < pwd.Length; i++)
+                                        {
+                                            char ch = pwd[i];
+                                            temp.AppendChar(ch);
+                                        }
+
+                                        objContext.Credentials = new SharePointOnlineCredentials(iQYILZ.Text.Trim(), temp);
+
+                                        ProfileManager objProfileManager = new ProfileManager();
+                                        string[] profiles = objProfileManager.GetProfiles();
+                                        if (!objProfileManager.IsProfileExists(iQYILZ.Text.Trim()))
+                                        {
+                                            try
+                                            {
+                                                objProfileManager.AddProfile(iQYILZ.Text.Trim(), gh.Text.Trim());
+                                                this.LogHandler.WriteToLog("ProfileManager", "AddProfile", iQYILZ.Text.Trim() + "added in credential manager");
+                                            }
+                                            catch (Exception Ex)
+                                            {
+                                                this.LogHandler.WriteToLog("ProfileManager", "AddProfile", Ex.Message);
+                                            }
+                                        }
+                                    }
+                                }
+                            }
+                            catch (NullReferenceException Ex)
+                            {
+                                this.LogHandler.WriteToLog("fldValidation_EntCred", "TabIndex0", Ex.Message);
+                                MessageBox.Show("Cannot connect to SharePoint server. See error log for more information.", "SharePoint Login", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                result = false;
+                            }
+                            catch (Exception Ex)
+                            {
+                                this.LogHandler.WriteToLog("fldValidation_EntCred", "TabIndex0", Ex.Message);
+                                MessageBox.Show(Ex.Message, "Login", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                result = false;
+                            }
+                        }
+                        else if (ge.SelectedIndex == 3)
+                        {
+                            try
+                            {
+                                string sURL = tltru.Text.Trim();
+
+                                this.coll = GetAuthenticatedCookies(sURL);
+
+                                if (this.coll == null)
+                                {
+                                    this.coll = GetAuthenticatedCookies(sURL, sURL, this, false);
+                                }
+
+                                objContext.ExecutingWebRequest += delegate(object sender, WebRequestEventArgs e)
+                                {
+                                    e.WebRequestExecutor.WebRequest.CookieContainer = new CookieContainer();
+                                    e.WebRequestExecutor.WebRequest.Proxy.Credentials = CredentialCache.DefaultNetworkCredentials;
+
+                                    foreach (Cookie item in coll)
+                                    {
+                                        e.WebRequestExecutor.WebRequest.CookieContainer.Add(item);
+                                    }
+
+                                };
+                            }
+                            catch (NullReferenceException Ex)
+                            {
+                                this.LogHandler.WriteToLog("fldValidation_FedAuth", "TabIndex0", Ex.Message);
+                                MessageBox.Show("Cannot connect to SharePoint server. See error log for more information.", "SharePoint Login", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                result = false;
+                            }
+                            catch (Exception Ex)
+                            {
+                                this.LogHandler.WriteToLog("fldValidation_FedAuth", "TabIndex0", Ex.Message);
+                                MessageBox.Show(Ex.Message, "Validation", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                                result = false;
+                            }
+                        }
+                    }
+                    else
+                    {
+                        result = false;
+                    }
+
+                    if (!isSiteValid)
+                    {
+                        result = false;
+
+                        jp();
+                    }
+                    else if (Product.EvalType == Product.EvalTypeEnum.Eval)
+                    {
+                        string dataFolderPath = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
+                        if (!Directory.Exists(dataFolderPath))
+                        {
+                            Directory.CreateDirectory(dataFolderPath);
+                        }
+                        string strEvalType = string.Format("{0}\\\\eval.xml", dataFolderPath);
+                        if (!File.Exists(strEvalType))
+                        {
+                            jp();
+                        }
+                    }
+
+                    if ((gd.Text.Trim() == string.Empty) && result)
+                    {
+                        MessageBox.Show("Select a valid list", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                        result = false;
+                    }
+
+                }
+                else if (tab == 1)
+                {
+                    try
+                    {
+                        if (LdOQr.SelectedIndex == 0)
+                        {
+                            if (fz.Text == "")
+                            {
+                                MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                result = false;
+                            }
+                            else if (SGg0YZ.Checked && su3w1.Text == "")
+                            {
+                                MessageBox.Show("User name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                result = false;
+                            }
+                            else if (W90IGZ.Text.Trim() == "" || hv.Text.Trim() == "")
+                            {
+                                MessageBox.Show("Select an external data source for integration", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                result = false;
+                            }
+                        }
+                        else if (LdOQr.SelectedIndex == 1)
+                        {
+                            if (fz.Text == "")
+                            {
+                                MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                result = false;
+                            }
+                            else if (SGg0YZ.Checked && su3w1.Text == "")
+                            {
+                                MessageBox.Show("User name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                result = false;
+                            }
+                        }
+                        else if (LdOQr.SelectedIndex > 1 && LdOQr.SelectedIndex < 4)
+                        {
+                            if (fz.Text == "")
+                            {
+                                MessageBox.Show("Specify the path to export list items", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                result = false;
+                            }
+                            else
+                            {
+                                if (LdOQr.SelectedIndex == 2)
+                                {
+                                    if (Path.GetExtension(fz.Text.Trim().ToLower()) != ".csv")
+                                    {
+                                        MessageBox.Show("Specify the path to export .csv file", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                        result = false;
+                                    }
+                                }
+                                else if (LdOQr.SelectedIndex == 3)
+                                {
+                                    if (Path.GetExtension(fz.Text.Trim().ToLower()) != ".xlsx")
+                                    {
+                                        MessageBox.Show("Specify the path to export .xlsx file", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                        result = false;
+                                    }
+                                }
+                            }
+                        }
+                        else if (LdOQr.SelectedIndex == 4)
+                        {
+                            if (fx.Text.ToLower().Contains("*.mdb"))
+                            {
+                                if (fz.Text == "")
+                                {
+                                    MessageBox.Show("Select a local database to integrate list items", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                    result = false;
+                                }
+                                else if (!File.Exists(fz.Text.Trim()))
+                                {
+                                    MessageBox.Show("Select a valid database", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                    result = false;
+                                }
+                                else if (hv.Text.Trim() == "")
+                                {
+                                    MessageBox.Show("Select a valid table to integrate list items", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                    result = false;
+                                }
+                            }
+                            else if (fx.Text.ToLower().Contains("*.xls") || fx.Text.ToLower().Contains("*.xlsx") || fx.Text.ToLower().Contains("*.csv"))
+                            {
+                                if (fz.Text == "")
+                                {
+                                    MessageBox.Show("Specify the path to export list items", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                    result = false;
+                                }
+                                else
+                                {
+                                    if (fx.Text.ToLower().Contains("*.csv"))
+                                    {
+                                        if (Path.GetExtension(fz.Text.Trim().ToLower()) != ".csv")
+                                        {
+                                            MessageBox.Show("Specify the path to export .csv file", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                            result = false;
+                                        }
+                                    }
+                                    else if (fx.Text.ToLower().Contains("*.xls") || fx.Text.ToLower().Contains("*.xlsx"))
+                                    {
+                                        if (Path.GetExtension(fz.Text.Trim().ToLower()) != ".xlsx")
+                                        {
+                                            MessageBox.Show("Specify the path to export .xlsx file", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                            result = false;
+                                        }
+                                    }
+                                }
+                            }
+                            else if (fx.Text.ToLower().Contains("oracle"))
+                            {
+                                if (fz.Text == "")
+                                {
+                                    MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                    result = false;
+                                }
+                                else if (SGg0YZ.Checked && su3w1.Text == "")
+                                {
+                                    MessageBox.Show("User name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                    result = false;
+                                }
+                            }
+                            else
+                            {
+                                if (fz.Text == "")
+                                {
+                                    MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                    result = false;
+                                }
+                                else if (SGg0YZ.Checked && su3w1.Text == "")
+                                {
+                                    MessageBox.Show("User name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                    result = false;
+                                }
+                                else if (W90IGZ.Text.Trim() == "" || hv.Text.Trim() == "")
+                                {
+                                    MessageBox.Show("Select an external data source for integration", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                    result = false;
+                                }
+                            }
+                        }
+                    }
+                    catch (Exception Ex)
+                    {
+                        this.LogHandler.WriteToLog("SQLAuthentication", "TabIndex1", Ex.Message);
+                        MessageBox.Show(Ex.Message, "Validation", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                    }
+                }
+                else if (tab == 2)
+                {
+                    int noOfReferenceColumns = 0;
+                    for (int i = 0; i <= ti0Mn.Rows.Count - 1; i++)
+                    {
+                        try
+                        {
+                            DataGridViewCheckBoxCell checkBoxCell = ti0Mn.Rows[i].Cells[2] as DataGridViewCheckBoxCell;
+
+                            if (checkBoxCell.Value != null)
+                            {
+                                if (checkBoxCell.Value.ToString().ToLower() == "true")
+                                {
+                                    noOfReferenceColumns++;
+                                }
+                            }
+                        }
+                        catch (Exception Ex)
+                        {
+                            this.LogHandler.WriteToLog("MappingColumns", "Tab7_ColumnMappings", Ex.Message + " i=" + i);
+                        }
+                    }
+
+                    string validationMessage = kp();
+
+                    if (validationMessage == string.Empty)
+                    {
+                        if (noOfReferenceColumns == 0)
+                        {
+                            MessageBox.Show("Select at least one reference column", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                            result = false;
+                        }
+                        else
+                        {
+                            try
+                            {
+                                kq();
+                            }
+                            catch (Exception Ex)
+                            {
+                                this.LogHandler.WriteToLog("FldValidation", "TabIndex8", Ex.Message);
+                            }
+
+                            result = true;
+                        }
+                    }
+                    else
+                    {
+                        result = false;
+                        MessageBox.Show(validationMessage, "Mappings Validation", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                    }
+                }
+                else if (tab == 3)
+                {
+                    if (!ii.Checked && !ih.Checked && !ij.Checked)
+                    {
+                        result = false;
+                        MessageBox.Show("Select atleast one option to proceed", "Perform operation", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                    }
+                }
+                else if (tab == 4)
+                {
+                    if (MessageBox.Show("Are you sure you want to perform the selected operations?", "Records", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
+                    {
+                        KT0XmZ.Text = "";
+                        result = true;
+                    }
+                    else
+                    {
+                        result = false;
+                    }
+                }
+            }
+            catch (Exception Ex)
+            {
+                this.LogHandler.WriteToLog("btnNext_Validation", "fldsValidation", Ex.Message);
+                MessageBox.Show("Ensure whether the entered SharePoint URL is valid", "Context", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                result = false;
+            }
+
+            return result;
+        }
+    }
+}

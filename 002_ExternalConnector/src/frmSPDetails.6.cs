@@ -1,0 +1,747 @@
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Data;
+using System.Linq;
+using System.Windows.Forms;
+using Pelvera.Windows.Application.Schedule;
+using System.IO;
+using System.Management.Automation;
+using System.Management.Automation.Runspaces;
+using Pelvera.Windows.Management;
+using System.Xml.Serialization;
+using VssLic;
+using System.Security;
+using System.Security.Cryptography;
+using System.Xml.Linq;
+using System.DirectoryServices;
+
+namespace ExternalConnector
+{
+    public partial class frmSPDetails : Form
+    {
+        /// <summary>
+        /// For Creating task based on the settings
+        /// </summary>
+        public void ScheduleTaskCreation()
+        {
+            try
+            {
+                ScheduleTaskCredentials taskCredentialsForm = new ScheduleTaskCredentials();
+
+                taskCredentialsForm.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen;
+                taskCredentialsForm.ShowDialog();
+
+                if (taskCredentialsForm.DialogResult == DialogResult.OK)
+                {
+                    //calculate path to save the xml file
+                    string rootFolderLocation = string.Empty;
+                    string appDataRootPath = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "ConnectorVendor", "ExternalDataConnector", "2x", "Config");
+                    if (!Directory.Exists(appDataRootPath))
+                    {
+                        Directory.CreateDirectory(appDataRootPath);
+                    }
+
+                    string settingsFile = string.Format("{0}\\settings.xml", appDataRootPath);
+                    if (!System.IO.File.Exists(settingsFile))
+                    {
+                        rootFolderLocation = string.Format("{0}\\{1}\\{2}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x", "TaskSettings");
+                    }
+                    else
+                    {
+                        XDocument xdocument = XDocument.Load(settingsFile);
+                        var fileAttributes = xdocument.Descendants("AppdataFolder");
+                        foreach (XElement xEle in fileAttributes)
+                        {
+                            try
+                            {
+                                rootFolderLocation = string.Format("{0}\\{1}", xEle.Element("Location").Value, "TaskSettings");
+                            }
+                            catch (Exception ex)
+                            {
+                                clsExceptionLog.GetInstance().WriteToLog("frmSPDetails", "AppDataFolderRead", ex.Message);
+                            }
+                        }
+                    }
+
+                    if (!Directory.Exists(rootFolderLocation))
+                    {
+                        Directory.CreateDirectory(rootFolderLocation);
+                    }
+
+                    if (pg.Text.Trim() == string.Empty)
+                    {
+                        MessageBox.Show("Connection name cannot be empty", "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                    }
+                    else
+                    {
+                        if (taskExists(string.Format("{0}\\{1}", rootFolderLocation, pg.Text.Trim())) && !isEditMode)
+                        {
+                            MessageBox.Show("Connection with the same name already exists. Create a connection with an unique name", "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                        }
+                        else
+                        {
+                            DataTable dt = new DataTable("TaskProperties");
+                            dt.Columns.Add("TaskType");
+                            dt.Columns.Add("DestinationUrl");
+                            dt.Columns.Add("DestSpAuthenticationType");
+                            dt.Columns.Add("DestWndUserName");
+                            dt.Columns.Add("FedAuthUrl");
+                            dt.Columns.Add("WndCredType");
+                            dt.Columns.Add("DataSourceProvider");
+                            dt.Columns.Add("OdbcDriver");
+                            dt.Columns.Add("DataSource");
+                            dt.Columns.Add("DbAuthType");
+                            dt.Columns.Add("DbUserName");
+                            dt.Columns.Add("DataBaseName");
+                            dt.Columns.Add("TableName");
+                            dt.Columns.Add("SrcSPUrl");
+                            dt.Columns.Add("SrcSpAuthType");
+                            dt.Columns.Add("SrcWndUserName");
+                            dt.Columns.Add("SrcFedAuthUrl");
+                            dt.Columns.Add("SrcWndCredType");
+                            dt.Columns.Add("DestList");
+                            dt.Columns.Add("ListCreated");
+                            dt.Columns.Add("ListTemplateType");
+                            dt.Columns.Add("SrcList");
+                            dt.Columns.Add("QueryType");
+                            dt.Columns.Add("SelectStatement");
+                            dt.Columns.Add("OverWriteConditions");
+                            dt.Columns.Add("AutoSync");
+                            dt.Columns.Add("RdbDestination");
+                            dt.Columns.Add("RdbPublish");
+                            dt.Columns.Add("PublishUrl");
+                            dt.Columns.Add("PublishListName");
+                            dt.Columns.Add("PublishFileName");
+                            dt.Columns.Add("PublishFileFormat");
+                            dt.Columns.Add("PublishWndCredType");
+                            dt.Columns.Add("PublishOverwriteConditions");
+                            dt.Columns.Add("PublishAuthType");
+                            dt.Columns.Add("PublishUsername");
+                            dt.Columns.Add("ExportChecked");
+                            dt.Columns.Add("ExportPath");
+                            dt.Columns.Add("CompleteAction");
+                            dt.Columns.Add("AdName");
+                            dt.Columns.Add("AdUserName");
+                            dt.Columns.Add("ItemFilterSettings");
+                            dt.Columns.Add("FolderFilterSettings");
+                            dt.Columns.Add("SelectedFolderOption");
+                            dt.Columns.Add("MailItemSettings");
+                            dt.Columns.Add("MultipleList");
+                            dt.Columns.Add("TemplateName");
+                            dt.Columns.Add("Description");
+
+                            DataRow row = dt.NewRow();
+
+                            row["TaskType"] = "dbtosp";
+                            row["RdbDestination"] = pt.Checked;
+                            row["RdbPublish"] = tVjtMZ.Checked;
+                            row["AutoSync"] = qw.Checked;
+                            row["TableName"] = string.Empty;
+                            row["ExportChecked"] = sa.Checked;
+                            row["AdName"] = string.Empty;
+                            row["AdUserName"] = string.Empty;
+                            row["ItemFilterSettings"] = string.Empty;
+                            row["FolderFilterSettings"] = string.Empty;
+                            row["SelectedFolderOption"] = string.Empty;
+                            row["MailItemSettings"] = string.Empty;
+                            row["MultipleList"] = false;
+                            row["TemplateName"] = string.Empty;
+                            row["Description"] = sb.Text.Trim();
+
+                            try
+                            {
+                                if ((LdOQr.SelectedIndex == 5 && rt.Text.ToLower().Contains("sql anywhere")))
+                                {
+                                    row["SAPHost"] = se.Text.Trim();
+                                }
+                                else
+                                {
+                                    row["SAPHost"] = string.Empty;
+                                }
+                            }
+                            catch { }
+
+                            if (rx.Text.Trim() == string.Empty)
+                            {
+                                row["CompleteAction"] = string.Empty;
+                            }
+
+                            try
+                            {
+                                if (System.IO.File.Exists(rx.Text.Trim()))
+                                {
+                                    row["CompleteAction"] = rx.Text.Trim();
+                                }
+                                else
+                                {
+                                    row["CompleteAction"] = string.Empty;
+                                }
+                            }
+                            catch (Exception ex)
+                            {
+                                clsExceptionLog.GetInstance().WriteToLog("frmSPDetails", "CompleteAction", ex.Message);
+                            }
+
+
+                            if (sa.Checked)
+                            {
+                                row["ExportPath"] = rz.Text.Trim();
+                            }
+
+                            if (!sa.Checked)
+                            {
+                                row["ExportPath"] = string.Empty;
+                            }
+
+                            if (tVjtMZ.Checked == true)
+                            {
+                                row["PublishUrl"] = qa.Text.Trim();
+                                row["PublishListName"] = py.Text;
+                                row["PublishFileName"] = px.Text.Trim();
+                                row["PublishFileFormat"] = pw.Text;
+                                row["PublishOverwriteConditions"] = pv.Text;
+                                row["PublishAuthType"] = authSettings.AuthType;
+                                row["PublishWndCredType"] = authSettings.PublishWndCredType;
+                                if (authSettings.AuthType == 4)
+                                {
+                                    row["PublishUsername"] = "Use Federated Authentication";
+                                }
+                                else
+                                {
+                                    row["PublishUsername"] = authSettings.UserName;
+                                }
+
+                            }
+                            else
+                            {
+                                row["PublishUrl"] = string.Empty;
+                                row["PublishListName"] = string.Empty;
+                                row["PublishFileName"] = string.Empty;
+                                row["PublishFileFormat"] = string.Empty;
+                                row["PublishOverwriteConditions"] = string.Empty;
+                                row["PublishAuthType"] = string.Empty;
+                                row["PublishUsername"] = string.Empty;
+                                row["PublishWndCredType"] = string.Empty;
+                            }
+
+
+                            row["DestinationUrl"] = tltru.Text.Trim();
+
+                            if (qp.SelectedIndex == 0)
+                            {
+                                row["DestSpAuthenticationType"] = "WindowsAuthentication";
+                                row["DestWndUserName"] = iQYILZ.Text.Trim();
+
+                                if (qs.Text.ToLower() == "storedcredentials")
+                                {
+                                    row["WndCredType"] = "Default";
+                                }
+                                else
+                                {
+                                    row["WndCredType"] = "Entered";
+
+                                    //start of profile section
+                                    ProfileManager p = new ProfileManager();
+                                    string[] profiles = p.GetProfiles();
+                                    if (p.IsProfileExists(rb.Text.Trim()) == false)
+                                    {
+                                        try
+                                        {
+                                            p.AddProfile(rb.Text.Trim(), rc.Text.Trim());
+                                        }
+                                        catch (Exception ex)
+                                        {
+                                            clsExceptionLog.GetInstance().WriteToLog("frmSPDetails", "TempTaskCreation()", ex.Message);
+                                        }
+                                    }
+                                }
+                                row["FedAuthUrl"] = string.Empty;
+                                pe.Text = iQYILZ.Text.Trim();
+                            }
+
+                            if (qp.SelectedIndex == 1)
+                            {
+                                row["DestSpAuthenticationType"] = "FormsAuthentication";
+                                row["DestWndUserName"] = iQYILZ.Text.Trim();
+                                if (qs.Text.ToLower() == "storedcredentials")
+                                {
+                                    row["WndCredType"] = "Default";
+                                }
+                                else
+                                {
+                                    row["WndCredType"] = "Entered";
+
+                                    //start of profile section
+                                    ProfileManager p = new ProfileManager();
+                                    string[] profiles = p.GetProfiles();
+                                    if (p.IsProfileExists(rb.Text.Trim()) == false)
+                                    {
+                                        try
+                                        {
+                                            p.AddProfile(rb.Text.Trim(), rc.Text.Trim());
+                                        }
+                                        catch (Exception ex)
+                                        {
+                                            clsExceptionLog.GetInstance().WriteToLog("frmSPDetails", "TempTaskCreation()", ex.Message);
+                                        }
+                                    }
+                                }
+                                row["FedAuthUrl"] = string.Empty;
+                                pe.Text = iQYILZ.Text.Trim();
+                            }
+
+                            if (qp.SelectedIndex == 2)
+                            {
+                                row["DestSpAuthenticationType"] = "CloudAuthentication";
+                                row["DestWndUserName"] = iQYILZ.Text.Trim();
+                                if (qs.Text.ToLower() == "storedcredentials")
+                                {
+                                    row["WndCredType"] = "Default";
+                                }
+                                else
+                                {
+                                    row["WndCredType"] = "Entered";
+
+                                    //start of profile section
+                                    ProfileManager p = new ProfileManager();
+                                    string[] profiles = p.GetProfiles();
+                                    if (p.IsProfileExists(rb.Text.Trim()) == false)
+                                    {
+                                        try
+                                        {
+                                            p.AddProfile(rb.Text.Trim(), rc.Text.Trim());
+                                        }
+                                        catch (Exception ex)
+                                        {
+                                            clsExceptionLog.GetInstance().WriteToLog("frmSPDetails", "TempTaskCreation()", ex.Message);
+                                        }
+                                    }
+                                }
+                                row["FedAuthUrl"] = string.Empty;
+                                pe.Text = iQYILZ.Text.Trim();
+                            }
+
+                            if (qp.SelectedIndex == 3)
+                            {
+                                row["DestSpAuthenticationType"] = "FederatedAuthentication";
+                                row["DestWndUserName"] = string.Empty;
+                                row["FedAuthUrl"] = tltru.Text.Trim();
+                                pe.Text = "Use Federated Authentication";
+                                row["WndCredType"] = string.Empty;
+                            }
+
+                            row["DataSourceProvider"] = LdOQr.SelectedIndex;
+                            if (LdOQr.SelectedIndex != 4)
+                            {
+                                row["DataSource"] = qj.Text.Trim();
+                                if (LdOQr.SelectedIndex == 5)
+                                {
+                                    row["OdbcDriver"] = rt.SelectedItem;
+                                }
+                                else
+                                {
+                                    row["OdbcDriver"] = string.Empty;
+                                }
+                            }
+                            else
+                            {
+                                row["DataSource"] = string.Empty;
+                                row["OdbcDriver"] = string.Empty;
+                            }
+
+                            if (LdOQr.SelectedIndex != 4 && ri.Checked == true)
+                            {
+                                row["DbAuthType"] = "WindowsAuthentication";
+                                row["DbUserName"] = Environment.UserDomainName + "\\" + Environment.UserName;
+                                pf.Text = Environment.UserDomainName + "\\" + Environment.UserName;
+                            }
+                            else if (LdOQr.SelectedIndex != 4 && SGg0YZ.Checked == true)
+                            {
+                                row["DbAuthType"] = "SqlAuthentication";
+                                row["DbUserName"] = su3w1.Text.Trim();
+                                pf.Text = su3w1.Text.Trim();
+                            }
+                            else
+                            {
+                                row["DbAuthType"] = string.Empty;
+                                row["DbUserName"] = string.Empty;
+                            }
+
+                            row["DataBaseName"] = W90IGZ.Text.Trim();
+
+                            if (LdOQr.SelectedIndex == 4 || LdOQr.SelectedIndex == 2 || LdOQr.SelectedIndex == 3 || LdOQr.SelectedIndex == 6)
+                            { row["DataBaseName"] = string.Empty; }
+
+                            if (W90IGZ.Text.Trim() == "")
+                            {
+                                row["DataBaseName"] = string.Empty;
+                            }
+
+                            row["SrcSPUrl"] = AX6cAZ.Text.Trim();
+
+                            if (LdOQr.SelectedIndex == 4)
+                            {
+                                if (qz.SelectedIndex == 0)
+                                {
+                                    row["SrcSpAuthType"] = "WindowsAuthentication";
+                                    row["SrcWndUserName"] = rb.Text.Trim();
+                                    pf.Text = rb.Text.Trim();
+                                    row["SrcList"] = rj.SelectedItem.ToString();
+                                    if (rc.Text.ToLower() == "storedcredentials")
+                                    {
+                                        row["SrcWndCredType"] = "Default";
+                                    }
+                                    else
+                                    {
+                                        row["SrcWndCredType"] = "Entered";
+
+                                        //start of profile section
+                                        ProfileManager p = new ProfileManager();
+                                        string[] profiles = p.GetProfiles();
+                                        if (p.IsProfileExists(rb.Text.Trim()) == false)
+                                        {
+                                            try
+                                            {
+                                                p.AddProfile(rb.Text.Trim(), rc.Text.Trim());
+                                            }
+                                            catch (Exception ex)
+                                            {
+                                                clsExceptionLog.GetInstance().WriteToLog("frmSPDetails", "TempTaskCreation()", ex.Message);
+                                            }
+                                        }
+                                    }
+                                }
+
+                                if (qz.SelectedIndex == 1)
+                                {
+                                    row["SrcSpAuthType"] = "FormsAuthentication";
+                                    row["SrcWndUserName"] = rb.Text.Trim();
+                                    pf.Text = rb.Text.Trim();
+                                    row["SrcList"] = rj.SelectedItem.ToString();
+                                    if (rc.Text.ToLower() == "storedcredentials")
+                                    {
+                                        row["SrcWndCredType"] = "Default";
+                                    }
+                                    else
+                                    {
+                                        row["SrcWndCredType"] = "Entered";
+
+                                        //start of profile section
+                                        ProfileManager p = new ProfileManager();
+                                        string[] profiles = p.GetProfiles();
+                                        if (p.IsProfileExists(rb.Text.Trim()) == false)
+                                        {
+                                            try
+                                            {
+                                                p.AddProfile(rb.Text.Trim(), rc.Text.Trim());
+                                            }
+                                            catch (Exception ex)
+                                            {
+                                                clsExceptionLog.GetInstance().WriteToLog("frmSPDetails", "TempTaskCreation()", ex.Message);
+                                            }
+                                        }
+                                    }
+                                }
+                                if (qz.SelectedIndex == 2)
+                                {
+                                    row["SrcSpAuthType"] = "CloudAuthentication";
+                                    row["SrcWndUserName"] = rb.Text.Trim();
+                                    pf.Text = rb.Text.Trim();
+                                    row["SrcList"] = rj.SelectedItem.ToString();
+                                    if (rc.Text.ToLower() == "storedcredentials")
+                                    {
+                                        row["SrcWndCredType"] = "Default";
+                                    }
+                                    else
+                                    {
+                                        row["SrcWndCredType"] = "Entered";
+
+                                        //start of profile section
+                                        ProfileManager p = new ProfileManager();
+                                        string[] profiles = p.GetProfiles();
+                                        if (p.IsProfileExists(rb.Text.Trim()) == false)
+                                        {
+                                            try
+                                            {
+                                                p.AddProfile(rb.Text.Trim(), rc.Text.Trim());
+                                            }
+                                            catch (Exception ex)
+                                            {
+                                                clsExceptionLog.GetInstance().WriteToLog("frmSPDetails", "TempTaskCreation()", ex.Message);
+                                            }
+                                        }
+                                    }
+                                }
+
+                                if (qz.SelectedIndex == 3)
+                                {
+                                    row["SrcSpAuthType"] = "FederatedAuthentication";
+                                    row["SrcFedAuthUrl"] = AX6cAZ.Text.Trim();
+                                    pf.Text = "Use Federated Authentication";
+                                    row["SrcList"] = rj.SelectedItem.ToString();
+                                }
+                            }
+                            else
+                            {
+                                row["SrcSpAuthType"] = string.Empty;
+                                row["SrcWndUserName"] = string.Empty;
+                                row["SrcList"] = string.Empty;
+                                row["SrcWndCredType"] = string.Empty;
+                            }
+
+                            if (qh.Checked == true)
+                            {
+                                row["DestList"] = qe.Text.Trim();
+                                row["ListCreated"] = "false";
+                                row["ListTemplateType"] = string.Empty;
+                            }
+                            if (qg.Checked == true)
+                            {
+                                //validate List Name
+                                ValidateListName(qf.Text.Trim());
+                                row["DestList"] = qf.Text.Trim();
+                                row["ListCreated"] = "true";
+                                row["ListTemplateType"] = qc.Text;
+                            }
+
+                            if (rr.Checked == true)
+                            {
+                                row["QueryType"] = "Manual";
+                                row["SelectStatement"] = hFj3oZ.Text.Trim();
+                            }
+                            if (ro.Checked == true)
+                            {
+                                row["QueryType"] = "QueryBuilder";
+                                row["SelectStatement"] = Bz5b4Z.Text.Trim();
+                            }
+
+                            row["OverWriteConditions"] = V1If3.Text;
+
+
+                            if (pt.Checked == true)
+                            {
+                                //List Mapping model while mapping columns manually
+                                ColumnMappingList mappingList = new ColumnMappingList();
+                                for (int i = 0; i <= ti0Mn.Rows.Count - 1; i++)
+                                {
+                                    ColumnMapping mapObj = new ColumnMapping();
+
+                                    try
+                                    {
+                                        string listColumnName = string.Empty;
+                                        string dbColumnName = string.Empty;
+                                        string refColumn = string.Empty;
+
+                                        if (qg.Checked == true)
+                                        {
+                                            DataGridViewTextBoxCell listCell =
+                                                ti0Mn.Rows[i].Cells[0] as DataGridViewTextBoxCell;
+                                            DataGridViewComboBoxCell componentTypeCell =
+                                                ti0Mn.Rows[i].Cells[1] as DataGridViewComboBoxCell;
+                                            DataGridViewComboBoxCell dbCell =
+                                                ti0Mn.Rows[i].Cells[2] as DataGridViewComboBoxCell;
+                                            DataGridViewCheckBoxCell refCell =
+                                                ti0Mn.Rows[i].Cells[3] as DataGridViewCheckBoxCell;
+
+                                            if (listCell.Value != null && dbCell.Value != null)
+                                            {
+                                                listColumnName = string.Format("{0 } ({1})", listCell.Value.ToString(),
+                                                    GetDataTypeString(componentTypeCell.Value.ToString()));
+                                                dbColumnName = dbCell.Value.ToString();
+                                                var reference = refCell.Value;
+                                                if (reference != null)
+                                                {
+                                                    refColumn = reference.ToString();
+                                                }
+                                                else
+                                                {
+                                                    refColumn = "false";
+                                                }
+                                            }
+                                            else
+                                            {
+                                                listColumnName = null;
+                                                dbColumnName = null;
+                                                refColumn = null;
+                                            }
+                                        }
+                                        else
+                                        {
+                                            DataGridViewComboBoxCell comboCell =
+                                                ti0Mn.Rows[i].Cells[0] as DataGridViewComboBoxCell;
+                                            DataGridViewComboBoxCell dbCell =
+                                                ti0Mn.Rows[i].Cells[1] as DataGridViewComboBoxCell;
+                                            DataGridViewCheckBoxCell refCell =
+                                                ti0Mn.Rows[i].Cells[2] as DataGridViewCheckBoxCell;
+
+                                            if (comboCell.Value != null && dbCell.Value != null)
+                                            {
+                                                listColumnName = comboCell.Value.ToString();
+                                                dbColumnName = dbCell.Value.ToString();
+
+                                                var reference = refCell.Value;
+
+                                                if (reference != null)
+                                                {
+                                                    refColumn = reference.ToString();
+                                                }
+                                                else
+                                                {
+                                                    refColumn = "false";
+                                                }
+                                            }
+                                            else
+                                            {
+                                                listColumnName = null;
+                                                dbColumnName = null;
+                                                refColumn = null;
+                                            }
+                                        }
+
+                                        if (listColumnName != null && dbColumnName != null)
+                                        {
+                                            mapObj.listColumn = listColumnName;
+                                            mapObj.dbColumn = dbColumnName;
+                                            mapObj.refColumn = refColumn;
+
+                                            mappingList.mappingDetails.Add(mapObj);
+                                        }
+                                    }
+                                    catch (Exception ex)
+                                    {
+                                        clsExceptionLog.GetInstance().WriteToLog("TaskSchedule", "Schedule_Save()", ex.Message);
+                                    }
+                                }
+
+                                Directory.CreateDirectory(string.Format("{0}\\{1}", rootFolderLocation, pg.Text.Trim()));
+                                XmlSerializer xserial = new XmlSerializer(typeof(ColumnMappingList));
+                                StreamWriter wr = new StreamWriter(rootFolderLocation + "\\" + pg.Text.Trim() + "\\" + "Mappings.xml");
+                                xserial.Serialize(wr, mappingList);
+                                wr.Close();
+                            }
+
+                            //Join Preview Mapping Write XML
+                            if (joinPreviewDetails.Count > 0)
+                            {
+                                try
+                                {
+                                    Directory.CreateDirectory(string.Format("{0}\\{1}", rootFolderLocation, pg.Text.Trim()));
+                                    XmlSerializer xSerial = new XmlSerializer(typeof(JoinMappingList));
+                                    System.IO.StreamWriter wr = new StreamWriter(rootFolderLocation + "\\" + pg.Text.Trim() + "\\" + "JoinMappings.xml");
+                                    JoinMappingList list = new JoinMappingList();
+                                    foreach (JoinMapping jm in joinPreviewDetails)
+                                    {
+                                        try
+                                        {
+                                            list.mappingDetails.Add(jm);
+                                        }
+                                        catch (Exception ex)
+                                        {
+                                            clsExceptionLog.GetInstance().WriteToLog("frmSPDetails", "WriteJoinMappings", ex.Message);
+                                        }
+                                    }
+                                    xSerial.Serialize(wr, list);
+                                    wr.Close();
+
+                                    DataTable dtable = new DataTable("JoinMappings");
+                                    dtable.Columns.Add("WhereQuery");
+                                    dtable.Columns.Add("ColumnConditions");
+                                    dtable.Columns.Add("SelectedTables");
+                                    dtable.Columns.Add("SelectedColumns");
+                                    dtable.Columns.Add("FinalQuery");
+
+                                    DataRow joinRow = dtable.NewRow();
+                                    joinRow["WhereQuery"] = where;
+
+                                    if (columnconditionlist.Count > 0)
+                                    {
+                                        foreach (string colConditions in columnconditionlist)
+                                        {
+                                            try
+                                            {
+                                                if (colConditions != "")
+                                                {
+                                                    joinRow["ColumnConditions"] = joinRow["ColumnConditions"] + colConditions + "|";  // for multiple conditions
+                                                }
+                                            }
+                                            catch (Exception ex)
+                                            {
+                                                clsExceptionLog.GetInstance().WriteToLog("frmSPDetails", "WriteJoinMappings", ex.Message);
+                                            }
+                                        }
+                                        joinRow["ColumnConditions"] = joinRow["ColumnConditions"].ToString().TrimEnd('|');
+
+                                    }
+
+                                    if (tables.Count > 0)
+                                    {
+                                        foreach (string tableinfo in tables)
+                                        {
+                                            try
+                                            {
+                                                joinRow["SelectedTables"] = joinRow["SelectedTables"] + tableinfo + ",";
+                                            }
+                                            catch (Exception ex)
+                                            {
+                                                clsExceptionLog.GetInstance().WriteToLog("frmSPDetails", "WriteJoinMappings", ex.Message);
+                                            }
+                                        }
+                                        joinRow["SelectedTables"] = joinRow["SelectedTables"].ToString().TrimEnd(',');
+                                    }
+
+                                    if (selectedcolumns.Count > 0)
+                                    {
+                                        foreach (string columninfo in selectedcolumns)
+                                        {
+                                            try
+                                            {
+                                                joinRow["SelectedColumns"] = joinRow["SelectedColumns"] + columninfo + ",";
+                                            }
+                                            catch (Exception ex)
+                                            {
+                                                clsExceptionLog.GetInstance().WriteToLog("frmSPDetails", "WriteJoinMappings", ex.Message);
+                                            }
+                                        }
+                                        joinRow["SelectedColumns"] = joinRow["SelectedColumns"].ToString().TrimEnd(',');
+                                    }
+                                    else
+                                    {
+                                        joinRow["SelectedColumns"] = string.Empty;
+                                    }
+                                    joinRow["FinalQuery"] = FinalQuery;
+                                    dtable.Rows.Add(joinRow);
+                                    dtable.WriteXml(rootFolderLocation + "\\" + pg.Text.Trim() + "\\" + "JoinProperties.xml");
+                                }
+                                catch (Exception ex)
+                                {
+                                    clsExceptionLog.GetInstance().WriteToLog("frmSPDetails", "WriteJoinMappings", ex.Message);
+                                }
+                            }
+
+                            Pelvera.Windows.Application.Schedule.ScheduleTaskSettings ts = Schedule_Task(pg.Text.Trim(), taskCredentialsForm.taskUser, taskCredentialsForm.taskPass);
+                            dt.Rows.Add(row);
+                            if (!Directory.Exists(string.Format("{0}\\{1}", rootFolderLocation, pg.Text.Trim())))
+                            {
+                                Directory.CreateDirectory(string.Format("{0}\\{1}", rootFolderLocation, pg.Text.Trim()));
+                            }
+
+                            dt.WriteXml(rootFolderLocation + "\\" + pg.Text.Trim() + "\\" + pg.Text.Trim() + ".xml");
+                            Schedule_TaskM(ts);
+                            clsExceptionLog.GetInstance().WriteToLog("TaskSchedule", "TaskScheduler()", "Task " + pg.Text + " is scheduled");
+                        }
+                        Close();
+                    }
+                }
+                else if (taskCredentialsForm.DialogResult == DialogResult.Cancel)
+                {
+                    taskCredentialsForm.Close();
+                }
+            }
+            catch (Exception ex)
+            {
+                clsExceptionLog.GetInstance().WriteToLog("TaskSchedule", "TaskScheduler()", ex.Message);
+            }
+        }
+    }
+}

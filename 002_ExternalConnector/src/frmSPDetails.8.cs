@@ -1,0 +1,370 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Net;
+using System.Windows.Forms;
+using Pelvera.Windows.Application.Schedule;
+using Microsoft.VisualBasic;
+using Pelvera.Windows.Management;
+using System.IO;
+using System.Xml.Linq;
+
+
+namespace ExternalConnector
+{
+    public partial class frmSPDetails : Form
+    {
+        private void RadioOnDay_CheckedChanged(object sender, EventArgs e)
+        {
+            ov.Enabled = ou.Checked;
+            ox.Enabled = ou.Checked;
+            H65UrZ.Enabled = ou.Checked;
+        }
+
+        private void nodays_KeyPress(object sender, KeyPressEventArgs e)
+        {
+            {
+                if (!char.IsNumber(e.KeyChar) && Strings.Asc(e.KeyChar) != 8)
+                {
+                    e.Handled = true;
+                }
+
+                if (Strings.Len(om.Text) == 4 && char.IsNumber(e.KeyChar))
+                {
+                    e.Handled = true;
+                }
+            }
+        }
+
+        private void idle_txt_KeyPress(object sender, KeyPressEventArgs e)
+        {
+            if (!char.IsNumber(e.KeyChar) && Strings.Asc(e.KeyChar) != 8)
+            {
+                e.Handled = true;
+            }
+
+            if (Strings.Len(Bki0lZ.Text) == 3 && char.IsNumber(e.KeyChar))
+            {
+                e.Handled = true;
+            }
+        }
+
+        private ScheduleTaskSettings ScheduleCreation(string TaskName, String UserName, string Password)
+        {
+            ScheduleTaskSettings ScheduleSettingObj = new ScheduleTaskSettings();
+            try
+            {
+                ScheduleTaskSettings.SchedulerParameter = System.Windows.Forms.Application.StartupPath + "\\EDCTaskRunner.exe";
+                ScheduleTaskSettings.EnableDefaultScheduleParameter = @"EDCSCHEDULEMGR.JobScheduler".ToString().Equals(StartupSettings.CommandLineOption.Value, StringComparison.OrdinalIgnoreCase) ? false : true;
+                ScheduleSettingObj.ScheduleTaskName = TaskName;
+
+                ScheduleSettingObj.UserName = UserName;
+                ScheduleSettingObj.Password = Password;
+                ScheduleSettingObj.EnableSchedule = true;
+
+                switch (pc.Text)
+                {
+                    case "Daily":
+                        ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.Daily;
+                        ScheduleSettingObj.DaysInterval = int.Parse(oz.Value.ToString());
+                        break;
+                    case "Weekly":
+                        ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.Weekly;
+                        ScheduleSettingObj.WeeksInterval = int.Parse(om.Value.ToString());
+                        string Sel_Days = string.Empty;
+
+                        Sel_Days = UlUCKZ.Checked ? "Sunday" : "";
+                        Sel_Days += oq.Checked ? (Sel_Days != string.Empty ? " | " : "") + "Monday" : "";
+                        Sel_Days += ArHZx.Checked ? (Sel_Days != string.Empty ? " | " : "") + "Tuesday" : "";
+                        Sel_Days += oo.Checked ? (Sel_Days != string.Empty ? " | " : "") + "Wednesday" : "";
+                        Sel_Days += yXepuZ.Checked ? (Sel_Days != string.Empty ? " | " : "") + "Thursday" : "";
+                        Sel_Days += op.Checked ? (Sel_Days != string.Empty ? " | " : "") + "Friday" : "";
+                        Sel_Days += vWG0nZ.Checked ? (Sel_Days != string.Empty ? " | " : "") + "Saturday" : "";
+                        ScheduleSettingObj.SelectedWeekDays = Sel_Days.ToUpper();
+                        break;
+                    case "Monthly":
+                        if (ot.Checked)
+                        {
+                            ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.MonthlyAbsoluteConfig;
+                            ScheduleSettingObj.DayOfMonth = int.Parse(ow.Value.ToString());
+                        }
+                        else
+                        {
+                            ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.MonthlyRelativeConfig;
+                            ScheduleSettingObj.WeekPart = (ScheduleTaskWeekPart)ov.SelectedIndex;
+                            ScheduleSettingObj.WeekDays = (ScheduleTaskWeekDays)ox.SelectedIndex;
+                        }
+                        ScheduleSettingObj.SelectedMonths = SelectedSchedulerMonths;
+                        break;
+                    case "Once":
+                        ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.Once;
+                        ScheduleSettingObj.StartDate = flb9MZ.Value.ToString();
+                        ScheduleSettingObj.StartTime = T0rKR.Value.ToString("HH:mm");
+                        break;
+                    case "At System startup":
+                        ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.AtSystemStartup;
+                        break;
+                    case "At Logon":
+                        ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.AtLogon;
+                        break;
+                    case "When idle":
+                        ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.WhenIdle;
+                        ScheduleSettingObj.IdleInterval = int.Parse(Bki0lZ.Value.ToString());
+                        break;
+
+                }
+
+                switch (pc.SelectedIndex)
+                {
+                    case 0:
+                    case 1:
+                    case 2:
+                        ScheduleSettingObj.StartTime = T0rKR.Value.ToString("HH:mm");
+                        break;
+                    case 3:
+
+                        ScheduleSettingObj.StartTime = T0rKR.Value.ToString("HH:mm");
+                        break;
+                }
+
+                if (isEditMode)
+                {
+                    ScheduleTaskSettings.DeleteJobFromScheduler(ScheduleSettingObj.ScheduleTaskName);
+                }
+
+                ScheduleSettingObj.SaveScheduleSettings();
+              
+
+            }
+            catch (Exception ex)
+            {
+              ConnectorException.Logger().WriteToLog("ScheduleCreation", "CreateSchedule", ex.Message);
+            }
+            return ScheduleSettingObj;
+        }
+
+
+        private void btnSourceBrowse_Click(object sender, EventArgs e)
+        {
+            try
+            {
+                ManagedProfiles frm = new ManagedProfiles();
+                frm.ShowDialog();
+                iQYILZ.Items.Clear();
+                su3w1.Items.Clear();
+                rb.Items.Clear();
+                ProfileManager ObjProfile = new ProfileManager();
+                string[] Profiles = ObjProfile.GetProfiles();
+                iQYILZ.Items.AddRange(Profiles);
+                su3w1.Items.AddRange(Profiles);
+                rb.Items.AddRange(Profiles);
+                this.Refresh();
+            }
+            catch (Exception ex)
+            {
+                ConnectorException.Logger().WriteToLog("frmSPDetails", "btnDestSrcBrowse_Click", ex.Message);
+            }
+        }
+
+        private void drpUserName_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            try
+            {
+
+                ProfileManager ObjProfile = new ProfileManager();
+                if (!string.IsNullOrEmpty(iQYILZ.Text))
+                {
+                    NetworkCredential objCredential = (NetworkCredential)ObjProfile.GetNetworkCredential(iQYILZ.Text);
+                    iQYILZ.Text = objCredential.UserName;
+                    qs.Text = objCredential.Password;
+                }
+            }
+            catch (Exception ex)
+            {
+                ConnectorException.Logger().WriteToLog("frmSPDetails", "drpUserName_SelectedIndexChanged", ex.Message);
+            }   
+        }
+
+        private void btnProfmanager_Click(object sender, EventArgs e)
+        {
+            try
+            {
+                ManagedProfiles frm = new ManagedProfiles();
+                frm.ShowDialog();
+                iQYILZ.Items.Clear();
+                su3w1.Items.Clear();
+                rb.Items.Clear();
+                ProfileManager ObjProfile = new ProfileManager();
+                string[] Profiles = ObjProfile.GetProfiles();
+                iQYILZ.Items.AddRange(Profiles);
+                su3w1.Items.AddRange(Profiles);
+                rb.Items.AddRange(Profiles);
+            }
+            catch (Exception ex)
+            {
+                ConnectorException.Logger().WriteToLog("frmSPDetails", "button1_click", ex.Message);
+            }
+        }
+
+        private void drpSqlUserName_SelectedIndexChanged_1(object sender, EventArgs e)
+        {  
+             try
+             {
+                 ProfileManager ObjProfile = new ProfileManager();
+                 if (!string.IsNullOrEmpty(su3w1.Text))
+                 {
+                     NetworkCredential objCredential = (NetworkCredential)ObjProfile.GetNetworkCredential(su3w1.Text);
+                     su3w1.Text = objCredential.UserName;
+                     rf.Text = objCredential.Password;
+                 }
+            }
+            catch (Exception ex)
+            {
+                 ConnectorException.Logger().WriteToLog("frmSPDetails", "drpSqlUserName_SelectedIndexChanged_1", ex.ToString());
+            }
+        }
+
+        private void drpOracleUserName_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            ProfileManager ObjProfile = new ProfileManager();
+            if (!string.IsNullOrEmpty(rb.Text))
+            {
+                NetworkCredential objCredential = (NetworkCredential)ObjProfile.GetNetworkCredential(rb.Text);
+                rb.Text = objCredential.UserName;
+                rc.Text = objCredential.Password;
+            }
+        }
+
+        private void btnManageProfile_Click(object sender, EventArgs e)
+        {
+            try
+            {
+                ManagedProfiles frm = new ManagedProfiles();
+                frm.ShowDialog();
+                iQYILZ.Items.Clear();
+                su3w1.Items.Clear();
+                rb.Items.Clear();
+                ProfileManager ObjProfile = new ProfileManager();
+                string[] Profiles = ObjProfile.GetProfiles();
+                iQYILZ.Items.AddRange(Profiles);
+                su3w1.Items.AddRange(Profiles);
+                rb.Items.AddRange(Profiles);
+            }
+            catch (Exception ex)
+            {
+                ConnectorException.Logger().WriteToLog("frmSPDetails", "button2_Click", ex.Message);
+            }
+    
+        }
+
+        private void ScheduleSettingsXml(ScheduleTaskSettings ObjSchule)
+        {
+            try
+            {
+                string InstalledFolder = "";
+                string LogFolderPath = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Fabrikam", "ExternalDataConnector", "2x", "Config");
+                if (!Directory.Exists(LogFolderPath)) Directory.CreateDirectory(LogFolderPath);
+
+                string FileName = string.Format("{0}\\settings.xml", LogFolderPath);
+                if (!File.Exists(FileName))
+                {
+                    InstalledFolder = string.Format("{0}\\{1}\\{2}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x", "TaskSettings");
+                }
+                else
+                {
+                    XDocument xdoc = XDocument.Load(FileName);
+                    var result = xdoc.Descendants("AppdataFolder");
+
+                    foreach (var item in result)
+                    {
+                        try
+                        {
+                            InstalledFolder = string.Format("{0}\\{1}", item.Element("Location").Value, "TaskSettings");
+                        }
+                        catch (Exception ex)
+                        {
+
+                            ConnectorException.Logger().WriteToLog("frmSPDetails", "AppDataFolderRead", ex.Message);
+                        }
+                    }
+                        
+                    
+                    
+                }
+
+                DataTable dtSchedueProps = new DataTable("ScheduleProperties");
+                dtSchedueProps.Columns.Add("TaskName");
+                dtSchedueProps.Columns.Add("EnableDefaultScheduleParameter");
+                dtSchedueProps.Columns.Add("ScheduleTaskDescription");
+                dtSchedueProps.Columns.Add("StopTaskIfStillRunning");
+                dtSchedueProps.Columns.Add("RepeatedDuration");
+                dtSchedueProps.Columns.Add("RepeatedCount");
+                dtSchedueProps.Columns.Add("IsRepeated");
+                dtSchedueProps.Columns.Add("HasEndDate");
+                dtSchedueProps.Columns.Add("StartDate");
+                dtSchedueProps.Columns.Add("IdleInterval");
+                dtSchedueProps.Columns.Add("WeeksInterval");
+                dtSchedueProps.Columns.Add("StartTime");
+                dtSchedueProps.Columns.Add("DaysInterval");
+                dtSchedueProps.Columns.Add("DayOfMonth");
+                dtSchedueProps.Columns.Add("UserName");
+                dtSchedueProps.Columns.Add("EnableSchedule");
+                dtSchedueProps.Columns.Add("ScheduleTaskType");
+                dtSchedueProps.Columns.Add("ScheduleParameter");
+                dtSchedueProps.Columns.Add("ScheduleRunType");
+                dtSchedueProps.Columns.Add("SelectedWeekDays");
+                dtSchedueProps.Columns.Add("WeekDays");
+                dtSchedueProps.Columns.Add("WeekPart");
+                dtSchedueProps.Columns.Add("SelectedMonths");
+                dtSchedueProps.Columns.Add("OptDayChecked");
+                dtSchedueProps.Columns.Add("ScheduleType");
+
+                DataRow dr = dtSchedueProps.NewRow();
+                dr["TaskName"] = ObjSchule.ScheduleTaskName;
+                dr["EnableDefaultScheduleParameter"] = ScheduleTaskSettings.EnableDefaultScheduleParameter;
+                dr["ScheduleTaskDescription"] = ObjSchule.ScheduleTaskDescription;
+                dr["StopTaskIfStillRunning"] = ObjSchule.StopTaskIfStillRunning;
+                dr["RepeatedDuration"] = ObjSchule.RepeatedDuration;
+                dr["RepeatedCount"] = ObjSchule.RepeatedCount;
+                dr["IsRepeated"] = ObjSchule.IsRepeated;
+                dr["HasEndDate"] = ObjSchule.HasEndDate;
+                dr["StartDate"] = ObjSchule.StartDate;
+                dr["IdleInterval"] = ObjSchule.IdleInterval;
+                dr["WeeksInterval"] = ObjSchule.WeeksInterval;
+                dr["StartTime"] = ObjSchule.StartTime;
+                dr["DaysInterval"] = ObjSchule.DaysInterval;
+                dr["DayOfMonth"] = ObjSchule.DayOfMonth;
+                dr["UserName"] = ObjSchule.UserName; 
+                dr["EnableSchedule"] = ObjSchule.EnableSchedule;
+                dr["ScheduleTaskType"] = ObjSchule.ScheduleTaskType.ToString();
+                dr["ScheduleParameter"] = ObjSchule.ScheduleParameter;
+                dr["ScheduleRunType"] = ObjSchule.ScheduleRunType;
+                dr["SelectedWeekDays"] = ObjSchule.SelectedWeekDays;
+                dr["WeekDays"] = ObjSchule.WeekDays;
+                dr["WeekPart"] = ObjSchule.WeekPart;
+                dr["SelectedMonths"] = ObjSchule.SelectedMonths;
+                dr["OptDayChecked"] = ot.Checked;
+                dr["ScheduleType"] = pc.Text;
+
+                dtSchedueProps.Rows.Add(dr);
+
+                dtSchedueProps.WriteXml(InstalledFolder + "\\" + pg.Text.Trim() + "\\ScheduleDetails.xml");
+            }
+            catch (Exception ex)
+            {
+
+                ConnectorException.Logger().WriteToLog("frmSPDetails", "ScheduleSettingsXml", ex.Message);
+            }
+        }
+
+        private void SPDetails_Load(object sender, EventArgs e)
+        {
+            of.Enabled = false;
+        }
+
+        private void RadioButton2_CheckedChanged(object sender, EventArgs e)
+        {
+            of.Enabled = true;
+        }
+    }
+}

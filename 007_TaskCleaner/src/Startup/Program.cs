@@ -1,0 +1,28 @@
+/*
+ * Starts the wizard on an STA thread with visual styles; any exception escaping the form is
+ * swallowed and the process ends.
+ */
+using System;
+using System.Windows.Forms;
+using TaskCleaner;
+
+namespace TaskCleaner.Startup
+{
+	/// <summary>Entry point of the uninstall wizard.</summary>
+	internal static class Program
+	{
+		[STAThread()]
+		static void Main()
+		{
+			try
+			{
+				Application.EnableVisualStyles();
+				Application.SetCompatibleTextRenderingDefault(false);
+				Application.Run(new frmUninstaller());
+			}
+			catch
+			{
+			}
+		}
+	}
+}
