@@ -41,9 +41,11 @@ Module LicenseUtilities
         MultiUser = 4
         Consulting = 5
         Free = 6
+        Licensed = SingleUser
     End Enum
 
     Public IsActivated As Boolean
+    Public CurrentLicenseType As String
     Public IsOffline As Boolean
     Public IsRegistered As Boolean
     Public ValidityDays As Short
@@ -1968,7 +1970,7 @@ FENNODEX_ModNxt:
             Dim intPadding As Short = CShort(90 - Len(strSource & "-" & Callee))
 
             'Date
-            Print(intFileNumber, Format(Month(Now), "0#") & "-" & Format(Day(Now), "0#") & "-" & Format(Year(Now), "####"))
+            Print(intFileNumber, Format(Month(Now), "0#") & "-" & Format(DateAndTime.Day(Now), "0#") & "-" & Format(Year(Now), "####"))
             'Time
             Print(intFileNumber, " " & Format(Hour(Now), "0#") & ":" & Format(Minute(Now), "0#") & ":" & Format(Second(Now), "0#"))
             'Printing ProdName-Function

@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 Namespace App.Licensing
-<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> Partial Friend Class LicenseForm
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> Partial Friend Class frmInstallNew
 	Inherits System.Windows.Forms.Form
 #Region "Windows Form Designer generated code "
 	'Form overrides dispose to clean up the component list.
@@ -15,6 +15,7 @@ Namespace App.Licensing
 	End Sub
 	'Required by the Windows Form Designer
 	Private components As System.ComponentModel.IContainer
+	Friend WithEvents HelpToolTip As System.Windows.Forms.ToolTip
 	Public WithEvents ActivationIdTextBox As System.Windows.Forms.TextBox
 	Public WithEvents LicenseButton As System.Windows.Forms.Button
 	Public WithEvents ActivateFullVersionButton As System.Windows.Forms.Button
@@ -36,7 +37,7 @@ Namespace App.Licensing
 	'It can be modified using the Windows Form Designer.
 	'Do not modify it using the code editor.
 	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
-        Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(LicenseForm))
+        Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(frmInstallNew))
         Me.components = New System.ComponentModel.Container
         Me.HelpToolTip = New System.Windows.Forms.ToolTip(components)
         Me.ActivationIdTextBox = New System.Windows.Forms.TextBox

@@ -745,7 +745,7 @@ Partial Public Class LicenseForm
 
     End Sub
 
-    Private Sub OnRegisterLicenseClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RegisterButton.Click
+    Private Sub OnRegisterLicenseClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BrowseButton.Click
 
         Dim dresult As DialogResult
         Dim frm As New ActivationForm()
@@ -765,7 +765,7 @@ Partial Public Class LicenseForm
 
     End Sub
 
-    Private Sub OnPurchaseClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnPurchaseClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UpgradeButton.Click
 
         ' These captions must match the ones set in both refresh routines, ampersand included. Any
         ' other caption makes the click do nothing, including one never set because the licence
@@ -787,7 +787,7 @@ Partial Public Class LicenseForm
         End If
     End Sub
 
-    Private Sub OnAboutClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AboutButton.Click
+    Private Sub OnAboutClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
 
         Dim licInfo As LicenseRequestForm = Nothing
         licInfo = New LicenseRequestForm()

@@ -1,5 +1,5 @@
 Namespace App.Licensing
-Partial Class LicenseForm
+Partial Class frmInstallNew
 	''' <summary>
 	''' Each fragment carries its own leading or trailing spaces, so keep them when editing.
 	''' </summary>

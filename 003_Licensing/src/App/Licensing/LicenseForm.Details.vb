@@ -645,7 +645,7 @@ Partial Public Class LicenseForm
         WrapWords = as_LineQueue
     End Function
 
-    Private Sub OnRegisterLinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles RegisterLink.LinkClicked
+    Private Sub OnRegisterLinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles AgreementLinkLabel.LinkClicked
         ' Opens the license viewer modally, owned by this form, after ShowLicense has been called
         ' on it.
         Dim as_WhatsNewForm As New LicenseViewerDialog()
@@ -654,7 +654,7 @@ Partial Public Class LicenseForm
     End Sub
 
 
-    Private Sub OnWebsiteLinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles WebsiteLink.LinkClicked
+    Private Sub OnWebsiteLinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles PurchaseLinkLabel.LinkClicked
         Try
             ' Process.Start with a URL hands it to the default browser. Any exception is
             ' swallowed, so a failed launch has no visible effect.
