@@ -46,7 +46,7 @@ Partial Public Class CustomExcelExport
             workbookpart.Workbook.Save()
 
             Dim workbookStylesPart As WorkbookStylesPart = workbookpart.AddNewPart(Of WorkbookStylesPart)()
-            workbookStylesPart.Stylesheet = GenerateStylesheet()
+            workbookStylesPart.Stylesheet = CreateStylesheet()
             workbookStylesPart.Stylesheet.Save()
 
             'Close the document handle.

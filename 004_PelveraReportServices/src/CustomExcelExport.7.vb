@@ -233,6 +233,7 @@ Partial Public Class CustomExcelExport
 
     End Sub
 
+#If False Then ' A repeat of DeleteAWorkSheet above, without its calculation-chain clean-up.
     ''' <summary>
     ''' Delete a worksheet and its defined Name's  from the workbook
     ''' </summary>
@@ -266,6 +267,7 @@ Partial Public Class CustomExcelExport
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "DeleteAWorkSheet")
         End Try
     End Sub
+#End If
 
     Private Sub InsertNewSheetAndUpdateSheetsIndex()
         Try
@@ -275,7 +277,7 @@ Partial Public Class CustomExcelExport
             tmpWorkbookpart2.Close()
             Dim sheetcounter As Integer
             For sheetcounter = 1 To 1
-                InsertNewWorksheets(InputFileName)
+                InsertWorksheet(InputFileName)
             Next
             listofDatas = tmpWorkbookpart1.WorksheetParts.Select(Function(k) k).ToList()
             ' Reopening makes the earlier part references stale, so the workbook part and the
@@ -310,6 +312,7 @@ Partial Public Class CustomExcelExport
         End Try
     End Sub
 
+#If False Then ' A repeat of InsertWorksheet (CustomExcelExport.6.vb), which is built instead.
     Public Sub InsertNewWorksheets(ByVal docName As String)
         Try
 
@@ -350,4 +353,5 @@ Partial Public Class CustomExcelExport
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "InsertWorksheet")
         End Try
     End Sub
+#End If
 End Class

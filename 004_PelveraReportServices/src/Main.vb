@@ -8,7 +8,16 @@ Public Class Main
     Dim cl As ExportSettingsInfo = Nothing
     Private mstrModuleName As String = "Pelvera.ReportServices - Main"
 
-    Public Declare Function LockWindowUpdate Lib "user32" (ByVal hwndLock As Integer) As Integer
+    Private Declare Function LockWindowUpdateNative Lib "user32" Alias "LockWindowUpdate" (ByVal hwndLock As Integer) As Integer
+
+    ''' <summary>
+    ''' user32 exists only on Windows; elsewhere (Mono) no window is locked, so there is nothing
+    ''' to release and 0 is returned.
+    ''' </summary>
+    Public Shared Function LockWindowUpdate(ByVal hwndLock As Integer) As Integer
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return 0
+        Return LockWindowUpdateNative(hwndLock)
+    End Function
 
     Public Property EvalRecordInfo As Integer
 
@@ -128,7 +137,7 @@ Public Class Main
                 End If
                 If cl.ExportFormat <> "SQL" Then
                     With objCustomformat
-                        .ReportHeaders = ReportHeadervals
+                        .ReportHeaders = ReportHeaders
                         .ReportName = ReportName
                         .Productname = ApplicationName
                         .ProductVersion = ApplicationVersion

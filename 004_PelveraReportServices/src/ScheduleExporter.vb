@@ -128,9 +128,7 @@ Public Class ScheduleExporter
                 strReportFormat = "XLSX"
             End If
             With objCustomformat
-                ' This passes the caller's dictionary, not ReportHeadervalues, so the "Report
-                ' Name" entry added above is not part of it.
-                .ReportHeaders = ReportHeaders
+                .ReportHeaders = ReportHeadervalues
                 .ReportName = ReportName
                 .Productname = ApplicationName
                 .ProductVersion = ApplicationVersion

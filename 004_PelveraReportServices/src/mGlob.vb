@@ -63,9 +63,11 @@ Public Module mGlob
         Try
             WriteToLog = False
 
-            ' ErrLogFilePath must be set first, or AppendText throws. Any failure here is
-            ' rethrown, so a failed log write escapes the Catch blocks that call this method.
-            Using SW As IO.StreamWriter = IO.File.AppendText(ErrLogFilePath)
+            ' ErrLogFilePath names the log file, or the folder that holds it (002 passes its
+            ' ErrorLog folder). When it is unset or cannot be written, False is returned.
+            Dim LogFile As String = ErrLogFilePath
+            If IO.Directory.Exists(LogFile) Then LogFile = IO.Path.Combine(LogFile, "Pelvera.ReportServices.log")
+            Using SW As IO.StreamWriter = IO.File.AppendText(LogFile)
                 ' LSet pads or truncates each field to a fixed width. The 19-character timestamp
                 ' becomes 20 characters, and names longer than 40 characters are cut to 40, so the
                 ' tab-separated columns line up.
@@ -79,8 +81,6 @@ Public Module mGlob
 
         Catch ex As Exception
             WriteToLog = False
-            Dim TempException As New Exception(ex.Message(), ex)
-            Throw TempException
         End Try
 
 
