@@ -69,7 +69,6 @@ Module Program
                 DirectCast(f.Controls.Find("chkExporttoTimeStampFolder", True)(0), CheckBox).Checked = False
                 DirectCast(f.Controls.Find("cmdOk", True)(0), Button).PerformClick()
             ElseIf f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
-                Console.WriteLine("Message: " & f.Controls.Cast(Of Control)().Select(Function(c) c.Text).FirstOrDefault(Function(t) t <> "" AndAlso t <> "OK"))
                 f.Close()
             End If
         Next
