@@ -1,7 +1,7 @@
 using System;
 using System.Linq;
 using System.IO;
-using System.Data.OleDb;
+using ExcelDataReader;
 using System.Data;
 
 
@@ -51,19 +51,12 @@ namespace ExternalConnector
                     throw new ArgumentException("The file name contains an invalid character.");
                 }
 
-                string sql = @"SELECT * FROM [" + fileName + "]";
-
-                OleDbConnectionStringBuilder connectionString = new OleDbConnectionStringBuilder();
-                connectionString.Provider = "Microsoft.Jet.OLEDB.4.0";
-                connectionString.DataSource = pathOnly;
-                connectionString["Extended Properties"] = "Text;HDR=" + header;
-
-                using (OleDbConnection connection = new OleDbConnection(connectionString.ConnectionString))
-                using (OleDbCommand command = new OleDbCommand(sql, connection))
-                using (OleDbDataAdapter adapter = new OleDbDataAdapter(command))
+                // The file is read with ExcelDataReader (the Jet text driver is Windows-only).
+                using (FileStream stream = File.OpenRead(path))
+                using (IExcelDataReader reader = ExcelReaderFactory.CreateCsvReader(stream))
                 {
                     data.Locale = System.Globalization.CultureInfo.CurrentCulture;
-                    adapter.Fill(data);
+                    ExcelSheetReader.Fill(data, reader, header == "Yes");
                 }
             }
             catch (System.Exception ex)

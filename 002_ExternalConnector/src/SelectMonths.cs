@@ -12,6 +12,7 @@ namespace ExternalConnector
 	using System.Drawing;
 	using System.ComponentModel;
 	using System.Windows.Forms;
+	using Log = Pelvera.Common.Logger.LogManager;
 	
 
     public class SelectMonths : System.Windows.Forms.Form

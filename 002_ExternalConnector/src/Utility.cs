@@ -2,6 +2,7 @@ using System;
 using System.Text;
 using System.Security.Cryptography;
 using System.IO;
+using sp2010 = Pelvera.Common.Logger;
 
 namespace ExternalConnector
 {
@@ -32,7 +33,7 @@ namespace ExternalConnector
             }
             catch (Exception exe)
             {
-                sp2010.LogManager logger = sp2010.LogManager.Instance();
+                sp2010.LogManager logger = sp2010.LogManager.GetInstance();
                 logger.WriteToLog("Utility", "Encrypt()", exe.Message);
             }
             return cryptedString;
@@ -55,12 +56,17 @@ namespace ExternalConnector
             }
             catch (Exception exe)
             {
-                sp2010.LogManager logger = sp2010.LogManager.Instance();
+                sp2010.LogManager logger = sp2010.LogManager.GetInstance();
                 logger.WriteToLog("Utility", "Decrypt()", exe.Message);
             }
             return originalString;
         }
 
         private static byte[] bytes = Encoding.ASCII.GetBytes("Organize");
+
+        public static class CLog
+        {
+            public static sp2010.LogManager GetInstance() { return sp2010.LogManager.GetInstance(); }
+        }
     }
 }

@@ -2,7 +2,8 @@ namespace ExternalConnector
 {
     using System;
     using System.Data;
-    using System.Data.OleDb;
+    using System.IO;
+    using ExcelDataReader;
 
     public class XlsxToTable
     {
@@ -33,18 +34,14 @@ namespace ExternalConnector
                 if (excelSheets.Length > 0)
                 {
                     if (FilePath.Trim().EndsWith(".xlsx"))
-                        conn = string.Format("Provider=Microsoft.ACE.OLEDB.12.0;Data Source={0};Extended Properties=\"Excel 12.0 Xml;HDR=YES;IMEX=1\";", FilePath);
-                    OleDbConnection connection = null;
-                    OleDbCommand oconn = null;
-                    OleDbDataAdapter sda = null;
+                        conn = FilePath;
+                    IExcelDataReader connection = null;
                     try
                     {
-                        connection = new OleDbConnection(conn);
-                        connection.Open();
-                        oconn = new OleDbCommand(string.Format("SELECT * FROM [{0}]", excelSheets[0]), connection);
-                        oconn.CommandType = CommandType.Text;
-                        sda = new OleDbDataAdapter(oconn);
-                        sda.Fill(dtexcel);
+                        // The workbook is read with ExcelDataReader (the ACE driver is Windows-only).
+                        connection = ExcelReaderFactory.CreateOpenXmlReader(File.OpenRead(conn));
+                        while (connection.Name != excelSheets[0] && connection.NextResult()) { }
+                        ExcelSheetReader.Fill(dtexcel, connection, true);
                         
                     }
                     catch(Exception ex)
@@ -55,14 +52,8 @@ namespace ExternalConnector
                     {
                         if (connection != null)
                         {
-                            if (connection.State == ConnectionState.Open)
-                                connection.Close();
                             connection.Dispose();
                         }
-                        if (oconn != null)
-                            oconn.Dispose();
-                        if (sda != null)
-                            sda.Dispose();
 
                     }
                    
@@ -78,18 +69,17 @@ namespace ExternalConnector
 
         private string[] GetExcelSheetNames(string excelFile)
         {
-            OleDbConnection objConn = null;
+            IExcelDataReader objConn = null;
             DataTable dt = null;
             
             try
             {
-                String connString = string.Format("Provider=Microsoft.ACE.OLEDB.12.0;Data Source={0};Extended Properties=\"Excel 12.0 Xml;HDR=YES;IMEX=1\";", excelFile);
-                // Create connection object by using the preceding connection string.
-                objConn = new OleDbConnection(connString);
-                // Open connection with the database.
-                objConn.Open();
-                // Get the data table containg the schema.
-                dt = objConn.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, null);
+                // Open the workbook with ExcelDataReader (the ACE driver is Windows-only).
+                objConn = ExcelReaderFactory.CreateOpenXmlReader(File.OpenRead(excelFile));
+                // List its sheets as the driver's schema table did.
+                dt = new DataTable();
+                dt.Columns.Add("TABLE_NAME");
+                do { dt.Rows.Add(objConn.Name); } while (objConn.NextResult());
                 if (dt == null)
                 {
                     return null;
