@@ -7,6 +7,7 @@ using System.IO;
 using System.Linq;
 using System.Net;
 using System.Net.Mail;
+using Attachment = Microsoft.Exchange.WebServices.Data.Attachment;
 using System.Security.Cryptography;
 using System.Text;
 
@@ -204,7 +205,7 @@ namespace ExchangeMailExtractor
             FolderView fv = new FolderView(Int32.MaxValue);
             fv.PropertySet = pset;
 
-            fCollection = new Collection<folderCollection>();
+            fCollection = new List<folderCollection>();
             this.EmailMessageItems = new Collection<EmailMessageItems>();
             this.TaskItems = new Collection<TaskItems>();
             this.PostItems = new Collection<PostItems>();
@@ -259,7 +260,7 @@ namespace ExchangeMailExtractor
                         {
                             dictionaryPermission.Add("Default", folder.Permissions[pCount].PermissionLevel.ToString());
                         }
-                        if (folder.Permissions[pCount].UserId == folder.Permissions[1].UserId)
+                        if (folder.Permissions.Count > 1 && folder.Permissions[pCount].UserId == folder.Permissions[1].UserId)
                         {
                             dictionaryPermission.Add("Anonmys", folder.Permissions[pCount].PermissionLevel.ToString());
                         }
@@ -312,7 +313,7 @@ namespace ExchangeMailExtractor
                                     {
                                         dictionaryFolder.Add("Default", folder.Permissions[pCount].PermissionLevel.ToString());
                                     }
-                                    if (folder.Permissions[pCount].UserId == folder.Permissions[1].UserId)
+                                    if (folder.Permissions.Count > 1 && folder.Permissions[pCount].UserId == folder.Permissions[1].UserId)
                                     {
                                         dictionaryFolder.Add("Anonmys", folder.Permissions[pCount].PermissionLevel.ToString());
                                     }

@@ -117,7 +117,7 @@ namespace ExchangeMailExtractor
                                     }
                                     else if (attachment is ItemAttachment)
                                     {
-                                        if (itemAttachmentName == attachment.Name || itemAttachmentName == "")
+                                        if (itemAttachmentName == attachment.Name || string.IsNullOrEmpty(itemAttachmentName))
                                         {
                                             ItemAttachment itemAttachment = attachment as ItemAttachment;
                                             // An item attachment is fetched as MIME and saved as
@@ -205,11 +205,11 @@ namespace ExchangeMailExtractor
         /// </summary>
         public void SaveQuery()
         {
-            if (ac.Count == 0 || ac == null)
+            if (ac == null || ac.Count == 0)
             {
                 // An empty ac falls back to the ad collection, so a query with no current entries
                 // still saves the earlier ones.
-                if (ac.Count == 0)
+                if (ac == null || ac.Count == 0)
                 {
                     ac = ad;
                 }
@@ -289,7 +289,7 @@ namespace ExchangeMailExtractor
         /// Unlike cred, an empty attribute here still overwrites the caller's value with "".
         /// SubFolder is the one exception and is skipped when empty.
         /// </summary>
-        private void Folder(ref string folderName, ref string fOperator, ref string folderSize, ref bool subFolder, ref string folderPath)
+        private void logFile(ref string folderName, ref string fOperator, ref string folderSize, ref bool subFolder, ref string folderPath)
         {
             s = Folders;
             if (s != null)
