@@ -22,7 +22,7 @@ namespace ExternalConnector
 {
     public partial class ExchangeConnector : Form
     {
-        private void getpublicfolders(ExchangeMail objexchangemail)
+        private void GetPublicFolders(ExchangeMail objexchangemail)
         {
             try
             {

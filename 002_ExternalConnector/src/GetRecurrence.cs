@@ -116,7 +116,11 @@ namespace ExternalConnector
                             }
                             XElement weekly = new XElement("weekly");
                             xRepeat.Add(weekly);
-                            weekly.SetValue(string.Format("{0} weekFrequency=\"{1}\"", weekDayAttribute, weeklyRecurrence.Interval.ToString()));
+                            foreach (string dayAttribute in weekDayAttribute.Split(new char[] { ' ' }, StringSplitOptions.RemoveEmptyEntries))
+                            {
+                                weekly.SetAttributeValue(dayAttribute.Split('=')[0], "TRUE");
+                            }
+                            weekly.SetAttributeValue("weekFrequency", weeklyRecurrence.Interval.ToString());
                         }
                         else
                         {
