@@ -93,14 +93,14 @@ namespace Microsoft.SharePoint.Client
             ListData d = list.Resolve(s);
             string at = parent.Url(s);
             items = d.Items.Where(r => !r.IsFolder && string.Equals(r.DirRef, at, StringComparison.OrdinalIgnoreCase))
-                .Select(r => new File(Context, r.FileRef)).ToList();
+                .Select(r => new File(Context)).ToList();
             filled = true;
         }
 
         /// <summary>Uploads the file into the folder at the next ExecuteQuery; an existing file is replaced only with Overwrite.</summary>
         public File Add(FileCreationInformation parameters)
         {
-            var file = new File(Context, null);
+            var file = new File(Context);
             Context.Enqueue(s => file.Upload(s, list.Resolve(s), parent.Url(s), parameters));
             return file;
         }
@@ -108,11 +108,8 @@ namespace Microsoft.SharePoint.Client
 
     public class File : ClientObject
     {
-        string url;
-
-        internal File(ClientContext context, string serverRelativeUrl) : base(context)
+        internal File(ClientContext context) : base(context)
         {
-            url = serverRelativeUrl;
             filled = true;
         }
 
@@ -159,7 +156,6 @@ namespace Microsoft.SharePoint.Client
             Directory.CreateDirectory(Path.GetDirectoryName(path));
             System.IO.File.WriteAllBytes(path, info.Content ?? new byte[0]);
             d.Dirty = true;
-            url = row.FileRef;
         }
     }
 }

@@ -379,7 +379,7 @@ namespace Microsoft.SharePoint.Client
                 FieldDef f = d.Fields.FirstOrDefault(x => x.InternalName == kv.Key);
                 if (f == null) throw new ServerException("Column '" + kv.Key + "' does not exist. It may have been deleted by another user.", "System.ArgumentException");
                 if (f.InternalName == "ID" || f.InternalName == "FileRef" || f.InternalName == "FileDirRef" || f.InternalName == "FSObjType") continue;
-                written[f.InternalName] = Store.Write(s, d, f, kv.Value);
+                written[f.InternalName] = Store.Write(s, f, kv.Value);
             }
             foreach (KeyValuePair<string, string> kv in written)
             {

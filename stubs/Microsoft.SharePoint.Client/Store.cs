@@ -562,7 +562,7 @@ namespace Microsoft.SharePoint.Client
         }
 
         /// <summary>A value set on an item to stored text, checked as the server checks it.</summary>
-        public static string Write(Session s, ListData list, FieldDef f, object value)
+        public static string Write(Session s, FieldDef f, object value)
         {
             if (value == null) return null;
             string text = value is string ? (string)value : Convert.ToString(value, CultureInfo.InvariantCulture);
