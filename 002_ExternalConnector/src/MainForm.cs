@@ -175,6 +175,7 @@ namespace ExternalConnector
         public static JoinMapping joinPreview = new JoinMapping();
         public static List<JoinMapping> joinPreviewDetails = new List<JoinMapping>();
         public static List<string> leftTables = new List<string>();
+        public static Pelvera.Common.Logger.LogManager DBLogger { get { return SPDataCopy.Logger; } }
 
         private interfaceclass _oInterfaceClass = new interfaceclass();
         private System.ComponentModel.IContainer components = null;
@@ -188,7 +189,7 @@ namespace ExternalConnector
             leftTables = new List<string>();
             string appDataPath = string.Empty;
             DataBaseName = dbName;
-            string appDataFile = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Fabrikam", "ExternalDataConnector", "2x", "Config");
+            string appDataFile = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
             if (!System.IO.Directory.Exists(appDataFile))
             {
                 System.IO.Directory.CreateDirectory(appDataFile);
@@ -1187,6 +1188,12 @@ namespace ExternalConnector
 
             for (int i = 0; i < relation.Rows.Count; i++)
             {
+                //MySQL takes no [brackets]: its names are written as the MySQL joins write them
+                if (ConnectionString.ToLower().Contains("mysql odbc"))
+                {
+                    relationvalue = relationvalue + " " + DataBaseName + "." + table2 + "." + relation.Rows[i][0] + " = " + DataBaseName + "." + table1 + "." + relation.Rows[i][1] + " AND ";
+                    continue;
+                }
                 relationvalue = relationvalue + " [" + table2 + "].[" + relation.Rows[i][0] + "] = [" + table1 + "].[" + relation.Rows[i][1] + "] AND ";
 
             }
