@@ -708,13 +708,13 @@ namespace TaskCleaner
                                 // Passes the path of EDCTaskRunner.exe in the wizard's own startup
                                 // folder. This call and the next are repeated for every
                                 // connection.
-                                ScheduleTaskSettings.__n02c417124d8d019ed1042cf5(Application.StartupPath + "\\EDCTaskRunner.exe");
-                                ScheduleTaskSettings.__n634351abc6ec27ef4ef82465("EDCSCHEDULEMGR.JobScheduler", "EDCScheduleMgrLIB_1286");
-                                // ayan2 has its own try, so a failure for one name still lets that
+                                ScheduleTaskSettings.SetScheduleTaskSettings(Application.StartupPath + "\\EDCTaskRunner.exe");
+                                ScheduleTaskSettings.SetScheduleTaskSettings("EDCSCHEDULEMGR.JobScheduler", "EDCScheduleMgrLIB_1286");
+                                // DeleteScheduleTask has its own try, so a failure for one name still lets that
                                 // connection's folders be deleted.
                                 try
                                 {
-                                    ScheduleTaskSettings.ayan2(taskName);
+                                    ScheduleTaskSettings.DeleteScheduleTask(taskName);
                                 }
                                 catch (Exception exception)
                                 {
