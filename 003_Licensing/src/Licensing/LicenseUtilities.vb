@@ -1597,8 +1597,8 @@ FENNODEX_ModNxt:
                 'Registration Date
                 lpData2 = 10
                 lpData1 = 10
-                GetLocaleInfo(LocaleUserDefault, LocaleDateSeparator, TempLpData1, lpData1)
-                GetLocaleInfo(LocaleUserDefault, LocaleTimeSeparator, TempLpData2, lpData2)
+                TempLpData1.Append(CultureInfo.CurrentCulture.DateTimeFormat.DateSeparator)
+                TempLpData2.Append(CultureInfo.CurrentCulture.DateTimeFormat.TimeSeparator)
                 'Date separator.
                 strDateSeparator = TempLpData1.Chars(0).ToString
                 'Time separator.
@@ -1678,8 +1678,8 @@ FENNODEX_ModNxt:
                 'Registration Date
                 LpData2 = 10
                 LpData1 = 10
-                GetLocaleInfo(LocaleUserDefault, LocaleDateSeparator, TempLpData1, LpData1)
-                GetLocaleInfo(LocaleUserDefault, LocaleTimeSeparator, TempLpData2, LpData2)
+                TempLpData1.Append(CultureInfo.CurrentCulture.DateTimeFormat.DateSeparator)
+                TempLpData2.Append(CultureInfo.CurrentCulture.DateTimeFormat.TimeSeparator)
                 'Date separator.
                 strDateSeparator = TempLpData1.Chars(0).ToString
                 'Time separator.
