@@ -48,7 +48,6 @@ Public Class DirectoryLookup
                             position = recipientBox.SelectionStart + recipientBox.SelectionLength
                             recipientBox.SelectionColor = Drawing.Color.Red
                             recipientBox.SelectionFont = underlineFont
-                            underlineFont.Dispose()
                         End If
                     End If
                 Next
@@ -95,13 +94,11 @@ Public Class DirectoryLookup
                             recipientBox.SelectionLength = displayName.Length
                             recipientBox.SelectionColor = System.Drawing.SystemColors.WindowText
                             recipientBox.SelectionFont = entryFont
-                            entryFont.Dispose()
                             ' Caret to the end with a regular font, so text typed afterwards is
                             ' not underlined.
                             recipientBox.SelectionStart = recipientBox.Text.Length
                             entryFont = New Drawing.Font(Windows.Forms.Control.DefaultFont, FontStyle.Regular)
                             recipientBox.SelectionFont = entryFont
-                            entryFont.Dispose()
 
                             success = True
                         Else

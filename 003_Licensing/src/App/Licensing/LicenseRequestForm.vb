@@ -26,6 +26,7 @@ Public Class LicenseRequestForm
 
     Private Sub InitializeComponent()
         Dim captions() As String = {"&Transaction#:", "Contact &name:", "&E-mail:", "&Phone number:", "C&ompany name:", "Full &computer name:", "&License type:"}
+        Dim names() As String = {"txtTransaction", "txtContactName", "txtEmail", "txtPhone", "txtCompany", "txtComputerName", "txtLicenseType"}
         Dim boxes() As TextBox
         Me.TransactionTextBox = New TextBox
         Me.ContactTextBox = New TextBox
@@ -46,9 +47,11 @@ Public Class LicenseRequestForm
             boxes(i).Location = New Point(135, 12 + i * 28)
             boxes(i).Size = New Size(250, 20)
             boxes(i).TabIndex = i
+            boxes(i).Name = names(i)
             Me.Controls.Add(caption)
             Me.Controls.Add(boxes(i))
         Next
+        Me.EmailButton.Name = "cmdEmail"
         Me.EmailButton.Text = "&E-mail..."
         Me.EmailButton.Location = New Point(229, 215)
         Me.EmailButton.TabIndex = 7
