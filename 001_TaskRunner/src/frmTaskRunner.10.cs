@@ -10,15 +10,11 @@ using System.Windows.Forms;
 using System.Net.NetworkInformation;
 using System.Net;
 using System.Collections;
-using FennodexPrivacy;
 using Pelvera.Common.Logger;
-using Exchange;
 using Microsoft.Exchange.WebServices.Data;
-using DotnetWrapper;
 using System.Security.Cryptography.X509Certificates;
 using Microsoft.SharePoint.Client;
 using System.Net.Security;
-using FolderPermission = Microsoft.SharePoint.Client.FolderPermission;
 using Folder = Microsoft.Exchange.WebServices.Data.Folder;
 using Form = System.Windows.Forms.Form;
 using File = System.IO.File;
@@ -185,8 +181,6 @@ namespace TaskRunner
                         {
                             if (fieldValue.Contains(","))
                                 fieldValue = fieldValue.Replace(",", "");
-                            if (fieldValue.Contains("."))
-                                fieldValue = fieldValue.Replace(".", "");
                             value = Decimal.Parse(fieldValue);
                         }
                         break;
@@ -197,8 +191,6 @@ namespace TaskRunner
                         {
                             if (fieldValue.Contains(","))
                                 fieldValue = fieldValue.Replace(",", "");
-                            if (fieldValue.Contains("."))
-                                fieldValue = fieldValue.Replace(".", "");
                             value = Double.Parse(fieldValue);
                         }
                         break;

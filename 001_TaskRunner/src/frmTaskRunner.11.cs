@@ -7,9 +7,7 @@ using System.Windows.Forms;
 using Microsoft.Win32;
 using System.Data;
 using ExternalConnector;
-using ExternalConnector.AuthenticationService;
 using ExternalConnector.TaxonomyWebClient;
-using ExternalConnector.CrawlerWS;
 using Microsoft.Exchange.WebServices.Data;
 using System.Xml.Linq;
 using System.Globalization;
@@ -325,7 +323,7 @@ namespace TaskRunner
                 string folder = string.Empty;
                 try
                 {
-                    app = new Microsoft.Office.Interop.Outlook.Application();
+                    app = (Microsoft.Office.Interop.Outlook.Application)Activator.CreateInstance(Type.GetTypeFromCLSID(new Guid("0006F03A-0000-0000-C000-000000000046")));
                     ns = app.GetNamespace("MAPI");
 
                     ns.AddStore(taskDetails.DataSource);

@@ -7,11 +7,10 @@ using System.Net;
 using WUGN = System.Windows.Forms;
 using Microsoft.Exchange.WebServices.Data;
 using Microsoft.Office.Interop.Outlook;
+using Folder = Microsoft.Office.Interop.Outlook.Folder;
 using Microsoft.SharePoint.Client;
-using MSDASC;
 using ExternalConnector;
 using ExchangeMailExtractor;
-using NorriNix.Core.Agent.DataExtraction.Constants;
 using System.Xml.Linq;
 
 namespace TaskRunner
@@ -22,8 +21,6 @@ namespace TaskRunner
 
 
         #region Global Variables
-        static List<ListDataItemCollection.ListDataItem> _SortedListData1 = new List<ListDataItemCollection.ListDataItem>();
-        static List<ListDataItemCollection.ListDataItem> _SortedListData2 = new List<ListDataItemCollection.ListDataItem>();
         static List<Item> olItemColl = new List<Item>();
         static List<Folder> olFldrColl = new List<Folder>();
         static CookieCollection collectionCookies = null;

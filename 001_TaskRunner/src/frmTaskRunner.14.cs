@@ -5,6 +5,7 @@ using System.Diagnostics;
 using System.Windows.Forms;
 using System.Xml.Serialization;
 using Microsoft.SharePoint.Client;
+using ExternalConnector.TaxonomyWebClient;
 using ExternalConnector;
 
 namespace TaskRunner

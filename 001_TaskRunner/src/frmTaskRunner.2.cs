@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Windows.Forms;
 using System.Diagnostics;
-using ExternalConnector.ExchangeConnector;
 using Microsoft.Win32;
 using ExternalConnector;
 using System.Security.Principal;
@@ -14,7 +13,6 @@ using System.Web.Services;
 using System.Net;
 using System.Data.OleDb;
 using ExchangeMailExtractor;
-using ImportDataSetTableAdapters;
 using Microsoft.SharePoint.Client;
 using System.Security.Cryptography;
 using Pelvera.Windows.Application;
@@ -29,13 +27,8 @@ namespace TaskRunner
 	{
 		private System.ComponentModel.IContainer components = null;
 
-		public CookieCollection coll;
-		public string ModuleName;
 
-		public CookieCollection srcCollection;
 
-		public string RecurrData;
-		public int calEventType;
 
 	
 
@@ -52,7 +45,7 @@ namespace TaskRunner
 
 		List<RecipientDetails> lstRecip = new List<RecipientDetails>();
 
-		TaskXmlDetails taskXmlDetails;
+		TaskXmlDetails taskXmlDetails { get { return objTaskXmlDetails; } }
 
 		Stopwatch stopwatch = new Stopwatch();
 
@@ -78,6 +71,5 @@ namespace TaskRunner
 
 		int taskRun;
 
-        public Microsoft.Exchange.WebServices.Data.ExchangeService Service;
 	}
 }

@@ -7,14 +7,8 @@ using System.Web;
 using System.Net.Mail;
 using System.Xml.Linq;
 using ExternalConnector;
-using ExternalConnector.secondbase.cs;
 using System.Net.NetworkInformation;
 using System.Data.SqlClient;
-using ExternalConnector.Reports;
-using ExternalConnector.ListetingServices;
-using ExternalConnector.ListingService;
-using ExternalConnector.StorageServices;
-using ExternalConnector.ExchangeOnlineServices;
 
 namespace TaskRunner {
     public partial class frmTaskRunner : Form {

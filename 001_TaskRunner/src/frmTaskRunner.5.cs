@@ -157,7 +157,7 @@ namespace TaskRunner
                 #endregion
                 #region ODBC
                     else
-                        if (xmlDetails.DataSourceProvider == 4)
+                        if (xmlDetails.DataSourceProvider == OdbcProvider(xmlDetails))
                         {
                             selStatement = xmlDetails.SelectStatement;
                             // The ODBC connection string comes from dbconnstring and the
@@ -512,7 +512,7 @@ namespace TaskRunner
                         itemsCount = filteredTable.Rows.Count;
                         totalRecords = itemsCount;
                         ResetRecordCounters();
-                        for (int rowIndex = 0; rowIndex <= filteredTable.Rows.Count - 1; rowIndex++)
+                        for (int rowIndex = 0; rowIndex <= filteredTable.Rows.Count - 1 && !bgWorker.CancellationPending; rowIndex++)
                         {
                             try
                             {
@@ -567,7 +567,7 @@ namespace TaskRunner
                             // the first row reports 1 * 100 / 10 = 10 and the eleventh reports
                             // 110, capped to 100. Math.Max keeps the divisor at least 1 when the
                             // count is 0 or 1.
-                            while (sqlReader.Read())
+                            while (!bgWorker.CancellationPending && sqlReader.Read())
                             {
                                 try
                                 {
@@ -612,7 +612,7 @@ namespace TaskRunner
                                 ResetRecordCounters();
                                 // Oracle follows the same pattern as SQL Server, reading from the
                                 // open oracleReader.
-                                while (oracleReader.Read())
+                                while (!bgWorker.CancellationPending && oracleReader.Read())
                                 {
                                     try
                                     {
@@ -638,7 +638,7 @@ namespace TaskRunner
                     #endregion
                     #region ODBC Database
                             else
-                                if (xmlDetails.DataSourceProvider == 4)
+                                if (xmlDetails.DataSourceProvider == OdbcProvider(xmlDetails))
                                 {
                                     CamlQuery camlQueryMapping = new CamlQuery();
                                     int rowIndex = 0;
@@ -656,7 +656,7 @@ namespace TaskRunner
                                     ResetRecordCounters();
                                     // ODBC follows the same pattern, and the count query is sent
                                     // with the ODBC connection string and provider 4.
-                                    while (odbcReader.Read())
+                                    while (!bgWorker.CancellationPending && odbcReader.Read())
                                     {
                                         try
                                         {
@@ -690,7 +690,7 @@ namespace TaskRunner
                         // The sync pass deletes list items that none of this run's rows matched.
                         // RecordstobeDeleted and DeletedRecords are reset here because
                         // ResetRecordCounters does not touch them.
-                        if (taskXmlDetails.AutoSync)
+                        if (taskXmlDetails.AutoSync && !bgWorker.CancellationPending)
                         {
                             RecordstobeDeleted = 0; DeletedRecords = 0;
                             if (pbMain.InvokeRequired)
@@ -763,7 +763,7 @@ namespace TaskRunner
                                                 RecordstobeDeleted++;
                                             }
                                         }
-                                        camlQuery2.ListItemCollectionPosition = camlQuery2.ListItemCollectionPosition;
+                                        camlQuery2.ListItemCollectionPosition = listItemRe.ListItemCollectionPosition;
                                     }
                                     catch (Exception ex)
                                     {

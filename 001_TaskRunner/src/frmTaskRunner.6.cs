@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Data;
 using System.Data.SqlClient;
-using System.Deployment.Application;
 using System.Diagnostics;
 using System.Linq;
 using System.Net;
@@ -16,9 +15,7 @@ using System.Reflection;
 using Microsoft.Win32;
 
 using System.Globalization;
-using Pelvera.Win.SchedulerConsole.Common.ProductRegistration;
 using ExternalConnector;
-using Pelvera.Win.WhiteBoard;
 using System.Net.Mail;
 
 namespace TaskRunner
@@ -728,6 +725,7 @@ namespace TaskRunner
                 {
                     //Terminate Task
                     taskCancelled = true;
+                    bgWorker.CancelAsync();
                     eventLogRes = "Copy Canceled";
                     linuxTaskEndTime = DateTime.Now.ToString("MM/dd/yyyy HH:mm:ss", CultureInfo.InvariantCulture);
                     WriteTaskLogInfoToSPList(eventLogRes);

@@ -14,7 +14,6 @@ using Microsoft.SharePoint.Client;
 using System.Xml.Linq;
 using ExternalConnector;
 using System.Data.Odbc;
-using Microsoft.SharePoint.Client.Utilities;
 using Microsoft.SharePoint.Client.Taxonomy;
 namespace TaskRunner
 {

@@ -13,7 +13,6 @@ using System.Net.Mail;
 using System.Security.Cryptography;
 using System.Security.AccessControl;
 using Microsoft.SharePoint.Client;
-using ExchangeMailExtractor.SPCopyPasteRecord;
 using ExternalConnector;
 
 namespace TaskRunner

@@ -11,7 +11,6 @@ using System.Globalization;
 using ExternalConnector;
 using System.Net.Security;
 using Microsoft.Exchange.WebServices.Data;
-using ExportPstReport;
 using Pelvera.Windows.Application.Logging;
 using System.Collections;
 using System.Windows.Forms;
@@ -88,7 +87,7 @@ namespace TaskRunner
                     * Get settings.xml created during task setup, parse it and retrieve the AppData Folder
                     //DO NOT MODIFY THIS CODE BLOCK - START
                     *****************************************/
-                    string appdataFolder = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Fabrikam", "ExternalDataConnector", "2x", "Config");
+                    string appdataFolder = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
                     if (!Directory.Exists(appdataFolder))
                     {
                         Directory.CreateDirectory(appdataFolder);
@@ -120,7 +119,7 @@ namespace TaskRunner
                      //DO NOT MODIFY THIS CODE BLOCK - END
                     ******************************/
 
-                    historyPath = logFolder;
+                    historyPath = getAppDataFolderLocation();
 
                     if (!Directory.Exists(logFolder))
                     {
@@ -138,20 +137,19 @@ namespace TaskRunner
 
                     #region License_Check_DotNet
 
-                    string licenseFolder = string.Format("{0}\\{1}\\{2}\\{3}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Fabrikam", "ExternalDataConnector", "2x");
-                    LicenseValidator licenseValidator = new LicenseValidator();
-                    licenseValidator.SetDataFolder(licenseFolder);
-                    licenseValidator.SetProductFullName(Product.FullName);
-                    licenseValidator.SetProductTitle("External Data Connector");
-                    licenseValidator.SetProductVersion(Product.Version);
-                    int evalType = (int)licenseValidator.GetEvalType("EDC", Product.Version, 1);
+                    string licenseFolder = string.Format("{0}\\{1}\\{2}\\{3}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x");
+                    Licensing.LicenseManager licenseValidator = new Licensing.LicenseManager();
+                    licenseValidator.SetLicensePath(licenseFolder);
+                    licenseValidator.ProductTitle = Product.FullName;
+                    licenseValidator.ProductVersionKey = Product.Version;
+                    int evalType = (int)licenseValidator.Evaluate("EDC", Product.Version, 1);
                     Product.EvalType = (Product.EvalTypeEnum)evalType;
-                    Product.isEvalPeriodExpired = licenseValidator.IsEvalPeriodExpired();
-                    Product.isEvalPeriodStarted = licenseValidator.IsEvalPeriodStarted();
+                    Product.isEvalPeriodExpired = licenseValidator.IsLicenseValid;
+                    Product.isEvalPeriodStarted = licenseValidator.IsExpiringSoon;
 
                     #endregion
 
-                    if (!Product.isEvalPeriodExpired || Product.EvalType != Product.EvalTypeEnum.None)
+                    if (!Product.isEvalPeriodExpired && Product.EvalType != Product.EvalTypeEnum.None)
                     {
 
                         string tasksetting_file = string.Empty;
@@ -172,7 +170,7 @@ namespace TaskRunner
                         * Get settings.xml created during task setup, parse it and retrieve the AppData Folder
                         //DO NOT MODIFY THIS CODE BLOCK - START
                         *****************************************/
-                        appdataFolder = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Fabrikam", "ExternalDataConnector", "2x", "Config");
+                        appdataFolder = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
                         if (!Directory.Exists(appdataFolder))
                         {
                             Directory.CreateDirectory(appdataFolder);
@@ -532,7 +530,7 @@ namespace TaskRunner
                         }
                         objStopTime.Start();
                         timercnt.Start();
-                        progressBar.RunWorkerAsync();
+                        bgWorker.RunWorkerAsync();
                     }
                     else
                     {
@@ -564,11 +562,10 @@ namespace TaskRunner
         bool isEvalPeriodExp;
         bool isEvalPeriodStarted;
         CookieContainer cookieJar;
-        private System.Array coll;
+        private CookieCollection coll;
         string ModuleName = "TaskRunner_frmTaskRunner";
-        private System.Array srcCollection;
+        private CookieCollection srcCollection;
         string RecurrData = string.Empty;
-        public AnotherNumericUpdown _progressValue;
        
 
         #region Declaration_For_TaskRunner
