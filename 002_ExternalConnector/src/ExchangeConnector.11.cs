@@ -215,7 +215,7 @@ namespace ExternalConnector
             }
         }
 
-        private void LoadMappings()
+        private void LoadNewListMappings()
         {
             SP.ClientContext context = new SP.ClientContext(tltru.Text);
             ti0Mn.Columns.Clear();

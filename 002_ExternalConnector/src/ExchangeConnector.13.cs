@@ -347,6 +347,7 @@ namespace ExternalConnector
                 FolderColumnMapping folderColMap = new FolderColumnMapping(multiFolderColumnItems, multiListColumnItems);
                 folderColMap.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent;
                 folderColMap.ShowDialog();
+                if (folderColMap.DialogResult == DialogResult.OK) { multiListMapping = folderColMap.ColumnMappings; }
             }
             catch (Exception ex)
             {

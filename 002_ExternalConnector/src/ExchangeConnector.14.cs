@@ -13,27 +13,19 @@ using System.Security.Cryptography.X509Certificates;
 using System.Security;
 using System.Security.Cryptography;
 using Microsoft.SharePoint;
-using Microsoft.SharePoint.Taxonomy;
 using Microsoft.SharePoint.Client.Taxonomy;
 using Microsoft.SharePoint.Client;
-using Pelvera.Web.External.DynamicDataConnector;
 using System.IO.Compression;
-using Pelvera.Web.External.DynamicDataConnector1;
 using System.Security.Principal;
-using Pelvera.Web.External.DynamicDataConnector2;
 using System.Web;
 using System.Xml.Linq;
 using System.Threading.Tasks;
 using System.Web.Script.Serialization;
 using System.Security.Policy;
-using Microsoft.Win32.TaskScheduler;
 using System.Net.Http;
 using System.Net.Http.Headers;
 using System.Management.Automation;
 using System.Management.Automation.Runspaces;
-using Pelvera.Web.DataConnector.Utilities;
-using System.Text.Json;
-using Microsoft.SharePoint.Client.Published.Internal;
 
 namespace ExternalConnector
 {

@@ -84,7 +84,7 @@ namespace ExternalConnector
                 aqn.Items.AddRange(profiles);
                 awj.Items.AddRange(profiles);
                 arm.SelectedIndex = 0;
-                string connConfigFile = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Orvanta", "ExternalDataConnector", "2x", "Config");
+                string connConfigFile = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
                 if (!Directory.Exists(connConfigFile))
                 {
                     Directory.CreateDirectory(connConfigFile);
@@ -123,13 +123,12 @@ namespace ExternalConnector
                 Pelvera.Windows.Application.Logging.Log.eWkNW().ProductVersion = Product.Version;
                 Pelvera.Windows.Application.Logging.Log.eWkNW().ErrorLogPath = logFolder + "\\ErrorLog";
                 Pelvera.Windows.Application.Logging.Log.eWkNW().WriteToLog("App Start", "", "");
-                string appDataPath = string.Format("{0}\\{1}\\{2}\\{3}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Orvanta", "ExternalDataConnector", "2x");
-                Pelvera.Set.ProductBase productBase = new Pelvera.Set.ProductBase();
-                productBase.AppDataPath = appDataPath;
-                productBase.CompleteProductName = Product.FullName;
-                productBase.HivePathRelative = "External Data Connector";
-                productBase.ProductVersion = Product.Version;
-                int evalResult = (int)productBase.EvalCheck("EDC", Product.Version, 1);
+                string appDataPath = string.Format("{0}\\{1}\\{2}\\{3}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x");
+                Licensing.LicenseManager productBase = new Licensing.LicenseManager();
+                productBase.SetLicensePath(appDataPath);
+                productBase.ProductTitle = Product.FullName;
+                productBase.ProductVersionKey = Product.Version;
+                int evalResult = (int)productBase.Evaluate("EDC", Product.Version, 1);
                 Product.EvalType = (Product.EvalTypeEnum)evalResult;
                 treatExchangeServer(exchgConnType);
                 if (Product.EvalType != Product.EvalTypeEnum.Expired)
@@ -179,7 +178,7 @@ namespace ExternalConnector
                 else
                 {
                     System.Windows.Forms.MessageBox.Show("You have reached Day 30 in this 30-day evaluation version. Please purchase and register the product for further use", "External Data Connector license expired", MessageBoxButtons.OK, MessageBoxIcon.Error);
-                    this.Close();
+                    this.Load += (closeSender, closeArgs) => this.Close();
                 }
                 if (JbBUqZ.SelectedIndex == JbBUqZ.TabCount - 1)
                 {
@@ -327,7 +326,7 @@ namespace ExternalConnector
                 }
                 if (awy.Checked)
                 {
-                    Service = new ExchangeService(ExchangeVersion(exchangeVersion));
+                    Service = new ExchangeService(GetExchangeVersion(exchangeVersion));
                 }
                 else { Service = new ExchangeService(); }
 

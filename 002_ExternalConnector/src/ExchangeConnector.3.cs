@@ -32,7 +32,7 @@ namespace ExternalConnector
                 
                 if (!File.Exists(connectionSettingsFile))
                 {
-                    oldTaskPath = $@"{Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments)}\{"ExternalDataConnector2x"}\{"RunnowTasks"}";
+                    oldTaskPath = $@"{Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments)}\{"ExternalDataConnector2x"}\{taskFolderName}";
                     templateFilterSaveFolder = $@"{Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments)}\{"ExternalDataConnector2x"}\{"FilterTemplates"}";
                 
                 }
@@ -44,7 +44,7 @@ namespace ExternalConnector
                     {
                         try
                         {
-                            oldTaskPath = $@"{connectionSetting.Element("Location").Value}\{"RunnowTasks"}";
+                            oldTaskPath = $@"{connectionSetting.Element("Location").Value}\{taskFolderName}";
                             templateFilterSaveFolder = $@"{connectionSetting.Element("Location").Value}\{"FilterTemplates"}";
                         }
                         catch (Exception ex)
@@ -816,8 +816,11 @@ namespace ExternalConnector
 
                 Logger.getInstance().WriteToLog("ExchangeConnector", "TempTaskCreation()", "Task " + myTask + " is scheduled");
 
+                if (taskFolderName != "RunnowTasks") { RegisterScheduledTask(myTask); return; }
+#if TEMPTASKRUNNER // set once TempTaskRunner is in the build (its own branch)
                 TempTaskRunner tp = new TempTaskRunner(txtConnectionName.Text.Trim());
                 tp.Show();
+#endif
                 this.Close();
             }
             catch (Exception ex)

@@ -20,7 +20,6 @@ using System.ServiceModel.Security;
 using System.ServiceModel;
 using System.Management.Automation;
 using System.Management.Automation.Runspaces;
-using FennodexLicensing;
 using AdvancedDataGridView;
 using Pelvera.Windows.Management;
 using ExchangeMailExtractor;

@@ -11,18 +11,15 @@ namespace ExternalConnector
     using Microsoft.Exchange.WebServices.Data;
     using System.Data.SqlClient;
     using Pelvera.Windows.Management;
-    using Pelvera.Web.Services;
     using System.ServiceModel;
     using Pelvera.Windows.Application;
     using System.Globalization;
     using System.Resources;
     using System.Text.RegularExpressions;
-    using Pelvera.SharePointDECL;
     using System.Net.NetworkInformation;
     using System.Net.Sockets;
     using Microsoft.SharePoint.Client;
     using Microsoft.SharePoint.Client.Taxonomy;
-    using Pelvera.Api;
     using System.Management.Automation;
     using ExchangeMailExtractor;
     using Folder = Microsoft.Exchange.WebServices.Data.Folder;
@@ -418,7 +415,7 @@ namespace ExternalConnector
                         c.Add(f);
                         if (f.FindFolders(viewsource).TotalCount > 0)
                         {
-                            GetFilterSubFolders_Iterative(f, c);
+                            GetFilterSubFolders_Iterative(f, c, findfilter);
                         }
                     }
                     catch (Exception ex)

@@ -14,13 +14,10 @@ using System.Net;
 using System.Xml.Linq;
 using Microsoft.Win32;
 using System.Security;
-using Microsoft.SharePoint.Client.Utilities;
 using System.ServiceModel;
 using System.ServiceModel.Channels;
 using System.ServiceModel.Security;
 using System.Linq.Expressions;
-using OnboardingConnectorService.OdbcService;
-using Pelvera.Office.AccessServices;
 using Microsoft.Exchange.WebServices.Data;
 using System.Net.Security;
 

@@ -10,7 +10,6 @@ using System.Xml.Linq;
 using Microsoft.SharePoint.Client;
 using System.Data;
 using Microsoft.VisualBasic;
-using Pelvera.ReportServices;
 using Pelvera.Windows.Management;
 using Pelvera.Windows.Application;
 
@@ -446,7 +445,7 @@ namespace ExternalConnector
                 xmlDT.Columns.Add("ScheduleType");
                 DataRow newRow = xmlDT.NewRow();
                 newRow["TaskName"] = newSchedule.ScheduleTaskName;
-                newRow["EnableDefaultScheduleParameter"] = newSchedule.__n2665371e43aba2c1ba706901();
+                newRow["EnableDefaultScheduleParameter"] = ScheduleTaskSettings.EnableDefaultScheduleParameter;
                 newRow["ScheduleTaskDescription"] = newSchedule.ScheduleTaskDescription;
                 newRow["StopTaskIfStillRunning"] = newSchedule.StopTaskIfStillRunning;
                 newRow["RepeatedDuration"] = newSchedule.RepeatedDuration;
@@ -489,9 +488,9 @@ namespace ExternalConnector
             {
                 string selectedDays = null;
 
-                ScheduleTaskSettings.__n02c417124d8d019ed1042cf5(Application.StartupPath + "\\EDCTaskRunner.exe");
+                ScheduleTaskSettings.SetScheduleTaskSettings(Application.StartupPath + "\\EDCTaskRunner.exe");
 
-                ScheduleTaskSettings.__n634351abc6ec27ef4ef82465("EDCSCHEDULEMGR.JobScheduler", "EDCScheduleMgrLIB_1286");
+                ScheduleTaskSettings.SetScheduleTaskSettings("EDCSCHEDULEMGR.JobScheduler", "EDCScheduleMgrLIB_1286");
 
 
 
@@ -542,13 +541,13 @@ namespace ExternalConnector
                         newSchedule.StartTime = this.T0rKR.Value.ToString("HH:mm");
                         break;
                     case "At System startup":
-                        newSchedule.ScheduleRunType = ScheduleTaskRunType.OnSystemBoot;
+                        newSchedule.ScheduleRunType = ScheduleTaskRunType.AtSystemStartup;
                         break;
                     case "At Logon":
-                        newSchedule.ScheduleRunType = ScheduleTaskRunType.OnLogon;
+                        newSchedule.ScheduleRunType = ScheduleTaskRunType.AtLogon;
                         break;
                     case "When idle":
-                        newSchedule.ScheduleRunType = ScheduleTaskRunType.OnIdle;
+                        newSchedule.ScheduleRunType = ScheduleTaskRunType.WhenIdle;
                         newSchedule.IdleInterval = int.Parse(Bki0lZ.Value.ToString());
                         break;
                     default:
@@ -571,7 +570,7 @@ namespace ExternalConnector
                 }
                 if (isEditMode)
                 {
-                    ScheduleTaskSettings.ayan2(newSchedule.ScheduleTaskName);
+                    ScheduleTaskSettings.DeleteScheduleTask(newSchedule.ScheduleTaskName);
                 }
                 newSchedule.SaveScheduleSettings();
             }

@@ -11,7 +11,6 @@ using Microsoft.Exchange.WebServices.Data;
 using System.Linq;
 using AdvancedDataGridView;
 using System.Net;
-using AutoCompleteTextBox;
 
 #endregion Namespaces
 

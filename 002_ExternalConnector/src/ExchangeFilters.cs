@@ -4,7 +4,7 @@ using System.Data;
 using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
-using ExchangeConnector;
+using SelectedUsers = ExternalConnector.RecipientPicker.SelectedUsers;
 
 namespace ExternalConnector
 {

@@ -111,6 +111,13 @@ namespace Microsoft.Exchange.WebServices.Data
             return new FindFoldersResults(all, view);
         }
 
+        /// <summary>The child folders the filter holds for (a filter without conditions holds for all).</summary>
+        public FindFoldersResults FindFolders(SearchFilter searchFilter, FolderView view)
+        {
+            FindFoldersResults children = FindFolders(new FolderView(int.MaxValue) { Traversal = view.Traversal });
+            return new FindFoldersResults(children.Folders.Where(f => searchFilter == null || searchFilter.Matches(f)).ToList(), view);
+        }
+
         public FindItemsResults<Item> FindItems(ItemView view) { return FindItems(null, view); }
 
         public FindItemsResults<Item> FindItems(SearchFilter searchFilter, ItemView view)

@@ -65,6 +65,12 @@ namespace Microsoft.Exchange.WebServices.Data
     {
         internal abstract bool Matches(Item item);
 
+        /// <summary>No property definition of the stand-in reads a folder: only conditions on items are known.</summary>
+        internal virtual bool Matches(Folder folder)
+        {
+            throw new Exception("The property used in the search filter is not valid for a folder search.");
+        }
+
         /// <summary>Compares an item's value with the filter's, in the value's own type.</summary>
         static int Compare(object actual, object value)
         {
@@ -157,6 +163,11 @@ namespace Microsoft.Exchange.WebServices.Data
             internal override bool Matches(Item item)
             {
                 return logicalOperator == LogicalOperator.And ? filters.All(f => f.Matches(item)) : filters.Count == 0 || filters.Any(f => f.Matches(item));
+            }
+
+            internal override bool Matches(Folder folder)
+            {
+                return logicalOperator == LogicalOperator.And ? filters.All(f => f.Matches(folder)) : filters.Count == 0 || filters.Any(f => f.Matches(folder));
             }
         }
     }

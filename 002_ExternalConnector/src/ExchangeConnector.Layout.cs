@@ -1,0 +1,505 @@
+/*
+ * Layout of the Exchange to SharePoint wizard (it had none): a banner, twelve tab pages without
+ * headers and the Back/Next/Finish/Cancel buttons. Each control is declared once under the name
+ * most of the code uses; the other pieces' names for the same control are the alias properties at
+ * the end. Tabs: 0 credentials, 1 recipients, 2 folders, 3 item attributes, 4 item search, 5 mail
+ * item settings, 6 SharePoint site, 7 list, 8 folder in the list, 9 folders to lists, 10 column
+ * mapping, 11 connection name and start.
+ */
+using System;
+using System.ComponentModel;
+using System.Drawing;
+using System.Windows.Forms;
+using AdvancedDataGridView;
+
+namespace ExternalConnector
+{
+    public partial class ExchangeConnector
+    {
+        #region Controls
+        private Label aqe, aqd, aqp, aqj, MKsMZ, H6gwsZ, H65UrZ, lblDestUserSummary;
+        private WizardTabControl JbBUqZ;
+        private Button auo, AbDta, kGm06, btnCancel, axb, aym;
+        private RadioButton awy, awx, rdbAllMailboxes, rdbSelectedRecipients, SMQS3, NKbSK, G0r0h, xsd1K, rdbGetAllWithoutFilter, TYRoJZ, rdItm_Or;
+        private RadioButton rdbData, rdbAttachments, rdbDataAndAttachments, rdSingleMappingForFolderOption, rdDifferentMappingForFolderOption;
+        private RadioButton avh, avi, kcrOwZ, rdbExistingList, rdbNewList, aug, auh, rdbColumnsHavingDifferentNames, NkoNRZ, aqr, ard, are;
+        private TextBox aqo, aqk, ChildDomainController, txtDomainPwd, txtTemplateName, tltru, atx, Txt_thDstName, arq, txtDescription;
+        private ComboBox aqi, aqn, awj, auv, axc, atu, iQYILZ, Cmb_LName, auc, avo, avq, gRKPA, V1If3, arm, arf, arh;
+        private GroupBox w4cWMZ, aqs;
+        private ListView lvRecipient;
+        private Panel axj, ZLmbg, w542PZ, axi, pnlDestinationOptions, aRtfPZ, ari, aqx, arc, aqv, AiZokZ;
+        private CheckBox B9Tv8Z, avc, HLPls, avb, ava, enUpqZ, avd, auz, auy, ROIMa, XtVWH, ave, aux, axw, axm, chkSaveTemplate, chkDestinationList;
+        private CheckBox arb, ArHZx, aqz, yXepuZ, ara, vWG0nZ, UlUCKZ;
+        private TreeView oq8ueZ, L0pht, skz1lZ;
+        private ProgressBar avz;
+        private BackgroundWorker atq;
+        private ListBox axp;
+        private DataGridView Nemgf, axg, gnfz9, ZKyqZZ;
+        private ImageList auq;
+        private TreeGridView tcptO;
+        private OneClickDataGrid ti0Mn;
+        private NumericUpDown arj, aqy, arg, Bki0lZ;
+        private DateTimePicker T0rKR, flb9MZ;
+        #endregion
+
+        private void InitializeComponent()
+        {
+            components = new Container();
+            errorProvider1 = new ErrorProvider(components) { ContainerControl = this };
+            auq = new ImageList(components);
+            auq.Images.Add(new Bitmap(16, 16));
+            auq.Images.Add(new Bitmap(16, 16));
+            SuspendLayout();
+
+            Panel banner = new Panel { Dock = DockStyle.Top, Height = 56, BackColor = Color.White };
+            aqe = Put(banner, new Label { Font = new Font(Font, FontStyle.Bold), AutoSize = true }, 12, 8, 0, "");
+            aqd = Put(banner, new Label { AutoSize = false, Height = 28 }, 12, 26, 740, "");
+            Panel buttons = new Panel { Dock = DockStyle.Bottom, Height = 44 };
+            AbDta = Put(buttons, new Button(), 428, 10, 75, "< &Back");
+            auo = Put(buttons, new Button(), 509, 10, 75, "&Next >");
+            kGm06 = Put(buttons, new Button(), 590, 10, 75, "&Finish");
+            btnCancel = Put(buttons, new Button(), 671, 10, 75, "&Cancel");
+            JbBUqZ = new WizardTabControl { Dock = DockStyle.Fill };
+            TabPage[] tabs = new TabPage[12];
+            string[] tabNames = { "Credentials", "Recipients", "Folders", "Attributes", "Item search", "Mail items", "Site", "List", "Folder in list", "Folders to lists", "Column mapping", "Connection" };
+            for (int i = 0; i < tabs.Length; i++)
+            {
+                tabs[i] = new TabPage(tabNames[i]) { Padding = new Padding(8) };
+                JbBUqZ.TabPages.Add(tabs[i]);
+            }
+
+            // 0 credentials
+            awy = Put(tabs[0], new RadioButton { Checked = true }, 12, 10, 0, "Exchange Server (on-premises)");
+            awx = Put(tabs[0], new RadioButton(), 260, 10, 0, "Exchange Online (Office 365)");
+            aqp = Put(tabs[0], new Label { AutoSize = true }, 12, 44, 0, "Exchange server:");
+            aqo = Put(tabs[0], new TextBox(), 160, 41, 300, "");
+            aqj = Put(tabs[0], new Label { AutoSize = true }, 12, 72, 0, "Exchange version:");
+            aqi = Put(tabs[0], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 160, 69, 200, null);
+            aqi.Items.AddRange(new object[] { "Exchange 2007", "Exchange 2010", "Exchange 2013" });
+            Put(tabs[0], new Label { AutoSize = true }, 12, 100, 0, "User name:");
+            aqn = Put(tabs[0], new ComboBox(), 160, 97, 300, null);
+            Button btnUserProfile = Put(tabs[0], new Button(), 470, 96, 90, "Profiles...");
+            MKsMZ = Put(tabs[0], new Label { AutoSize = true, ForeColor = Color.Gray }, 160, 121, 0, "(contoso\\johndoe)");
+            Put(tabs[0], new Label { AutoSize = true }, 12, 144, 0, "Password:");
+            aqk = Put(tabs[0], new TextBox { UseSystemPasswordChar = true }, 160, 141, 300, "");
+            w4cWMZ = Put(tabs[0], new GroupBox { Height = 120 }, 12, 176, 700, "Active Directory (recipient mailboxes)");
+            Put(w4cWMZ, new Label { AutoSize = true }, 12, 24, 0, "Domain controller:");
+            ChildDomainController = Put(w4cWMZ, new TextBox(), 148, 21, 288, "");
+            Put(w4cWMZ, new Label { AutoSize = true }, 12, 52, 0, "User name:");
+            awj = Put(w4cWMZ, new ComboBox(), 148, 49, 288, null);
+            Button btnDirProfile = Put(w4cWMZ, new Button(), 446, 48, 90, "Profiles...");
+            Put(w4cWMZ, new Label { AutoSize = true }, 12, 80, 0, "Password:");
+            txtDomainPwd = Put(w4cWMZ, new TextBox { UseSystemPasswordChar = true }, 148, 77, 288, "");
+
+            // 1 recipients
+            rdbAllMailboxes = Put(tabs[1], new RadioButton(), 12, 10, 0, "All mailboxes");
+            rdbSelectedRecipients = Put(tabs[1], new RadioButton { Checked = true }, 160, 10, 0, "Selected mailboxes");
+            lvRecipient = Put(tabs[1], new ListView { View = View.Details, FullRowSelect = true, HideSelection = false, Height = 300 }, 12, 40, 600, null);
+            lvRecipient.Columns.Add("Name", 250);
+            lvRecipient.Columns.Add("E-mail", 320);
+            Button btnRecAdd = Put(tabs[1], new Button(), 622, 40, 90, "&Add...");
+            Button btnRecRemove = Put(tabs[1], new Button(), 622, 70, 90, "&Remove");
+
+            // 2 folders
+            SMQS3 = Put(tabs[2], new RadioButton { Checked = true }, 12, 10, 0, "Select folders by folder type");
+            NKbSK = Put(tabs[2], new RadioButton(), 300, 10, 0, "Select specific folders");
+            auv = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList };
+            auv.Items.AddRange(new object[] { "Folder types", "Available folders" });
+            auv.SelectedIndex = 0;
+            axm = new CheckBox { Checked = true };
+            axp = new ListBox();
+            axj = Put(tabs[2], new Panel { Height = 60 }, 12, 36, 250, null);
+            B9Tv8Z = Put(axj, new CheckBox { Tag = "publicfolders" }, 0, 4, 0, "Public folders");
+            avc = Put(axj, new CheckBox { Tag = "publicfoldersrecursive" }, 0, 28, 0, "Include subfolders");
+            ZLmbg = Put(tabs[2], new Panel { Height = 290 }, 12, 36, 250, null);
+            HLPls = Put(ZLmbg, new CheckBox { Tag = "messagefolders" }, 0, 4, 0, "All message folders");
+            avb = Put(ZLmbg, new CheckBox { Tag = "messagefoldersrecursive" }, 0, 28, 0, "Include subfolders");
+            CheckBox[] types = {
+                ava = new CheckBox { Tag = "inbox", Text = "Inbox" }, enUpqZ = new CheckBox { Tag = "drafts", Text = "Drafts" },
+                avd = new CheckBox { Tag = "sentitems", Text = "Sent Items" }, auz = new CheckBox { Tag = "deleteditems", Text = "Deleted Items" },
+                auy = new CheckBox { Tag = "contacts", Text = "Contacts" }, ROIMa = new CheckBox { Tag = "tasks", Text = "Tasks" },
+                XtVWH = new CheckBox { Tag = "calendar", Text = "Calendar" }, ave = new CheckBox { Tag = "journal", Text = "Journal" },
+                aux = new CheckBox { Tag = "custom", Text = "Custom folders" }, axw = new CheckBox { Tag = "others", Text = "Other folders" } };
+            for (int i = 0; i < types.Length; i++)
+            {
+                Put(ZLmbg, types[i], 20, 56 + i * 23, 0, null);
+            }
+            w542PZ = Put(tabs[2], new Panel { Height = 320 }, 280, 36, 440, null);
+            oq8ueZ = Put(w542PZ, new TreeView { CheckBoxes = true, Height = 270 }, 0, 0, 440, null);
+            avz = Put(w542PZ, new ProgressBar { Style = ProgressBarStyle.Marquee, Height = 14, Visible = false }, 0, 276, 150, null);
+            H6gwsZ = Put(w542PZ, new Label { AutoSize = false }, 156, 274, 200, "");
+            Button btnDirCncl = Put(w542PZ, new Button(), 364, 270, 75, "Stop");
+            atq = new BackgroundWorker { WorkerSupportsCancellation = true };
+
+            // 3 item attributes
+            Put(tabs[3], new Label { AutoSize = true }, 12, 10, 0, "Item properties to fetch, by folder:");
+            L0pht = Put(tabs[3], new TreeView { CheckBoxes = true, Height = 320 }, 12, 32, 700, null);
+
+            // 4 item search
+            rdbGetAllWithoutFilter = Put(tabs[4], new RadioButton(), 12, 8, 0, "All items (no search)");
+            G0r0h = Put(tabs[4], new RadioButton { Checked = true }, 200, 8, 0, "Specify search criteria");
+            xsd1K = Put(tabs[4], new RadioButton(), 400, 8, 0, "Load a saved search:");
+            axc = Put(tabs[4], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Enabled = false }, 540, 6, 110, null);
+            axb = Put(tabs[4], new Button { Enabled = false }, 656, 5, 60, "Edit...");
+            Button btndaterange = Put(tabs[4], new Button(), 12, 34, 110, "Date range...");
+            Button btncontentfilter = Put(tabs[4], new Button(), 128, 34, 110, "Subject / body...");
+            Button btnrecipientfilter = Put(tabs[4], new Button(), 244, 34, 110, "Recipients...");
+            Button btnMessageheaderfilter = Put(tabs[4], new Button(), 360, 34, 110, "Other...");
+            Panel logical = Put(tabs[4], new Panel { Height = 24 }, 480, 34, 236, null);
+            TYRoJZ = Put(logical, new RadioButton { Checked = true }, 0, 3, 0, "Match all (AND)");
+            rdItm_Or = Put(logical, new RadioButton(), 120, 3, 0, "Any (OR)");
+            Nemgf = ConditionGrid(tabs[4], 12, 64);
+            axg = ConditionGrid(tabs[4], 370, 64);
+            gnfz9 = ConditionGrid(tabs[4], 12, 190);
+            ZKyqZZ = ConditionGrid(tabs[4], 370, 190);
+            axi = Put(tabs[4], new Panel { Height = 28 }, 12, 318, 700, null);
+            chkSaveTemplate = Put(axi, new CheckBox(), 0, 4, 0, "Save the criteria as:");
+            txtTemplateName = Put(axi, new TextBox(), 150, 2, 200, "");
+            Button btnSave = Put(axi, new Button(), 360, 1, 100, "Save as...");
+
+            // 5 mail item settings
+            rdbData = Put(tabs[5], new RadioButton { Checked = true }, 12, 10, 0, "Item data only");
+            rdbAttachments = Put(tabs[5], new RadioButton(), 12, 34, 0, "Attachments only");
+            rdbDataAndAttachments = Put(tabs[5], new RadioButton(), 12, 58, 0, "Item data and attachments");
+            pnlDestinationOptions = Put(tabs[5], new Panel { Height = 60 }, 12, 96, 600, null);
+            rdSingleMappingForFolderOption = Put(pnlDestinationOptions, new RadioButton { Checked = true }, 0, 4, 0, "Add the items of all folders to one list");
+            rdDifferentMappingForFolderOption = Put(pnlDestinationOptions, new RadioButton(), 0, 28, 0, "Map folders to different lists");
+
+            // 6 site
+            Put(tabs[6], new Label { AutoSize = true }, 12, 12, 0, "Site URL:");
+            tltru = Put(tabs[6], new TextBox(), 160, 9, 500, "");
+            Put(tabs[6], new Label { AutoSize = true }, 12, 40, 0, "Authentication:");
+            atu = Put(tabs[6], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 160, 37, 300, null);
+            atu.Items.AddRange(new object[] { "Windows authentication", "Forms authentication", "SharePoint Online", "Federated (claims) authentication" });
+            Put(tabs[6], new Label { AutoSize = true }, 12, 68, 0, "User name:");
+            iQYILZ = Put(tabs[6], new ComboBox(), 160, 65, 300, null);
+            Put(tabs[6], new Label { AutoSize = true }, 12, 96, 0, "Password:");
+            atx = Put(tabs[6], new TextBox { UseSystemPasswordChar = true }, 160, 93, 300, "");
+            Put(tabs[6], new Label { AutoSize = true }, 12, 128, 0, "Show:");
+            avh = Put(tabs[6], new RadioButton { Checked = true }, 160, 126, 0, "Lists and libraries");
+            avi = Put(tabs[6], new RadioButton(), 320, 126, 0, "Lists");
+            kcrOwZ = Put(tabs[6], new RadioButton(), 420, 126, 0, "Document libraries");
+
+            // 7 list
+            rdbExistingList = Put(tabs[7], new RadioButton { Checked = true }, 12, 12, 0, "Existing list:");
+            Cmb_LName = Put(tabs[7], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 160, 10, 300, null);
+            rdbNewList = Put(tabs[7], new RadioButton(), 12, 42, 0, "New list:");
+            Txt_thDstName = Put(tabs[7], new TextBox(), 160, 40, 300, "");
+            Put(tabs[7], new Label { AutoSize = true }, 30, 70, 0, "Template:");
+            auc = Put(tabs[7], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 160, 67, 200, null);
+            auc.Items.AddRange(new object[] { "GenericList", "Announcements", "Contacts", "Tasks", "DocumentLibrary" });
+            Panel target = Put(tabs[7], new Panel { Height = 52 }, 12, 106, 400, null);
+            aug = Put(target, new RadioButton { Checked = true }, 0, 4, 0, "Add the items to the list's root folder");
+            auh = Put(target, new RadioButton(), 0, 28, 0, "Add the items to a folder of the list");
+            chkDestinationList = new CheckBox { Checked = true };
+
+            // 8 folder in the list
+            Put(tabs[8], new Label { AutoSize = true }, 12, 10, 0, "Folder to add the items to:");
+            skz1lZ = Put(tabs[8], new TreeView { HideSelection = false, Height = 300 }, 12, 32, 600, null);
+            aym = Put(tabs[8], new Button(), 622, 32, 90, "&Refresh");
+
+            // 9 folders to lists
+            Put(tabs[9], new Label { AutoSize = true }, 12, 12, 0, "Folder:");
+            avq = Put(tabs[9], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 70, 9, 230, null);
+            Put(tabs[9], new Label { AutoSize = true }, 312, 12, 0, "List:");
+            avo = Put(tabs[9], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 350, 9, 230, null);
+            Button btnAddMultiMapping = Put(tabs[9], new Button(), 590, 8, 120, "Map columns...");
+            tcptO = Put(tabs[9], new TreeGridView { Height = 250, AllowUserToResizeRows = false }, 12, 40, 600, null);
+            tcptO.Columns.Add(new TreeGridColumn { HeaderText = "Folder / item property", Width = 250 });
+            tcptO.Columns.Add(new DataGridViewTextBoxColumn { HeaderText = "List / list column", Width = 220 });
+            tcptO.Columns.Add(new DataGridViewCheckBoxColumn { HeaderText = "Reference", ReadOnly = true, AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill });
+            Button btnRemoveMultiMapping = Put(tabs[9], new Button(), 622, 40, 90, "&Remove");
+            Put(tabs[9], new Label { AutoSize = true }, 12, 304, 0, "If the item exists:");
+            gRKPA = Put(tabs[9], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 160, 301, 300, null);
+
+            // 10 column mapping
+            ti0Mn = Put(tabs[10], new OneClickDataGrid { Height = 280, RowHeadersVisible = false }, 12, 10, 700, null);
+            Put(tabs[10], new Label { AutoSize = true }, 12, 304, 0, "If the item exists:");
+            V1If3 = Put(tabs[10], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 160, 301, 300, null);
+            rdbColumnsHavingDifferentNames = new RadioButton();
+            foreach (ComboBox overwrite in new[] { gRKPA, V1If3 })
+            {
+                overwrite.Items.AddRange(new object[] { "Skip the list item if already exists", "Overwrite the existing list item", "Update the existing list item", "Add as new list item" });
+            }
+
+            // 11 connection name and start
+            Put(tabs[11], new Label { AutoSize = true }, 12, 12, 0, "Connection name:");
+            arq = Put(tabs[11], new TextBox(), 160, 9, 300, "");
+            Put(tabs[11], new Label { AutoSize = true }, 12, 40, 0, "Description:");
+            txtDescription = Put(tabs[11], new TextBox(), 160, 37, 500, "");
+            NkoNRZ = Put(tabs[11], new RadioButton { Checked = true }, 12, 70, 0, "Run now");
+            aqr = Put(tabs[11], new RadioButton(), 160, 70, 0, "Schedule");
+            lblDestUserSummary = Put(tabs[11], new Label { AutoSize = true }, 300, 72, 0, "");
+            aqs = Put(tabs[11], new GroupBox { Height = 230, Enabled = false }, 12, 96, 700, "Schedule");
+            Put(aqs, new Label { AutoSize = true }, 12, 24, 0, "Run:");
+            arm = Put(aqs, new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 80, 21, 160, null);
+            arm.Items.AddRange(new object[] { "Daily", "Weekly", "Monthly", "Once", "At System startup", "At Logon", "When idle" });
+            Put(aqs, new Label { AutoSize = true }, 260, 24, 0, "Start time:");
+            T0rKR = Put(aqs, new DateTimePicker { Format = DateTimePickerFormat.Time, ShowUpDown = true }, 340, 21, 100, null);
+            aRtfPZ = Put(aqs, new Panel { Height = 170 }, 12, 52, 676, null);
+            ari = Put(aRtfPZ, new Panel(), 0, 0, 0, null);
+            Put(ari, new Label { AutoSize = true }, 0, 8, 0, "Every");
+            Put(ari, new Label { AutoSize = true }, 96, 8, 0, "day(s)");
+            arj = Put(ari, new NumericUpDown { Minimum = 1, Maximum = 9999, Value = 1 }, 40, 5, 50, null);
+            aqx = Put(aRtfPZ, new Panel { Visible = false }, 0, 0, 0, null);
+            Put(aqx, new Label { AutoSize = true }, 0, 8, 0, "Every");
+            Put(aqx, new Label { AutoSize = true }, 96, 8, 0, "week(s) on:");
+            aqy = Put(aqx, new NumericUpDown { Minimum = 1, Maximum = 9999, Value = 1 }, 40, 5, 50, null);
+            CheckBox[] days = {
+                arb = new CheckBox { Text = "Monday" }, ArHZx = new CheckBox { Text = "Tuesday" }, aqz = new CheckBox { Text = "Wednesday" },
+                yXepuZ = new CheckBox { Text = "Thursday" }, ara = new CheckBox { Text = "Friday" }, vWG0nZ = new CheckBox { Text = "Saturday" }, UlUCKZ = new CheckBox { Text = "Sunday" } };
+            for (int i = 0; i < days.Length; i++)
+            {
+                Put(aqx, days[i], (i % 4) * 120, 36 + (i / 4) * 24, 0, null);
+            }
+            arc = Put(aRtfPZ, new Panel { Visible = false }, 0, 0, 0, null);
+            ard = Put(arc, new RadioButton { Checked = true }, 0, 6, 0, "Day");
+            arg = Put(arc, new NumericUpDown { Minimum = 1, Maximum = 31, Value = 1 }, 80, 5, 50, null);
+            are = Put(arc, new RadioButton(), 0, 34, 0, "The");
+            arf = Put(arc, new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Enabled = false }, 80, 33, 100, null);
+            arf.Items.AddRange(new object[] { "First", "Second", "Third", "Fourth", "Last" });
+            arf.SelectedIndex = 0;
+            arh = Put(arc, new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Enabled = false }, 190, 33, 110, null);
+            arh.Items.AddRange(new object[] { "Sunday", "Monday", "Tuesday", "Wednesday", "Thursday", "Friday", "Saturday" });
+            arh.SelectedIndex = 1;
+            H65UrZ = Put(arc, new Label { AutoSize = true, Enabled = false }, 310, 36, 0, "of the month");
+            Button cmdMonths = Put(arc, new Button(), 0, 64, 130, "Select months...");
+            aqv = Put(aRtfPZ, new Panel { Visible = false }, 0, 0, 0, null);
+            Put(aqv, new Label { AutoSize = true }, 0, 8, 0, "On:");
+            flb9MZ = Put(aqv, new DateTimePicker { Format = DateTimePickerFormat.Short }, 40, 5, 110, null);
+            AiZokZ = Put(aRtfPZ, new Panel { Visible = false }, 0, 0, 0, null);
+            Put(AiZokZ, new Label { AutoSize = true }, 0, 8, 0, "When the computer is idle for");
+            Put(AiZokZ, new Label { AutoSize = true }, 236, 8, 0, "minutes");
+            Bki0lZ = Put(AiZokZ, new NumericUpDown { Minimum = 1, Maximum = 999, Value = 10 }, 180, 5, 50, null);
+
+            Controls.Add(JbBUqZ);
+            Controls.Add(buttons);
+            Controls.Add(banner);
+            ClientSize = new Size(760, 520);
+            FormBorderStyle = FormBorderStyle.FixedDialog;
+            MaximizeBox = false;
+            MinimizeBox = false;
+            StartPosition = FormStartPosition.CenterScreen;
+            Text = "Exchange to SharePoint";
+            AcceptButton = null;
+
+            // handlers
+            auo.Click += btnNext_Click;
+            AbDta.Click += btnBack_Click;
+            kGm06.Click += lnkFinish_Click;
+            btnCancel.Click += btnCancel_Click;
+            awy.CheckedChanged += rdbServer_CheckedChanged;
+            awx.CheckedChanged += rdbServer_CheckedChanged;
+            aqi.SelectedIndexChanged += drpExchangeVersion_SelectedIndexChanged;
+            aqn.SelectedIndexChanged += drpExUserName_SelectedIndexChanged;
+            btnUserProfile.Click += btnUserProfile_Click;
+            awj.SelectedIndexChanged += drpDirUserName_SelectedIndexChanged;
+            btnDirProfile.Click += btnDirProfile_Click;
+            btnRecAdd.Click += btnRecAdd_Click;
+            btnRecRemove.Click += btnRecRemove_Click;
+            SMQS3.CheckedChanged += FolderTypesOption_CheckedChanged;
+            NKbSK.CheckedChanged += CheckedFoldersOption_CheckedChanged;
+            NKbSK.Click += rdbSepcificFolders_Click;
+            HLPls.CheckedChanged += xGHAM;
+            ava.CheckedChanged += InboxChkbox_CheckdChanged;
+            enUpqZ.CheckedChanged += DraftsChkbox_CheckdChanged;
+            avd.CheckedChanged += SentItemsChkbox_CheckdChanged;
+            auz.CheckedChanged += DeletedItemsChkbox_CheckdChanged;
+            auy.CheckedChanged += ContactsChkbox_CheckdChanged;
+            ROIMa.CheckedChanged += TasksChkbox_CheckdChanged;
+            XtVWH.CheckedChanged += CalendarChkbox_CheckdChanged;
+            ave.CheckedChanged += JournalChkbox_CheckdChanged;
+            aux.CheckedChanged += CustomChkbox_CheckdChanged;
+            axw.CheckedChanged += chkAll_CheckedChanged;
+            oq8ueZ.AfterCheck += tvexchangestructure_aftercheck;
+            btnDirCncl.Click += btnDirCncl_Click;
+            atq.DoWork += backgroundWorker1_DoWork;
+            atq.RunWorkerCompleted += backgroundWorker1_Completed;
+            L0pht.AfterCheck += treeListAllTypes_AfterCheck;
+            rdbGetAllWithoutFilter.CheckedChanged += rdbGetAllWithoutFilter_CheckedChanged;
+            G0r0h.CheckedChanged += rdbGetAllWithoutFilter_CheckedChanged;
+            xsd1K.CheckedChanged += rdbGetAllWithoutFilter_CheckedChanged;
+            axc.SelectedIndexChanged += LoadItemConditions;
+            axb.Click += btnFilterTemplate_Click;
+            btndaterange.Click += btndaterange_Click;
+            btncontentfilter.Click += btncontentfilter_Click;
+            btnrecipientfilter.Click += btnrecipientfilter_Click;
+            btnMessageheaderfilter.Click += btnMessageheaderfilter_Click;
+            Nemgf.CellContentDoubleClick += dataGridView1_CellContentDoubleClick;
+            gnfz9.CellContentDoubleClick += dataGridView2_CellContentDoubleClick;
+            axg.CellContentDoubleClick += dataGridView3_CellContentDoubleClick;
+            ZKyqZZ.CellContentDoubleClick += dataGridView4_CellContentDoubleClick;
+            btnSave.Click += btnSave_Click;
+            atu.SelectedIndexChanged += (sender, e) => LoadSPlistsAuthentication(atu.SelectedIndex);
+            aug.CheckedChanged += rdbRootFolder_CheckedChanged;
+            auh.CheckedChanged += rdbSpecificFolders_Checked;
+            skz1lZ.BeforeExpand += treeSpecificFolders_BeforeExpand_1;
+            aym.Click += btnRefreshSpecificFolders_Click;
+            btnAddMultiMapping.Click += drpMultiList_SelectedIndexChanged1;
+            tcptO.CellContentClick += treeGridView1_CellContentClick;
+            btnRemoveMultiMapping.Click += btnRemoveMultiMapping_Click;
+            NkoNRZ.Click += DisableScheduleOptions;
+            aqr.Click += EnableScheduleOptions;
+            arm.SelectedIndexChanged += drpScheduleType_SelectedIndexChanged;
+            arj.KeyPress += DailyInterval_KeyPress;
+            aqy.KeyPress += WeeklyInterval_KeyPress;
+            ard.CheckedChanged += MonthlyDayOption_CheckedChanged;
+            are.CheckedChanged += MonthlyWeekdayOption_CheckedChanged;
+            arg.KeyPress += MonthlyDay_KeyPress;
+            cmdMonths.Click += cmdMonths_Click;
+            Bki0lZ.KeyPress += IdleMinutes_KeyPress;
+            ResumeLayout(false);
+        }
+
+        private static T Put<T>(Control parent, T control, int x, int y, int width, string text) where T : Control
+        {
+            control.Location = new Point(x, y);
+            if (width > 0) control.Width = width;
+            if (text != null) control.Text = text;
+            if (control is CheckBox || control is RadioButton) control.AutoSize = true;
+            parent.Controls.Add(control);
+            return control;
+        }
+
+        /// <summary>One of the four item condition grids: property, condition, value, exclude and a remove image (double-click).</summary>
+        private static DataGridView ConditionGrid(Control parent, int x, int y)
+        {
+            DataGridView grid = Put(parent, new DataGridView { Height = 120, AllowUserToAddRows = false, RowHeadersVisible = false, SelectionMode = DataGridViewSelectionMode.FullRowSelect }, x, y, 350, null);
+            grid.Columns.Add(new DataGridViewTextBoxColumn { HeaderText = "Property", Width = 80, ReadOnly = true });
+            grid.Columns.Add(new DataGridViewTextBoxColumn { HeaderText = "Condition", Width = 80, ReadOnly = true });
+            grid.Columns.Add(new DataGridViewTextBoxColumn { HeaderText = "Value", Width = 100, ReadOnly = true });
+            grid.Columns.Add(new DataGridViewCheckBoxColumn { HeaderText = "Exclude", Width = 50, ReadOnly = true });
+            grid.Columns.Add(new DataGridViewImageColumn { HeaderText = "", ToolTipText = "Double-click to remove", AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill });
+            return grid;
+        }
+
+        #region The other pieces' names for the controls above
+        private RadioButton rdoExchangeOnline { get { return awy; } }
+        private RadioButton rdbExchangeServer { get { return awy; } }
+        private RadioButton rbltOnPremExchange { get { return awy; } }
+        private RadioButton rbltExchangeOnline { get { return awx; } }
+        private TextBox ExchangeServername { get { return aqo; } }
+        private TextBox txtDataSource { get { return aqo; } }
+        private TextBox txtHostName { get { return aqo; } }
+        private TextBox txtExchangeLocation { get { return aqo; } }
+        private ComboBox cmbExchangeVersion { get { return aqi; } }
+        private ComboBox txtExchangeServer { get { return aqi; } }
+        private ComboBox txtDatabaseName { get { return aqi; } }
+        private ComboBox txtExUser { get { return aqn; } }
+        private ComboBox txtDbUserName { get { return aqn; } }
+        private ComboBox txtDBUserName { get { return aqn; } }
+        private TextBox txtExPwd { get { return aqk; } }
+        private TextBox cmbDbCredType { get { return aqk; } }
+        private TextBox txtCurntDBPassword { get { return aqk; } }
+        private TextBox txtDC { get { return ChildDomainController; } }
+        private TextBox txtAdName { get { return ChildDomainController; } }
+        private TextBox txtSqlDBUserName { get { return ChildDomainController; } }
+        private ComboBox drpDirUserName { get { return awj; } }
+        private ComboBox txtDomainUser { get { return awj; } }
+        private ComboBox txtAdUserName { get { return awj; } }
+        private ComboBox txtWndUserName { get { return awj; } }
+        private TextBox txtDirPassword { get { return txtDomainPwd; } }
+        private TextBox txtWndPassword { get { return txtDomainPwd; } }
+        private RadioButton rdAllMailBox { get { return rdbAllMailboxes; } }
+        private RadioButton rdoExRecipSelected { get { return rdbSelectedRecipients; } }
+        private RadioButton rdspecficUser { get { return rdbSelectedRecipients; } }
+        private ListView lstRecipientUsers { get { return lvRecipient; } }
+        private ListView dgRecipients { get { return lvRecipient; } }
+        private ListView lstViewRecipients { get { return lvRecipient; } }
+        private RadioButton rdoSelectedIndexes { get { return SMQS3; } }
+        private RadioButton rdbFolderTypes { get { return SMQS3; } }
+        private RadioButton rdFolderTypes { get { return SMQS3; } }
+        private RadioButton rdoTreeDisp { get { return NKbSK; } }
+        private RadioButton rdbAvailableFolders { get { return NKbSK; } }
+        private RadioButton rdAvailableFolders { get { return NKbSK; } }
+        private ComboBox drpDestination { get { return auv; } }
+        private ComboBox cmbContainerType { get { return auv; } }
+        private ComboBox drpSrcColumn { get { return auv; } }
+        private CheckBox chkAllItems { get { return HLPls; } }
+        private CheckBox chkInbox { get { return ava; } }
+        private CheckBox chkDrafts { get { return enUpqZ; } }
+        private CheckBox chkSentItems { get { return avd; } }
+        private CheckBox chkDeletedItems { get { return auz; } }
+        private CheckBox chkContacts { get { return auy; } }
+        private CheckBox chkTasks { get { return ROIMa; } }
+        private CheckBox chkCalendar { get { return XtVWH; } }
+        private CheckBox chkJournal { get { return ave; } }
+        private CheckBox chkNotes { get { return axw; } }
+        private CheckBox chkOutbox { get { return axw; } }
+        private CheckBox chkRSSFeed { get { return axw; } }
+        private CheckBox chkJunkEmail { get { return axw; } }
+        private CheckBox chkArchive { get { return axw; } }
+        private TreeView mailboxfoldersQtreeview { get { return oq8ueZ; } }
+        private TreeView tvExchangeStructure { get { return oq8ueZ; } }
+        private Control lblProgress { get { return avz; } }
+        private BackgroundWorker bwLoadData { get { return atq; } }
+        private TreeView tvwFolderAttributes { get { return L0pht; } }
+        private ComboBox cmbProfile { get { return axc; } }
+        private ComboBox cmbItemConditionTemplate { get { return axc; } }
+        private DataGridView dgvBasicConditions { get { return Nemgf; } }
+        private DataGridView dgvAdvancedConditions { get { return axg; } }
+        private DataGridView dgvCustomConditions { get { return gnfz9; } }
+        private DataGridView dgvAdditionalConditions { get { return ZKyqZZ; } }
+        private RadioButton rdItm_And { get { return TYRoJZ; } }
+        private RadioButton rdDataOnly { get { return rdbData; } }
+        private RadioButton rdAttachmentsOnly { get { return rdbAttachments; } }
+        private RadioButton rdDataAndAttachments { get { return rdbDataAndAttachments; } }
+        private RadioButton chkMultipleLists { get { return rdDifferentMappingForFolderOption; } }
+        private TextBox Txt_thSiteUrl { get { return tltru; } }
+        private TextBox txtDestinationUrl { get { return tltru; } }
+        private TextBox txtServerUrl { get { return tltru; } }
+        private TextBox txtDestURL { get { return tltru; } }
+        private ComboBox cmb_thAuthScheme { get { return atu; } }
+        private ComboBox cmbAuthenticationType { get { return atu; } }
+        private ComboBox cmdAuthType { get { return atu; } }
+        private ComboBox cmbSPAuthType { get { return atu; } }
+        private ComboBox cbDatabase { get { return atu; } }
+        private ComboBox Txt_thUsername { get { return iQYILZ; } }
+        private ComboBox txtDestUserName { get { return iQYILZ; } }
+        private ComboBox txtUserName { get { return iQYILZ; } }
+        private ComboBox cbSPUsername { get { return iQYILZ; } }
+        private TextBox CredTypeCmb { get { return atx; } }
+        private TextBox txtPassword { get { return atx; } }
+        private TextBox txtSPPassword { get { return atx; } }
+        private TextBox cmbDestCredType { get { return atx; } }
+        private RadioButton thCb_list { get { return avh; } }
+        private RadioButton ThrCb_doc { get { return avi; } }
+        private RadioButton rdoListSelMail { get { return kcrOwZ; } }
+        private RadioButton thRbSelList { get { return rdbExistingList; } }
+        private RadioButton Chk_thDstCreate { get { return rdbNewList; } }
+        private ComboBox cmbExistingList { get { return Cmb_LName; } }
+        private ComboBox cmdExistingList { get { return Cmb_LName; } }
+        private TextBox txtNewListName { get { return Txt_thDstName; } }
+        private ComboBox Cmb_ListTemplates { get { return auc; } }
+        private ComboBox cmbListTemplate { get { return auc; } }
+        private ComboBox cmdListType { get { return auc; } }
+        private RadioButton rdoDefaultFolder { get { return aug; } }
+        private RadioButton rdoSpecificFolder { get { return auh; } }
+        private RadioButton chkTargetSpecificFolder { get { return auh; } }
+        private RadioButton ayl { get { return auh; } }
+        private TreeView tvwFolderHolder { get { return skz1lZ; } }
+        private TreeView tvTargetFolders { get { return skz1lZ; } }
+        private ComboBox drpMultiList { get { return avo; } }
+        private ComboBox cmbFolders { get { return avq; } }
+        private ComboBox chkPublicFolders { get { return avq; } }
+        private ComboBox drpDisplayColumn { get { return avq; } }
+        private TreeGridView tgvMultiListMapping { get { return tcptO; } }
+        private TreeGridView grdMultiListMapping { get { return tcptO; } }
+        private TreeGridView tgvMultipleMapping { get { return tcptO; } }
+        private TreeGridView tvgContainerListMapping { get { return tcptO; } }
+        private TreeGridView treeGridView1 { get { return tcptO; } }
+        private ComboBox cmbMultiListOverwriteConditions { get { return gRKPA; } }
+        private ComboBox cmbOverwriteMultiple { get { return gRKPA; } }
+        private OneClickDataGrid dgvMapping { get { return ti0Mn; } }
+        private OneClickDataGrid dgvColumnMapping { get { return ti0Mn; } }
+        private OneClickDataGrid dgvUsrSpMapping { get { return ti0Mn; } }
+        private ComboBox cmbOverwriteConditions { get { return V1If3; } }
+        private ComboBox cmbOverriteMul { get { return V1If3; } }
+        private TextBox txtConnectionName { get { return arq; } }
+        private TextBox txtTaskname { get { return arq; } }
+        private TextBox txt_ConnectorName { get { return arq; } }
+        private RadioButton rdbRunnow { get { return NkoNRZ; } }
+        private ErrorProvider errorProvider { get { return errorProvider1; } }
+        #endregion
+    }
+}
