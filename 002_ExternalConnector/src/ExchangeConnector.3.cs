@@ -464,8 +464,8 @@ namespace ExternalConnector
                                     XRow["folderName"] = item.Tag;
                                     XRow["folderStringName"] = nodex.Cells[0].Value;
                                     XRow["lstName"] = nodex.Cells[1].Value;
-                                    XRow["lstColumn"] = node.Cells[0].Value;
-                                    XRow["folderColumn"] = node.Cells[1].Value;
+                                    XRow["lstColumn"] = node.Cells[1].Value;
+                                    XRow["folderColumn"] = node.Cells[0].Value;
                                     XRow["refColumn"] = node.Cells[2].Value;
                                     MultilistTable.Rows.Add(XRow);
                                     MultilistTable.AcceptChanges();

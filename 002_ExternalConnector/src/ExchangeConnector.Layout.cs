@@ -254,15 +254,15 @@ namespace ExternalConnector
             }
             arc = Put(aRtfPZ, new Panel { Visible = false }, 0, 0, 0, null);
             ard = Put(arc, new RadioButton { Checked = true }, 0, 6, 0, "Day");
-            arg = Put(arc, new NumericUpDown { Minimum = 1, Maximum = 31, Value = 1 }, 80, 5, 50, null);
+            arg = Put(arc, new NumericUpDown { Minimum = 1, Maximum = 31, Value = 1 }, 110, 5, 50, null);
             are = Put(arc, new RadioButton(), 0, 34, 0, "The");
-            arf = Put(arc, new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Enabled = false }, 80, 33, 100, null);
+            arf = Put(arc, new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Enabled = false }, 110, 33, 100, null);
             arf.Items.AddRange(new object[] { "First", "Second", "Third", "Fourth", "Last" });
             arf.SelectedIndex = 0;
-            arh = Put(arc, new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Enabled = false }, 190, 33, 110, null);
+            arh = Put(arc, new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Enabled = false }, 220, 33, 110, null);
             arh.Items.AddRange(new object[] { "Sunday", "Monday", "Tuesday", "Wednesday", "Thursday", "Friday", "Saturday" });
             arh.SelectedIndex = 1;
-            H65UrZ = Put(arc, new Label { AutoSize = true, Enabled = false }, 310, 36, 0, "of the month");
+            H65UrZ = Put(arc, new Label { AutoSize = true, Enabled = false }, 340, 36, 0, "of the month");
             Button cmdMonths = Put(arc, new Button(), 0, 64, 130, "Select months...");
             aqv = Put(aRtfPZ, new Panel { Visible = false }, 0, 0, 0, null);
             Put(aqv, new Label { AutoSize = true }, 0, 8, 0, "On:");

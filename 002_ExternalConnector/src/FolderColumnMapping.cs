@@ -17,6 +17,7 @@ namespace ExternalConnector
             InitializeComponent();
             colListColumn.Items.AddRange(listColumns.ToArray());
             colFolderColumn.Items.AddRange(folderColumns.ToArray());
+            dgvMapping.Columns.AddRange(new DataGridViewColumn[] { colListColumn, colFolderColumn, colReference });
         }
 
         /// <summary>The mapped rows: listColumn, dbColumn (the item property) and refColumn ("True"/"False").</summary>
@@ -66,7 +67,6 @@ namespace ExternalConnector
             this.colFolderColumn.Width = 220;
             this.colReference.HeaderText = "Reference column";
             this.colReference.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill;
-            this.dgvMapping.Columns.AddRange(new DataGridViewColumn[] { this.colListColumn, this.colFolderColumn, this.colReference });
             this.dgvMapping.Location = new Point(12, 12);
             this.dgvMapping.Size = new Size(560, 260);
             this.dgvMapping.RowHeadersVisible = false;
