@@ -284,7 +284,8 @@ namespace ExternalConnector
                         arc.Visible = true;
                         arc.Dock = DockStyle.Fill;
                         arc.BringToFront();
-                        if (getScheduleDetails.ScheduleType.ToLower() == "runmonthlydayofweek")
+                        selectedMonths = getScheduleDetails.SelectedMonths;
+                        if (getScheduleDetails.ScheduleRunType.ToLower() == "monthlydayofweek")
                         {
                             are.Checked = true;
                             arf.Text = getScheduleDetails.WeekPart;
@@ -470,6 +471,7 @@ namespace ExternalConnector
                 newRow["SelectedMonths"] = newSchedule.SelectedMonths;
                 newRow["OptDayChecked"] = ard.Checked;
                 newRow["ScheduleType"] = arm.Text;
+                foreach (DataColumn unset in xmlDT.Columns) { if (newRow[unset] == DBNull.Value) newRow[unset] = string.Empty; }
                 xmlDT.Rows.Add(newRow);
                 xmlDT.WriteXml(taskSettingsFolder + "\\" + this.arq.Text.Trim() + "\\ScheduleDetails.xml");
 

@@ -265,6 +265,17 @@ namespace ExternalConnector.Tests
             Assert.Contains("EDCTaskRunner.exe\" \"AnnProjects\"", registration);
             Assert.Contains("SelectedMonths=JANUARY | JULY", registration);
             Assert.False(Directory.Exists(Path.Combine(data, "RunnowTasks", "AnnProjects")));
+
+            Ui.Run(() =>
+            {
+                ExchangeConnector edit = new ExchangeConnector("AnnProjects", true, 0, "messagefolders");
+                Assert.Equal("Ann Smith", Get<ListView>(edit, "lvRecipient").Items.Cast<ListViewItem>().Single().Text);
+                Assert.True(Get<RadioButton>(edit, "aqr").Checked);
+                Assert.Equal("Monthly", Get<ComboBox>(edit, "arm").Text);
+                Assert.Equal(15, Get<NumericUpDown>(edit, "arg").Value);
+                Assert.Equal("JANUARY | JULY", Get<string>(edit, "selectedMonths"));
+                edit.Dispose();
+            });
         }
 
         [Fact]
