@@ -71,7 +71,7 @@ namespace TaskRunner
                             ProfileManager objProfileManager = new ProfileManager();
                             Exchange_Mail = new ExchangeMail();
                             NetworkCredential objNetworkCredential = (NetworkCredential)objProfileManager.GetNetworkCredential(xmlDetails.DbUserName);
-                            string[] domain = objNetworkCredential.UserName.Split('\\');
+                            string[] domain = { objNetworkCredential.Domain, objNetworkCredential.UserName };
                             if (xmlDetails.DbAuthType.ToLower() == "default")
                             {
                                 this.Service.UseDefaultCredentials = true;

@@ -37,5 +37,112 @@ namespace TaskRunner.Tests
             Assert.Equal("Copy Complete", history["TaskResult"]);
             Assert.Equal(new[] { "5", "4", "1" }, new[] { history["totalRecords"], history["AddedRecords"], history["ModifiedRecords"] });
         }
+
+        [Fact]
+        public void DbToSpLibraryTaskSetsTheMetadataOfTheMatchingDocuments()
+        {
+            string site = Site("sp.runner.test/sites/docs");
+            string library = Path.Combine(site, "Lists", "Contracts");
+            Directory.CreateDirectory(Path.Combine(library, "Files"));
+            File.WriteAllText(Path.Combine(library, "Files", "alder.txt"), "contract");
+            File.WriteAllText(Path.Combine(library, "Files", "cedar.txt"), "contract");
+            File.WriteAllText(Path.Combine(library, "list.xml"),
+                "<List Title=\"Contracts\" BaseTemplate=\"101\"><Fields><Field Name=\"CustomerId\" DisplayName=\"CustomerId\" Type=\"Number\"/></Fields><Items>" +
+                "<Item ID=\"1\"><FSObjType>0</FSObjType><FileDirRef>/sites/docs/Contracts</FileDirRef><FileLeafRef>alder.txt</FileLeafRef><CustomerId>1</CustomerId></Item>" +
+                "<Item ID=\"2\"><FSObjType>0</FSObjType><FileDirRef>/sites/docs/Contracts</FileDirRef><FileLeafRef>cedar.txt</FileLeafRef><CustomerId>3</CustomerId></Item></Items></List>");
+            SaveTask("Contract owners", new Dictionary<string, object>
+            {
+                { "TaskType", "dbtosplibrary" }, { "DestinationUrl", "http://sp.runner.test/sites/docs" }, { "DestList", "Contracts" },
+                { "DataSourceProvider", 4 }, { "OdbcDriver", "MySQL ODBC MariaDB Driver" }, { "DataSource", "localhost" }, { "DataBaseName", "edcsample" },
+                { "DbAuthType", "SqlAuthentication" }, { "DbUserName", "edcuser" }, { "QueryType", "Manual" },
+                { "SelectStatement", "SELECT customer_id, name, city FROM customers" }, { "OverWriteConditions", "Update the existing list item" },
+            });
+            // An existing column as the key and a new one ("Region (Text)") the run adds to the library.
+            SaveMappings("Contract owners", "CustomerId (Number)|customer_id (int)|True", "Title (Text)|name (varchar)|false", "Region (Text)|city (varchar)|false");
+
+            RunRunner("Contract owners");
+
+            XElement list = XDocument.Load(Path.Combine(library, "list.xml")).Root;
+            Assert.Contains(list.Element("Fields").Elements("Field"), f => (string)f.Attribute("DisplayName") == "Region" && (string)f.Attribute("Type") == "Text");
+            Assert.Equal(new[] { "alder.txt|Alder Trading|Leeds", "cedar.txt|Cedar Logistics|Hull" },
+                list.Element("Items").Elements("Item").Select(i => (string)i.Element("FileLeafRef") + "|" + (string)i.Element("Title") + "|" + (string)i.Element("Region")));
+            Dictionary<string, string> history = History(Runs("Contract owners").Single());
+            Assert.Equal(new[] { "5", "2", "3", "0" }, new[] { history["totalRecords"], history["ModifiedRecords"], history["SkippedRecords"], history["AddedRecords"] });
+        }
+
+        [Fact]
+        public void SpToDbTaskCopiesTheListAndLaterOnlyWhatChangedSinceTheLastRun()
+        {
+            string site = Site("sp.runner.test/sites/hr");
+            Directory.CreateDirectory(Path.Combine(site, "Lists", "Staff"));
+            string listFile = Path.Combine(site, "Lists", "Staff", "list.xml");
+            File.WriteAllText(listFile,
+                "<List Title=\"Staff\" BaseTemplate=\"100\"><Fields><Field Name=\"EmpCode\" DisplayName=\"EmpCode\" Type=\"Text\"/><Field Name=\"Salary\" DisplayName=\"Salary\" Type=\"Number\"/></Fields><Items>" +
+                "<Item ID=\"1\"><Title>Ann</Title><EmpCode>E1</EmpCode><Salary>1234.5</Salary><Created>2020-01-01T00:00:00Z</Created><Modified>2020-01-01T00:00:00Z</Modified></Item>" +
+                "<Item ID=\"2\"><Title>Bob</Title><EmpCode>E2</EmpCode><Salary>980.25</Salary><Created>2020-01-01T00:00:00Z</Created><Modified>2020-01-01T00:00:00Z</Modified></Item></Items></List>");
+            Sql("DROP TABLE IF EXISTS runner_staff", "CREATE TABLE runner_staff (Title VARCHAR(50), EmpCode VARCHAR(10), Salary DECIMAL(10,2))",
+                "INSERT INTO runner_staff VALUES ('Zed', 'E9', 10)");
+            try
+            {
+                SaveTask("Staff to MariaDB", new Dictionary<string, object>
+                {
+                    { "TaskType", "sptodb" }, { "DestinationUrl", "http://sp.runner.test/sites/hr" }, { "DestList", "Staff" },
+                    { "DataSourceProvider", 4 }, { "OdbcDriver", "MySQL ODBC MariaDB Driver" }, { "DataSource", "localhost" }, { "DataBaseName", "edcsample" },
+                    { "TableName", "runner_staff" }, { "DbAuthType", "SqlAuthentication" }, { "DbUserName", "edcuser" },
+                    { "OverWriteConditions", "Update the existing list item" }, { "PerformAdd", true }, { "PerformUpdate", true }, { "PerformDelete", true },
+                });
+                SaveMappings("Staff to MariaDB", "Title (Text)|Title (System.String)|false", "EmpCode (Text)|EmpCode (System.String)|True", "Salary (Number)|Salary (System.Decimal)|false");
+
+                RunRunner("Staff to MariaDB");
+
+                Assert.Equal(new[] { "Ann|E1|1234.50", "Bob|E2|980.25" },
+                    Query("SELECT Title, EmpCode, Salary FROM runner_staff ORDER BY EmpCode").Rows.Cast<System.Data.DataRow>().Select(r => r[0] + "|" + r[1] + "|" + ((decimal)r[2]).ToString(System.Globalization.CultureInfo.InvariantCulture)));
+                Dictionary<string, string> first = History(Runs("Staff to MariaDB").Single());
+                Assert.Equal(new[] { "2", "2", "1" }, new[] { first["RecordstobeModified"], first["AddedRecords"], first["DeletedRecords"] });
+
+                // Ann's salary changes after the first run: the second run finds that run's end time and updates her row only.
+                System.Threading.Thread.Sleep(1000);
+                XDocument list = XDocument.Load(listFile);
+                XElement ann = list.Root.Element("Items").Elements("Item").First();
+                ann.SetElementValue("Salary", "2000.75");
+                ann.SetElementValue("Modified", System.DateTime.UtcNow.AddMinutes(1).ToString("yyyy-MM-ddTHH:mm:ssZ"));
+                list.Save(listFile);
+
+                RunRunner("Staff to MariaDB");
+
+                Assert.Equal(new[] { "E1|2000.75", "E2|980.25" },
+                    Query("SELECT EmpCode, Salary FROM runner_staff ORDER BY EmpCode").Rows.Cast<System.Data.DataRow>().Select(r => r[0] + "|" + ((decimal)r[1]).ToString(System.Globalization.CultureInfo.InvariantCulture)));
+                Dictionary<string, string> second = History(Runs("Staff to MariaDB")[1]);
+                Assert.Equal(new[] { "1", "1", "0", "0" }, new[] { second["RecordstobeModified"], second["ModifiedRecords"], second["AddedRecords"], second["DeletedRecords"] });
+            }
+            finally
+            {
+                Sql("DROP TABLE IF EXISTS runner_staff");
+            }
+        }
+
+        [Fact]
+        public void AutoSyncDeletesTheListItemsNoRowMatchedPastTheFirstThousand()
+        {
+            string site = Site("sp.runner.test/sites/ops");
+            Directory.CreateDirectory(Path.Combine(site, "Lists", "Customers"));
+            File.WriteAllText(Path.Combine(site, "Lists", "Customers", "list.xml"),
+                "<List Title=\"Customers\" BaseTemplate=\"100\"><Fields><Field Name=\"CustomerId\" DisplayName=\"CustomerId\" Type=\"Number\"/></Fields><Items>" +
+                string.Concat(Enumerable.Range(1, 1003).Select(i => "<Item ID=\"" + i + "\"><Title>stale " + i + "</Title><CustomerId>" + (i + 100) + "</CustomerId></Item>")) + "</Items></List>");
+            SaveTask("Customers in sync", new Dictionary<string, object>
+            {
+                { "TaskType", "dbtosp" }, { "DestinationUrl", "http://sp.runner.test/sites/ops" }, { "DestList", "Customers" },
+                { "DataSourceProvider", 5 }, { "OdbcDriver", "MySQL ODBC MariaDB Driver" }, { "DataSource", "localhost" }, { "DataBaseName", "edcsample" },
+                { "DbAuthType", "SqlAuthentication" }, { "DbUserName", "edcuser" }, { "AutoSync", true },
+                { "SelectStatement", "SELECT customer_id, name FROM customers WHERE customer_id <= 2" }, { "OverWriteConditions", "Update the existing list item" },
+            });
+            SaveMappings("Customers in sync", "Title (Text)|name (System.String)|false", "CustomerId (Number)|customer_id (System.Int32)|True");
+
+            RunRunner("Customers in sync");
+
+            Assert.Equal(new[] { "Alder Trading", "Birch & Sons" }, Items(site, "Customers").Select(i => (string)i.Element("Title")).OrderBy(t => t));
+            Dictionary<string, string> history = History(Runs("Customers in sync").Single());
+            Assert.Equal(new[] { "1003", "1003" }, new[] { history["RecordstobeDeleted"], history["DeletedRecords"] });
+        }
     }
 }

@@ -146,7 +146,7 @@ namespace TaskRunner.Tests
 
         protected static XElement[] Items(string site, string list)
         {
-            return XDocument.Load(Path.Combine(site, "Lists", list, "list.xml")).Root.Element("Items").Elements("Item").ToArray();
+            return XDocument.Load(Path.Combine(site, "Lists", list, "list.xml")).Root.Elements("Items").Elements("Item").ToArray();
         }
 
         protected static void Sql(params string[] statements)
