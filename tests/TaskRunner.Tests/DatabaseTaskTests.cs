@@ -14,9 +14,18 @@ namespace TaskRunner.Tests
         {
             string site = Site("sp.runner.test/sites/ops");
             Directory.CreateDirectory(Path.Combine(site, "Lists", "Customers"));
+            Directory.CreateDirectory(Path.Combine(site, "Lists", "Towns"));
+            // A lookup column on the list Towns and a managed metadata column on the term set Regions.
+            File.WriteAllText(Path.Combine(site, "Lists", "Towns", "list.xml"), "<List Title=\"Towns\" BaseTemplate=\"100\" Id=\"{11111111-1111-1111-1111-111111111111}\"><Items>" +
+                string.Concat(new[] { "Leeds", "York", "Hull", "Bradford" }.Select((t, i) => "<Item ID=\"" + (i + 1) + "\"><Title>" + t + "</Title></Item>")) + "</Items></List>");
+            File.WriteAllText(Path.Combine(site, "taxonomy.xml"), "<TermStores><TermStore Id=\"{aaaaaaaa-0000-0000-0000-000000000001}\" DefaultLanguage=\"1033\"><TermSet Id=\"{bbbbbbbb-0000-0000-0000-000000000001}\" Name=\"Regions\">" +
+                "<Term Id=\"{cccccccc-0000-0000-0000-000000000001}\" Name=\"Leeds\"/><Term Id=\"{cccccccc-0000-0000-0000-000000000003}\" Name=\"Hull\"/></TermSet></TermStore></TermStores>");
             File.WriteAllText(Path.Combine(site, "Lists", "Customers", "list.xml"),
                 "<List Title=\"Customers\" BaseTemplate=\"100\"><Fields><Field Name=\"CustomerId\" DisplayName=\"CustomerId\" Type=\"Number\"/><Field Name=\"City\" DisplayName=\"City\" Type=\"Text\"/>" +
-                "<Field Name=\"CreditLimit\" DisplayName=\"CreditLimit\" Type=\"Number\"/></Fields><Items><Item ID=\"1\"><Title>Old name</Title><CustomerId>2</CustomerId><City>Selby</City></Item></Items></List>");
+                "<Field Name=\"CreditLimit\" DisplayName=\"CreditLimit\" Type=\"Number\"/><Field Name=\"Town\" DisplayName=\"Town\" Type=\"Lookup\" List=\"{11111111-1111-1111-1111-111111111111}\" ShowField=\"Title\"/>" +
+                "<Field Name=\"Region\" DisplayName=\"Region\" Type=\"TaxonomyFieldType\"><Customization><ArrayOfProperty><Property><Name>SspId</Name><Value>aaaaaaaa-0000-0000-0000-000000000001</Value></Property>" +
+                "<Property><Name>TermSetId</Name><Value>bbbbbbbb-0000-0000-0000-000000000001</Value></Property></ArrayOfProperty></Customization></Field></Fields>" +
+                "<Items><Item ID=\"1\"><Title>Old name</Title><CustomerId>2</CustomerId><City>Selby</City></Item></Items></List>");
             SaveTask("Customers nightly", new Dictionary<string, object>
             {
                 { "TaskType", "dbtosp" }, { "DestinationUrl", "http://sp.runner.test/sites/ops" }, { "DestList", "Customers" },
@@ -25,14 +34,17 @@ namespace TaskRunner.Tests
                 { "SelectStatement", "SELECT customer_id, name, city, credit_limit FROM customers" }, { "OverWriteConditions", "Update the existing list item" },
             });
             SaveMappings("Customers nightly", "Title (Text)|name (System.String)|false", "CustomerId (Number)|customer_id (System.Int32)|True",
-                "City (Text)|city (System.String)|false", "CreditLimit (Number)|credit_limit (System.Decimal)|false");
+                "City (Text)|city (System.String)|false", "CreditLimit (Number)|credit_limit (System.Decimal)|false", "Town (Lookup)|city (System.String)|false",
+                "Region (Managed Metadata)|city (System.String)|false");
 
             RunRunner("Customers nightly");
 
             XElement[] items = Items(site, "Customers");
             Assert.Equal(5, items.Length);
             Assert.Equal("Birch & Sons|York", (string)items[0].Element("Title") + "|" + (string)items[0].Element("City"));
-            Assert.Equal("Cedar Logistics|12000", items.Where(i => (string)i.Element("CustomerId") == "3").Select(i => (string)i.Element("Title") + "|" + (string)i.Element("CreditLimit")).Single());
+            Assert.Equal("Cedar Logistics|12000|3;#Hull|Hull|cccccccc-0000-0000-0000-000000000003", items.Where(i => (string)i.Element("CustomerId") == "3")
+                .Select(i => (string)i.Element("Title") + "|" + (string)i.Element("CreditLimit") + "|" + (string)i.Element("Town") + "|" + (string)i.Element("Region")).Single());
+            Assert.Equal("4;#Bradford|", items.Where(i => (string)i.Element("CustomerId") == "5").Select(i => (string)i.Element("Town") + "|" + (string)i.Element("Region")).Single());
             Dictionary<string, string> history = History(Runs("Customers nightly").Single());
             Assert.Equal("Copy Complete", history["TaskResult"]);
             Assert.Equal(new[] { "5", "4", "1" }, new[] { history["totalRecords"], history["AddedRecords"], history["ModifiedRecords"] });
