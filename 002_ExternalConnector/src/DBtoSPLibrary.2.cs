@@ -12,7 +12,6 @@ using System.Net;
 using System.Windows.Forms;
 using System.Xml.Linq;
 using System.Linq;
-using VssLic;
 using System.Management;
 using System.Diagnostics.Eventing.Reader;
 using System.Security.Cryptography;
@@ -20,7 +19,6 @@ using System.Net.Mail;
 using System.Net.Mime;
 using Microsoft.SharePoint.Client.Taxonomy;
 using Microsoft.Exchange.WebServices.Data;
-using Microsoft.SharePoint.Client.WebParts;
 using System.Data.Odbc;
 
 namespace ExternalConnector
@@ -378,7 +376,7 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    credential = mgr.GetNetworkCredential(xmlDetails.DestWndUserName);
+                    credential = (NetworkCredential)mgr.GetNetworkCredential(xmlDetails.DestWndUserName);
                     iQYILZ.Text = credential.UserName;
                     ccy.Text = credential.Password;
                 }
@@ -393,7 +391,7 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    credential = mgr.GetNetworkCredential(xmlDetails.DestWndUserName);
+                    credential = (NetworkCredential)mgr.GetNetworkCredential(xmlDetails.DestWndUserName);
                     iQYILZ.Text = credential.UserName;
                     ccy.Text = credential.Password;
                 }
@@ -408,7 +406,7 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    credential = mgr.GetNetworkCredential(xmlDetails.DestWndUserName);
+                    credential = (NetworkCredential)mgr.GetNetworkCredential(xmlDetails.DestWndUserName);
                     iQYILZ.Text = credential.UserName;
                     ccy.Text = credential.Password;
                 }
@@ -433,7 +431,7 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    credential = mgr.GetNetworkCredential(xmlDetails.DbUserName);
+                    credential = (NetworkCredential)mgr.GetNetworkCredential(xmlDetails.DbUserName);
                     su3w1.Text = credential.UserName;
                     ccl.Text = credential.Password;
                 }
@@ -560,7 +558,7 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    credential = mgr.GetNetworkCredential(xmlDetails.DbUserName);
+                    credential = (NetworkCredential)mgr.GetNetworkCredential(xmlDetails.DbUserName);
                     su3w1.Text = credential.UserName;
                     ccl.Text = credential.Password;
                 }

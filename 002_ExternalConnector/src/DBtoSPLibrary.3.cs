@@ -165,7 +165,8 @@ namespace ExternalConnector
                 this.cei.Dock = DockStyle.Fill;
                 this.cei.BringToFront();
 
-                if (schedule.ScheduleType.ToLower() == "runmonthlydayofweek")
+                this.selectedMonths = schedule.SelectedMonths;
+                if (schedule.OptDayChecked.ToLower() == "false")
                 {
                     this.cek.Checked = true;
                     this.cel.Text = schedule.WeekPart;
@@ -174,7 +175,7 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    this.cep.Value = decimal.Parse(schedule.DayOfMonth);
+                    this.cem.Value = decimal.Parse(schedule.DayOfMonth);
                 }
             }
             else
@@ -334,7 +335,7 @@ namespace ExternalConnector
                     {
                         this.JbBUqZ.SelectedIndex = 2;
                     }
-                    if (this.JbBUqZ.SelectedIndex == 4)
+                    if (this.JbBUqZ.SelectedIndex == 3)
                     {
                         this.cfe.Checked = false;
                         this.VBQ57Z();

@@ -338,7 +338,7 @@ namespace ExternalConnector
                         {
                             if (Product.EvalType == Product.EvalTypeEnum.Eval)
                             {
-                                string evalpath = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Fabrikam", "ExternalDataConnector", "2x", "Config");
+                                string evalpath = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
                                 if (!Directory.Exists(evalpath))
                                 {
                                     Directory.CreateDirectory(evalpath);

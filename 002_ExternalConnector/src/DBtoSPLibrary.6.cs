@@ -364,6 +364,28 @@ namespace ExternalConnector
                                 }
                             }
 
+                            for (int i = 0; i <= cfc.Rows.Count - 1; i++)
+                            {
+                                try
+                                {
+                                    DataGridViewTextBoxCell newColumnCell = cfc.Rows[i].Cells[0] as DataGridViewTextBoxCell;
+                                    DataGridViewComboBoxCell newColumnTypeCell = cfc.Rows[i].Cells[1] as DataGridViewComboBoxCell;
+                                    DataGridViewComboBoxCell newColumnSourceCell = cfc.Rows[i].Cells[2] as DataGridViewComboBoxCell;
+                                    if (newColumnCell.Value != null && newColumnSourceCell.Value != null)
+                                    {
+                                        ColumnMapping mappingRow = new ColumnMapping();
+                                        mappingRow.listColumn = string.Format(@"{0} ({1})", newColumnCell.Value.ToString(), GetColumnType(newColumnTypeCell.Value.ToString()));
+                                        mappingRow.dbColumn = newColumnSourceCell.Value.ToString();
+                                        mappingRow.refColumn = "false";
+                                        recordMapping.mappingDetails.Add(mappingRow);
+                                    }
+                                }
+                                catch (Exception ex)
+                                {
+                                    LogHelper.log.WriteToLog("TaskSchedule", "Schedule_Save()", ex.Message);
+                                }
+                            }
+
                             System.IO.Directory.CreateDirectory(string.Format(@"{0}\{1}", taskfilepath, cew.Text.Trim()));
                             XmlSerializer xmlSerializer = new XmlSerializer(typeof(ColumnMappingList));
                             System.IO.StreamWriter mappingsWriter = new System.IO.StreamWriter(taskfilepath + "\\" + cew.Text.Trim() + "\\Mappings.xml");
@@ -485,8 +507,9 @@ namespace ExternalConnector
                             SaveScheduleXml(scheduleSettings);
 
                             LogHelper.log.WriteToLog("TaskSchedule", "TaskScheduler()", "Task " + cew.Text + " is scheduled");
+                            DialogResult = System.Windows.Forms.DialogResult.OK;
+                            Close();
                         }
-                        Close();
                     }
                 }
                 else if (scheduleTaskCredentials.DialogResult == System.Windows.Forms.DialogResult.Cancel)
@@ -577,7 +600,7 @@ namespace ExternalConnector
                 DataRow scheduleRow = scheduleTable.NewRow();
 
                 scheduleRow["TaskName"] = objSettings.ScheduleTaskName;
-                scheduleRow["EnableDefaultScheduleParameter"] = objSettings.EnableDefaultScheduleParameter;
+                scheduleRow["EnableDefaultScheduleParameter"] = ScheduleTaskSettings.EnableDefaultScheduleParameter;
                 scheduleRow["ScheduleTaskDescription"] = objSettings.ScheduleTaskDescription;
                 scheduleRow["StopTaskIfStillRunning"] = objSettings.StopTaskIfStillRunning;
                 scheduleRow["RepeatedDuration"] = objSettings.RepeatedDuration;
@@ -666,8 +689,8 @@ namespace ExternalConnector
             {
                 string wdays = null;
 
-                ScheduleTaskSettings.Register(Application.StartupPath + "\\EDCTaskRunner.exe");
-                ScheduleTaskSettings.RegisterScheduler("EDCSCHEDULEMGR.JobScheduler", "EDCScheduleMgrLIB_1286");
+                ScheduleTaskSettings.SetScheduleTaskSettings(Application.StartupPath + "\\EDCTaskRunner.exe");
+                ScheduleTaskSettings.SetScheduleTaskSettings("EDCSCHEDULEMGR.JobScheduler", "EDCScheduleMgrLIB_1286");
 
                 //Schedule Properties
 
@@ -709,7 +732,7 @@ namespace ExternalConnector
                         }
                         else
                         {
-                            ScheduleSettings.ScheduleRunType = ScheduleTaskRunType.MonthlyDOWk;
+                            ScheduleSettings.ScheduleRunType = ScheduleTaskRunType.MonthlyDayOfWeek;
                             ScheduleSettings.WeekPart = (ScheduleTaskWeekPart)cel.SelectedIndex;
 
                             ScheduleSettings.WeekDays = (ScheduleTaskWeekDays)cen.SelectedIndex;
@@ -726,7 +749,7 @@ namespace ExternalConnector
                         break;
 
                     case "At System startup":
-                        ScheduleSettings.ScheduleRunType = ScheduleTaskRunType.AtSystemStartUp;
+                        ScheduleSettings.ScheduleRunType = ScheduleTaskRunType.AtSystemStartup;
                         break;
 
                     case "At Logon":

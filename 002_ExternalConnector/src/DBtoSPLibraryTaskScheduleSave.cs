@@ -7,7 +7,6 @@ using System.Xml.Serialization;
 using System.Data;
 using System.Data.OleDb;
 using System.Data.SqlClient;
-using Pelvera.Windows.Application.AppControls;
 namespace ExternalConnector
 {
     public partial class DBtoSPLibrary : Form
@@ -631,6 +630,7 @@ namespace ExternalConnector
 
                 TempTaskRunner run = new TempTaskRunner(cew.Text.Trim());
                 run.Show();
+                DialogResult = DialogResult.OK;
                 Close();
             }
             catch (Exception ex)

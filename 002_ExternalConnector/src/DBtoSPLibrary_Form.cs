@@ -20,12 +20,6 @@ using System.Web.Services.Protocols;
 using Pelvera.Windows.Application;
 using Pelvera.Windows.Application.Logging;
 using Pelvera.Common;
-using Pelvera.Common.Credentials;
-using Pelvera.Common.Serialization;
-using Pelvera.Common.Security;
-using Pelvera.Common.ActiveDirectory;
-using Pelvera.ExchangeMailExtractorLib;
-using AEIConnector;
 namespace ExternalConnector
 {
     public partial class DBtoSPLibrary : System.Windows.Forms.Form
@@ -178,7 +172,7 @@ namespace ExternalConnector
                 else
                 {
                     MessageBox.Show("You have reached Day 30 in this 30-day evaluation version. Please purchase and register the product for further use", "External Data Connector license expired", MessageBoxButtons.OK, MessageBoxIcon.Error);
-                    this.Close();
+                    this.Load += (closeSender, closeArgs) => this.Close();
                     return;
                 }
 

@@ -28,5 +28,6 @@ namespace ExternalConnector
     public static partial class Logger
     {
         public static class JalnovexLoggingFactory { public static LogManager getJalnovexLoggingInstance() { return LogManager.GetInstance(); } }
+        public static void WriteToLog(string module, string method, string message) { LogManager.GetInstance().WriteToLog(module, method, message); }
     }
 }

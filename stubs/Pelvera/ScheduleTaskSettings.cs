@@ -82,6 +82,13 @@ namespace Pelvera.Windows.Application.Schedule
             }
         }
 
+        /// <summary>Text settings read back before they are set are empty, never null: the callers save every one of them.</summary>
+        public ScheduleTaskSettings()
+        {
+            ScheduleTaskName = ScheduleTaskDescription = UserName = Password = string.Empty;
+            StartDate = StartTime = SelectedWeekDays = SelectedMonths = string.Empty;
+        }
+
         public string ScheduleTaskName { get; set; }
         public string ScheduleTaskDescription { get; set; }
         public string UserName { get; set; }

@@ -1,0 +1,424 @@
+using System;
+using System.Collections.Generic;
+using System.Data.Common;
+using System.Data.Odbc;
+using System.Data.OracleClient;
+using System.Data.SqlClient;
+using System.IO;
+using System.Net;
+using System.Net.Security;
+using System.Security.Cryptography.X509Certificates;
+using System.Windows.Forms;
+
+namespace ExternalConnector
+{
+    /// <summary>
+    /// The wizard's methods under the names its other pieces call them, the per-page validation and
+    /// the handlers of the data source, SharePoint and trigger pages.
+    /// </summary>
+    public partial class DBtoSPLibrary : System.Windows.Forms.Form
+    {
+        private static CookieCollection cfm;
+        private static string oUKutZ;
+
+        private string selectedMonths { get { return newline; } set { newline = value; } }
+        private string WhereQuery { get { return where; } }
+
+        private void cgl() { validateSite(); }
+        private string cgh(string accessType) { return BuildConnectionString(accessType); }
+        private bool cgm(object sender, X509Certificate cert, X509Chain chain, SslPolicyErrors errors) { return OnRemoteCertificateValidationCallback(sender, cert, chain, errors); }
+        private void VBQ57Z() { loadMappings(); }
+        private List<ColumnMapping> DO8RC(string fileName) { return mappingDetails(fileName); }
+        private void testHandler(GetScheduleDetails schedule) { LoadScheduleDetails(schedule); }
+        private string GetColumnType(string columnFromList) { return GetSharePointColumnObj(columnFromList); }
+        private void bcl() { LoadTaskSettings(); }
+
+        private GetXmlDetails GetDetailsFromStorage(string taskName)
+        {
+            GetXmlDetails details = cgg(taskName);
+            if (cdf.Checked)
+            {
+                TakeQueryBuilderSelections();
+            }
+            return details;
+        }
+
+        /// <summary>The query builder keeps its result in MainForm's statics: the task is saved from these fields.</summary>
+        private void TakeQueryBuilderSelections()
+        {
+            where = MainForm.@where;
+            FinalQuery = MainForm.FinalQuery;
+            tables = MainForm.tables;
+            selectedcolumns = MainForm.selectedcolumns;
+            columnconditionlist = MainForm.columnconditionlist;
+            joinPreviewDetails = MainForm.joinPreviewDetails;
+        }
+
+        /// <summary>Checks the page being left; fills the summary and the file contents on the way.</summary>
+        private bool OdWeaZ(int tab)
+        {
+            bool result = true;
+            try
+            {
+                if (tab == 0)
+                {
+                    if (LdOQr.SelectedIndex == 2 || LdOQr.SelectedIndex == 3)
+                    {
+                        string extension = LdOQr.SelectedIndex == 2 ? ".csv" : ".xlsx";
+                        if (ccp.Text.Trim() == "")
+                        {
+                            MessageBox.Show("Select a file to import list items", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                            result = false;
+                        }
+                        else if (Path.GetExtension(ccp.Text.Trim()).ToLower() != extension || !System.IO.File.Exists(ccp.Text.Trim()))
+                        {
+                            MessageBox.Show("Select a valid " + extension + " file", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                            result = false;
+                        }
+                        else
+                        {
+                            dataGridViewPreview.DataSource = PullData(ccp.Text.Trim(), string.Empty, LdOQr.SelectedIndex);
+                        }
+                    }
+                    else if (ccp.Text.Trim() == "")
+                    {
+                        MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                        result = false;
+                    }
+                    else if (SGg0YZ.Checked && su3w1.Text.Trim() == "")
+                    {
+                        MessageBox.Show("User name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                        result = false;
+                    }
+                    else if ((cde.Checked ? hFj3oZ.Text : Bz5b4Z.Text).Trim() == "")
+                    {
+                        MessageBox.Show("Query cannot be empty", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                        result = false;
+                    }
+                    if (result && SGg0YZ.Checked)
+                    {
+                        ProfileManager profiles = new ProfileManager();
+                        if (!profiles.IsProfileExists(su3w1.Text.Trim()))
+                        {
+                            profiles.AddProfile(su3w1.Text.Trim(), ccl.Text.Trim());
+                        }
+                    }
+                    if (result)
+                    {
+                        SourceConnectionString();
+                        aan4YZ.Text = LdOQr.SelectedIndex == 2 || LdOQr.SelectedIndex == 3 ? ccp.Text.Trim() : displayConnString;
+                        cdi.Text = LdOQr.SelectedItem.ToString();
+                    }
+                }
+                else if (tab == 1)
+                {
+                    if (!isSiteValid)
+                    {
+                        cgl();
+                    }
+                    result = isSiteValid;
+                    if (result && isEditMode && cez.SelectedIndex < 0 && taskDetails != null)
+                    {
+                        cez.SelectedItem = taskDetails.DestList;
+                    }
+                    if (result && cez.Text.Trim() == string.Empty)
+                    {
+                        MessageBox.Show("Select a valid list", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                        result = false;
+                    }
+                }
+                else if (tab == 4)
+                {
+                    int referenceColumns = 0;
+                    foreach (DataGridViewRow row in ti0Mn.Rows)
+                    {
+                        if (row.Cells.Count > 2 && row.Cells[2].Value != null && row.Cells[2].Value.ToString().ToLower() == "true")
+                        {
+                            referenceColumns++;
+                        }
+                    }
+                    string validationMessage = ValidateColumnMappings();
+                    if (validationMessage != string.Empty)
+                    {
+                        MessageBox.Show(validationMessage, "Mappings Validation", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                        result = false;
+                    }
+                    else if (referenceColumns == 0)
+                    {
+                        MessageBox.Show("Select at least one reference column", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                        result = false;
+                    }
+                }
+                else if (tab == 5)
+                {
+                    bcl();
+                }
+            }
+            catch (Exception ex)
+            {
+                LogHelper.log.WriteToLog("WizardNextButton", "OdWeaZ()", ex.Message);
+                MessageBox.Show(ex.Message, "Validation", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                result = false;
+            }
+            return result;
+        }
+
+        /// <summary>Connection string of the chosen SQL Server, Oracle or ODBC source (connString and displayConnString).</summary>
+        private string SourceConnectionString()
+        {
+            if (LdOQr.SelectedIndex == 4)
+            {
+                return cgh(cch.Text);
+            }
+            if (LdOQr.SelectedIndex == 1)
+            {
+                OracleConnectionStringBuilder builder = new OracleConnectionStringBuilder();
+                builder.DataSource = ccp.Text.Trim();
+                builder.IntegratedSecurity = cco.Checked;
+                if (SGg0YZ.Checked)
+                {
+                    builder.UserID = su3w1.Text.Trim();
+                    builder.Password = ccl.Text.Trim();
+                }
+                connString = builder.ConnectionString;
+                displayConnString = string.Format("Data Source={0}; User ID={1};", ccp.Text.Trim(), su3w1.Text.Trim());
+            }
+            else if (cco.Checked)
+            {
+                connString = displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; Integrated Security=True;", ccp.Text.Trim(), W90IGZ.Text.Trim());
+            }
+            else
+            {
+                connString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2}; Password={3};", ccp.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text.Trim(), ccl.Text.Trim());
+                displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", ccp.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text.Trim());
+            }
+            return connString;
+        }
+
+        private static string[] GetOdbcDriverNames()
+        {
+            try
+            {
+                using (Microsoft.Win32.RegistryKey odbcDriverNames = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(@"SOFTWARE\ODBC\ODBCINST.INI\ODBC Drivers"))
+                {
+                    if (odbcDriverNames != null)
+                    {
+                        return odbcDriverNames.GetValueNames();
+                    }
+                }
+            }
+            catch (Exception ex)
+            {
+                LogHelper.log.WriteToLog("DbToSPLibrary", "GetOdbcDriverNames()", ex.Message);
+            }
+            return new string[0];
+        }
+
+        private void DataSourceType_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            bool fileSource = LdOQr.SelectedIndex == 2 || LdOQr.SelectedIndex == 3;
+            cch.Items.Clear();
+            cch.Visible = labelOdbcDriver.Visible = LdOQr.SelectedIndex == 4;
+            if (LdOQr.SelectedIndex == 4)
+            {
+                cch.Items.AddRange(GetOdbcDriverNames());
+                if (cch.Items.Count > 0)
+                {
+                    cch.SelectedIndex = 0;
+                }
+            }
+            clickActions();
+            if (fileSource)
+            {
+                HUnUx.Visible = false;
+                HUnUX.Visible = false;
+                bV2XuZ.Visible = true;
+                ccq.Text = "Browse:";
+            }
+            ButtonDBtoSP.Visible = !fileSource;
+            ButtonReportsToSP.Visible = !fileSource;
+        }
+
+        private void OdbcDriver_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            clickActions();
+        }
+
+        private void BrowseFile_Click(object sender, EventArgs e)
+        {
+            openFileDialog.FileName = "";
+            if (LdOQr.SelectedIndex == 2 || cch.Text.ToLower().Contains("*.csv"))
+            {
+                openFileDialog.Filter = ".csv files |*.csv";
+            }
+            else if (LdOQr.SelectedIndex == 3 || cch.Text.ToLower().Contains("*.xls"))
+            {
+                openFileDialog.Filter = ".xlsx files |*.xlsx";
+            }
+            else
+            {
+                openFileDialog.Filter = "Access Files|*.mdb;*.accdb;*.db;*.dbf";
+            }
+            if (openFileDialog.ShowDialog() == DialogResult.OK)
+            {
+                ccp.Text = openFileDialog.FileName;
+            }
+        }
+
+        private void DatabaseAuthentication_CheckedChanged(object sender, EventArgs e)
+        {
+            su3w1.Enabled = SGg0YZ.Checked;
+            ccl.Enabled = SGg0YZ.Checked;
+        }
+
+        private void DatabaseNames_DropDown(object sender, EventArgs e)
+        {
+            if (ccp.Text.Trim() == "")
+            {
+                MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                return;
+            }
+            if (SGg0YZ.Checked && su3w1.Text.Trim() == "")
+            {
+                MessageBox.Show("User name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                return;
+            }
+            this.Cursor = Cursors.WaitCursor;
+            try
+            {
+                string query = "SELECT name FROM sys.sysdatabases";
+                DbConnection connection;
+                if (LdOQr.SelectedIndex == 4)
+                {
+                    connection = new OdbcConnection(SourceConnectionString());
+                    if (cch.Text.ToLower().Contains("mysql odbc"))
+                    {
+                        query = "SELECT SCHEMA_NAME FROM information_schema.SCHEMATA";
+                    }
+                    else if (cch.Text.ToLower().Contains("oracle"))
+                    {
+                        query = "select distinct owner from all_tables order by owner";
+                    }
+                }
+                else if (LdOQr.SelectedIndex == 1)
+                {
+                    connection = new OracleConnection(SourceConnectionString());
+                    query = "select distinct owner from all_tables order by owner";
+                }
+                else
+                {
+                    connection = new SqlConnection(SourceConnectionString());
+                }
+                List<string> names = new List<string>();
+                using (connection)
+                {
+                    connection.Open();
+                    DbCommand command = connection.CreateCommand();
+                    command.CommandText = query;
+                    using (DbDataReader reader = command.ExecuteReader())
+                    {
+                        while (reader.Read())
+                        {
+                            names.Add(reader.GetString(0));
+                        }
+                    }
+                }
+                W90IGZ.DataSource = names;
+                LogHelper.log.WriteToLog("DbNamesAdd", "drpDatabaseName_Add", "Database names added");
+            }
+            catch (Exception ex)
+            {
+                LogHelper.log.WriteToLog("DbNamesAdd", "drpDatabaseName_Add", ex.Message);
+                MessageBox.Show(ex.Message, "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Error);
+            }
+            this.Cursor = Cursors.Default;
+        }
+
+        private void QueryType_CheckedChanged(object sender, EventArgs e)
+        {
+            hFj3oZ.Enabled = cde.Checked;
+            ButtonDBtoSP.Enabled = cdf.Checked;
+        }
+
+        private void QueryBuilder_Click(object sender, EventArgs e)
+        {
+            using (MainForm builder = new MainForm(SourceConnectionString(), LdOQr.SelectedIndex, W90IGZ.Text.Trim(), "dbtosplibrary"))
+            {
+                builder.StartPosition = FormStartPosition.CenterScreen;
+                builder.ShowDialog(this);
+            }
+            if (!string.IsNullOrEmpty(MainForm.FinalQuery))
+            {
+                Bz5b4Z.Text = MainForm.FinalQuery;
+                TakeQueryBuilderSelections();
+            }
+        }
+
+        private void SiteUrl_TextChanged(object sender, EventArgs e)
+        {
+            isSiteValid = false;
+        }
+
+        private void SiteAuthentication_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            isSiteValid = false;
+            iQYILZ.Enabled = ccv.SelectedIndex != 3;
+            ccy.Enabled = ccv.SelectedIndex != 3;
+        }
+
+        private void SiteUserName_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            if (iQYILZ.Text != "")
+            {
+                ccy.Text = ((NetworkCredential)new ProfileManager().GetNetworkCredential(iQYILZ.Text)).Password;
+            }
+        }
+
+        private void DatabaseUserName_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            if (su3w1.Text != "")
+            {
+                ccl.Text = ((NetworkCredential)new ProfileManager().GetNetworkCredential(su3w1.Text)).Password;
+            }
+        }
+
+        private void ManageProfiles_Click(object sender, EventArgs e)
+        {
+            using (ManagedProfiles profilesDialog = new ManagedProfiles())
+            {
+                profilesDialog.ShowDialog(this);
+            }
+            string[] profiles = new ProfileManager().GetProfiles();
+            iQYILZ.Items.Clear();
+            su3w1.Items.Clear();
+            iQYILZ.Items.AddRange(profiles);
+            su3w1.Items.AddRange(profiles);
+        }
+
+        private void RunMode_CheckedChanged(object sender, EventArgs e)
+        {
+            aRtfPZ.Enabled = cdw.Checked;
+        }
+
+        private void ScheduleType_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            ceo.Visible = ces.SelectedIndex == 0;
+            ced.Visible = ces.SelectedIndex == 1;
+            cei.Visible = ces.SelectedIndex == 2;
+            ceb.Visible = ces.SelectedIndex == 3;
+            AiZokZ.Visible = ces.SelectedIndex == 6;
+        }
+
+        private void SelectMonths_Click(object sender, EventArgs e)
+        {
+            using (SelectMonths monthsDialog = new SelectMonths(selectedMonths))
+            {
+                monthsDialog.StartPosition = FormStartPosition.CenterScreen;
+                if (monthsDialog.ShowDialog(this) == DialogResult.OK)
+                {
+                    selectedMonths = monthsDialog._selectedMonths;
+                }
+            }
+        }
+    }
+}

@@ -1,0 +1,267 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using System.Xml.Linq;
+using Pelvera.Common.Logger;
+using Xunit;
+
+namespace ExternalConnector.Tests
+{
+    /// <summary>
+    /// The "Data source to SharePoint library" wizard driven through its pages: a MariaDB (ODBC)
+    /// source, a library in the SharePoint stand-in, saved as a run-now or a scheduled task.
+    /// </summary>
+    public class DBtoSPLibraryTests : IDisposable
+    {
+        private const string SiteUrl = "http://sp.example.local/sites/docs";
+        private const string Query = "SELECT customer_id, name, city FROM customers";
+        private readonly string root = Path.Combine(Path.GetTempPath(), "edc-library-" + Guid.NewGuid().ToString("N"));
+        private readonly string configFolder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
+        private readonly string savedSettings;
+        private readonly string savedEval;
+
+        public DBtoSPLibraryTests()
+        {
+            Directory.CreateDirectory(configFolder);
+            savedSettings = Read(Path.Combine(configFolder, "settings.xml"));
+            savedEval = Read(Path.Combine(configFolder, "eval.xml"));
+            File.Delete(Path.Combine(configFolder, "eval.xml"));
+            new XElement("Settings", new XElement("AppdataFolder", new XElement("Location", Path.Combine(root, "data"))))
+                .Save(Path.Combine(configFolder, "settings.xml"));
+            Environment.SetEnvironmentVariable("SHAREPOINT_STUB_ROOT", Path.Combine(root, "sharepoint"));
+            Environment.SetEnvironmentVariable("SCHEDULER_STUB_ROOT", Path.Combine(root, "scheduler"));
+            Environment.SetEnvironmentVariable("CREDENTIAL_STUB_ROOT", Path.Combine(root, "credentials"));
+            string site = Path.Combine(root, "sharepoint", "sp.example.local", "sites");
+            Directory.CreateDirectory(Path.Combine(site, "docs", "Lists", "Contracts"));
+            new XElement("Web", new XAttribute("Title", "Docs")).Save(Path.Combine(site, "docs", "web.xml"));
+            XElement.Parse("<List Title='Contracts' BaseTemplate='101'><Fields><Field Name='CustomerId' DisplayName='CustomerId' Type='Number'/></Fields>" +
+                "<Items><Item ID='1'><FileLeafRef>alder.pdf</FileLeafRef><CustomerId>1</CustomerId></Item></Items></List>")
+                .Save(Path.Combine(site, "docs", "Lists", "Contracts", "list.xml"));
+            Directory.CreateDirectory(Path.Combine(site, "docs", "Lists", "Archive"));
+            XElement.Parse("<List Title='Archive' BaseTemplate='101'/>").Save(Path.Combine(site, "docs", "Lists", "Archive", "list.xml"));
+        }
+
+        public void Dispose()
+        {
+            Restore(Path.Combine(configFolder, "settings.xml"), savedSettings);
+            Restore(Path.Combine(configFolder, "eval.xml"), savedEval);
+            foreach (string name in new[] { "SHAREPOINT_STUB_ROOT", "SCHEDULER_STUB_ROOT", "CREDENTIAL_STUB_ROOT" })
+            {
+                Environment.SetEnvironmentVariable(name, null);
+            }
+            LogManager.GetInstance().ErrorLogPath = null;
+            Directory.Delete(root, true);
+        }
+
+        [Fact]
+        public void MariaDbSourceIsSavedAsRunNowTaskWithMappingAndNewColumns()
+        {
+            Ui.Run(() =>
+            {
+                DBtoSPLibrary wizard = Open("LibraryNow");
+                Assert.Equal("Driver=MySQL ODBC MariaDB Driver; Server=localhost; Database=edcsample; User=edcuser; Option=3", Get<TextBox>(wizard, "aan4YZ").Text);
+                Ui.WhenShown(f => f.GetType().Name == "TempTaskRunner", f => f.Close());
+                Get<Button>(wizard, "kGm06").PerformClick();
+                Assert.Equal(DialogResult.OK, wizard.DialogResult);
+                Assert.True(wizard.IsDisposed);
+            });
+
+            string task = Path.Combine(root, "data", "RunnowTasks", "LibraryNow");
+            XElement properties = XDocument.Load(Path.Combine(task, "LibraryNow.xml")).Root.Element("TaskProperties");
+            Assert.Equal("dbtosplibrary", (string)properties.Element("TaskType"));
+            Assert.Equal("4", (string)properties.Element("DataSourceProvider"));
+            Assert.Equal("MySQL ODBC MariaDB Driver", (string)properties.Element("OdbcDriver"));
+            Assert.Equal("edcsample", (string)properties.Element("DataBaseName"));
+            Assert.Equal("Contracts", (string)properties.Element("DestList"));
+            Assert.Equal(Query, (string)properties.Element("SelectStatement"));
+            AssertMappings(Path.Combine(task, "Mappings.xml"));
+        }
+
+        [Fact]
+        public void ScheduledTaskIsRegisteredAndReloadedInEditMode()
+        {
+            Ui.Run(() =>
+            {
+                DBtoSPLibrary wizard = Open("LibraryDaily");
+                Get<RadioButton>(wizard, "cdw").Checked = true;
+                Get<ComboBox>(wizard, "ces").SelectedItem = "Daily";
+                Get<NumericUpDown>(wizard, "cep").Value = 2;
+                Ui.WhenShown(f => f is ScheduleTaskCredentials, f =>
+                {
+                    f.Controls.OfType<TextBox>().First().Text = @"EXAMPLE\runner";
+                    f.Controls.OfType<Button>().First(b => b.Text == "OK").PerformClick();
+                });
+                Get<Button>(wizard, "kGm06").PerformClick();
+                Assert.Equal(DialogResult.OK, wizard.DialogResult);
+            });
+
+            string task = Path.Combine(root, "data", "TaskSettings", "LibraryDaily");
+            Assert.Equal("dbtosplibrary", (string)XDocument.Load(Path.Combine(task, "LibraryDaily.xml")).Root.Element("TaskProperties").Element("TaskType"));
+            AssertMappings(Path.Combine(task, "Mappings.xml"));
+            XElement schedule = XDocument.Load(Path.Combine(task, "ScheduleDetails.xml")).Root.Element("ScheduleProperties");
+            Assert.Equal("Daily", (string)schedule.Element("ScheduleType"));
+            Assert.Equal("2", (string)schedule.Element("DaysInterval"));
+            string registration = File.ReadAllText(Path.Combine(root, "scheduler", "LibraryDaily.task"));
+            Assert.Contains("EDCTaskRunner.exe\" \"LibraryDaily\"", registration);
+            Assert.Contains("ScheduleRunType=Daily", registration);
+            Assert.Contains(@"UserName=EXAMPLE\runner", registration);
+
+            Ui.Run(() =>
+            {
+                DBtoSPLibrary wizard = new DBtoSPLibrary("LibraryDaily", true, 0);
+                wizard.Show();
+                Assert.Equal(SiteUrl, Get<TextBox>(wizard, "tltru").Text);
+                Assert.Equal(4, Get<ComboBox>(wizard, "LdOQr").SelectedIndex);
+                Assert.Equal("MySQL ODBC MariaDB Driver", Get<ComboBox>(wizard, "cch").Text);
+                Assert.Equal("edcsample", Get<ComboBox>(wizard, "W90IGZ").Text);
+                Assert.Equal("edcpass", Get<TextBox>(wizard, "ccl").Text);
+                Assert.Equal(Query, Get<TextBox>(wizard, "hFj3oZ").Text);
+                Assert.True(Get<RadioButton>(wizard, "cdw").Checked);
+                Assert.Equal(2, Get<NumericUpDown>(wizard, "cep").Value);
+                Assert.Equal("LibraryDaily", Get<TextBox>(wizard, "cew").Text);
+                Next(wizard, 1);
+                Next(wizard, 2);
+                Assert.Equal("Contracts", Get<ComboBox>(wizard, "cez").Text);
+                Next(wizard, 4);
+                DataGridView grid = Get<DataGridView>(wizard, "ti0Mn");
+                Assert.Equal("CustomerId (Number)", grid.Rows[1].Cells[0].Value);
+                Assert.Equal(true, grid.Rows[1].Cells[2].Value);
+                wizard.Close();
+            });
+        }
+
+        [Fact]
+        public void LibraryRemovedSinceTheSaveStopsNextInEditMode()
+        {
+            Ui.Run(() =>
+            {
+                DBtoSPLibrary wizard = Open("LibraryGone");
+                Ui.WhenShown(f => f.GetType().Name == "TempTaskRunner", f => f.Close());
+                Get<Button>(wizard, "kGm06").PerformClick();
+            });
+            Directory.Delete(Path.Combine(root, "sharepoint", "sp.example.local", "sites", "docs", "Lists", "Contracts"), true);
+
+            Ui.Run(() =>
+            {
+                DBtoSPLibrary wizard = new DBtoSPLibrary("LibraryGone", true, 1);
+                wizard.Show();
+                Assert.True(Get<RadioButton>(wizard, "NkoNRZ").Checked);
+                Next(wizard, 1);
+                using (MessageBoxes boxes = new MessageBoxes())
+                {
+                    Next(wizard, 1);
+                    Assert.Equal(new[] { "Select a valid list" }, boxes.Texts);
+                }
+                Assert.Equal(new object[] { "Archive" }, Get<ComboBox>(wizard, "cez").Items.Cast<object>());
+                wizard.Close();
+            });
+        }
+
+        /// <summary>Walks a new task through the pages up to the name and trigger page.</summary>
+        private DBtoSPLibrary Open(string taskName)
+        {
+            DBtoSPLibrary wizard = new DBtoSPLibrary("", false, 0);
+            wizard.Show();
+            FillSource(wizard);
+            Next(wizard, 1);
+            Get<TextBox>(wizard, "tltru").Text = SiteUrl;
+            using (MessageBoxes boxes = new MessageBoxes())
+            {
+                Get<Button>(wizard, "buttonConnect").PerformClick();
+                Assert.StartsWith("You have selected " + SiteUrl + " for evaluation.", boxes.Texts.Single());
+            }
+            Get<ComboBox>(wizard, "cez").SelectedItem = "Contracts";
+            Next(wizard, 2);
+            Next(wizard, 4);
+            DataGridView grid = Get<DataGridView>(wizard, "ti0Mn");
+            Assert.Equal(3, grid.Columns.Count);
+            grid.Rows.Add(Item(grid, 0, "Title ("), Item(grid, 1, "name ("), false);
+            grid.Rows.Add(Item(grid, 0, "CustomerId ("), Item(grid, 1, "customer_id ("), true);
+            Next(wizard, 5);
+            DataGridView newColumns = Get<DataGridView>(wizard, "cfc");
+            newColumns.Rows.Add("Region", "Single line of text", Item(newColumns, 2, "city ("));
+            Next(wizard, 6);
+            Get<TextBox>(wizard, "cew").Text = taskName;
+            return wizard;
+        }
+
+        private static void FillSource(DBtoSPLibrary wizard)
+        {
+            Get<ComboBox>(wizard, "LdOQr").SelectedIndex = 4;
+            Get<ComboBox>(wizard, "cch").SelectedItem = "MySQL ODBC MariaDB Driver";
+            Get<ComboBox>(wizard, "ccp").Text = "localhost";
+            Get<RadioButton>(wizard, "SGg0YZ").Checked = true;
+            Get<ComboBox>(wizard, "su3w1").Text = "edcuser";
+            Get<TextBox>(wizard, "ccl").Text = "edcpass";
+            Get<ComboBox>(wizard, "W90IGZ").Text = "edcsample";
+            Get<TextBox>(wizard, "hFj3oZ").Text = Query;
+        }
+
+        private static void AssertMappings(string file)
+        {
+            var columns = XDocument.Load(file).Descendants("Column")
+                .Select(c => (string)c.Element("listColumn") + "|" + ((string)c.Element("dbColumn")).Split(' ')[0] + "|" + (string)c.Element("refColumn")).ToArray();
+            Assert.Equal(new[] { "Title (Text)|name|False", "CustomerId (Number)|customer_id|True", "Region (Text)|city|false" }, columns);
+        }
+
+        private static void Next(DBtoSPLibrary wizard, int expectedPage)
+        {
+            Get<Button>(wizard, "cca").PerformClick();
+            Assert.Equal(expectedPage, Get<TabControl>(wizard, "JbBUqZ").SelectedIndex);
+        }
+
+        private static object Item(DataGridView grid, int column, string prefix)
+        {
+            return ((DataGridViewComboBoxColumn)grid.Columns[column]).Items.Cast<object>().First(i => i.ToString().StartsWith(prefix));
+        }
+
+        private static T Get<T>(object owner, string name)
+        {
+            const BindingFlags flags = BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public;
+            FieldInfo field = owner.GetType().GetField(name, flags);
+            return (T)(field != null ? field.GetValue(owner) : owner.GetType().GetProperty(name, flags).GetValue(owner));
+        }
+
+        /// <summary>Answers every message box shown meanwhile with Yes (else OK) and keeps its text.</summary>
+        private sealed class MessageBoxes : IDisposable
+        {
+            public readonly List<string> Texts = new List<string>();
+            private readonly List<Form> answered = new List<Form>();
+            private readonly Timer timer = new Timer { Interval = 100 };
+
+            public MessageBoxes()
+            {
+                timer.Tick += (sender, e) =>
+                {
+                    foreach (Form box in Application.OpenForms.Cast<Form>().Where(f => f.Visible && f.GetType().Name == "MessageBoxForm" && !answered.Contains(f)).ToList())
+                    {
+                        answered.Add(box);
+                        Texts.Add((string)box.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(box));
+                        Button[] buttons = box.Controls.OfType<Button>().ToArray();
+                        (buttons.FirstOrDefault(b => b.Text.Replace("&", "") == "Yes") ?? buttons.First(b => b.Text.Replace("&", "") == "OK")).PerformClick();
+                    }
+                };
+                timer.Start();
+            }
+
+            public void Dispose()
+            {
+                timer.Dispose();
+            }
+        }
+
+        private static string Read(string file)
+        {
+            return File.Exists(file) ? File.ReadAllText(file) : null;
+        }
+
+        private static void Restore(string file, string content)
+        {
+            if (content == null) File.Delete(file);
+            else File.WriteAllText(file, content);
+        }
+    }
+}
