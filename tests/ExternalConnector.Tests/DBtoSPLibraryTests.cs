@@ -53,6 +53,10 @@ namespace ExternalConnector.Tests
                 Environment.SetEnvironmentVariable(name, null);
             }
             LogManager.GetInstance().ErrorLogPath = null;
+            MainForm.FinalQuery = string.Empty;
+            MainForm.tables.Clear();
+            MainForm.selectedcolumns.Clear();
+            MainForm.joinPreviewDetails.Clear();
             Directory.Delete(root, true);
         }
 
@@ -160,12 +164,50 @@ namespace ExternalConnector.Tests
             });
         }
 
+        [Fact]
+        public void QueryBuilderResultIsSavedWithItsJoin()
+        {
+            const string joined = "SELECT customers.customer_id, customers.name, customers.city FROM customers INNER JOIN orders ON customers.customer_id = orders.customer_id";
+            MainForm.@where = string.Empty;
+            MainForm.columnconditionlist.Clear();
+            MainForm.tables.Clear();
+            MainForm.tables.AddRange(new[] { "customers", "orders" });
+            MainForm.selectedcolumns.Clear();
+            MainForm.selectedcolumns.AddRange(new[] { "customers.customer_id", "customers.name", "customers.city" });
+            MainForm.joinPreviewDetails.Clear();
+            MainForm.joinPreviewDetails.Add(new JoinMapping { leftTable = "customers", rightTable = "orders", leftColumn = "customer_id", rightCOlumn = "customer_id", joinType = "INNER JOIN", joinOperator = "=" });
+            MainForm.FinalQuery = joined;
+            Ui.Run(() =>
+            {
+                DBtoSPLibrary wizard = Open("LibraryJoined", w =>
+                {
+                    Get<RadioButton>(w, "cdf").Checked = true;
+                    Ui.WhenShown(f => f is MainForm, f => f.Close());
+                    Get<Button>(w, "ButtonDBtoSP").PerformClick();
+                    Assert.Equal(joined, Get<TextBox>(w, "Bz5b4Z").Text);
+                });
+                Ui.WhenShown(f => f.GetType().Name == "TempTaskRunner", f => f.Close());
+                Get<Button>(wizard, "kGm06").PerformClick();
+            });
+
+            string task = Path.Combine(root, "data", "RunnowTasks", "LibraryJoined");
+            XElement properties = XDocument.Load(Path.Combine(task, "LibraryJoined.xml")).Root.Element("TaskProperties");
+            Assert.Equal("QueryBuilder", (string)properties.Element("QueryType"));
+            Assert.Equal(joined, (string)properties.Element("SelectStatement"));
+            XElement join = XDocument.Load(Path.Combine(task, "JoinMappings.xml")).Descendants("Join").Single();
+            Assert.Equal("orders", (string)join.Element("rightTable"));
+            XElement joinProperties = XDocument.Load(Path.Combine(task, "JoinProperties.xml")).Root.Element("JoinMappings");
+            Assert.Equal("customers,orders", (string)joinProperties.Element("SelectedTables"));
+            Assert.Equal(joined, (string)joinProperties.Element("FinalQuery"));
+        }
+
         /// <summary>Walks a new task through the pages up to the name and trigger page.</summary>
-        private DBtoSPLibrary Open(string taskName)
+        private DBtoSPLibrary Open(string taskName, Action<DBtoSPLibrary> query = null)
         {
             DBtoSPLibrary wizard = new DBtoSPLibrary("", false, 0);
             wizard.Show();
             FillSource(wizard);
+            if (query != null) query(wizard);
             Next(wizard, 1);
             Get<TextBox>(wizard, "tltru").Text = SiteUrl;
             using (MessageBoxes boxes = new MessageBoxes())
