@@ -201,6 +201,31 @@ namespace ExternalConnector.Tests
             Assert.Equal(joined, (string)joinProperties.Element("FinalQuery"));
         }
 
+        [Fact]
+        public void CsvSourceSkipsTheSummaryShowsTheFileAndMapsItsColumns()
+        {
+            string csv = Path.Combine(root, "regions.csv");
+            File.WriteAllText(csv, "CustomerId,Region\r\n1,North\r\n2,South\r\n");
+            Ui.Run(() =>
+            {
+                DBtoSPLibrary wizard = new DBtoSPLibrary("", false, 0);
+                wizard.Show();
+                Get<ComboBox>(wizard, "LdOQr").SelectedIndex = 2;
+                Get<ComboBox>(wizard, "ccp").Text = csv;
+                Next(wizard, 1);
+                Get<TextBox>(wizard, "tltru").Text = SiteUrl;
+                Ui.AnswerMessageBox("Yes");
+                Next(wizard, 3);
+                Assert.Equal(2, Get<DataGridView>(wizard, "dataGridViewPreview").Rows.Count);
+                Next(wizard, 4);
+                Assert.Equal(new object[] { "CustomerId (System.String)", "Region (System.String)" }, ((DataGridViewComboBoxColumn)Get<DataGridView>(wizard, "ti0Mn").Columns[1]).Items.Cast<object>());
+                Get<Button>(wizard, "AbDta").PerformClick();
+                Get<Button>(wizard, "AbDta").PerformClick();
+                Assert.Equal(1, Get<TabControl>(wizard, "JbBUqZ").SelectedIndex);
+                wizard.Close();
+            });
+        }
+
         /// <summary>Walks a new task through the pages up to the name and trigger page.</summary>
         private DBtoSPLibrary Open(string taskName, Action<DBtoSPLibrary> query = null)
         {
