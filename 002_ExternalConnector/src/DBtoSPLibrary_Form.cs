@@ -107,12 +107,11 @@ namespace ExternalConnector
                 string configfolderPath = string.Format("{0}\\{1}\\{2}\\{3}",
                                                        Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera",
                                                        "ExternalDataConnector", "2x");
-                Pelvera.Common.EvalCheck.EVAL eval = new Pelvera.Common.EvalCheck.EVAL();
-                eval.ConfigFolderLocation = configfolderPath;
-                eval.ProductName = Product.FullName;
-                eval.SenderName = "External Data Connector";
-                eval.ProductVersion = Product.Version;
-                int evalReturn = eval.EvalCheck("EDC", Product.Version, 1);
+                Licensing.LicenseManager eval = new Licensing.LicenseManager();
+                eval.SetLicensePath(configfolderPath);
+                eval.ProductTitle = Product.FullName;
+                eval.ProductVersionKey = Product.Version;
+                int evalReturn = (int)eval.Evaluate("EDC", Product.Version, 1);
                 Product.EvalType = (Product.EvalTypeEnum)evalReturn;
 
                 if (Product.EvalType != Product.EvalTypeEnum.Expired)

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -26,6 +27,12 @@ namespace ExternalConnector.Tests
         public DBtoSPLibraryTests()
         {
             Directory.CreateDirectory(configFolder);
+            foreach (string name in new[] { "Fennodex.cfg", "Fennodex.lic" })
+            {
+                // the trial's starter files, as the installer lays them down
+                string licenceFile = Path.Combine(Path.GetDirectoryName(configFolder), name);
+                if (!File.Exists(licenceFile)) File.Copy(Path.Combine(Path.GetDirectoryName(typeof(DBtoSPLibraryTests).Assembly.Location), "LicenseTemplate", name), licenceFile);
+            }
             savedSettings = Read(Path.Combine(configFolder, "settings.xml"));
             savedEval = Read(Path.Combine(configFolder, "eval.xml"));
             File.Delete(Path.Combine(configFolder, "eval.xml"));
@@ -224,6 +231,43 @@ namespace ExternalConnector.Tests
                 Assert.Equal(1, Get<TabControl>(wizard, "JbBUqZ").SelectedIndex);
                 wizard.Close();
             });
+        }
+
+        [Fact]
+        public void ExpiredTrialStopsTheWizardBeforeItOpens()
+        {
+            string usageFile = Path.Combine(Path.GetDirectoryName(configFolder), "Fennodex.lic");
+            Type utilities = typeof(Licensing.LicenseManager).Assembly.GetType("Licensing.LicenseUtilities");
+            MethodInfo transform = utilities.GetMethod("TransformText");
+            Licensing.LicenseManager manager = new Licensing.LicenseManager();
+            manager.SetLicensePath(Path.GetDirectoryName(configFolder));
+            manager.ProductTitle = Product.FullName;
+            manager.ProductVersionKey = Product.Version;
+            manager.Evaluate("EDC", Product.Version, 1);
+            string savedUsage = File.ReadAllText(usageFile);
+            try
+            {
+                // a usage stamp on each of the last 31 days
+                string usage = (string)transform.Invoke(null, new object[] { 1, savedUsage });
+                usage = string.Join("|", usage.Split('|').Where(field => !field.StartsWith("[DATE]"))
+                    .Concat(Enumerable.Range(-30, 31).Select(day => "[DATE]=[" + DateTime.Now.AddDays(day).ToString("G", CultureInfo.InvariantCulture) + "]")));
+                File.WriteAllText(usageFile, (string)transform.Invoke(null, new object[] { 0, usage }));
+                Ui.Run(() =>
+                {
+                    using (MessageBoxes boxes = new MessageBoxes())
+                    {
+                        DBtoSPLibrary wizard = new DBtoSPLibrary("", false, 0);
+                        Assert.Equal(DialogResult.Cancel, wizard.ShowDialog());
+                        Assert.StartsWith("You have reached Day 30 in this 30-day evaluation version.", boxes.Texts.Single());
+                    }
+                });
+                Assert.Equal(Product.EvalTypeEnum.Expired, Product.EvalType);
+            }
+            finally
+            {
+                File.WriteAllText(usageFile, savedUsage);
+                utilities.GetField("IsLicenseValid").SetValue(null, false);
+            }
         }
 
         /// <summary>Walks a new task through the pages up to the name and trigger page.</summary>
