@@ -1,11 +1,11 @@
+/*
+ * The mapping grid of the 002 wizards: a DataGridView whose cells open for editing on the first
+ * click (a combo box cell drops down at once).
+ */
 using System.Windows.Forms;
 
 namespace ExternalConnector
 {
-    /// <summary>
-    /// Mapping grid of the wizards: a cell goes into edit mode on the first click, so a combo box
-    /// cell opens at once.
-    /// </summary>
     public class OneClickDataGrid : DataGridView
     {
         public OneClickDataGrid()

@@ -103,7 +103,7 @@ namespace ExternalConnector.Tests
                 Ui.WhenShown(f => f is ScheduleTaskCredentials, f =>
                 {
                     f.Controls.OfType<TextBox>().First().Text = @"EXAMPLE\runner";
-                    f.Controls.OfType<Button>().First(b => b.Text == "OK").PerformClick();
+                    ((Button)f.AcceptButton).PerformClick();
                 });
                 Get<Button>(wizard, "kGm06").PerformClick();
                 Assert.Equal(DialogResult.OK, wizard.DialogResult);
