@@ -59,7 +59,10 @@ namespace ExternalConnector.Tests
             {
                 Environment.SetEnvironmentVariable(name, null);
             }
+            // the wizard named the one logger's file after the product, one file a day
             LogManager.GetInstance().ErrorLogPath = null;
+            LogManager.GetInstance().ProductName = null;
+            LogManager.SetLogFileType(Pelvera.Windows.Application.Logging.LogFileType.TextFile);
             MainForm.FinalQuery = string.Empty;
             MainForm.tables.Clear();
             MainForm.selectedcolumns.Clear();
