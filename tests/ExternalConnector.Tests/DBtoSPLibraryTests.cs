@@ -47,6 +47,8 @@ namespace ExternalConnector.Tests
             XElement.Parse("<List Title='Contracts' BaseTemplate='101'><Fields><Field Name='CustomerId' DisplayName='CustomerId' Type='Number'/></Fields>" +
                 "<Items><Item ID='1'><FileLeafRef>alder.pdf</FileLeafRef><CustomerId>1</CustomerId></Item></Items></List>")
                 .Save(Path.Combine(site, "docs", "Lists", "Contracts", "list.xml"));
+            Directory.CreateDirectory(Path.Combine(site, "docs", "Lists", "Contracts", "Files"));
+            File.WriteAllText(Path.Combine(site, "docs", "Lists", "Contracts", "Files", "alder.pdf"), "%PDF-1.4");
             Directory.CreateDirectory(Path.Combine(site, "docs", "Lists", "Archive"));
             XElement.Parse("<List Title='Archive' BaseTemplate='101'/>").Save(Path.Combine(site, "docs", "Lists", "Archive", "list.xml"));
         }
@@ -77,8 +79,7 @@ namespace ExternalConnector.Tests
             {
                 DBtoSPLibrary wizard = Open("LibraryNow");
                 Assert.Equal("Driver=MySQL ODBC MariaDB Driver; Server=localhost; Database=edcsample; User=edcuser; Option=3", Get<TextBox>(wizard, "aan4YZ").Text);
-                Ui.WhenShown(f => f.GetType().Name == "TempTaskRunner", f => f.Close());
-                Get<Button>(wizard, "kGm06").PerformClick();
+                FinishAndRun(wizard);
                 Assert.Equal(DialogResult.OK, wizard.DialogResult);
                 Assert.True(wizard.IsDisposed);
             });
@@ -92,6 +93,10 @@ namespace ExternalConnector.Tests
             Assert.Equal("Contracts", (string)properties.Element("DestList"));
             Assert.Equal(Query, (string)properties.Element("SelectStatement"));
             AssertMappings(Path.Combine(task, "Mappings.xml"));
+            // the runner matched the document on CustomerId, filled Title and the new column Region
+            XElement item = XDocument.Load(Path.Combine(root, "sharepoint", "sp.example.local", "sites", "docs", "Lists", "Contracts", "list.xml")).Descendants("Item").Single();
+            Assert.Equal("Alder Trading", (string)item.Element("Title"));
+            Assert.Equal("Leeds", (string)item.Element("Region"));
         }
 
         [Fact]
@@ -153,8 +158,7 @@ namespace ExternalConnector.Tests
             Ui.Run(() =>
             {
                 DBtoSPLibrary wizard = Open("LibraryGone");
-                Ui.WhenShown(f => f.GetType().Name == "TempTaskRunner", f => f.Close());
-                Get<Button>(wizard, "kGm06").PerformClick();
+                FinishAndRun(wizard);
             });
             Directory.Delete(Path.Combine(root, "sharepoint", "sp.example.local", "sites", "docs", "Lists", "Contracts"), true);
 
@@ -196,8 +200,7 @@ namespace ExternalConnector.Tests
                     Get<Button>(w, "ButtonDBtoSP").PerformClick();
                     Assert.Equal(joined, Get<TextBox>(w, "Bz5b4Z").Text);
                 });
-                Ui.WhenShown(f => f.GetType().Name == "TempTaskRunner", f => f.Close());
-                Get<Button>(wizard, "kGm06").PerformClick();
+                FinishAndRun(wizard);
             });
 
             string task = Path.Combine(root, "data", "RunnowTasks", "LibraryJoined");
@@ -300,6 +303,24 @@ namespace ExternalConnector.Tests
             Next(wizard, 6);
             Get<TextBox>(wizard, "cew").Text = taskName;
             return wizard;
+        }
+
+        /// <summary>Finish on a run-now task opens TempTaskRunner, which closes when the run ends.</summary>
+        private static void FinishAndRun(DBtoSPLibrary wizard)
+        {
+            // Mono's WindowsFormsSynchronizationContext posts through one control, made on the first
+            // UI thread of the process (an earlier test's): the runner's worker must report back here
+            Control here = new Control();
+            here.CreateControl();
+            typeof(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.Static | BindingFlags.NonPublic).SetValue(null, here);
+            Get<Button>(wizard, "kGm06").PerformClick();
+            DateTime end = DateTime.Now.AddSeconds(60);
+            while (Application.OpenForms.Cast<Form>().Any(f => f is TempTaskRunner) && DateTime.Now < end)
+            {
+                Application.DoEvents();
+                System.Threading.Thread.Sleep(20);
+            }
+            Assert.DoesNotContain(Application.OpenForms.Cast<Form>(), f => f is TempTaskRunner);
         }
 
         private static void FillSource(DBtoSPLibrary wizard)
