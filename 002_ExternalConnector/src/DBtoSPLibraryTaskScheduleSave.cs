@@ -628,8 +628,10 @@ namespace ExternalConnector
                 dt.WriteXml(mainFolderPath + "\\" + name + "\\" + name + ".xml");
                 Logger.WriteToLog("DbToSPLibrary", "TempTaskCreation()", "Task " + name + " is scheduled");
 
+#if TEMPTASKRUNNER // set once TempTaskRunner is in the build (its own branch)
                 TempTaskRunner run = new TempTaskRunner(cew.Text.Trim());
                 run.Show();
+#endif
                 DialogResult = DialogResult.OK;
                 Close();
             }
