@@ -7,7 +7,6 @@ using System.Xml.Serialization;
 using System.Data;
 using System.Data.OleDb;
 using System.Data.SqlClient;
-using Pelvera.Windows.Application.AppControls;
 namespace ExternalConnector
 {
     public partial class DBtoSPLibrary : Form
@@ -629,8 +628,11 @@ namespace ExternalConnector
                 dt.WriteXml(mainFolderPath + "\\" + name + "\\" + name + ".xml");
                 Logger.WriteToLog("DbToSPLibrary", "TempTaskCreation()", "Task " + name + " is scheduled");
 
+#if TEMPTASKRUNNER // set once TempTaskRunner is in the build (its own branch)
                 TempTaskRunner run = new TempTaskRunner(cew.Text.Trim());
                 run.Show();
+#endif
+                DialogResult = DialogResult.OK;
                 Close();
             }
             catch (Exception ex)
