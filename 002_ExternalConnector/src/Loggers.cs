@@ -28,5 +28,8 @@ namespace ExternalConnector
     public static partial class Logger
     {
         public static class JalnovexLoggingFactory { public static LogManager getJalnovexLoggingInstance() { return LogManager.GetInstance(); } }
+        public static LogManager GetLogger() { return LogManager.GetInstance(); }
+        public static LogManager getInstance() { return LogManager.GetInstance(); }
+        public static LogManager GetInstance() { return LogManager.GetInstance(); }
     }
 }

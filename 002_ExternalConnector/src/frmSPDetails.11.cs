@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
 using Microsoft.SharePoint.Client;
-using Microsoft.SharePoint.Client.WebParts;
 using System.Net;
 using System.Web.Services;
 using System.Management.Automation;
@@ -12,9 +11,6 @@ using System.Security.Policy;
 using System.Net.Security;
 using System.Security.Cryptography.X509Certificates;
 using Microsoft.SharePoint.Client.Taxonomy;
-using TaxonomyPicker;
-using Microsoft.SharePoint.Client.ClientBin;
-using ManagedConnectionClient;
 
 namespace ExternalConnector
 {

@@ -13,11 +13,6 @@ using System.Security.Permissions;
 using System.Xml.Linq;
 using Microsoft.SharePoint.Client;
 using Microsoft.SharePoint;
-using Microsoft.IdentityModel;
-using Microsoft.IdentityModel.WindowsTokenService;
-using Pelvera.Security;
-using Pelvera.Web.SharePoint;
-using Pelvera.Sharepoint.Taxonomy;
 
 namespace ExternalConnector
 {

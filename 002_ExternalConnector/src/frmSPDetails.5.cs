@@ -1,5 +1,6 @@
 using Microsoft.SharePoint.Client;
 using Microsoft.SharePoint.Client.Taxonomy;
+using ErrorLog = Pelvera.Common.Logger.LogManager;
 using System;
 using System.Collections.Generic;
 using System.Data;

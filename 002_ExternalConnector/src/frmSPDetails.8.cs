@@ -54,7 +54,7 @@ namespace ExternalConnector
             ScheduleTaskSettings ScheduleSettingObj = new ScheduleTaskSettings();
             try
             {
-                ScheduleTaskSettings.SchedulerParameter = System.Windows.Forms.Application.StartupPath + "\\EDCTaskRunner.exe";
+                ScheduleTaskSettings.SetScheduleTaskSettings(System.Windows.Forms.Application.StartupPath + "\\EDCTaskRunner.exe");
                 ScheduleTaskSettings.EnableDefaultScheduleParameter = @"EDCSCHEDULEMGR.JobScheduler".ToString().Equals(StartupSettings.CommandLineOption.Value, StringComparison.OrdinalIgnoreCase) ? false : true;
                 ScheduleSettingObj.ScheduleTaskName = TaskName;
 
@@ -85,12 +85,12 @@ namespace ExternalConnector
                     case "Monthly":
                         if (ot.Checked)
                         {
-                            ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.MonthlyAbsoluteConfig;
+                            ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.Monthly;
                             ScheduleSettingObj.DayOfMonth = int.Parse(ow.Value.ToString());
                         }
                         else
                         {
-                            ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.MonthlyRelativeConfig;
+                            ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.MonthlyDayOfWeek;
                             ScheduleSettingObj.WeekPart = (ScheduleTaskWeekPart)ov.SelectedIndex;
                             ScheduleSettingObj.WeekDays = (ScheduleTaskWeekDays)ox.SelectedIndex;
                         }
@@ -129,7 +129,7 @@ namespace ExternalConnector
 
                 if (isEditMode)
                 {
-                    ScheduleTaskSettings.DeleteJobFromScheduler(ScheduleSettingObj.ScheduleTaskName);
+                    ScheduleTaskSettings.DeleteScheduleTask(ScheduleSettingObj.ScheduleTaskName);
                 }
 
                 ScheduleSettingObj.SaveScheduleSettings();
@@ -262,7 +262,7 @@ namespace ExternalConnector
             try
             {
                 string InstalledFolder = "";
-                string LogFolderPath = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Fabrikam", "ExternalDataConnector", "2x", "Config");
+                string LogFolderPath = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
                 if (!Directory.Exists(LogFolderPath)) Directory.CreateDirectory(LogFolderPath);
 
                 string FileName = string.Format("{0}\\settings.xml", LogFolderPath);

@@ -425,7 +425,7 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    NetworkCredential networkcredential = profile.GetNetworkCredential(editTask.DestWndUserName);
+                    NetworkCredential networkcredential = (NetworkCredential)profile.GetNetworkCredential(editTask.DestWndUserName);
                     cboUserName.Text = networkcredential.UserName;
                     txtDestWndPassword.Text = networkcredential.Password;
                 }
@@ -440,7 +440,7 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    NetworkCredential networkcredential = profile.GetNetworkCredential(editTask.DestWndUserName);
+                    NetworkCredential networkcredential = (NetworkCredential)profile.GetNetworkCredential(editTask.DestWndUserName);
                     cboUserName.Text = networkcredential.UserName;
                     txtDestWndPassword.Text = networkcredential.Password;
                 }
@@ -455,7 +455,7 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    NetworkCredential networkcredential = profile.GetNetworkCredential(editTask.DestWndUserName);
+                    NetworkCredential networkcredential = (NetworkCredential)profile.GetNetworkCredential(editTask.DestWndUserName);
                     cboUserName.Text = networkcredential.UserName;
                     txtDestWndPassword.Text = networkcredential.Password;
                 }
@@ -481,7 +481,7 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    NetworkCredential networkcredential = profile.GetNetworkCredential(editTask.DbUserName);
+                    NetworkCredential networkcredential = (NetworkCredential)profile.GetNetworkCredential(editTask.DbUserName);
                     cboDBUserName.Text = networkcredential.UserName;
                     txtDbPassword.Text = networkcredential.Password;
                 }
@@ -610,7 +610,7 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    NetworkCredential networkcredential = profile.GetNetworkCredential(editTask.DbUserName);
+                    NetworkCredential networkcredential = (NetworkCredential)profile.GetNetworkCredential(editTask.DbUserName);
                     cboDBUserName.Text = networkcredential.UserName;
                     txtDbPassword.Text = networkcredential.Password;
                 }
@@ -705,7 +705,7 @@ namespace ExternalConnector
                     }
                     else
                     {
-                        NetworkCredential networkcredential = profile.GetNetworkCredential(editTask.SrcWndUserName);
+                        NetworkCredential networkcredential = (NetworkCredential)profile.GetNetworkCredential(editTask.SrcWndUserName);
                         cboSrcUserName.Text = networkcredential.UserName;
                         txtSrcSPPassword.Text = networkcredential.Password;
                     }
@@ -720,7 +720,7 @@ namespace ExternalConnector
                     }
                     else
                     {
-                        NetworkCredential networkcredential = profile.GetNetworkCredential(editTask.SrcWndUserName);
+                        NetworkCredential networkcredential = (NetworkCredential)profile.GetNetworkCredential(editTask.SrcWndUserName);
                         cboSrcUserName.Text = networkcredential.UserName;
                         txtSrcSPPassword.Text = networkcredential.Password;
                     }
@@ -735,7 +735,7 @@ namespace ExternalConnector
                     }
                     else
                     {
-                        NetworkCredential networkcredential = profile.GetNetworkCredential(editTask.SrcWndUserName);
+                        NetworkCredential networkcredential = (NetworkCredential)profile.GetNetworkCredential(editTask.SrcWndUserName);
                         cboSrcUserName.Text = networkcredential.UserName;
                         txtSrcSPPassword.Text = networkcredential.Password;
                     }

@@ -8,6 +8,7 @@ using System.Net;
 using System.Security;
 using System.Windows.Forms;
 using Microsoft.SharePoint.Client;
+using ErrorLog = Pelvera.Common.Logger.LogManager;
 
 namespace ExternalConnector
 {

@@ -1,0 +1,34 @@
+/*
+ * The names under which the pieces of frmSPDetails reach the one logger,
+ * Pelvera.Common.Logger.LogManager (the file type goes to LogManager.SetLogFileType).
+ */
+using System;
+using Pelvera.Common.Logger;
+using Pelvera.Windows.Application.Logging;
+
+namespace ExternalConnector
+{
+    public static class mFunctionLibrary
+    {
+        public static LogManager mLog { get { return LogManager.GetInstance(); } }
+        public static void SetLogFileSize(LogFileType fileType) { LogManager.SetLogFileType(fileType); }
+    }
+
+    public static class Traces { public static class Log { public static LogManager GetInstance() { return LogManager.GetInstance(); } } }
+
+    public class clsExceptionHandler { public void WriteToLog(string module, string method, string message) { LogManager.GetInstance().WriteToLog(module, method, message); } }
+
+    public static class clsExceptionLog { public static LogManager GetInstance() { return LogManager.GetInstance(); } }
+
+    public static class ConnectorException { public static LogManager Logger() { return LogManager.GetInstance(); } }
+
+    public static class LogHandler { public static LogManager GetLogger(string name) { return LogManager.GetInstance(); } }
+
+    public static class LogHelper { public static LogManager Instance { get { return LogManager.GetInstance(); } } }
+
+    public static class ExceptionViewer
+    {
+        /// <summary>Writes the whole exception (type, message, stack) to the log.</summary>
+        public static void WriteErrorLog(Exception ex) { LogManager.GetInstance().WriteToLog("ExceptionViewer", "WriteErrorLog", ex.ToString()); }
+    }
+}
