@@ -60,7 +60,8 @@ namespace ExternalConnector
                     os.Visible = true;
                     os.Dock = DockStyle.Fill;
                     os.BringToFront();
-                    if (schedules.ScheduleType.ToLower() == "runmonthlydayofweek")
+                    monthNames = schedules.SelectedMonths;
+                    if (schedules.OptDayChecked.ToLower() == "false")
                     {
                         ou.Checked = true;
                         ov.Text = schedules.WeekPart;
@@ -68,7 +69,7 @@ namespace ExternalConnector
                         SelectMonths publishSelectedMonths = new SelectMonths(schedules.SelectedMonths);
                     }
                     else
-                        oz.Value = decimal.Parse(schedules.DayOfMonth);
+                        ow.Value = decimal.Parse(schedules.DayOfMonth);
                     break;
                 case "Weekly":
                     oq.Checked = false;
@@ -123,6 +124,7 @@ namespace ExternalConnector
                     AiZokZ.Visible = true;
                     AiZokZ.Dock = DockStyle.Fill;
                     AiZokZ.BringToFront();
+                    Bki0lZ.Value = decimal.Parse(schedules.IdleInterval);
                     break;
                 case "At System startup":
                     break;

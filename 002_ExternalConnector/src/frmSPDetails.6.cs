@@ -10,7 +10,6 @@ using System.Management.Automation;
 using System.Management.Automation.Runspaces;
 using Pelvera.Windows.Management;
 using System.Xml.Serialization;
-using VssLic;
 using System.Security;
 using System.Security.Cryptography;
 using System.Xml.Linq;
@@ -36,7 +35,7 @@ namespace ExternalConnector
                 {
                     //calculate path to save the xml file
                     string rootFolderLocation = string.Empty;
-                    string appDataRootPath = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "ConnectorVendor", "ExternalDataConnector", "2x", "Config");
+                    string appDataRootPath = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
                     if (!Directory.Exists(appDataRootPath))
                     {
                         Directory.CreateDirectory(appDataRootPath);
@@ -130,6 +129,7 @@ namespace ExternalConnector
                             dt.Columns.Add("MultipleList");
                             dt.Columns.Add("TemplateName");
                             dt.Columns.Add("Description");
+                            dt.Columns.Add("SAPHost");
 
                             DataRow row = dt.NewRow();
 
@@ -203,7 +203,7 @@ namespace ExternalConnector
                                 row["PublishOverwriteConditions"] = pv.Text;
                                 row["PublishAuthType"] = authSettings.AuthType;
                                 row["PublishWndCredType"] = authSettings.PublishWndCredType;
-                                if (authSettings.AuthType == 4)
+                                if (authSettings.AuthType == 3)
                                 {
                                     row["PublishUsername"] = "Use Federated Authentication";
                                 }
@@ -244,11 +244,11 @@ namespace ExternalConnector
                                     //start of profile section
                                     ProfileManager p = new ProfileManager();
                                     string[] profiles = p.GetProfiles();
-                                    if (p.IsProfileExists(rb.Text.Trim()) == false)
+                                    if (p.IsProfileExists(iQYILZ.Text.Trim()) == false)
                                     {
                                         try
                                         {
-                                            p.AddProfile(rb.Text.Trim(), rc.Text.Trim());
+                                            p.AddProfile(iQYILZ.Text.Trim(), qs.Text.Trim());
                                         }
                                         catch (Exception ex)
                                         {
@@ -275,11 +275,11 @@ namespace ExternalConnector
                                     //start of profile section
                                     ProfileManager p = new ProfileManager();
                                     string[] profiles = p.GetProfiles();
-                                    if (p.IsProfileExists(rb.Text.Trim()) == false)
+                                    if (p.IsProfileExists(iQYILZ.Text.Trim()) == false)
                                     {
                                         try
                                         {
-                                            p.AddProfile(rb.Text.Trim(), rc.Text.Trim());
+                                            p.AddProfile(iQYILZ.Text.Trim(), qs.Text.Trim());
                                         }
                                         catch (Exception ex)
                                         {
@@ -306,11 +306,11 @@ namespace ExternalConnector
                                     //start of profile section
                                     ProfileManager p = new ProfileManager();
                                     string[] profiles = p.GetProfiles();
-                                    if (p.IsProfileExists(rb.Text.Trim()) == false)
+                                    if (p.IsProfileExists(iQYILZ.Text.Trim()) == false)
                                     {
                                         try
                                         {
-                                            p.AddProfile(rb.Text.Trim(), rc.Text.Trim());
+                                            p.AddProfile(iQYILZ.Text.Trim(), qs.Text.Trim());
                                         }
                                         catch (Exception ex)
                                         {

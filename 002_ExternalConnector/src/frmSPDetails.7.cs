@@ -184,7 +184,7 @@ namespace ExternalConnector
                         taskRow["PublishOverwriteConditions"] = cbPublishingOverwriteCondition.Text;
                         taskRow["PublishAuthType"] = authSettings.AuthType;
                         taskRow["PublishWndCredType"] = authSettings.PublishWndCredType;
-                        if (authSettings.AuthType == 4)
+                        if (authSettings.AuthType == 3)
                         {
                             taskRow["PublishUsername"] = "Use Federated Authentication";
                         }
@@ -218,11 +218,11 @@ namespace ExternalConnector
                             taskRow["WndCredType"] = "Entered";
                             ProfileManager profileManager = new ProfileManager();
                             string[] strProfiles = profileManager.GetProfiles();
-                            if (!profileManager.IsProfileExists(txtDbUserName.Text.Trim()))
+                            if (!profileManager.IsProfileExists(txtuserName.Text.Trim()))
                             {
                                 try
                                 {
-                                    profileManager.AddProfile(txtDbUserName.Text.Trim(), txtDbPassword.Text.Trim());
+                                    profileManager.AddProfile(txtuserName.Text.Trim(), cboCredentialType.Text.Trim());
                                 }
                                 catch (Exception ex)
                                 {
@@ -246,11 +246,11 @@ namespace ExternalConnector
                             taskRow["WndCredType"] = "Entered";
                             ProfileManager profileManager = new ProfileManager();
                             string[] strProfiles = profileManager.GetProfiles();
-                            if (!profileManager.IsProfileExists(txtDbUserName.Text.Trim()))
+                            if (!profileManager.IsProfileExists(txtuserName.Text.Trim()))
                             {
                                 try
                                 {
-                                    profileManager.AddProfile(txtDbUserName.Text.Trim(), txtDbPassword.Text.Trim());
+                                    profileManager.AddProfile(txtuserName.Text.Trim(), cboCredentialType.Text.Trim());
                                 }
                                 catch (Exception ex)
                                 {
@@ -274,11 +274,11 @@ namespace ExternalConnector
                             taskRow["WndCredType"] = "Entered";
                             ProfileManager profileManager = new ProfileManager();
                             string[] strProfiles = profileManager.GetProfiles();
-                            if (!profileManager.IsProfileExists(txtDbUserName.Text.Trim()))
+                            if (!profileManager.IsProfileExists(txtuserName.Text.Trim()))
                             {
                                 try
                                 {
-                                    profileManager.AddProfile(txtDbUserName.Text.Trim(), txtDbPassword.Text.Trim());
+                                    profileManager.AddProfile(txtuserName.Text.Trim(), cboCredentialType.Text.Trim());
                                 }
                                 catch (Exception ex)
                                 {
@@ -350,7 +350,7 @@ namespace ExternalConnector
                             taskRow["SrcWndUserName"] = txtDbUserName.Text.Trim();
                             txtsrc_Username.Text = txtDbUserName.Text.Trim();
                             taskRow["SrcList"] = lstBxSpList.SelectedItem.ToString();
-                            if (txtDbPassword.Text.ToLower() == "storedcredentials")
+                            if (txtSrcSPPassword.Text.ToLower() == "storedcredentials")
                             {
                                 taskRow["SrcWndCredType"] = "Default";
                             }
@@ -363,7 +363,7 @@ namespace ExternalConnector
                                 {
                                     try
                                     {
-                                        profileManager.AddProfile(txtDbUserName.Text.Trim(), txtDbPassword.Text.Trim());
+                                        profileManager.AddProfile(txtDbUserName.Text.Trim(), txtSrcSPPassword.Text.Trim());
                                     }
                                     catch (Exception ex)
                                     {
@@ -378,7 +378,7 @@ namespace ExternalConnector
                             taskRow["SrcWndUserName"] = txtDbUserName.Text.Trim();
                             txtsrc_Username.Text = txtDbUserName.Text.Trim();
                             taskRow["SrcList"] = lstBxSpList.SelectedItem.ToString();
-                            if (txtDbPassword.Text.Trim() == "storedcredentials")
+                            if (txtSrcSPPassword.Text.ToLower() == "storedcredentials")
                             {
                                 taskRow["SrcWndCredType"] = "Default";
                             }
@@ -391,7 +391,7 @@ namespace ExternalConnector
                                 {
                                     try
                                     {
-                                        profileManager.AddProfile(txtDbUserName.Text.Trim(), txtDbPassword.Text.Trim());
+                                        profileManager.AddProfile(txtDbUserName.Text.Trim(), txtSrcSPPassword.Text.Trim());
                                     }
                                     catch (Exception ex)
                                     {
@@ -406,7 +406,7 @@ namespace ExternalConnector
                             taskRow["SrcWndUserName"] = txtDbUserName.Text.Trim();
                             txtsrc_Username.Text = txtDbUserName.Text.Trim();
                             taskRow["SrcList"] = lstBxSpList.SelectedItem.ToString();
-                            if (txtDbPassword.Text.Trim() == "storedcredentials")
+                            if (txtSrcSPPassword.Text.ToLower() == "storedcredentials")
                             {
                                 taskRow["SrcWndCredType"] = "Default";
                             }
@@ -419,7 +419,7 @@ namespace ExternalConnector
                                 {
                                     try
                                     {
-                                        profileManager.AddProfile(txtDbUserName.Text.Trim(), txtDbPassword.Text.Trim());
+                                        profileManager.AddProfile(txtDbUserName.Text.Trim(), txtSrcSPPassword.Text.Trim());
                                     }
                                     catch (Exception ex)
                                     {

@@ -29,11 +29,11 @@ namespace ExternalConnector
 		private string monthNames = "JANUARY | FEBRUARY | MARCH | APRIL | MAY | JUNE | JULY | AUGUST | SEPTEMBER | OCTOBER | NOVEMBER | DECEMBER";
 		public CookieCollection coll = null;
 		public CookieCollection srcCollection = null;
-		public List<string> tables = new List<string>();
-		public List<string> selectedcolumns = new List<string>();
-		public List<string> columnconditionlist = new List<string>();
-		public string where = "";
-		public List<JoinMapping> joinPreviewDetails = new List<JoinMapping>();
+		public List<string> tables { get { return MainForm.tables; } }
+		public List<string> selectedcolumns { get { return MainForm.selectedcolumns; } }
+		public List<string> columnconditionlist { get { return MainForm.columnconditionlist; } }
+		public string where { get { return MainForm.where; } }
+		public List<JoinMapping> joinPreviewDetails { get { return MainForm.joinPreviewDetails; } }
 		private SqlConnection sqlConnection = new SqlConnection();
 		private OracleConnection oracleConnection = new OracleConnection();
 		private OdbcConnection odbcConnection = new OdbcConnection();
@@ -240,7 +240,7 @@ namespace ExternalConnector
 		public GetXmlDetails taskDetails { get; set; }
 		public string displayConnString { get; set; }
 		public string connString { get; set; }
-		public string FinalQuery { get; set; }
+		public string FinalQuery { get { return MainForm.FinalQuery; } }
 		#endregion
 		#region "CODE BLOCK 5"
 
@@ -303,12 +303,11 @@ namespace ExternalConnector
 				mFunctionLibrary.mLog.ErrorLogPath = logFolder + "\\ErrorLog";
 				mFunctionLibrary.mLog.WriteToLog("App Start", "", "");
 				string AppPathWithRegName = string.Format(@"{0}\{1}\{2}\{3}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x");
-				EvalManager mEvalManager = new EvalManager();
-				mEvalManager.SetRegistrationPath(AppPathWithRegName);
-				mEvalManager.SetProductFullName(Product.FullName);
-				mEvalManager.SetProductName("External Data Connector");
-				mEvalManager.SetProductVersion(Product.Version);
-				int mEvalInt = (int)mEvalManager.GetEvalType("EDC", Product.Version, 1);
+				Licensing.LicenseManager mEvalManager = new Licensing.LicenseManager();
+				mEvalManager.SetLicensePath(AppPathWithRegName);
+				mEvalManager.ProductTitle = Product.FullName;
+				mEvalManager.ProductVersionKey = Product.Version;
+				int mEvalInt = (int)mEvalManager.Evaluate("EDC", Product.Version, 1);
 				Product.EvalType = (Product.EvalTypeEnum)mEvalInt;
 				if (Product.EvalType != Product.EvalTypeEnum.Expired)
 				{
@@ -362,7 +361,7 @@ namespace ExternalConnector
 				}
 				else {
 					MessageBox.Show("You have reached Day 30 in this 30-day evaluation version. Please purchase and register the product for further use", "External Data Connector license expired", MessageBoxButtons.OK, MessageBoxIcon.Stop);
-					this.Close();
+					this.Load += delegate { this.Close(); };
 				}
 			}
 			catch (System.Exception ex)

@@ -4,7 +4,8 @@
  * set by SetScheduleTaskSettings, given the task name) and its schedule as "name=value" lines to
  * <task name>.task in the folder of registrations; DeleteScheduleTask removes that file. The
  * folder is $SCHEDULER_STUB_ROOT, else <ApplicationData>/Pelvera/ScheduledTasks. Nothing runs the
- * tasks: a registration records what the scheduler would start and when.
+ * tasks: a registration records what the scheduler would start and when. Text settings left unset
+ * read back as "" (the callers write them all into ScheduleDetails.xml and read every one back).
  */
 using System;
 using System.IO;
@@ -82,22 +83,22 @@ namespace Pelvera.Windows.Application.Schedule
             }
         }
 
-        public string ScheduleTaskName { get; set; }
-        public string ScheduleTaskDescription { get; set; }
-        public string UserName { get; set; }
-        public string Password { get; set; }
+        public string ScheduleTaskName { get; set; } = string.Empty;
+        public string ScheduleTaskDescription { get; set; } = string.Empty;
+        public string UserName { get; set; } = string.Empty;
+        public string Password { get; set; } = string.Empty;
         public bool EnableSchedule { get; set; }
         public ScheduleTaskType ScheduleTaskType { get; set; }
         public ScheduleTaskRunType ScheduleRunType { get; set; }
-        public string StartDate { get; set; }
-        public string StartTime { get; set; }
+        public string StartDate { get; set; } = string.Empty;
+        public string StartTime { get; set; } = string.Empty;
         public int DaysInterval { get; set; }
         public int WeeksInterval { get; set; }
-        public string SelectedWeekDays { get; set; }
+        public string SelectedWeekDays { get; set; } = string.Empty;
         public int DayOfMonth { get; set; }
         public ScheduleTaskWeekPart WeekPart { get; set; }
         public ScheduleTaskWeekDays WeekDays { get; set; }
-        public string SelectedMonths { get; set; }
+        public string SelectedMonths { get; set; } = string.Empty;
         public int IdleInterval { get; set; }
         public bool StopTaskIfStillRunning { get; set; }
         public bool IsRepeated { get; set; }
