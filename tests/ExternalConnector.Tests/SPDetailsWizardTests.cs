@@ -91,6 +91,13 @@ namespace ExternalConnector.Tests
             return Get<TabControl>(form, "wizardTab").SelectedIndex;
         }
 
+        /// <summary>Ticks a check box as a click does: it takes the focus first (a grid being edited lets go).</summary>
+        private static void Tick(CheckBox box)
+        {
+            box.Focus();
+            box.Checked = true;
+        }
+
         private static void Next(Form form)
         {
             Ui.Click(form, "btnNext_Click");
@@ -168,7 +175,7 @@ namespace ExternalConnector.Tests
                 Next(form);
                 Assert.Equal(5, Page(form));
                 DataGridView grid = Get<DataGridView>(form, "ti0Mn");
-                Get<CheckBox>(form, "yW8wx").Checked = true;
+                Tick(Get<CheckBox>(form, "yW8wx"));
                 grid[2, 0].Value = true;
                 Next(form);
                 Assert.Equal(6, Page(form));
@@ -184,7 +191,7 @@ namespace ExternalConnector.Tests
                 {
                     Ui.Get<TextBox>(f, "txtUserName").Text = @"CONTOSO\runner";
                     Ui.Get<TextBox>(f, "txtPassword").Text = "runner-pw";
-                    Ui.Get<Button>(f, "btnOK").PerformClick();
+                    Ui.Get<Button>(f, "btnOk").PerformClick();
                 });
                 Ui.Click(form, "btnFinish_Click");
                 Assert.True(form.IsDisposed);
@@ -273,7 +280,7 @@ namespace ExternalConnector.Tests
                 Next(form);
                 Assert.Equal(5, Page(form));
                 DataGridView grid = Get<DataGridView>(form, "ti0Mn");
-                Get<CheckBox>(form, "yW8wx").Checked = true;
+                Tick(Get<CheckBox>(form, "yW8wx"));
                 grid[3, 0].Value = true;
                 Next(form);
 
