@@ -303,7 +303,7 @@ namespace ExternalConnector
             W90IGZ = Cbo(HUnUX, 220, 22, 300);
             W90IGZ.DropDownStyle = ComboBoxStyle.DropDown;
             itXElZ.Controls.Add(HUnUX);
-            chkIsSourceList = Chk(itXElZ, "Map by list type:", 10, 278, 130);
+            chkIsSourceList = Chk(itXElZ, "PST: by export type:", 10, 278, 130);
             txtExportType = Txt(itXElZ, 140, 276, 200);
             Ux3Xs = new Panel();
             Lbl(Ux3Xs, "Site URL:", 10, 8, 120);
