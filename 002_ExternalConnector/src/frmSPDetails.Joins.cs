@@ -209,7 +209,7 @@ namespace ExternalConnector
             {
                 object name = row.Cells[0].Value;
                 object type = row.Cells[1].Value;
-                if (name == null || type == null || titles.Contains(name.ToString().Trim().ToLower()))
+                if (name == null || type == null || name.ToString().Trim() == string.Empty || titles.Contains(name.ToString().Trim().ToLower()))
                 {
                     continue;
                 }

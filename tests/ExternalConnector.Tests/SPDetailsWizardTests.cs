@@ -115,7 +115,7 @@ namespace ExternalConnector.Tests
             return () => text;
         }
 
-        /// <summary>Pages 0-1 with the destination site; the trial asks once to keep to this site.</summary>
+        /// <summary>Page 1 with the destination site; the trial asks to keep to this site (its first).</summary>
         private void DestinationPage(Form form)
         {
             Assert.Equal(1, Page(form));
@@ -123,7 +123,8 @@ namespace ExternalConnector.Tests
             Get<ComboBox>(form, "comboBox1").SelectedIndex = 0;
             Get<ComboBox>(form, "cbDataLoadParam").Text = @"CONTOSO\alice";
             Get<TextBox>(form, "qs").Text = "alice-pw";
-            if (!File.Exists(Path.Combine(config, "eval.xml"))) Ui.AnswerMessageBox("Yes");
+            File.Delete(Path.Combine(config, "eval.xml"));
+            Ui.AnswerMessageBox("Yes");
             Next(form);
             Assert.Equal(2, Page(form));
         }
