@@ -1,5 +1,5 @@
 /*
- * The small "please wait" window of the wizards' long steps (they only create it).
+ * The small "please wait" window the wizards create while they read a data source or a site.
  */
 using System.Drawing;
 using System.Windows.Forms;
@@ -11,11 +11,11 @@ namespace ExternalConnector
         public Loading()
         {
             Text = "Loading";
-            ClientSize = new Size(240, 60);
-            FormBorderStyle = FormBorderStyle.FixedDialog;
+            FormBorderStyle = FormBorderStyle.FixedToolWindow;
             StartPosition = FormStartPosition.CenterScreen;
-            ControlBox = false;
-            Controls.Add(new Label { Text = "Loading, please wait...", Dock = DockStyle.Fill, TextAlign = ContentAlignment.MiddleCenter });
+            ClientSize = new Size(220, 60);
+            ShowInTaskbar = false;
+            Controls.Add(new Label { Text = "Please wait...", AutoSize = true, Location = new Point(20, 22) });
         }
     }
 }

@@ -31,5 +31,6 @@ namespace ExternalConnector
         public static LogManager GetLogger() { return LogManager.GetInstance(); }
         public static LogManager getInstance() { return LogManager.GetInstance(); }
         public static LogManager GetInstance() { return LogManager.GetInstance(); }
+        public static void WriteToLog(string module, string method, string message) { LogManager.GetInstance().WriteToLog(module, method, message); }
     }
 }

@@ -86,6 +86,12 @@ namespace ExternalConnector.Tests
             return (T)(member is FieldInfo ? ((FieldInfo)member).GetValue(form) : ((PropertyInfo)member).GetValue(form));
         }
 
+        /// <summary>TempTaskRunner comes in on its own branch; until then Run now saves the task without running it.</summary>
+        private static bool RunnerInBuild
+        {
+            get { return typeof(frmSPDetails).Assembly.GetType("ExternalConnector.TempTaskRunner") != null; }
+        }
+
         private static int Page(Form form)
         {
             return Get<TabControl>(form, "wizardTab").SelectedIndex;
@@ -261,7 +267,7 @@ namespace ExternalConnector.Tests
         }
 
         [Fact]
-        public void CsvSourceIsSavedAsARunNowTaskIntoANewList()
+        public void CsvSourceIsSavedAsARunNowTaskIntoANewListAndRuns()
         {
             Ui.Run(() =>
             {
@@ -286,14 +292,37 @@ namespace ExternalConnector.Tests
                 Next(form);
 
                 Get<TextBox>(form, "txtTaskName").Text = "CsvPeople";
+                if (RunnerInBuild)
+                {
+                    // Mono's WindowsFormsSynchronizationContext posts through one control made on the
+                    // process's first UI thread: the runner's worker must report back to this one
+                    Control here = new Control();
+                    here.CreateControl();
+                    typeof(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.Static | BindingFlags.NonPublic).SetValue(null, here);
+                    Ui.AnswerMessageBox("No");
+                }
                 Ui.Click(form, "btnFinish_Click");
                 Assert.True(form.IsDisposed);
+
+                // Run now: the runner copies the rows into the new list, asks whether to show it and closes
+                DateTime end = DateTime.Now.AddSeconds(60);
+                while (Application.OpenForms.Cast<Form>().Any(f => f.GetType().Name == "TempTaskRunner") && DateTime.Now < end)
+                {
+                    Application.DoEvents();
+                    System.Threading.Thread.Sleep(20);
+                }
+                Assert.DoesNotContain(Application.OpenForms.Cast<Form>(), f => f.GetType().Name == "TempTaskRunner");
             });
 
+            // the list made with the grid's columns (and, once the runner is in the build, the file's rows in it)
             XElement list = XDocument.Load(Path.Combine(root, "sp", "sp.local", "sites", "dest", "Lists", "People", "list.xml")).Root;
             Assert.Equal("105", (string)list.Attribute("BaseTemplate"));
             Assert.Equal(new[] { "person Text", "email Text" }, list.Descendants("Field").Select(f => (string)f.Attribute("DisplayName") + " " + (string)f.Attribute("Type")));
 
+            if (RunnerInBuild)
+            {
+                Assert.Equal(new[] { "Ann ann@example.local", "Bob bob@example.local" }, list.Element("Items").Elements("Item").Select(i => (string)i.Element("person") + " " + (string)i.Element("email")));
+            }
             string folder = Path.Combine(Data, "RunnowTasks", "CsvPeople");
             XElement task = XDocument.Load(Path.Combine(folder, "CsvPeople.xml")).Root.Element("TaskProperties");
             Assert.Equal("2", (string)task.Element("DataSourceProvider"));
