@@ -73,6 +73,12 @@ namespace Pelvera.Windows.Application.Schedule
 
         public static bool EnableDefaultScheduleParameter { get; set; }
 
+        /// <summary>Text settings start empty, never null: the wizards save every one of them as an XML element.</summary>
+        public ScheduleTaskSettings()
+        {
+            ScheduleTaskDescription = UserName = Password = StartDate = StartTime = SelectedWeekDays = SelectedMonths = "";
+        }
+
         public static void DeleteScheduleTask(string taskName)
         {
             string file = RegistrationFile(taskName);
