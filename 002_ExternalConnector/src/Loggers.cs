@@ -25,8 +25,12 @@ namespace ExternalConnector
         public static LogFileType LogFileType { set { LogManager.SetLogFileType(value); } }
     }
 
+    public static class ExceptionLogger { public static LogManager GetExceptionLogger() { return LogManager.GetInstance(); } }
+
     public static partial class Logger
     {
         public static class JalnovexLoggingFactory { public static LogManager getJalnovexLoggingInstance() { return LogManager.GetInstance(); } }
+        public static LogManager GetInstance() { return LogManager.GetInstance(); }
+        public static void WriteToLog(string module, string method, string message) { LogManager.GetInstance().WriteToLog(module, method, message); }
     }
 }

@@ -40,7 +40,7 @@ namespace ExternalConnector
             HUnUU.Enabled = true;
             bannerText(JbBUqZ.SelectedIndex);
             //Load App.data folder location, if config exists.
-            string DestPath = string.Format(@"{0}\{1}\{2}\{3}\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Fabrikam", "ExternalDataConnector", "2x", "Config");
+            string DestPath = string.Format(@"{0}\{1}\{2}\{3}\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
             if (!Directory.Exists(DestPath))
             {
                 Directory.CreateDirectory(DestPath);
@@ -83,13 +83,12 @@ namespace ExternalConnector
             LdOQr.SelectedIndex = 0;
 
             //To get the version , path and current machine's GUID/ID
-            string WritePath = string.Format(@"{0}\{1}\{2}\{3}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Fabrikam", "ExternalDataConnector", "2x");
-            LicensesUtility L = new LicensesUtility();
-            L.ApplicationDataDirectory = WritePath;
-            L.ProductKey = Product.FullName;
-            L.ProductName = "External Data Connector";
-            L.ProductVersion = Product.Version;
-            int EvalType = (int)L.ValidateLicense("EDC", Product.Version, 1);
+            string WritePath = string.Format(@"{0}\{1}\{2}\{3}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x");
+            Licensing.LicenseManager L = new Licensing.LicenseManager();
+            L.SetLicensePath(WritePath);
+            L.ProductTitle = Product.FullName;
+            L.ProductVersionKey = Product.Version;
+            int EvalType = (int)L.Evaluate("EDC", Product.Version, 1);
             Product.EvalType = (Product.EvalTypeEnum)EvalType;
             if (Product.EvalType != Product.EvalTypeEnum.Expired)
             {
@@ -264,7 +263,7 @@ namespace ExternalConnector
             {
                 if (JbBUqZ.SelectedIndex == 1 && LdOQr.SelectedIndex >= 2 && LdOQr.SelectedIndex <= 3)
                 {
-                    JbBUqZ.SelectedIndex = 4;
+                    JbBUqZ.SelectedIndex = 3; // the step below goes on to 4
                 }
                 if (JbBUqZ.SelectedIndex == 1 && LdOQr.SelectedIndex != 2 && LdOQr.SelectedIndex != 3)
                 {

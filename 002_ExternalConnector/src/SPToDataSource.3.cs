@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Data;
 using System.Windows.Forms;
 using System.IO;
-using Pelvera.Win.UI;
 using System.Data.OleDb;
 using System.Data.Odbc;
 using System.Security;
@@ -15,7 +14,6 @@ using Microsoft.SharePoint.Client;
 using Microsoft.SharePoint.Client.Taxonomy;
 using SP = Microsoft.SharePoint.Client;
 using IWIN = System.Security.Principal.WindowsIdentity;
-using Microsoft.IdentityModel;
 using System.Web;
 using System.Net.Security;
 using System.Runtime.Serialization.Json;
@@ -63,7 +61,7 @@ namespace ExternalConnector
                                         srcContext.Credentials = new NetworkCredential(iQYILZ.Text.Trim(), gh.Text.Trim());
                                     }
 
-                                    ServicePointManager.ServerCertificateValidationCallback = new RemoteCertificateValidationCallback(Config.ValidateRemoteCertificate);
+                                    ServicePointManager.ServerCertificateValidationCallback = new RemoteCertificateValidationCallback(ValidateServerCertificate);
                                     try
                                     {
                                         srcContext.ExecutingWebRequest +=

@@ -14,7 +14,6 @@ using System.Security;
 using Microsoft.VisualBasic;
 using System.Xml.Linq;
 using System.Net.Security;
-using Microsoft.SharePoint.Client.Utilities;
 
 namespace ExternalConnector
 {
@@ -180,7 +179,7 @@ namespace ExternalConnector
                 clientContext.ExecuteQuery();
 
                 List targetList = null;
-                targetList = lists.GetByTitle(cmbSPLists.SelectedItem.ToString());
+                targetList = lists.GetByTitle(cmbSPLists.Text);
                 clientContext.Load(targetList);
                 clientContext.ExecuteQuery();
 				

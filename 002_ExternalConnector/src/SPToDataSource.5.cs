@@ -9,10 +9,10 @@ using System.IO;
 using Microsoft.Win32;
 using System.Data.SqlClient;
 using System.Data.OleDb;
-using Pelvera.Management.Profiles;
 using System.Security.Cryptography.X509Certificates;
 using System.Data.OracleClient;
 using System.Xml.XPath;
+using File = System.IO.File;
 
 namespace ExternalConnector
 {

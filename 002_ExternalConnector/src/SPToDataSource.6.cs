@@ -587,7 +587,7 @@ namespace ExternalConnector
             ProfileManager pman = new ProfileManager();
             if (su3w1.Text != "" && su3w1.Text != null)
             {
-                NetworkCredential cred = pman.GetNetworkCredential(su3w1.Text);
+                NetworkCredential cred = (NetworkCredential)pman.GetNetworkCredential(su3w1.Text);
                 su3w1.Text = cred.UserName;
                 hr.Text = cred.Password;
             }
@@ -615,7 +615,7 @@ namespace ExternalConnector
             ProfileManager pman = new ProfileManager();
             if (iQYILZ.Text != "" && iQYILZ.Text != null)
             {
-                NetworkCredential cred = pman.GetNetworkCredential(iQYILZ.Text);
+                NetworkCredential cred = (NetworkCredential)pman.GetNetworkCredential(iQYILZ.Text);
                 iQYILZ.Text = cred.UserName;
                 gh.Text = cred.Password;
             }

@@ -6,8 +6,6 @@ using System.Windows.Forms;
 using Microsoft.SharePoint.Client;
 using Microsoft.VisualBasic.FileIO;
 using System.Xml.XPath;
-using Pelvera.Win.PictureDocView;
-using Pelvera.Win.WinExplorerView;
 using System.ServiceModel;
 using System.ServiceModel.Dispatcher;
 using System.Management.Automation;

@@ -25,7 +25,7 @@ namespace ExternalConnector
                 {
                     ScheduleTaskCredentials task = new ScheduleTaskCredentials();
                     task.StartPosition = FormStartPosition.CenterScreen;
-                    task.ShowDialog();
+                    if (!runNowTask) task.ShowDialog(); else task.DialogResult = DialogResult.OK;
 
                     if (task.DialogResult == DialogResult.OK)
                     {
@@ -42,7 +42,7 @@ namespace ExternalConnector
 
                         if (!System.IO.File.Exists(configPath))
                         {
-                            tsPath = string.Format(@"{0}\{1}\{2}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x", "TaskSettings");
+                            tsPath = string.Format(@"{0}\{1}\{2}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x", TaskFolder);
                         }
                         else
                         {
@@ -55,7 +55,7 @@ namespace ExternalConnector
                             {
                                 try
                                 {
-                                    tsPath = string.Format(@"{0}\{1}", folder.Element("Location").Value, "TaskSettings");
+                                    tsPath = string.Format(@"{0}\{1}", folder.Element("Location").Value, TaskFolder);
                                 }
                                 catch (Exception ex)
                                 {
@@ -346,7 +346,7 @@ namespace ExternalConnector
                                     taskRow["DataBaseName"] = string.Empty;
                                 }
 
-                                taskRow["DestList"] = cmbLists_Task.SelectedItem.ToString();
+                                taskRow["DestList"] = cmbLists_Task.Text;
                                 taskRow["ListCreated"] = "false";
                                 taskRow["SelectStatement"] = string.Empty;
                                 taskRow["OverWriteConditions"] = "Update the existing list item";
@@ -415,7 +415,7 @@ namespace ExternalConnector
 
 
 
-                                ScheduleTaskSettings ts = SetSchedule(txt_ConnName_Task.Text.Trim(), task.taskUser, task.taskPass);
+                                ScheduleTaskSettings ts = runNowTask ? null : SetSchedule(txt_ConnName_Task.Text.Trim(), task.taskUser, task.taskPass);
                                 taskTable.Rows.Add(taskRow);
                                 if (!Directory.Exists(string.Format(@"{0}\{1}", tsPath, txt_ConnName_Task.Text.Trim())))
                                 {
@@ -423,13 +423,15 @@ namespace ExternalConnector
                                 }
 
                                 taskTable.WriteXml(tsPath + @"\" + txt_ConnName_Task.Text.Trim() + @"\" + txt_ConnName_Task.Text.Trim() + @".xml");
-                                ScheduleProperties(ts);
+                                if (!runNowTask) ScheduleProperties(ts);
 
                                 ExceptionLogger.GetExceptionLogger().WriteToLog("TaskSchedule", "TaskScheduler()", "Task " + txt_ConnName_Task.Text + " is scheduled");
+                                if (runNowTask) TransferListToDatabase();
+                                this.DialogResult = DialogResult.OK;
+                                this.Close();
 
 
                             }//task exists check's end
-                            this.Close();
                         }
                     }//scheduled user if check's end
                     else if (task.DialogResult == DialogResult.Cancel)
@@ -463,9 +465,9 @@ namespace ExternalConnector
                 {
                     string weekDays = null;
 
-                    ScheduleTaskSettings.SetScheduleHost(Application.StartupPath + "\\EDCTaskRunner.exe");
+                    ScheduleTaskSettings.SetScheduleTaskSettings(Application.StartupPath + "\\EDCTaskRunner.exe");
 
-                    ScheduleTaskSettings.SetBizLibraryKey("EDCSCHEDULEMGR.JobScheduler", "<BIZ_LIBRARY_KEY>");
+                    ScheduleTaskSettings.SetScheduleTaskSettings("EDCSCHEDULEMGR.JobScheduler", "<BIZ_LIBRARY_KEY>");
 
                     ts.ScheduleTaskName = taskName;
                     ts.UserName = userName;
@@ -506,7 +508,7 @@ namespace ExternalConnector
                                 }
                                 else
                                 {
-                                    ts.ScheduleRunType = ScheduleTaskRunType.MonthlyByDOW;
+                                    ts.ScheduleRunType = ScheduleTaskRunType.MonthlyDayOfWeek;
                                     ts.WeekPart = (ScheduleTaskWeekPart)cboWeek.SelectedIndex;
                                     ts.WeekDays = (ScheduleTaskWeekDays)cboDays.SelectedIndex;
                                 }
@@ -530,12 +532,12 @@ namespace ExternalConnector
                             }
                         case "At Logon":
                             {
-                                ts.ScheduleRunType = ScheduleTaskRunType.AtUserLogon;
+                                ts.ScheduleRunType = ScheduleTaskRunType.AtLogon;
                                 break;
                             }
                         case "When idle":
                             {
-                                ts.ScheduleRunType = ScheduleTaskRunType.OnIdle;
+                                ts.ScheduleRunType = ScheduleTaskRunType.WhenIdle;
 
                                 ts.IdleInterval = int.Parse(NUD_WhenIdle.Value.ToString());
                                 break;
@@ -644,7 +646,7 @@ namespace ExternalConnector
                     DataRow dr = dt.NewRow();
 
                     dr["TaskName"] = ts.ScheduleTaskName;
-                    dr["EnableDefaultScheduleParameter"] = ts.EnableDefaultScheduleParameter;
+                    dr["EnableDefaultScheduleParameter"] = ScheduleTaskSettings.EnableDefaultScheduleParameter;
                     dr["ScheduleTaskDescription"] = ts.ScheduleTaskDescription;
                     dr["StopTaskIfStillRunning"] = ts.StopTaskIfStillRunning;
                     dr["RepeatedDuration"] = ts.RepeatedDuration;

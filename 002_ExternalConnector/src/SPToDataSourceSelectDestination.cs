@@ -10,10 +10,8 @@ using System.Windows.Forms;
 using System.Xml.Linq;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
-using ExternalConnector.My;
 using Microsoft.Exchange.WebServices.Data;
 using Microsoft.SharePoint.Client;
-using Pelvera.ReportServices.Datasource;
 using Pelvera.Windows.Application;
 
 namespace ExternalConnector
@@ -46,7 +44,8 @@ namespace ExternalConnector
 				this.pnlmonthly.Visible = true;
 				this.pnlmonthly.Dock = DockStyle.Fill;
 				this.pnlmonthly.BringToFront();
-				if (Operators.CompareString(e.ScheduleType.ToLower(), "runmonthlydayofweek", false) == 0)
+				this._selectedMonths = e.SelectedMonths;
+				if (Operators.CompareString(e.ScheduleRunType.ToLower(), "monthlydayofweek", false) == 0)
 				{
 					this.rdbedit3.Checked = true;
 					this.cmbedit3.Text = e.WeekPart;
@@ -55,7 +54,7 @@ namespace ExternalConnector
 				}
 				else
 				{
-					this.txttaskrepeat.Value = decimal.Parse(e.DayOfMonth);
+					this.txtmonthrepeat.Value = decimal.Parse(e.DayOfMonth);
 				}
 			}
 			else if (Operators.CompareString(e.ScheduleType, "Weekly", false) == 0)
@@ -140,7 +139,7 @@ namespace ExternalConnector
                 string MappingFile = string.Empty;
                 if (this.nodeIndex == 0)
                 {
-                    string FolderPath = string.Format(@"{0}\{1}\{2}\{3}\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Contoso", "ExternalDataConnector", "2x", "Config");
+                    string FolderPath = string.Format(@"{0}\{1}\{2}\{3}\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
                     if (!Directory.Exists(FolderPath))
                     {
                         Directory.CreateDirectory(FolderPath);
@@ -170,7 +169,7 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    string FolderPath = string.Format(@"{0}\{1}\{2}\{3}\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Contoso", "ExternalDataConnector", "2x", "Config");
+                    string FolderPath = string.Format(@"{0}\{1}\{2}\{3}\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
                     if (!Directory.Exists(FolderPath))
                     {
                         Directory.CreateDirectory(FolderPath);
@@ -318,7 +317,7 @@ namespace ExternalConnector
 		private string PathQuery()
 		{
 			string historyPath;
-			string FolderPath = string.Format(@"{0}\{1}\{2}\{3}\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Contoso", "ExternalDataConnector", "2x", "Config");
+			string FolderPath = string.Format(@"{0}\{1}\{2}\{3}\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
 			if (!Directory.Exists(FolderPath))
 			{
 				Directory.CreateDirectory(FolderPath);
@@ -326,7 +325,7 @@ namespace ExternalConnector
 			string settingsPath = string.Format("{0}\\settings.xml", FolderPath);
 			if (!System.IO.File.Exists(settingsPath))
 			{
-				SPToDataSource.logFolder = string.Format("{0}\\{1}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x");
+				this.logFolder = string.Format("{0}\\{1}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x");
 			}
 			else
 			{
@@ -337,7 +336,7 @@ namespace ExternalConnector
 					var el = element;
 					try
 					{
-						SPToDataSource.logFolder = string.Format("{0}", el.Element("Location").Value);
+						this.logFolder = string.Format("{0}", el.Element("Location").Value);
 					}
 					catch (Exception ex)
 					{
@@ -347,13 +346,13 @@ namespace ExternalConnector
 			}
 			if (this.nodeIndex == 0)
 			{
-				SPToDataSource.historyPath = string.Format("{0}\\{1}\\{2}", SPToDataSource.logFolder, "TaskHistory", this.treeSelectedNode);
+				this.historyPath = string.Format("{0}\\{1}\\{2}", this.logFolder, "TaskHistory", this.treeSelectedNode);
 			}
 			else
 			{
-				SPToDataSource.historyPath = string.Format("{0}\\{1}\\{2}\\{3}", SPToDataSource.logFolder, "RunnowTasks", this.treeSelectedNode, "TaskHistory");
+				this.historyPath = string.Format("{0}\\{1}\\{2}\\{3}", this.logFolder, "RunnowTasks", this.treeSelectedNode, "TaskHistory");
 			}
-			historyPath = SPToDataSource.historyPath;
+			historyPath = this.historyPath;
 			return historyPath;
 		}
 		private void cmbdstype_SelectedIndexChanged(object sender, EventArgs e)

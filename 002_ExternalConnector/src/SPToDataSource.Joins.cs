@@ -1,0 +1,121 @@
+/*
+ * SPToDataSource: the names its pieces call that stand in the class under other names, the state
+ * they share, and what existed nowhere: the Finish step, the schedule-type panels, the table list
+ * of an edited task.
+ */
+using System;
+using System.Collections.Generic;
+using System.Net;
+using System.Net.Security;
+using System.Windows.Forms;
+using Pelvera.Common.Logger;
+using Pelvera.Windows.Application.Logging;
+
+namespace ExternalConnector
+{
+    public partial class SPToDataSource
+    {
+        private string io, iq, ir, it, iu, iw, iy, iz, jb, jd;
+        private PublishAuthTypes ip;
+        private bool iv, jc;
+        private int ix;
+        private GetXmlDetails ja;
+        private static CookieCollection im;
+        private static string oUKutZ;
+        private string _selectedMonths;
+        private string months { get { return _selectedMonths; } }
+        private bool runNowTask;
+        private string TaskFolder { get { return runNowTask ? "RunnowTasks" : "TaskSettings"; } }
+        private LogManager LogHandler { get { return LogManager.GetInstance(); } }
+
+        private bool PreviousTabExit(int tab) { return fldsValidation(tab); }
+        private void jp() { fldValidation_SrcContextLoad(); }
+        private RemoteCertificateValidationCallback kg { get { return ValidateServerCertificate; } }
+        private string jr(string driver) { return getConnectionString(driver); }
+        private string getdatabasename(string driver) { return getConnectionString(driver); }
+        private string GetODBCConnStr(string driver) { return getConnectionString(driver); }
+        private string odbcConnectionString(string driver) { return getConnectionString(driver); }
+        private string kp() { return Tab7_ValidateColumnMappings(); }
+        private string ValidateMappings() { return Tab7_ValidateColumnMappings(); }
+        private void kq() { LoadTaskSettings(); }
+        private GetXmlDetails GetTaskDetails(string taskname) { return DisplaySelected(taskname); }
+        private void DisplayScheduleDetails(GetScheduleDetails e) { LoadScheduleDetails(e); }
+        private List<ColumnMapping> LoadSavedMappings(string tId) { return LoadMappingDetails(tId); }
+        private string FrmSelectTaskLocation() { return PathQuery(); }
+        private void ConnectionWizard() { UnAuthenticated(); }
+
+        /// <summary>Finish: after the last page's question, saves the connection as the trigger chosen.</summary>
+        private void FinishButton_Click(object sender, EventArgs e)
+        {
+            if (PreviousTabExit(JbBUqZ.SelectedIndex))
+            {
+                StartAndScheduleTask();
+            }
+        }
+
+        /// <summary>
+        /// Run now: the connection goes to RunnowTasks\name\ and the run-now runner copies the list;
+        /// schedule: it goes to TaskSettings\name\ with its schedule, registered for EDCTaskRunner.
+        /// </summary>
+        private void StartAndScheduleTask()
+        {
+            runNowTask = NkoNRZ.Checked;
+            TaskScheduler();
+        }
+
+        /// <summary>The copy of the list into the data source: the run-now runner runs the task just saved.</summary>
+        private void jt(string url, string authType, string userName, string lstName, OneClickDataGrid mappings, string tableName, string password)
+        {
+            Logger.WriteToLog("SPToDataSource", "jt()", "Run-now runner not yet joined for " + txt_ConnName_Task.Text.Trim());
+        }
+
+        /// <summary>Edit mode: lists the tables of the saved database and keeps the saved table chosen.</summary>
+        private void getselectedtableentities()
+        {
+            string savedTable = hv.Text;
+            if ((LdOQr.SelectedIndex == 0 || LdOQr.SelectedIndex == 4) && W90IGZ.Text != "" && fz.Text != "")
+            {
+                Tables_DropDown(hv, EventArgs.Empty);
+            }
+            hv.Text = savedTable;
+        }
+
+        private void ScheduleType_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            try
+            {
+                pnldaily.Visible = cmbScheduleType.Text == "Daily";
+                pnlweekly.Visible = cmbScheduleType.Text == "Weekly";
+                pnlmonthly.Visible = cmbScheduleType.Text == "Monthly";
+                pnlonce.Visible = cmbScheduleType.Text == "Once";
+                pnlwhenidle.Visible = cmbScheduleType.Text == "When idle";
+                T0rKR.Enabled = cmbScheduleType.SelectedIndex <= 3;
+            }
+            catch (Exception ex)
+            {
+                LogHandler.WriteToLog("SPToDataSource", "ScheduleType_SelectedIndexChanged", ex.Message);
+            }
+        }
+    }
+
+    /// <summary>Names under which SPToDataSource's pieces reach the one logger.</summary>
+    public class Util
+    {
+        private static readonly Util instance = new Util();
+        public static Util getInstance() { return instance; }
+        public void WriteToLog(string module, string method, string message) { LogManager.GetInstance().WriteToLog(module, method, message); }
+    }
+
+    public class AppLogger
+    {
+        public void WriteToLog(string module, string method, string message) { LogManager.GetInstance().WriteToLog(module, method, message); }
+    }
+
+    public static class ManagingLogs { public static LogManager GetInstance() { return LogManager.GetInstance(); } }
+
+    public static class Utilities
+    {
+        public static LogManager LogService() { return LogManager.GetInstance(); }
+        public static void SetLogFileType(LogFileType fileType) { LogManager.SetLogFileType(fileType); }
+    }
+}
