@@ -1,0 +1,264 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Data.Odbc;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using System.Xml.Linq;
+using Xunit;
+
+namespace ExternalConnector.Tests
+{
+    /// <summary>
+    /// The wizard "SharePoint list to data source" walked through its pages: a list of the SharePoint
+    /// stand-in mapped to a MariaDB table (ODBC), saved to run now or on a schedule, and edited.
+    /// </summary>
+    public class SPToDataSourceTests : IDisposable
+    {
+        private const string SiteUrl = "http://sp.sptodb.test/sites/hr";
+        private const string Odbc = "Driver=MySQL ODBC MariaDB Driver; Server=localhost; Database=edcsample; User=edcuser; PWD=edcpass; Option=3";
+        private static readonly string ConfigFolder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
+        private readonly string root = Path.Combine(Path.GetTempPath(), "edc-sptodb-" + Guid.NewGuid().ToString("N"));
+        private readonly Dictionary<string, byte[]> savedConfig = new Dictionary<string, byte[]>();
+        private readonly List<string> messages = new List<string>();
+
+        public SPToDataSourceTests()
+        {
+            Environment.SetEnvironmentVariable("SHAREPOINT_STUB_ROOT", Path.Combine(root, "sharepoint"));
+            Environment.SetEnvironmentVariable("SCHEDULER_STUB_ROOT", Path.Combine(root, "scheduler"));
+            Environment.SetEnvironmentVariable("CREDENTIAL_STUB_ROOT", Path.Combine(root, "credentials"));
+            string site = Path.Combine(root, "sharepoint", "sp.sptodb.test", "sites", "hr");
+            Directory.CreateDirectory(Path.Combine(site, "Lists", "Staff"));
+            File.WriteAllText(Path.Combine(site, "web.xml"), "<Web Title=\"HR\"/>");
+            File.WriteAllText(Path.Combine(site, "Lists", "Staff", "list.xml"),
+                "<List Title=\"Staff\" BaseTemplate=\"100\"><Fields><Field Name=\"EmpCode\" DisplayName=\"EmpCode\" Type=\"Text\"/><Field Name=\"City\" DisplayName=\"City\" Type=\"Text\"/></Fields>" +
+                "<Items><Item ID=\"1\"><Title>Ann</Title><EmpCode>E1</EmpCode><City>Oslo</City></Item><Item ID=\"2\"><Title>Bob</Title><EmpCode>E2</EmpCode><City>Rome</City></Item></Items></List>");
+
+            // The data root and the evaluation site lock live in the program's fixed config folder: keep what is there.
+            Directory.CreateDirectory(ConfigFolder);
+            foreach (string name in new[] { "settings.xml", "eval.xml" })
+            {
+                string path = Path.Combine(ConfigFolder, name);
+                if (File.Exists(path)) { savedConfig[name] = File.ReadAllBytes(path); File.Delete(path); }
+            }
+            DataTable settings = new DataTable("AppdataFolder");
+            settings.Columns.Add("Location");
+            settings.Rows.Add(Path.Combine(root, "data"));
+            settings.WriteXml(Path.Combine(ConfigFolder, "settings.xml"));
+
+            Sql("DROP TABLE IF EXISTS sptodb_staff", "CREATE TABLE sptodb_staff (Title VARCHAR(50), EmpCode VARCHAR(10), City VARCHAR(50))");
+        }
+
+        public void Dispose()
+        {
+            Sql("DROP TABLE IF EXISTS sptodb_staff");
+            foreach (string name in new[] { "settings.xml", "eval.xml" })
+            {
+                string path = Path.Combine(ConfigFolder, name);
+                File.Delete(path);
+                if (savedConfig.ContainsKey(name)) File.WriteAllBytes(path, savedConfig[name]);
+            }
+            foreach (string variable in new[] { "SHAREPOINT_STUB_ROOT", "SCHEDULER_STUB_ROOT", "CREDENTIAL_STUB_ROOT" })
+                Environment.SetEnvironmentVariable(variable, null);
+            Directory.Delete(root, true);
+        }
+
+        [Fact]
+        public void ListMappedToMariaDbTableIsSavedAsRunNowTask()
+        {
+            Ui.Run(() =>
+            {
+                Timer answers = AnswerDialogs();
+                SPToDataSource form = new SPToDataSource("", false, 0);
+                WalkToMapping(form);
+                Ui.Get<DataGridView>(form, "dgvDataMappings").Rows[1].Cells[2].Value = true;
+                Next(form, 3);
+                Ui.Get<CheckBox>(form, "ii").Checked = true;
+                Ui.Get<CheckBox>(form, "ih").Checked = true;
+                Next(form, 4);
+                Ui.Get<TextBox>(form, "txt_ConnName_Task").Text = "StaffNow";
+                Ui.Click(form, "FinishButton_Click");
+                answers.Stop();
+
+                Assert.Equal(DialogResult.OK, form.DialogResult);
+                Assert.Contains("Are you sure you want to perform the selected operations?", messages);
+                string folder = Path.Combine(root, "data", "RunnowTasks", "StaffNow");
+                XElement task = XDocument.Load(Path.Combine(folder, "StaffNow.xml")).Root.Element("TaskProperties");
+                Assert.Equal("sptodb", (string)task.Element("TaskType"));
+                Assert.Equal(SiteUrl, (string)task.Element("DestinationUrl"));
+                Assert.Equal("Staff", (string)task.Element("DestList"));
+                Assert.Equal("4", (string)task.Element("DataSourceProvider"));
+                Assert.Equal("MySQL ODBC MariaDB Driver", (string)task.Element("OdbcDriver"));
+                Assert.Equal("edcsample", (string)task.Element("DataBaseName"));
+                Assert.Equal("sptodb_staff", (string)task.Element("TableName"));
+                Assert.Equal("SqlAuthentication", (string)task.Element("DbAuthType"));
+                Assert.Equal(new[] { "True", "True", "True" }, new[] { "PerformAdd", "PerformUpdate", "PerformDelete" }.Select(n => (string)task.Element(n)));
+                Assert.Equal(new[] { "Title (Text)|Title (System.String)|false", "EmpCode (Text)|EmpCode (System.String)|True", "City (Text)|City (System.String)|false" },
+                    XDocument.Load(Path.Combine(folder, "Mappings.xml")).Descendants("Column")
+                        .Select(c => c.Element("listColumn").Value + "|" + c.Element("dbColumn").Value + "|" + c.Element("refColumn").Value));
+                Assert.False(File.Exists(Path.Combine(folder, "ScheduleDetails.xml")));
+                Assert.False(Directory.Exists(Path.Combine(root, "scheduler")));
+            });
+        }
+
+        [Fact]
+        public void ScheduledTaskIsRegisteredAndEditModeReloadsIt()
+        {
+            Ui.Run(() =>
+            {
+                Timer answers = AnswerDialogs();
+                SPToDataSource form = new SPToDataSource("", false, 0);
+                WalkToMapping(form);
+                Ui.Get<DataGridView>(form, "dgvDataMappings").Rows[1].Cells[2].Value = true;
+                Next(form, 3);
+                Ui.Get<CheckBox>(form, "ii").Checked = true;
+                Next(form, 4);
+                Ui.Get<TextBox>(form, "txt_ConnName_Task").Text = "StaffWeekly";
+                Ui.Get<TextBox>(form, "ik").Text = "staff list to MariaDB";
+                Ui.Get<RadioButton>(form, "optEnableTask").Checked = true;
+                Ui.Get<ComboBox>(form, "cmbScheduleType").Text = "Weekly";
+                Ui.Get<CheckBox>(form, "chkmon").Checked = true;
+                Ui.Get<CheckBox>(form, "chkfri").Checked = true;
+                Ui.Get<NumericUpDown>(form, "txtwkday").Value = 2;
+                Ui.Click(form, "FinishButton_Click");
+                Assert.Equal(DialogResult.OK, form.DialogResult);
+
+                string folder = Path.Combine(root, "data", "TaskSettings", "StaffWeekly");
+                XElement schedule = XDocument.Load(Path.Combine(folder, "ScheduleDetails.xml")).Root.Element("ScheduleProperties");
+                Assert.Equal("Weekly", (string)schedule.Element("ScheduleType"));
+                Assert.Equal("MONDAY | FRIDAY", (string)schedule.Element("SelectedWeekDays"));
+                Assert.Equal("2", (string)schedule.Element("WeeksInterval"));
+                Assert.True(File.Exists(Path.Combine(folder, "Mappings.xml")));
+                string registration = File.ReadAllText(Path.Combine(root, "scheduler", "StaffWeekly.task"));
+                Assert.Contains("EDCTaskRunner.exe\" \"StaffWeekly\"", registration);
+                Assert.Contains("ScheduleRunType=Weekly", registration);
+                Assert.Contains("UserName=" + Environment.UserDomainName + "\\" + Environment.UserName, registration);
+
+                SPToDataSource edit = new SPToDataSource("StaffWeekly", true, 0);
+                Assert.Equal(SiteUrl, Ui.Get<TextBox>(edit, "tltru").Text);
+                Assert.Equal(4, Ui.Get<ComboBox>(edit, "LdOQr").SelectedIndex);
+                Assert.Equal("MySQL ODBC MariaDB Driver", Ui.Get<ComboBox>(edit, "fx").Text);
+                Assert.Equal("edcsample", Ui.Get<ComboBox>(edit, "W90IGZ").Text);
+                Assert.Equal("sptodb_staff", Ui.Get<ComboBox>(edit, "hv").Text);
+                Assert.Equal("edcpass", Ui.Get<TextBox>(edit, "hr").Text);
+                Assert.Equal("staff list to MariaDB", Ui.Get<TextBox>(edit, "ik").Text);
+                Assert.Equal(new[] { true, true, false }, new[] { "ij", "ii", "ih" }.Select(n => Ui.Get<CheckBox>(edit, n).Checked));
+                Assert.True(Ui.Get<RadioButton>(edit, "optEnableTask").Checked);
+                Assert.Equal("Weekly", Ui.Get<ComboBox>(edit, "cmbScheduleType").Text);
+                Assert.Equal(2, Ui.Get<NumericUpDown>(edit, "txtwkday").Value);
+                Assert.Equal(new[] { false, true, false, false, false, true, false },
+                    new[] { "chksun", "chkmon", "chktue", "chkwed", "chkthur", "chkfri", "chksat" }.Select(n => Ui.Get<CheckBox>(edit, n).Checked));
+                Next(edit, 0); // the first Next signs in to the site and lists its lists again
+                Next(edit, 1);
+                Next(edit, 2);
+                answers.Stop();
+                Assert.Equal(new[] { "Title (Text)|Title (System.String)|False", "EmpCode (Text)|EmpCode (System.String)|True", "City (Text)|City (System.String)|False" },
+                    Ui.Get<DataGridView>(edit, "dgvDataMappings").Rows.Cast<DataGridViewRow>().Where(r => !r.IsNewRow)
+                        .Select(r => r.Cells[0].Value + "|" + r.Cells[1].Value + "|" + r.Cells[2].Value));
+            });
+        }
+
+        [Fact]
+        public void MappingWithoutReferenceColumnIsRefused()
+        {
+            Ui.Run(() =>
+            {
+                Timer answers = AnswerDialogs();
+                SPToDataSource form = new SPToDataSource("", false, 0);
+                WalkToMapping(form);
+                Ui.Click(form, "BtnNext_Click");
+                answers.Stop();
+                Assert.Equal("Select at least one reference column", messages.Last());
+                Assert.Equal(2, Ui.Get<TabControl>(form, "JbBUqZ").SelectedIndex);
+            });
+        }
+
+        [Fact]
+        public void CsvExportSkipsMappingAndOperations()
+        {
+            Ui.Run(() =>
+            {
+                Timer answers = AnswerDialogs();
+                SPToDataSource form = new SPToDataSource("", false, 0);
+                ConnectToList(form);
+                Ui.Get<ComboBox>(form, "LdOQr").SelectedIndex = 2;
+                Ui.Get<TextBox>(form, "fz").Text = Path.Combine(root, "staff.csv");
+                Next(form, 4);
+                answers.Stop();
+                Ui.Click(form, "btn_Back_Click");
+                Assert.Equal(1, Ui.Get<TabControl>(form, "JbBUqZ").SelectedIndex);
+            });
+        }
+
+        private void ConnectToList(SPToDataSource form)
+        {
+            Ui.Get<TextBox>(form, "tltru").Text = SiteUrl;
+            Ui.Get<TextBox>(form, "gh").Text = "secret";
+            Ui.Click(form, "Connect_Click");
+            Ui.Get<ComboBox>(form, "gd").SelectedItem = "Staff";
+            Next(form, 1);
+        }
+
+        /// <summary>Pages 0 and 1 filled (the MariaDB table over ODBC), Next to the mapping, columns matched by name.</summary>
+        private void WalkToMapping(SPToDataSource form)
+        {
+            ConnectToList(form);
+            Ui.Get<ComboBox>(form, "LdOQr").SelectedIndex = 4;
+            Ui.Get<ComboBox>(form, "fx").SelectedItem = "MySQL ODBC MariaDB Driver";
+            Ui.Get<TextBox>(form, "fz").Text = "localhost";
+            Ui.Get<RadioButton>(form, "SGg0YZ").Checked = true;
+            Ui.Get<ComboBox>(form, "su3w1").Text = "edcuser";
+            Ui.Get<TextBox>(form, "hr").Text = "edcpass";
+            Ui.Get<ComboBox>(form, "W90IGZ").Text = "edcsample";
+            ComboBox tables = Ui.Get<ComboBox>(form, "hv");
+            Ui.Click(form, "Tables_DropDown");
+            Assert.Contains("sptodb_staff", tables.Items.Cast<string>());
+            tables.SelectedItem = "sptodb_staff";
+            Next(form, 2);
+            Ui.Get<CheckBox>(form, "hw").Checked = true;
+        }
+
+        private static void Next(SPToDataSource form, int expectedPage)
+        {
+            Ui.Click(form, "BtnNext_Click");
+            Assert.Equal(expectedPage, Ui.Get<TabControl>(form, "JbBUqZ").SelectedIndex);
+        }
+
+        /// <summary>Answers every message box (Yes where offered, else its first button), keeping its text, and the run-as dialog.</summary>
+        private Timer AnswerDialogs()
+        {
+            Timer timer = new Timer { Interval = 100 };
+            timer.Tick += (s, e) =>
+            {
+                foreach (Form f in Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToList())
+                {
+                    if (f.GetType().Name.Contains("MessageBox"))
+                    {
+                        messages.Add((string)f.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(f));
+                        List<Button> buttons = f.Controls.OfType<Button>().ToList();
+                        (buttons.FirstOrDefault(b => b.Text.Replace("&", "") == "Yes") ?? buttons.First()).PerformClick();
+                    }
+                    else if (f is ScheduleTaskCredentials)
+                    {
+                        Ui.Get<TextBox>(f, "txtPassword").Text = "runas";
+                        Ui.Get<Button>(f, "btnOk").PerformClick();
+                    }
+                }
+            };
+            timer.Start();
+            return timer;
+        }
+
+        private static void Sql(params string[] statements)
+        {
+            using (OdbcConnection connection = new OdbcConnection(Odbc))
+            {
+                connection.Open();
+                foreach (string statement in statements)
+                    new OdbcCommand(statement, connection).ExecuteNonQuery();
+            }
+        }
+    }
+}
