@@ -7,6 +7,7 @@ using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using System.Xml.Linq;
+using Pelvera.Common.Logger;
 using Xunit;
 
 namespace ExternalConnector.Tests
@@ -23,9 +24,16 @@ namespace ExternalConnector.Tests
         private readonly string root = Path.Combine(Path.GetTempPath(), "edc-sptodb-" + Guid.NewGuid().ToString("N"));
         private readonly Dictionary<string, byte[]> savedConfig = new Dictionary<string, byte[]>();
         private readonly List<string> messages = new List<string>();
+        private readonly string logPath = LogManager.GetInstance().ErrorLogPath, logProduct = LogManager.GetInstance().ProductName;
 
         public SPToDataSourceTests()
         {
+            // The trial as an installer lays it down in the licence folder the wizard checks; the engine's expired flag starts clear.
+            string licence = Path.GetDirectoryName(ConfigFolder);
+            foreach (string name in new[] { "Fennodex.cfg", "Fennodex.lic" })
+                if (!File.Exists(Path.Combine(licence, name)))
+                    File.Copy(Path.Combine(Path.GetDirectoryName(typeof(SPToDataSourceTests).Assembly.Location), "LicenseTemplate", name), Path.Combine(licence, name));
+            typeof(Licensing.LicenseManager).Assembly.GetType("Licensing.LicenseUtilities").GetField("IsLicenseValid").SetValue(null, false);
             Environment.SetEnvironmentVariable("SHAREPOINT_STUB_ROOT", Path.Combine(root, "sharepoint"));
             Environment.SetEnvironmentVariable("SCHEDULER_STUB_ROOT", Path.Combine(root, "scheduler"));
             Environment.SetEnvironmentVariable("CREDENTIAL_STUB_ROOT", Path.Combine(root, "credentials"));
@@ -53,6 +61,8 @@ namespace ExternalConnector.Tests
 
         public void Dispose()
         {
+            LogManager.GetInstance().ErrorLogPath = logPath;
+            LogManager.GetInstance().ProductName = logProduct;
             Sql("DROP TABLE IF EXISTS sptodb_staff");
             foreach (string name in new[] { "settings.xml", "eval.xml" })
             {
