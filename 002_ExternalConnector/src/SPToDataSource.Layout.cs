@@ -140,7 +140,8 @@ namespace ExternalConnector
 
             // 2: column mapping
             mappingInfoLabel = new Label { Dock = DockStyle.Top, Height = 30, Text = "Pick the data source column for each SharePoint column; tick the reference column(s) that identify a record." };
-            dgvDataMappings = new OneClickDataGrid { Dock = DockStyle.Fill };
+            // Under Mono, edit-on-enter leaves the auto-mapped cells blank and adds an empty row: cells open on a keystroke here.
+            dgvDataMappings = new OneClickDataGrid { Dock = DockStyle.Fill, EditMode = DataGridViewEditMode.EditOnKeystrokeOrF2 };
             mappingTabPage.Controls.AddRange(new Control[] { dgvDataMappings, mappingInfoLabel });
 
             // 3: operations
