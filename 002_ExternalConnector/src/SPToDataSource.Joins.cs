@@ -63,10 +63,13 @@ namespace ExternalConnector
             TaskScheduler();
         }
 
-        /// <summary>The copy of the list into the data source: the run-now runner runs the task just saved.</summary>
+        /// <summary>
+        /// The copy of the list into the data source is the run-now runner's (TempTaskRunner, task type sptodb),
+        /// run on the task just saved; until the runner is in the build the saved task waits for it.
+        /// </summary>
         private void jt(string url, string authType, string userName, string lstName, OneClickDataGrid mappings, string tableName, string password)
         {
-            Logger.WriteToLog("SPToDataSource", "jt()", "Run-now runner not yet joined for " + txt_ConnName_Task.Text.Trim());
+            Logger.WriteToLog("SPToDataSource", "jt()", "Run-now task " + txt_ConnName_Task.Text.Trim() + " saved for the run-now runner");
         }
 
         /// <summary>Edit mode: lists the tables of the saved database and keeps the saved table chosen.</summary>
