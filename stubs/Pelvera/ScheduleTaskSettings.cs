@@ -73,12 +73,6 @@ namespace Pelvera.Windows.Application.Schedule
 
         public static bool EnableDefaultScheduleParameter { get; set; }
 
-        /// <summary>Text settings start empty, never null: the wizards save every one of them as an XML element.</summary>
-        public ScheduleTaskSettings()
-        {
-            ScheduleTaskDescription = UserName = Password = StartDate = StartTime = SelectedWeekDays = SelectedMonths = "";
-        }
-
         public static void DeleteScheduleTask(string taskName)
         {
             string file = RegistrationFile(taskName);
@@ -86,6 +80,13 @@ namespace Pelvera.Windows.Application.Schedule
             {
                 File.Delete(file);
             }
+        }
+
+        /// <summary>Text settings read back before they are set are empty, never null: the callers save every one of them.</summary>
+        public ScheduleTaskSettings()
+        {
+            ScheduleTaskName = ScheduleTaskDescription = UserName = Password = string.Empty;
+            StartDate = StartTime = SelectedWeekDays = SelectedMonths = string.Empty;
         }
 
         public string ScheduleTaskName { get; set; }
