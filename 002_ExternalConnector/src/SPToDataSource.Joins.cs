@@ -64,12 +64,14 @@ namespace ExternalConnector
         }
 
         /// <summary>
-        /// The copy of the list into the data source is the run-now runner's (TempTaskRunner, task type sptodb),
-        /// run on the task just saved; until the runner is in the build the saved task waits for it.
+        /// The copy of the list into the data source: the run-now runner (TempTaskRunner, task type sptodb)
+        /// copies it as the task just saved under RunnowTasks describes.
         /// </summary>
         private void jt(string url, string authType, string userName, string lstName, OneClickDataGrid mappings, string tableName, string password)
         {
-            Logger.WriteToLog("SPToDataSource", "jt()", "Run-now task " + txt_ConnName_Task.Text.Trim() + " saved for the run-now runner");
+#if TEMPTASKRUNNER // set once TempTaskRunner is in the build (its own branch)
+            new TempTaskRunner(txt_ConnName_Task.Text.Trim()).Show();
+#endif
         }
 
         /// <summary>Edit mode: lists the tables of the saved database and keeps the saved table chosen.</summary>

@@ -89,8 +89,20 @@ namespace ExternalConnector.Tests
                 Ui.Get<CheckBox>(form, "ih").Checked = true;
                 Next(form, 4);
                 Ui.Get<TextBox>(form, "txt_ConnName_Task").Text = "StaffNow";
+                // Mono's WindowsFormsSynchronizationContext posts through one control made on the process's first
+                // UI thread (an earlier test's): the runner's worker must report back to this one
+                Control here = new Control();
+                here.CreateControl();
+                typeof(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.Static | BindingFlags.NonPublic).SetValue(null, here);
                 Ui.Click(form, "FinishButton_Click");
+                DateTime end = DateTime.Now.AddSeconds(60);
+                while (RunnerInBuild && Rows().Count < 2 && DateTime.Now < end)
+                {
+                    Application.DoEvents();
+                    System.Threading.Thread.Sleep(20);
+                }
                 answers.Stop();
+                foreach (Form runner in Application.OpenForms.Cast<Form>().Where(f => f.GetType().Name == "TempTaskRunner").ToList()) runner.Close();
 
                 Assert.Equal(DialogResult.OK, form.DialogResult);
                 Assert.Contains("Are you sure you want to perform the selected operations?", messages);
@@ -110,6 +122,8 @@ namespace ExternalConnector.Tests
                         .Select(c => c.Element("listColumn").Value + "|" + c.Element("dbColumn").Value + "|" + c.Element("refColumn").Value));
                 Assert.False(File.Exists(Path.Combine(folder, "ScheduleDetails.xml")));
                 Assert.False(Directory.Exists(Path.Combine(root, "scheduler")));
+                // the run-now runner the wizard opens copies the list into the table
+                if (RunnerInBuild) Assert.Equal(new[] { "Ann|E1|Oslo", "Bob|E2|Rome" }, Rows());
             });
         }
 
@@ -259,6 +273,24 @@ namespace ExternalConnector.Tests
             };
             timer.Start();
             return timer;
+        }
+
+        /// <summary>TempTaskRunner comes in on its own branch; until then Finish saves the run-now task without running it.</summary>
+        private static bool RunnerInBuild
+        {
+            get { return typeof(SPToDataSource).Assembly.GetType("ExternalConnector.TempTaskRunner") != null; }
+        }
+
+        private static List<string> Rows()
+        {
+            List<string> rows = new List<string>();
+            using (OdbcConnection connection = new OdbcConnection(Odbc))
+            {
+                connection.Open();
+                using (OdbcDataReader reader = new OdbcCommand("SELECT Title, EmpCode, City FROM sptodb_staff ORDER BY EmpCode", connection).ExecuteReader())
+                    while (reader.Read()) rows.Add(reader.GetString(0) + "|" + reader.GetString(1) + "|" + reader.GetString(2));
+            }
+            return rows;
         }
 
         private static void Sql(params string[] statements)
