@@ -57,7 +57,7 @@ namespace ExternalConnector.Tests
                 {
                     // tables: both added
                     TreeView source = Ui.Get<TreeView>(form, "sourcetabeltree");
-                    Assert.Equal(new[] { "customers", "orders" }, source.Nodes[0].Nodes.Cast<TreeNode>().Select(n => n.Text));
+                    Assert.Equal(new[] { "customers", "orders" }, source.Nodes[0].Nodes.Cast<TreeNode>().Select(n => n.Text).Intersect(SampleTables));
                     foreach (TreeNode table in source.Nodes[0].Nodes.Cast<TreeNode>().ToList())
                     {
                         source.SelectedNode = table;
@@ -132,7 +132,7 @@ namespace ExternalConnector.Tests
             DataTable relation = source.Checkrelation("customers", "orders", MariaDb, 5);
             DataTable reverse = source.Checkrelation("orders", "customers", MariaDb, 5);
 
-            Assert.Equal(new[] { "customers", "orders" }, Column(tables, 0));
+            Assert.Equal(new[] { "customers", "orders" }, Column(tables, 0).Intersect(SampleTables));
             Assert.Equal(1, tables.Columns.Count);
             Assert.Equal("Column_Name", columns.Columns[0].ColumnName);
             Assert.Equal(new[] { "order_id", "customer_id", "product", "quantity", "amount", "order_date" }, Column(columns, 0));
@@ -153,8 +153,8 @@ namespace ExternalConnector.Tests
             DataTable relation = source.Checkrelation("[customers]", "[orders]", PostgreSql, 5);
             List<string> cities = source.ShowValue("city", "[[public].[customers]]", PostgreSql, 5);
 
-            Assert.Equal(new[] { "public.customers", "public.orders" }, tables.Rows.Cast<DataRow>().Select(r => r[0] + "." + r[1]));
-            Assert.Equal(new[] { "customers", "orders" }, Column(library, 0));
+            Assert.Equal(new[] { "public.customers", "public.orders" }, tables.Rows.Cast<DataRow>().Where(r => SampleTables.Contains(r[1].ToString())).Select(r => r[0] + "." + r[1]));
+            Assert.Equal(new[] { "customers", "orders" }, Column(library, 0).Intersect(SampleTables));
             Assert.Equal(new[] { "customer_id", "name", "city", "credit_limit", "joined_on" }, Column(columns, 0));
             Assert.Equal(new[] { "customer_id", "customer_id" }, relation.Rows.Cast<DataRow>().Single().ItemArray.Select(v => v.ToString()));
             Assert.Equal(new[] { "Bradford", "Hull", "Leeds", "York" }, cities);
@@ -189,6 +189,9 @@ namespace ExternalConnector.Tests
             Assert.Equal("", source.querysyntax("anything", path, 2));
             Assert.Equal(3, source.returnCount("", path, 2));
         }
+
+        // Other suites' tests may leave tables of their own in the sample database.
+        private static readonly string[] SampleTables = { "customers", "orders" };
 
         private static IEnumerable<string> Column(DataTable table, int index)
         {
