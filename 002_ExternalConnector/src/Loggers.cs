@@ -25,6 +25,8 @@ namespace ExternalConnector
         public static LogFileType LogFileType { set { LogManager.SetLogFileType(value); } }
     }
 
+    public static class ExceptionLogger { public static LogManager GetExceptionLogger() { return LogManager.GetInstance(); } }
+
     public static partial class Logger
     {
         public static class JalnovexLoggingFactory { public static LogManager getJalnovexLoggingInstance() { return LogManager.GetInstance(); } }
