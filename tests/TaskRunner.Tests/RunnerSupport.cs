@@ -109,8 +109,11 @@ namespace TaskRunner.Tests
             {
                 if (!runner.WaitForExit(180000))
                 {
+                    string windows = string.Empty;
+                    using (Process xdotool = Process.Start(new ProcessStartInfo("bash", "-c 'for w in $(xdotool search --name .); do xdotool getwindowname $w; done'") { UseShellExecute = false, RedirectStandardOutput = true }))
+                        windows = xdotool.StandardOutput.ReadToEnd();
                     runner.Kill();
-                    throw new TimeoutException("EDCTaskRunner.exe did not end");
+                    throw new TimeoutException("EDCTaskRunner.exe did not end; its windows: " + windows.Replace("\n", " | "));
                 }
                 return runner.ExitCode;
             }
