@@ -17,6 +17,7 @@ using File = System.IO.File;
 using Microsoft.SharePoint.Client;
 using System.Xml;
 using System.Web;
+using Pelvera.Common.Logger;
 
 namespace ExternalConnector
 {
@@ -47,10 +48,105 @@ namespace ExternalConnector
             }
             catch (Exception ex)
             {
-                Logger.JalnovexLogging log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
+                LogManager log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
                 log.WriteToLog("PublishUrl", "PublishUrl()", ex.Message);
             }
             StartPublish( filteredTable, publishFormat, pubUrl, listName, fileName, authSettings, overwriteConditions, exportChecked, exportPath,publishtoLibrary);
+        }
+
+        /// <summary>
+        /// publish the items of a SharePoint list to CSV, xlsx or HTML
+        /// </summary>
+        public void listPublish(string srcUrl, string srcAuthType, string srcList, string srcUserName, string srcCredType, int publishFormat, string pubUrl, string listName, string fileName, string overwriteConditions, PublishAuthTypes authSettings, CookieCollection srcCookies, bool exportChecked, string exportPath, bool publishtoLibrary)
+        {
+            try
+            {
+                using (ClientContext srcContext = new ClientContext(srcUrl))
+                {
+                    ProfileManager profiles = new ProfileManager();
+                    if (srcAuthType.ToLower() == "federatedauthentication")
+                    {
+                        srcContext.ExecutingWebRequest += delegate (object senderWebRequest, WebRequestEventArgs eWebRequest)
+                        {
+                            eWebRequest.WebRequestExecutor.WebRequest.CookieContainer = new CookieContainer();
+                            eWebRequest.WebRequestExecutor.WebRequest.Proxy.Credentials = CredentialCache.DefaultNetworkCredentials;
+                            foreach (Cookie c in srcCookies)
+                            {
+                                eWebRequest.WebRequestExecutor.WebRequest.CookieContainer.Add(c);
+                            }
+                        };
+                    }
+                    else if (srcAuthType.ToLower() == "formsauthentication")
+                    {
+                        NetworkCredential formsUser = (NetworkCredential)profiles.GetNetworkCredential(srcUserName);
+                        srcContext.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
+                        srcContext.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(formsUser.UserName, formsUser.Password);
+                    }
+                    else if (srcAuthType.ToLower() == "cloudauthentication")
+                    {
+                        NetworkCredential cloudUser = (NetworkCredential)profiles.GetNetworkCredential(srcUserName);
+                        SecureString securedPassword = new SecureString();
+                        foreach (char c in cloudUser.Password)
+                        {
+                            securedPassword.AppendChar(c);
+                        }
+                        srcContext.Credentials = new SharePointOnlineCredentials(cloudUser.UserName, securedPassword);
+                    }
+                    else if (srcAuthType.ToLower() == "windowsauthentication")
+                    {
+                        if (srcCredType.ToLower() == "default")
+                        {
+                            srcContext.Credentials = CredentialCache.DefaultCredentials;
+                        }
+                        else
+                        {
+                            srcContext.Credentials = profiles.GetNetworkCredential(srcUserName);
+                        }
+                    }
+                    List srcSPList = srcContext.Web.Lists.GetByTitle(srcList);
+                    srcContext.Load(srcSPList.Fields);
+                    srcContext.ExecuteQuery();
+                    // the list's own columns: neither hidden nor read-only
+                    List<Field> exportFields = new List<Field>();
+                    foreach (Field fld in srcSPList.Fields)
+                    {
+                        if (!fld.Hidden && !fld.ReadOnlyField && !filteredTable.Columns.Contains(fld.Title))
+                        {
+                            filteredTable.Columns.Add(fld.Title);
+                            exportFields.Add(fld);
+                        }
+                    }
+                    CamlQuery camlQuery = new CamlQuery();
+                    camlQuery.ViewXml = @"<View><RowLimit>1000</RowLimit></View>";
+                    do
+                    {
+                        ListItemCollection srcItems = srcSPList.GetItems(camlQuery);
+                        srcContext.Load(srcItems);
+                        srcContext.ExecuteQuery();
+                        foreach (ListItem srcItem in srcItems)
+                        {
+                            srcContext.Load(srcItem, fldValueasText => fldValueasText.FieldValuesAsText);
+                        }
+                        srcContext.ExecuteQuery();
+                        foreach (ListItem srcItem in srcItems)
+                        {
+                            DataRow dr = filteredTable.NewRow();
+                            foreach (Field fld in exportFields)
+                            {
+                                dr[fld.Title] = srcItem.FieldValuesAsText[fld.InternalName];
+                            }
+                            filteredTable.Rows.Add(dr);
+                        }
+                        camlQuery.ListItemCollectionPosition = srcItems.ListItemCollectionPosition;
+                    } while (camlQuery.ListItemCollectionPosition != null);
+                }
+            }
+            catch (Exception ex)
+            {
+                LogManager log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
+                log.WriteToLog("PublishFile", "listPublish()", ex.Message);
+            }
+            StartPublish(filteredTable, publishFormat, pubUrl, listName, fileName, authSettings, overwriteConditions, exportChecked, exportPath, publishtoLibrary);
         }
 
         public void ExchangePublish(List<Microsoft.Exchange.WebServices.Data.Item> itemColl, string exportPath, Microsoft.Exchange.WebServices.Data.ExchangeService service)
@@ -87,7 +183,7 @@ namespace ExternalConnector
                     }
                     catch (Exception excep)
                     {
-                        Logger.JalnovexLogging log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
+                        LogManager log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
                         log.WriteToLog("PublishFile", "ExchangePublish()_ForEach", excep.Message);
                     }
                 }
@@ -97,7 +193,7 @@ namespace ExternalConnector
             }
             catch (Exception ex)
             {
-                Logger.JalnovexLogging log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
+                LogManager log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
                 log.WriteToLog("PublishFile", "ExchangePublish()", ex.Message);
             }
         }
@@ -157,7 +253,7 @@ namespace ExternalConnector
                     }
                     catch (Exception exAppFolder)
                     {
-                        Logger.JalnovexLogging log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
+                        LogManager log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
                         log.WriteToLog("PublishFile", "AppDataFolderRead", exAppFolder.Message);
 
                     }
@@ -231,7 +327,7 @@ namespace ExternalConnector
                     }
                     catch (Exception exAppFolder)
                     {
-                        Logger.JalnovexLogging log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
+                        LogManager log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
                         log.WriteToLog("PublishFile", "AppDataFolderRead", exAppFolder.Message);
 
                     }
@@ -306,7 +402,7 @@ namespace ExternalConnector
                     }
                     catch (Exception exAppFolder)
                     {
-                        Logger.JalnovexLogging log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
+                        LogManager log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
                         log.WriteToLog("PublishFile", "AppDataFolderRead", exAppFolder.Message);
 
                     }
@@ -390,7 +486,7 @@ namespace ExternalConnector
                             }
                             catch (Exception ex)
                             {
-                                Logger.JalnovexLogging log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
+                                LogManager log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
                                 log.WriteToLog("PublishFile", "PublishFileToLibrary()", ex.Message);
                             }                        
                         }                       
@@ -498,7 +594,7 @@ namespace ExternalConnector
             }
             catch (Exception ex)
             {
-                Logger.JalnovexLogging log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
+                LogManager log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
                 log.WriteToLog("PublishUrl", "PublishFile()", ex.Message);
             }
         }
