@@ -37,6 +37,14 @@ namespace ExternalConnector.Tests
             savedSettings = File.Exists(settingsFile) ? File.ReadAllText(settingsFile) : null;
             Directory.CreateDirectory(Path.GetDirectoryName(settingsFile));
             File.WriteAllText(settingsFile, "<DocumentElement><AppdataFolder><Location>" + folder + "</Location></AppdataFolder></DocumentElement>");
+            // publish reads its rows through a frmSPDetails, whose constructor checks the trial: the
+            // trial's files as an installer lays them down, and the engine's expired flag clear
+            foreach (string name in new[] { "Fennodex.cfg", "Fennodex.lic" })
+            {
+                string file = Path.Combine(Path.GetDirectoryName(Path.GetDirectoryName(settingsFile)), name);
+                if (!File.Exists(file)) File.Copy(Path.Combine(Path.GetDirectoryName(typeof(PublishTests).Assembly.Location), "LicenseTemplate", name), file);
+            }
+            typeof(Licensing.LicenseManager).Assembly.GetType("Licensing.LicenseUtilities").GetField("IsLicenseValid").SetValue(null, false);
             LogManager.GetInstance().ErrorLogPath = Path.Combine(folder, "ErrorLog");
             LogManager.GetInstance().ProductName = "ExternalDataConnector";
         }
@@ -50,6 +58,133 @@ namespace ExternalConnector.Tests
             LogManager.GetInstance().ErrorLogPath = null;
             LogManager.GetInstance().ProductName = null;
             Directory.Delete(folder, true);
+        }
+
+        private static PublishAuthTypes StoredWindowsCredentials()
+        {
+            return new PublishAuthTypes { AuthType = 0, UserName = @"EXAMPLE\ann", PassWord = "StoredCredentials", PublishWndCredType = "Default" };
+        }
+
+        private string[] LibraryFiles()
+        {
+            string files = Path.Combine(siteDir, "Lists", "Reports", "Files");
+            return Directory.Exists(files) ? Directory.GetFiles(files).Select(Path.GetFileName).OrderBy(n => n).ToArray() : new string[0];
+        }
+
+        private int LibraryItemId(string fileName)
+        {
+            XDocument list = XDocument.Load(Path.Combine(siteDir, "Lists", "Reports", "list.xml"));
+            return (int)list.Descendants("Item").Single(i => (string)i.Element("FileLeafRef") == fileName).Attribute("ID");
+        }
+
+        /// <summary>The CSV report's column header and data rows (below the report's title block).</summary>
+        private static string[] CsvTable(string path)
+        {
+            return File.ReadAllLines(path).SkipWhile(l => !l.StartsWith("\"")).ToArray();
+        }
+
+        [Fact]
+        public void MariaDbQueryIsExportedToEachFormat()
+        {
+            string select = "select customer_id, name, city from customers order by customer_id";
+            string export = Path.Combine(folder, "out");
+            Directory.CreateDirectory(export);
+            // format index as the runners pass it: 0 CSV, 1 XLSX, 2 HTML; ODBC source (5)
+            new PublishFile().publish("", MariaDb, select, 5, 0, "", "", "", "", null, true, Path.Combine(export, "customers.csv"), false);
+            new PublishFile().publish("", MariaDb, select, 5, 1, "", "", "", "", null, true, Path.Combine(export, "customers.xlsx"), false);
+            new PublishFile().publish("", MariaDb, select, 5, 2, "", "", "", "", null, true, Path.Combine(export, "customers.html"), false);
+
+            string[] csv = CsvTable(Path.Combine(export, "customers.csv"));
+            Assert.Equal(6, csv.Length);
+            Assert.Contains("city", csv[0]);
+            Assert.Contains("Leeds", string.Join("\n", csv));
+            DataTable xlsx = new XlsxToTable().xlsUpdate(Path.Combine(export, "customers.xlsx"));
+            // below the title block: the column header row, then the rows
+            string[] sheet = xlsx.Rows.Cast<DataRow>().Select(r => string.Join("|", r.ItemArray)).SkipWhile(r => !r.Contains("city")).ToArray();
+            Assert.Equal("customer_id|name|city", sheet[0]);
+            Assert.Equal(6, sheet.Length);
+            Assert.Contains("Leeds", File.ReadAllText(Path.Combine(export, "customers.html")));
+            // the report files made under the data folder's Export are gone once copied
+            Assert.Empty(Directory.GetFiles(Path.Combine(folder, "Export")));
+
+            // an export path that exists already is kept; the new file gets a time-stamped name beside it
+            new PublishFile().publish("", MariaDb, select, 5, 0, "", "", "", "", null, true, Path.Combine(export, "customers.csv"), false);
+            Assert.Equal(2, Directory.GetFiles(export, "customers*.csv").Length);
+        }
+
+        [Fact]
+        public void ExportIsUploadedToTheLibraryInEachMode()
+        {
+            PublishAuthTypes auth = StoredWindowsCredentials();
+            string all = "select name from customers";
+            string leeds = "select name from customers where city = 'Leeds'";
+            new PublishFile().publish("", MariaDb, all, 5, 0, Site, "Reports", "customers", "Overwrite", auth, false, "", true);
+            Assert.Equal(new[] { "customers.csv" }, LibraryFiles());
+            int first = LibraryItemId("customers.csv");
+            Assert.Equal(6, CsvTable(Path.Combine(siteDir, "Lists", "Reports", "Files", "customers.csv")).Length);
+
+            // Overwrite: the item is deleted and the file added again
+            new PublishFile().publish("", MariaDb, leeds, 5, 0, Site, "Reports", "customers", "Overwrite", auth, false, "", true);
+            Assert.Equal(new[] { "customers.csv" }, LibraryFiles());
+            Assert.NotEqual(first, LibraryItemId("customers.csv"));
+            string[] overwritten = CsvTable(Path.Combine(siteDir, "Lists", "Reports", "Files", "customers.csv"));
+            Assert.True(overwritten.Length < 6);
+
+            // Add as a new version: the same item gets the new file
+            int second = LibraryItemId("customers.csv");
+            new PublishFile().publish("", MariaDb, all, 5, 0, Site, "Reports", "customers", "Add as a new version", auth, false, "", true);
+            Assert.Equal(new[] { "customers.csv" }, LibraryFiles());
+            Assert.Equal(second, LibraryItemId("customers.csv"));
+            Assert.Equal(6, CsvTable(Path.Combine(siteDir, "Lists", "Reports", "Files", "customers.csv")).Length);
+
+            // Add as new list item: a second file with a time-stamped name
+            new PublishFile().publish("", MariaDb, all, 5, 1, Site, "Reports", "customers", "Add as new list item", auth, false, "", true);
+            new PublishFile().publish("", MariaDb, all, 5, 0, Site, "Reports", "customers", "Add as new list item", auth, false, "", true);
+            string[] files = LibraryFiles();
+            Assert.Equal(3, files.Length);
+            Assert.Contains("customers.xlsx", files);
+            Assert.Matches(@"^customers_\d{4}-\d\d-\d\d-\d\d-\d\d-\d\d\.csv$", files.Single(f => f != "customers.csv" && f != "customers.xlsx"));
+            Assert.Empty(Directory.GetFiles(Path.Combine(folder, "Export")));
+        }
+
+        [Fact]
+        public void ListItemsAreExportedThroughListPublish()
+        {
+            // a list of 1,001 items: read in pages of 1,000
+            string listDir = Path.Combine(siteDir, "Lists", "Employees");
+            Directory.CreateDirectory(listDir);
+            StringBuilder items = new StringBuilder();
+            for (int i = 1; i <= 1001; i++)
+            {
+                items.AppendFormat("<Item ID=\"{0}\"><Title>Person {0}</Title><Dept>{1}</Dept></Item>", i, i % 2 == 0 ? "HR" : "IT");
+            }
+            File.WriteAllText(Path.Combine(listDir, "list.xml"), "<List Title=\"Employees\" BaseTemplate=\"100\"><Fields>"
+                + "<Field Name=\"Dept\" DisplayName=\"Department\" Type=\"Choice\"><CHOICES><CHOICE>HR</CHOICE><CHOICE>IT</CHOICE></CHOICES></Field>"
+                + "</Fields><Items>" + items + "</Items></List>");
+            string export = Path.Combine(folder, "employees.csv");
+            // as the SharePoint-to-data-source runner calls it for a CSV destination
+            new PublishFile().listPublish(Site, "WindowsAuthentication", "Employees", @"EXAMPLE\ann", "Default", 0, string.Empty, string.Empty, string.Empty, string.Empty, null, null, true, export, false);
+
+            string[] csv = CsvTable(export);
+            Assert.Equal(1002, csv.Length);
+            Assert.Contains("Title", csv[0]);
+            Assert.Contains("Department", csv[0]);
+            Assert.DoesNotContain("URL Path", csv[0]);
+            Assert.Contains(csv, l => l.Contains("Person 1001") && l.Contains("IT"));
+            Assert.Contains(csv, l => l.Contains("Person 2") && l.Contains("HR"));
+        }
+
+        [Fact]
+        public void UnreachableLibraryIsLoggedAndTheReportKept()
+        {
+            new PublishFile().publish("", MariaDb, "select name from customers", 5, 0, "http://nowhere.example.local/sites/pub", "Reports", "customers", "Overwrite", StoredWindowsCredentials(), false, "", true);
+
+            string log = File.ReadAllText(Path.Combine(folder, "ErrorLog", "ExternalDataConnectorErrorLog.txt"));
+            Assert.Contains("PublishFile()", log);
+            Assert.Contains("nowhere.example.local", log);
+            Assert.Empty(LibraryFiles());
+            // the report made for the upload stays in the Export folder
+            Assert.Single(Directory.GetFiles(Path.Combine(folder, "Export"), "exportcsv_*.csv"));
         }
 
         [Fact]
