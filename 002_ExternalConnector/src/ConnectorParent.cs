@@ -660,9 +660,7 @@ namespace ExternalConnector
                     DialogResult r = DialogResult.None;
                     if (taskOperation == "dbtosp")
                     {
-#if FRMSPDETAILS // set once frmSPDetails is in the build (its own branch)
                         r = new frmSPDetails("", false, 0) { StartPosition = FormStartPosition.CenterScreen }.ShowDialog();
-#endif
                     }
                     else if (taskOperation == "sptodb")
                     {
@@ -713,9 +711,7 @@ namespace ExternalConnector
                 string taskType = this.GetTaskType(GetXmlValues.TaskType);
                 if (taskType.ToLower() == "data source to sharepoint")
                 {
-#if FRMSPDETAILS // set once frmSPDetails is in the build (its own branch)
                     new frmSPDetails(taskName, true, r) { StartPosition = FormStartPosition.CenterScreen }.ShowDialog();
-#endif
                 }
                 else if (taskType.ToLower() == "sharepoint to data source")
                 {

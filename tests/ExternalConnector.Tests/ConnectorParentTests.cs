@@ -137,9 +137,6 @@ namespace ExternalConnector.Tests
         [InlineData("rdbMsgtoSP", "ExchangeConnector", "Message Folders to SharePoint")]
         public void NewOpensTheWizardOfTheChosenType(string choice, string wizard, string title)
         {
-            // frmSPDetails comes in on its own branch (until then only its countQuery piece is built)
-            Type type = typeof(ConnectorParent).Assembly.GetType("ExternalConnector." + wizard);
-            if (type.GetConstructor(new[] { typeof(string), typeof(bool), typeof(int) }) == null && wizard == "frmSPDetails") return;
             Ui.Run(() =>
             {
                 ConnectorParent parent = Open();
