@@ -204,6 +204,7 @@ namespace ExternalConnector
                         {
                             foreach (string folder in selectedfoldertypes)
                             {
+                                if (ciu.CancellationPending) break;
                                 try
                                 {
                                     int _offset = 0;
@@ -259,10 +260,11 @@ namespace ExternalConnector
                                                 this.lblTotalCount.Text = filteredCollection.Count.ToString();
                                             }
                                             int currentCOunt = 0;
-                                            using (System.Collections.ObjectModel.Collection<Microsoft.Exchange.WebServices.Data.Folder>.Enumerator enumerator2 = filteredCollection.GetEnumerator())
+                                            using (IEnumerator<Microsoft.Exchange.WebServices.Data.Folder> enumerator2 = filteredCollection.GetEnumerator())
                                             {
                                                 while (enumerator2.MoveNext())
                                                 {
+                                                    if (ciu.CancellationPending) break;
                                                     var folder3 = enumerator2.Current;
                                                     try
                                                     {
@@ -314,6 +316,7 @@ namespace ExternalConnector
 
                                             foreach (RecipientDetails recipient in RecipientCollection)
                                             {
+                                                if (ciu.CancellationPending) break;
                                                 try
                                                 {
                                                     bool isValidMailid = DoesEmailExist(Service, recipient.smtpAddress);
@@ -401,10 +404,11 @@ namespace ExternalConnector
                                                         this.lblTotalCount.Text = filteredCollection.Count.ToString();
                                                     }
                                                     int currentCOunt = 0;
-                                                    using (System.Collections.ObjectModel.Collection<Microsoft.Exchange.WebServices.Data.Folder>.Enumerator enumerator2 = filteredCollection.GetEnumerator())
+                                                    using (IEnumerator<Microsoft.Exchange.WebServices.Data.Folder> enumerator2 = filteredCollection.GetEnumerator())
                                                     {
                                                         while (enumerator2.MoveNext())
                                                         {
+                                                            if (ciu.CancellationPending) break;
                                                             var folder3 = enumerator2.Current;
                                                             try
                                                             {
@@ -474,6 +478,7 @@ namespace ExternalConnector
                         {
                             foreach (ColumnMappingDetails MapDetails in ColumnMappingDetailsCollection2)
                             {
+                                if (ciu.CancellationPending) break;
                                 
                                 try
                                 {
@@ -535,10 +540,11 @@ namespace ExternalConnector
                                                 this.lblTotalCount.Text = filteredCollection.Count.ToString();
                                             }
                                             int currentCOunt = 0;
-                                            using (System.Collections.ObjectModel.Collection<Microsoft.Exchange.WebServices.Data.Folder>.Enumerator enumerator2 = filteredCollection.GetEnumerator())
+                                            using (IEnumerator<Microsoft.Exchange.WebServices.Data.Folder> enumerator2 = filteredCollection.GetEnumerator())
                                             {
                                                 while (enumerator2.MoveNext())
                                                 {
+                                                    if (ciu.CancellationPending) break;
                                                     var folder3 = enumerator2.Current;
                                                     try
                                                     {
@@ -590,6 +596,7 @@ namespace ExternalConnector
 
                                             foreach (RecipientDetails recipient in RecipientCollection)
                                             {
+                                                if (ciu.CancellationPending) break;
                                                 try
                                                 {
                                                     bool isValidMailid = DoesEmailExist(Service, recipient.smtpAddress);
@@ -665,10 +672,11 @@ namespace ExternalConnector
                                                         this.lblTotalCount.Text = filteredCollection.Count.ToString();
                                                     }
                                                     int currentCOunt = 0;
-                                                    using (System.Collections.ObjectModel.Collection<Microsoft.Exchange.WebServices.Data.Folder>.Enumerator enumerator2 = filteredCollection.GetEnumerator())
+                                                    using (IEnumerator<Microsoft.Exchange.WebServices.Data.Folder> enumerator2 = filteredCollection.GetEnumerator())
                                                     {
                                                         while (enumerator2.MoveNext())
                                                         {
+                                                            if (ciu.CancellationPending) break;
                                                             var folder3 = enumerator2.Current;
                                                             try
                                                             {
@@ -758,6 +766,7 @@ namespace ExternalConnector
                                 int currentCOunt = 0;
                                 foreach (string folder in selectedfoldertypes)
                                 {
+                                    if (ciu.CancellationPending) break;
                                     try
                                     {
                                         
@@ -832,6 +841,7 @@ namespace ExternalConnector
                                 int currentCOunt = 0;
                                 foreach (ColumnMappingDetails MapDetails in ColumnMappingDetailsCollection2)
                                 {
+                                    if (ciu.CancellationPending) break;
                                     try
                                     {
                                         

@@ -1,8 +1,5 @@
 using System;
 using System.Management;
-using Pelvera.Management.Quick;
-using Pelvera.Management.Quick.Exchange;
-using Pelvera.Outlook;
 using Microsoft.Exchange.WebServices.Data;
 using System.Security.Cryptography.X509Certificates;
 using Microsoft.Office.Interop.Outlook;

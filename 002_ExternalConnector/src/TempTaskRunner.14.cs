@@ -326,7 +326,7 @@ namespace ExternalConnector
             // 
             // cik
             // 
-            this.cik.Tick += new System.EventHandler(this.ckj);
+            this.cik.Tick += new System.EventHandler(this.ElapsedTimer_Tick);
             // 
             // progressBar1
             // 
@@ -415,7 +415,7 @@ namespace ExternalConnector
             this.haAhY.TabIndex = 2;
             this.haAhY.Text = "&Stop";
             this.haAhY.UseVisualStyleBackColor = true;
-            this.haAhY.Click += new System.EventHandler(this.cki);
+            this.haAhY.Click += new System.EventHandler(this.BtnEndTask_Click);
             // 
             // lblTaskSrc
             // 
@@ -560,9 +560,9 @@ namespace ExternalConnector
             // 
             this.ciu.WorkerReportsProgress = true;
             this.ciu.WorkerSupportsCancellation = true;
-            this.ciu.DoWork += new System.ComponentModel.DoWorkEventHandler(this.cke);
-            this.ciu.ProgressChanged += new System.ComponentModel.ProgressChangedEventHandler(this.ckg);
-            this.ciu.RunWorkerCompleted += new System.ComponentModel.RunWorkerCompletedEventHandler(this.ckh);
+            this.ciu.DoWork += new System.ComponentModel.DoWorkEventHandler(this.bgWorker_DoWork);
+            this.ciu.ProgressChanged += new System.ComponentModel.ProgressChangedEventHandler(this.BgWorker_ProgressChanged);
+            this.ciu.RunWorkerCompleted += new System.ComponentModel.RunWorkerCompletedEventHandler(this.BgWorker_RunWorkerCompleted);
             // 
             // panel2
             // 

@@ -17,8 +17,6 @@ using System.Diagnostics.Eventing.Reader;
 
 using Pelvera.Windows.Application;
 using Pelvera.Windows.Application.Logging;
-using Pelvera.Windows.Management.Security;
-using Pelvera.Windows.Management.License;
 
 using SWF = System.Windows.Forms;
 using SPList = Microsoft.SharePoint.Client;
@@ -159,15 +157,15 @@ namespace ExternalConnector
                 string appDataPath = string.Format(@"{0}\{1}\{2}\{3}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x");
                 Licensing.LicenseManager licenseManager = new Licensing.LicenseManager();
 
-                licenseManager.LicenceFilePath = appDataPath;
-                licenseManager.ProductName = Product.FullName;
-                licenseManager.CompanyName = @"External Data Connector";
-                licenseManager.ProductVersion = Product.Version;
+                licenseManager.SetLicensePath(appDataPath);
+                licenseManager.ProductTitle = Product.FullName;
+                licenseManager.ProductVersionKey = Product.Version;
 
-                int returnval = (int)licenseManager.checkLicence("EDC", Product.Version, 1);
+                int returnval = (int)licenseManager.Evaluate("EDC", Product.Version, 1);
                 Product.EvalType = (Product.EvalTypeEnum)returnval;
+                Product.isEvalPeriodExpired = licenseManager.IsLicenseValid;
 
-                if (Product.isEvalPeriodExpired == false || Product.EvalType != Product.EvalTypeEnum.Expired)
+                if (Product.isEvalPeriodExpired == false && Product.EvalType != Product.EvalTypeEnum.Expired)
                 {
                     lblStartTime1.Text = @"Start Time : " + System.DateTime.Now.ToLongDateString() + " " + System.DateTime.Now.ToLongTimeString();
                     string taskPath = string.Empty;
@@ -350,7 +348,7 @@ namespace ExternalConnector
                             if (GetInputXmlDetails.DestSPAuthenticationType.ToLower() == "cloudauthentication")
                             {
                                 ProfileManager PM = new ProfileManager();
-                                System.Net.NetworkCredential CR = PM.GetNetworkCredential(GetInputXmlDetails.DestWndUserName);
+                                System.Net.NetworkCredential CR = (System.Net.NetworkCredential)PM.GetNetworkCredential(GetInputXmlDetails.DestWndUserName);
                             }
                             if (GetInputXmlDetails.DataSourceProvider == 4 && GetInputXmlDetails.SrcSpAuthType.ToLower() == "federatedauthentication")
                             {
@@ -363,7 +361,7 @@ namespace ExternalConnector
                             if (GetInputXmlDetails.DataSourceProvider == 4 && GetInputXmlDetails.SrcSpAuthType.ToLower() == "cloudauthentication")
                             {
                                 ProfileManager PM = new ProfileManager();
-                                System.Net.NetworkCredential CR = PM.GetNetworkCredential(GetInputXmlDetails.SrcWndUserName);
+                                System.Net.NetworkCredential CR = (System.Net.NetworkCredential)PM.GetNetworkCredential(GetInputXmlDetails.SrcWndUserName);
                             }
                         }
                         catch (Exception ex)
@@ -540,30 +538,30 @@ namespace ExternalConnector
 
                     if (GetInputXmlDetails.TaskType.ToLower() == "dbtosp")
                     {
-                        lblsource.Text = GetInputXmlDetails.DestinationUrl;
+                        lblDestination.Text = GetInputXmlDetails.DestinationUrl;
 
                         if (GetInputXmlDetails.DataSourceProvider == 4)
-                            lblDestination.Text = GetInputXmlDetails.SrcSPUrl;
+                            lblsource.Text = GetInputXmlDetails.SrcSPUrl;
                         else
-                            lblDestination.Text = GetInputXmlDetails.DataSource;
+                            lblsource.Text = GetInputXmlDetails.DataSource;
                     }
                     else if (GetInputXmlDetails.TaskType.ToLower() == "sptodb")
                     {
-                        lblsource.Text = GetInputXmlDetails.DataSource;
-                        lblDestination.Text = GetInputXmlDetails.DestinationUrl;
+                        lblDestination.Text = GetInputXmlDetails.DataSource;
+                        lblsource.Text = GetInputXmlDetails.DestinationUrl;
                     }
                     else if (GetInputXmlDetails.TaskType.ToLower() == "dbtosplibrary")
                     {
-                        lblsource.Text = GetInputXmlDetails.DestinationUrl;
-                        lblDestination.Text = GetInputXmlDetails.DataSource;
+                        lblDestination.Text = GetInputXmlDetails.DestinationUrl;
+                        lblsource.Text = GetInputXmlDetails.DataSource;
                     }
                     else if (GetInputXmlDetails.TaskType.ToLower() == "extosp" || GetInputXmlDetails.TaskType == "msgtosp")
                     {
-                        lblsource.Text = GetInputXmlDetails.DestinationUrl;
-                        lblDestination.Text = GetInputXmlDetails.DataSource;
+                        lblDestination.Text = GetInputXmlDetails.DestinationUrl;
+                        lblsource.Text = GetInputXmlDetails.DataSource;
                         if (GetInputXmlDetails.DataBaseName.ToLower() == "exchange online")
                         {
-                            lblDestination.Text = "Office 365 for Exchange";
+                            lblsource.Text = "Office 365 for Exchange";
                         }
                     }
 

@@ -15,8 +15,6 @@ using System.Web.Services;
 using Microsoft.SharePoint.Client;
 using Microsoft.SharePoint.Client.Taxonomy;
 using System.Resources;
-using OC = ExternalConnector.SitesSvc;
-using UG = ExternalConnector.UsersnGroupsSvc;
 using System.Security.Cryptography;
 using ExchangeMailExtractor;
 using System.Management.Automation;
@@ -26,29 +24,20 @@ using System.Drawing.Imaging;
 using System.ServiceModel.Channels;
 using Microsoft.Exchange.WebServices.Data;
 using System.Runtime.Serialization.Json;
-using Microsoft.IdentityModel.Web;
 using System.Net.NetworkInformation;
 using System.Security.Cryptography.X509Certificates;
-using Microsoft.IdentityModel;
 
 namespace ExternalConnector
 {
     public partial class TempTaskRunner : System.Windows.Forms.Form
     {
-        public ExchangeService Service;
-        public CookieCollection coll = new CookieCollection();
-        public CookieCollection srcCollection = new CookieCollection();
         private List<ColumnMapping> colsMapList = new List<ColumnMapping>();
-        public string ModuleName = "";
         private List<ColumnMappingDetails> colDetails = new List<ColumnMappingDetails>();
 
-        public string RecurrData = "";
-        public int calEventType = 1;
 
         private List<ExchangeFolderMapping> foldersMapping = new List<ExchangeFolderMapping>();
         private List<ExchangeItemMapping> itemsMapping = new List<ExchangeItemMapping>();
 
-        private List<RecipientDetails> recipients = new List<RecipientDetails>();
 
         List<string> RangeReference = new List<string>();
 
@@ -60,7 +49,6 @@ namespace ExternalConnector
         TimeSpan tsTotal = TimeSpan.Zero;
         string fiedInternalName = "";
         string LookUp_InternalName = "";
-        public string _TaskName;
         string fieldName;
 
         private SqlConnection ADOConn;

@@ -15,8 +15,6 @@ using System.Linq;
 using System.Windows.Forms;
 using Microsoft.SharePoint.Client;
 using System.Net;
-using Pelvera.Win.DataGridTools;
-using Pelvera.Win.Components;
 using System.Data.SqlClient;
 using System.Data.OleDb;
 using System.Data.Odbc;
@@ -24,21 +22,17 @@ using System.IO;
 using System.Collections;
 using System.Xml.Linq;
 using System.Xml.XPath;
-using System.IO.Packaging;
 using System.IO.Compression;
 using System.Security.Principal;
 using System.Xml.Serialization;
 using System.Runtime.InteropServices;
 using Microsoft.SharePoint.Client.Taxonomy;
-using Microsoft.SharePoint.Client.WebParts;
 using DirectoryServices = System.DirectoryServices;
-using Microsoft.SharePoint.Client.WebPartPages;
 using System.Data.OracleClient;
 using System.Data.Common;
 using System.Management.Automation.Runspaces;
 using System.Management.Automation;
 using System.Net.Mail;
-using OpenXmlWord;
 
 using MailMessageProp = System.Net.Mail.MailMessage;
 using MicrosoftExchange = Microsoft.Exchange.WebServices.Data;
@@ -46,7 +40,6 @@ using Microsoft.Exchange.WebServices.Data;
 using System.Net.Security;
 using System.Security.Cryptography.X509Certificates;
 using System.Security.Cryptography;
-using Microsoft.SharePoint.Client.Utilities;
 using System.Security;
 using Microsoft.Win32;
 using System.Runtime.InteropServices.ComTypes;
@@ -124,7 +117,7 @@ namespace ExternalConnector
                             // user name and password are then formatted straight into the
                             // connection string.
                             ProfileManager prof = new ProfileManager();
-                            NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DbUserName);
+                            NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DbUserName);
                             connectionString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2}; Password={3};", xmlDetails.DataSource, xmlDetails.DataBaseName, nc.UserName, nc.Password);
                         }
                         commandText = xmlDetails.SelectStatement;
@@ -173,7 +166,7 @@ namespace ExternalConnector
                             // escapes values that contain separator characters instead of pasting
                             // them into a format string.
                             ProfileManager prof = new ProfileManager();
-                            NetworkCredential networkCredentials = prof.GetNetworkCredential(xmlDetails.DbUserName);
+                            NetworkCredential networkCredentials = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DbUserName);
                             OracleConnectionStringBuilder builder;
                             builder = new OracleConnectionStringBuilder();
                             builder.DataSource = xmlDetails.DataSource;
@@ -208,9 +201,9 @@ namespace ExternalConnector
                     commandText = xmlDetails.SelectStatement;
                     filteredTable = this.PullData(connectionString, commandText, xmlDetails);
                 }
-                else if (xmlDetails.DataSourceProvider == 4)
+                else if (xmlDetails.DataSourceProvider == OdbcProvider(xmlDetails))
                 {
-                    // Provider 4 is ODBC. Unlike the SQL Server and Oracle blocks this one has no
+                    // ODBC (provider 5 in a DB-to-list task, 4 in a library task). Unlike the SQL Server and Oracle blocks this one has no
                     // local try, so a connection failure jumps to the outer catch and ends the run
                     // before any SharePoint, publish or export work.
                     commandText = xmlDetails.SelectStatement;
@@ -219,7 +212,7 @@ namespace ExternalConnector
                     OdbcCommand odbcCmd = new OdbcCommand(commandText, odbcConn);
                     odbcConn.Open();
                     odbcCmd.CommandTimeout = 0;
-                    // readodbcData is a form field consumed by the provider 4 row loop, so the
+                    // readodbcData is a form field consumed by the ODBC row loop, so the
                     // ODBC connection also has to stay open until then.
                     readodbcData = odbcCmd.ExecuteReader();
                 }
@@ -262,7 +255,7 @@ namespace ExternalConnector
                     // Forms sign-in uses the destination profile's user name and password. The
                     // context signs in with them when it first contacts the server.
                     ProfileManager prof = new ProfileManager();
-                    NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DestWndUserName);
+                    NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DestWndUserName);
                     ctx.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
                     ctx.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(nc.UserName, nc.Password);
                 }
@@ -274,7 +267,7 @@ namespace ExternalConnector
                         // the plain-text password from the profile is copied into one character by
                         // character.
                         ProfileManager prof = new ProfileManager();
-                        NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DestWndUserName);
+                        NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DestWndUserName);
                         SecureString password = new SecureString();
                         foreach (char c in nc.Password) password.AppendChar(c);
                         ctx.Credentials = new SharePointOnlineCredentials(nc.UserName, password);
@@ -299,7 +292,7 @@ namespace ExternalConnector
                         else
                         {
                             ProfileManager prof = new ProfileManager();
-                            NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DestWndUserName);
+                            NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DestWndUserName);
                             if (nc.UserName.Contains("\\"))
                             {
                                 string[] domainwithuser = nc.UserName.Split('\\');
@@ -479,9 +472,9 @@ namespace ExternalConnector
                     List<Microsoft.SharePoint.Client.Field> fields = new List<Microsoft.SharePoint.Client.Field>();
                     // numberFields, currencyFields and choiceFields are recreated here so they
                     // hold only this run's limits and choices, filled by the loop below.
-                    numberFields = new List<NumberFieldInfo>();
-                    currencyFields = new List<CurrencyFieldInfo>();
-                    choiceFields = new List<ChoiceFieldInfo>();
+                    numberFields = new List<NumFld>();
+                    currencyFields = new List<SiteNumFld>();
+                    choiceFields = new List<Fld>();
                     foreach (ColumnMapping item in maplist)
                     {
                         try
@@ -502,7 +495,7 @@ namespace ExternalConnector
                                 FieldNumber fieldNumber = ctx.CastTo<FieldNumber>(list.Fields.GetByInternalNameOrTitle(field.InternalName));
                                 ctx.Load(fieldNumber, fldminValue => fldminValue.MinimumValue, fldminValue => fldminValue.MaximumValue);
                                 ctx.ExecuteQuery();
-                                NumberFieldInfo numberInfo = new NumberFieldInfo();
+                                NumFld numberInfo = new NumFld();
                                 numberInfo.FldInternalName = field.InternalName;
                                 numberInfo.FldMinValue = fieldNumber.MinimumValue;
                                 numberInfo.FldMaxValue = fieldNumber.MaximumValue;
@@ -515,7 +508,7 @@ namespace ExternalConnector
                                 FieldCurrency fieldCurrency = ctx.CastTo<FieldCurrency>(list.Fields.GetByInternalNameOrTitle(field.InternalName));
                                 ctx.Load(fieldCurrency, fldminValue => fldminValue.MinimumValue, fldminValue => fldminValue.MaximumValue);
                                 ctx.ExecuteQuery();
-                                CurrencyFieldInfo currencyInfo = new CurrencyFieldInfo();
+                                SiteNumFld currencyInfo = new SiteNumFld();
                                 currencyInfo.FldInternalName = field.InternalName;
                                 currencyInfo.FldMinValue = fieldCurrency.MinimumValue;
                                 currencyInfo.FldMaxValue = fieldCurrency.MaximumValue;
@@ -529,7 +522,7 @@ namespace ExternalConnector
                                 FieldChoice fieldChoice = ctx.CastTo<FieldChoice>(list.Fields.GetByInternalNameOrTitle(field.InternalName));
                                 ctx.Load(fieldChoice, fieldToUpdate => fieldToUpdate.Choices);
                                 ctx.ExecuteQuery();
-                                ChoiceFieldInfo choiceInfo = new ChoiceFieldInfo();
+                                Fld choiceInfo = new Fld();
                                 choiceInfo.FldInternamName = field.InternalName;
                                 choiceInfo.FldChoices = ((FieldMultiChoice)fieldChoice).Choices;
                                 choiceFields.Add(choiceInfo);
@@ -548,7 +541,7 @@ namespace ExternalConnector
                                 Microsoft.SharePoint.Client.Field Lookupfield = lookuplst.Fields.GetByInternalNameOrTitle(lookupfd.LookupField);
                                 ctx.Load(Lookupfield, lookupProperty => lookupProperty.InternalName);
                                 ctx.ExecuteQuery();
-                                LookupFieldInfo lookupInfo = new LookupFieldInfo();
+                                Lookup_Info lookupInfo = new Lookup_Info();
                                 lookupInfo.FldInternalName = field.InternalName;
                                 lookupInfo.LookUpList = lookuplst;
                                 lookupInfo.LookUpField = Lookupfield;
@@ -588,6 +581,7 @@ namespace ExternalConnector
                         // runs and all counters stay at zero.
                         while (!(rowIndex > filteredTable.Rows.Count - 1))
                         {
+                            if (ciu.CancellationPending) break;
                             // dictVals collects converted values for plain fields so they can be
                             // assigned after all mappings are read. Assigning each key separately
                             // means one rejected value does not stop the others.
@@ -721,7 +715,7 @@ namespace ExternalConnector
                                                                         TaxonomyWebClient.Taxonomywebservice taxClient = new TaxonomyWebClient.Taxonomywebservice();
                                                                         taxClient.Url = ctx.Site.Url + "/_vti_bin/taxonomyclientservice.asmx";
                                                                         ProfileManager prof = new ProfileManager();
-                                                                        NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DestWndUserName);
+                                                                        NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DestWndUserName);
                                                                         // The ASMX proxy does not share the ClientContext's
                                                                         // credentials, so the stored destination credential
                                                                         // is split into domain and user the same way as for
@@ -825,7 +819,7 @@ namespace ExternalConnector
                                                                     TaxonomyWebClient.Taxonomywebservice taxClient = new TaxonomyWebClient.Taxonomywebservice();
                                                                     taxClient.Url = ctx.Site.Url + "/_vti_bin/taxonomyclientservice.asmx";
                                                                     ProfileManager prof = new ProfileManager();
-                                                                    NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DestWndUserName);
+                                                                    NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DestWndUserName);
                                                                     if (nc.UserName.Contains("\\"))
                                                                     {
                                                                         string[] domainuser = nc.UserName.Split('\\');
@@ -1061,7 +1055,7 @@ namespace ExternalConnector
                                                             TaxonomyWebClient.Taxonomywebservice taxClient = new TaxonomyWebClient.Taxonomywebservice();
                                                             taxClient.Url = ctx.Site.Url + "/_vti_bin/taxonomyclientservice.asmx";
                                                             ProfileManager prof = new ProfileManager();
-                                                            NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DestWndUserName);
+                                                            NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DestWndUserName);
                                                             if (nc.UserName.Contains("\\"))
                                                             {
                                                                 string[] domainuser = nc.UserName.Split('\\');
@@ -1147,7 +1141,7 @@ namespace ExternalConnector
                                                         TaxonomyWebClient.Taxonomywebservice taxClient = new TaxonomyWebClient.Taxonomywebservice();
                                                         taxClient.Url = ctx.Site.Url + "/_vti_bin/taxonomyclientservice.asmx";
                                                         ProfileManager prof = new ProfileManager();
-                                                        NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DestWndUserName);
+                                                        NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DestWndUserName);
                                                         if (nc.UserName.Contains("\\"))
                                                         {
                                                             string[] domainuser = nc.UserName.Split('\\');
@@ -1421,6 +1415,7 @@ namespace ExternalConnector
                         // every counter at zero.
                         while (readsqlData.Read())
                         {
+                            if (ciu.CancellationPending) break;
                             Dictionary<string, Object> dictVals = new Dictionary<string, Object>();
                             try
                             {
@@ -1520,7 +1515,7 @@ namespace ExternalConnector
                                                                         TaxonomyWebClient.Taxonomywebservice taxClient = new TaxonomyWebClient.Taxonomywebservice();
                                                                         taxClient.Url = ctx.Site.Url + "/_vti_bin/taxonomyclientservice.asmx";
                                                                         ProfileManager prof = new ProfileManager();
-                                                                        NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DestWndUserName);
+                                                                        NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DestWndUserName);
                                                                         if (nc.UserName.Contains("\\"))
                                                                         {
                                                                             string[] domainuser = nc.UserName.Split('\\');
@@ -1608,7 +1603,7 @@ namespace ExternalConnector
                                                                     TaxonomyWebClient.Taxonomywebservice taxClient = new TaxonomyWebClient.Taxonomywebservice();
                                                                     taxClient.Url = ctx.Site.Url + "/_vti_bin/taxonomyclientservice.asmx";
                                                                     ProfileManager prof = new ProfileManager();
-                                                                    NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DestWndUserName);
+                                                                    NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DestWndUserName);
                                                                     if (nc.UserName.Contains("\\"))
                                                                     {
                                                                         string[] domainuser = nc.UserName.Split('\\');
@@ -1813,7 +1808,7 @@ namespace ExternalConnector
                                                             TaxonomyWebClient.Taxonomywebservice taxClient = new TaxonomyWebClient.Taxonomywebservice();
                                                             taxClient.Url = ctx.Site.Url + "/_vti_bin/taxonomyclientservice.asmx";
                                                             ProfileManager prof = new ProfileManager();
-                                                            NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DestWndUserName);
+                                                            NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DestWndUserName);
                                                             if (nc.UserName.Contains("\\"))
                                                             {
                                                                 string[] domainuser = nc.UserName.Split('\\');
@@ -1898,7 +1893,7 @@ namespace ExternalConnector
                                                         TaxonomyWebClient.Taxonomywebservice taxClient = new TaxonomyWebClient.Taxonomywebservice();
                                                         taxClient.Url = ctx.Site.Url + "/_vti_bin/taxonomyclientservice.asmx";
                                                         ProfileManager prof = new ProfileManager();
-                                                        NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DestWndUserName);
+                                                        NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DestWndUserName);
                                                         if (nc.UserName.Contains("\\"))
                                                         {
                                                             string[] domainuser = nc.UserName.Split('\\');
@@ -2152,6 +2147,7 @@ namespace ExternalConnector
                         // The loop ends when the Oracle reader has no more rows.
                         while (readoraclesqlData.Read())
                         {
+                            if (ciu.CancellationPending) break;
                             Dictionary<string, Object> dictVals = new Dictionary<string, Object>();
                             try
                             {
@@ -2249,7 +2245,7 @@ namespace ExternalConnector
                                                                         TaxonomyWebClient.Taxonomywebservice taxClient = new TaxonomyWebClient.Taxonomywebservice();
                                                                         taxClient.Url = ctx.Site.Url + "/_vti_bin/taxonomyclientservice.asmx";
                                                                         ProfileManager prof = new ProfileManager();
-                                                                        NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DestWndUserName);
+                                                                        NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DestWndUserName);
                                                                         if (nc.UserName.Contains("\\"))
                                                                         {
                                                                             string[] domainuser = nc.UserName.Split('\\');
@@ -2335,7 +2331,7 @@ namespace ExternalConnector
                                                                     TaxonomyWebClient.Taxonomywebservice taxClient = new TaxonomyWebClient.Taxonomywebservice();
                                                                     taxClient.Url = ctx.Site.Url + "/_vti_bin/taxonomyclientservice.asmx";
                                                                     ProfileManager prof = new ProfileManager();
-                                                                    NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DestWndUserName);
+                                                                    NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DestWndUserName);
                                                                     if (nc.UserName.Contains("\\"))
                                                                     {
                                                                         string[] domainuser = nc.UserName.Split('\\');
@@ -2537,7 +2533,7 @@ namespace ExternalConnector
                                                             TaxonomyWebClient.Taxonomywebservice taxClient = new TaxonomyWebClient.Taxonomywebservice();
                                                             taxClient.Url = ctx.Site.Url + "/_vti_bin/taxonomyclientservice.asmx";
                                                             ProfileManager prof = new ProfileManager();
-                                                            NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DestWndUserName);
+                                                            NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DestWndUserName);
                                                             if (nc.UserName.Contains("\\"))
                                                             {
                                                                 string[] domainuser = nc.UserName.Split('\\');
@@ -2620,7 +2616,7 @@ namespace ExternalConnector
                                                         TaxonomyWebClient.Taxonomywebservice taxClient = new TaxonomyWebClient.Taxonomywebservice();
                                                         taxClient.Url = ctx.Site.Url + "/_vti_bin/taxonomyclientservice.asmx";
                                                         ProfileManager prof = new ProfileManager();
-                                                        NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DestWndUserName);
+                                                        NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DestWndUserName);
                                                         if (nc.UserName.Contains("\\"))
                                                         {
                                                             string[] domainuser = nc.UserName.Split('\\');
@@ -2827,7 +2823,7 @@ namespace ExternalConnector
                             }
                         }
                     }
-                    else if (xmlDetails.DataSourceProvider == 4)
+                    else if (xmlDetails.DataSourceProvider == OdbcProvider(xmlDetails))
                     {
                         // ODBC rows come from the readodbcData reader opened at the start.
                         // Processing mirrors the SQL Server and Oracle branches.
@@ -2839,7 +2835,7 @@ namespace ExternalConnector
                         });
                         CamlQuery camlQuery = new CamlQuery();
                         string ValueColumn = string.Empty;
-                        // The count is requested with provider 4, for the same command and ODBC
+                        // The count is requested with the task's provider, for the same command and ODBC
                         // connection string.
                         interfaceclass intf = new interfaceclass();
                         try
@@ -2864,6 +2860,7 @@ namespace ExternalConnector
                         // The loop ends when the ODBC reader is exhausted.
                         while (readodbcData.Read())
                         {
+                            if (ciu.CancellationPending) break;
                             Dictionary<string, Object> dictVals = new Dictionary<string, Object>();
                             try
                             {
@@ -2956,7 +2953,7 @@ namespace ExternalConnector
                                                                         TaxonomyWebClient.Taxonomywebservice taxClient = new TaxonomyWebClient.Taxonomywebservice();
                                                                         taxClient.Url = ctx.Site.Url + "/_vti_bin/taxonomyclientservice.asmx";
                                                                         ProfileManager prof = new ProfileManager();
-                                                                        NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DestWndUserName);
+                                                                        NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DestWndUserName);
                                                                         if (nc.UserName.Contains("\\"))
                                                                         {
                                                                             string[] domainuser = nc.UserName.Split('\\');
@@ -3042,7 +3039,7 @@ namespace ExternalConnector
                                                                     TaxonomyWebClient.Taxonomywebservice taxClient = new TaxonomyWebClient.Taxonomywebservice();
                                                                     taxClient.Url = ctx.Site.Url + "/_vti_bin/taxonomyclientservice.asmx";
                                                                     ProfileManager prof = new ProfileManager();
-                                                                    NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DestWndUserName);
+                                                                    NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DestWndUserName);
                                                                     if (nc.UserName.Contains("\\"))
                                                                     {
                                                                         string[] domainuser = nc.UserName.Split('\\');
@@ -3241,7 +3238,7 @@ namespace ExternalConnector
                                                             TaxonomyWebClient.Taxonomywebservice taxClient = new TaxonomyWebClient.Taxonomywebservice();
                                                             taxClient.Url = ctx.Site.Url + "/_vti_bin/taxonomyclientservice.asmx";
                                                             ProfileManager prof = new ProfileManager();
-                                                            NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DestWndUserName);
+                                                            NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DestWndUserName);
                                                             if (nc.UserName.Contains("\\"))
                                                             {
                                                                 string[] domainuser = nc.UserName.Split('\\');
@@ -3324,7 +3321,7 @@ namespace ExternalConnector
                                                         TaxonomyWebClient.Taxonomywebservice taxClient = new TaxonomyWebClient.Taxonomywebservice();
                                                         taxClient.Url = ctx.Site.Url + "/_vti_bin/taxonomyclientservice.asmx";
                                                         ProfileManager prof = new ProfileManager();
-                                                        NetworkCredential nc = prof.GetNetworkCredential(xmlDetails.DestWndUserName);
+                                                        NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DestWndUserName);
                                                         if (nc.UserName.Contains("\\"))
                                                         {
                                                             string[] domainuser = nc.UserName.Split('\\');
@@ -3542,7 +3539,7 @@ namespace ExternalConnector
                         // AutoSync removes list items that no row of this run matched. It depends
                         // on the queries list filled by the row loops, so it only makes sense
                         // after them.
-                        if (readerSetting.AutoSync == true)
+                        if (readerSetting.AutoSync == true && !ciu.CancellationPending)
                         {
                             // Deletion counters are zeroed here so they cover this sync only.
                             RecordstobeDeleted = 0;
@@ -3721,7 +3718,7 @@ namespace ExternalConnector
                         PublishAuthTypes pubAuth = new PublishAuthTypes();
                         pubAuth.AuthType = int.Parse(readerSetting.PublishAuthType);
                         ProfileManager prof = new ProfileManager();
-                        NetworkCredential nc = prof.GetNetworkCredential(readerSetting.PublishUserName);
+                        NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(readerSetting.PublishUserName);
                         PublishFile publ = new PublishFile();
                         pubAuth.UserName = nc.UserName;
                         pubAuth.PassWord = nc.Password;
@@ -3741,7 +3738,7 @@ namespace ExternalConnector
                         }
                         else
                         {
-                            // Provider 4 publishes through listPublish, using the source
+                            // Provider 4 (a SharePoint list source) publishes through listPublish, using the source
                             // SharePoint list settings and srcCollection instead of a database
                             // query.
                             publ.listPublish(readerSetting.SrcSPUrl, readerSetting.SrcSpAuthType, readerSetting.SrcList, readerSetting.SrcWndUserName, readerSetting.SrcWndCredType, GetPublishFormat(readerSetting.PublishFileFormat), readerSetting.PublishUrl, readerSetting.PublishListName, readerSetting.PublishFileName, readerSetting.PublishOverwriteConditions, pubAuth, srcCollection, false, readerSetting.ExportPath, bool.Parse(readerSetting.RdbPublish));

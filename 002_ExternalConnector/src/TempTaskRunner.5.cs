@@ -5,7 +5,6 @@ using System.Windows.Forms;
 using System.Data.SqlClient;
 using System.Data;
 
-using Microsoft.SharePoint.Client.Utilities;
 using System.Net;
 
 namespace ExternalConnector
@@ -233,8 +232,8 @@ namespace ExternalConnector
             try
             {
 
-                var curr = from TempTaskRunner.zs5WRZ x in Xk4wWZ
-                           where x.FldName == fieldInternalName
+                var curr = from SiteNumFld x in Xk4wWZ
+                           where x.FldInternalName == fieldInternalName
                            select x;
                 if (curr.ToList().Count > 0)
                 {
@@ -314,8 +313,8 @@ namespace ExternalConnector
             try
             {
 
-                var number = from TempTaskRunner.h1pUc x in eyhsmZ
-                             where x.FldName == fieldInternalName
+                var number = from NumFld x in eyhsmZ
+                             where x.FldInternalName == fieldInternalName
                              select x;
                 if (number.ToList().Count > 0)
                 {
@@ -450,8 +449,8 @@ namespace ExternalConnector
             try
             {
                 List<String> choices = new List<String>();
-                var choice = from TempTaskRunner.n x in K3wTr
-                             where x.FldName == fieldInternalName
+                var choice = from Fld x in K3wTr
+                             where x.FldInternamName == fieldInternalName
                              select x;
                 if (choice.ToList().Count > 0)
                 {
@@ -497,8 +496,8 @@ namespace ExternalConnector
                     attrValueSplit = attrValue.Split(',');
                 }
                 List<String> choices = new List<String>();
-                var choice = from TempTaskRunner.n x in K3wTr
-                             where x.FldName == fieldInternalName
+                var choice = from Fld x in K3wTr
+                             where x.FldInternamName == fieldInternalName
                              select x;
                 if (choice.ToList().Count > 0)
                 {

@@ -10,7 +10,6 @@ using System.Management.Automation;
 using System.Net;
 using System.Security.Cryptography.X509Certificates;
 using System.Windows.Forms;
-using ExternalConnector.Connectivity_Files;
 using System.Xml.Linq;
 using Outlook = Microsoft.Office.Interop.Outlook;
 

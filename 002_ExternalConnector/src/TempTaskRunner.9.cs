@@ -7,7 +7,6 @@ namespace ExternalConnector
     using System.Net.Mime;
     using Pelvera.Common;
     using System.Management;
-    using Pelvera.Common.VlLogger;
     using System.Data.SqlClient;
     using System.Net.Security;
     using System.Windows.Forms;

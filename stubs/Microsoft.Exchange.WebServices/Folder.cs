@@ -111,6 +111,19 @@ namespace Microsoft.Exchange.WebServices.Data
             return new FindFoldersResults(all, view);
         }
 
+        /// <summary>
+        /// A folder search with a filter. The store keeps no folder properties to filter on, so an
+        /// empty filter collection (every sub-folder) is answered and any condition is refused, as
+        /// EWS refuses conditions on item properties in a folder search.
+        /// </summary>
+        public FindFoldersResults FindFolders(SearchFilter searchFilter, FolderView view)
+        {
+            SearchFilter.SearchFilterCollection collection = searchFilter as SearchFilter.SearchFilterCollection;
+            if (searchFilter != null && (collection == null || collection.Count > 0))
+                throw new Exception("The property can not be used with this type of restriction.");
+            return FindFolders(view);
+        }
+
         public FindItemsResults<Item> FindItems(ItemView view) { return FindItems(null, view); }
 
         public FindItemsResults<Item> FindItems(SearchFilter searchFilter, ItemView view)

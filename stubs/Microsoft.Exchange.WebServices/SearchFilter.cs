@@ -158,6 +158,20 @@ namespace Microsoft.Exchange.WebServices.Data
             {
                 return logicalOperator == LogicalOperator.And ? filters.All(f => f.Matches(item)) : filters.Count == 0 || filters.Any(f => f.Matches(item));
             }
+
+            public void Add(SearchFilter searchFilter) { filters.Add(searchFilter); }
+
+            public int Count { get { return filters.Count; } }
+        }
+
+        /// <summary>Matches the items the inner filter does not.</summary>
+        public class Not : SearchFilter
+        {
+            SearchFilter searchFilter;
+
+            public Not(SearchFilter searchFilter) { this.searchFilter = searchFilter; }
+
+            internal override bool Matches(Item item) { return !searchFilter.Matches(item); }
         }
     }
 

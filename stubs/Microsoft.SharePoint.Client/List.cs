@@ -388,6 +388,9 @@ namespace Microsoft.SharePoint.Client
             }
         }
 
+        /// <summary>The item's attachments: files kept in the list's Attachments/&lt;item id&gt;/ folder.</summary>
+        public AttachmentCollection AttachmentFiles { get { return new AttachmentCollection(Context, list, this); } }
+
         /// <summary>Deletes the item (a folder with all below it, a file with its file) at the next ExecuteQuery.</summary>
         public void DeleteObject()
         {
@@ -405,6 +408,52 @@ namespace Microsoft.SharePoint.Client
                 }
                 d.Dirty = true;
             });
+        }
+    }
+
+    public sealed class AttachmentCreationInformation
+    {
+        public string FileName { get; set; }
+        public System.IO.Stream ContentStream { get; set; }
+    }
+
+    public class Attachment : ClientObject
+    {
+        internal Attachment(ClientContext context, string fileName) : base(context) { FileName = fileName; filled = true; }
+
+        internal override void Fill(Session s) { }
+
+        public string FileName { get; private set; }
+    }
+
+    public class AttachmentCollection
+    {
+        readonly ClientContext context;
+        readonly List list;
+        readonly ListItem item;
+
+        internal AttachmentCollection(ClientContext context, List list, ListItem item)
+        {
+            this.context = context;
+            this.list = list;
+            this.item = item;
+        }
+
+        /// <summary>Saves the file as an attachment of the (existing) item at the next ExecuteQuery.</summary>
+        public Attachment Add(AttachmentCreationInformation attachmentCreationInfo)
+        {
+            var content = new MemoryStream();
+            attachmentCreationInfo.ContentStream.CopyTo(content);
+            string name = attachmentCreationInfo.FileName;
+            context.Enqueue(s =>
+            {
+                ListData d = list.Resolve(s);
+                ItemRow row = d.Item(item.Id);
+                string folder = Path.Combine(d.Dir, "Attachments", row.Id.ToString(CultureInfo.InvariantCulture));
+                Directory.CreateDirectory(folder);
+                System.IO.File.WriteAllBytes(Path.Combine(folder, name), content.ToArray());
+            });
+            return new Attachment(context, name);
         }
     }
 }
