@@ -254,10 +254,6 @@ namespace ExternalConnector
                                 {
                                     fieldValue = fieldValue.Replace(",", "");
                                 }
-                                if (fieldValue.Contains("."))
-                                {
-                                    fieldValue = fieldValue.Replace(".", "");
-                                }
                                 strFldVal = (Convert.ToDecimal(fieldValue));
                             }
                         }
@@ -273,10 +269,6 @@ namespace ExternalConnector
                                 if (fieldValue.Contains(","))
                                 {
                                     fieldValue = fieldValue.Replace(",", "");
-                                }
-                                if (fieldValue.Contains("."))
-                                {
-                                    fieldValue = fieldValue.Replace(".", "");
                                 }
                                 strFldVal = (Convert.ToDouble(fieldValue));
                             }

@@ -87,6 +87,7 @@ namespace ExternalConnector
                     bugNosDeleted.Clear();
                     bugNosUpdated.Clear();
                     oracleDateColumn.Clear();
+                    totalRecords = RecordsTobeAdded = AddedRecords = SkippedRecords = RecordstobeModified = ModifiedRecords = RecordstobeDeleted = DeletedRecords = RecordstobeOverwritten = OverWrittenRecords = FoldersProcessed = 0;
                 }
                 catch (Exception ex)
                 {
@@ -565,6 +566,7 @@ namespace ExternalConnector
                         }
                     }
 
+                    CreateHandle(); // the worker reports through Invoke, which needs the window before Show
                     stopwatch.Start();
                     timer1.Start();
                     workerLoad.RunWorkerAsync();

@@ -468,7 +468,7 @@ namespace ExternalConnector
                                         strySQl = strySQl.Replace(@"]", "\"");
                                     }
                                     OracleCommand cmd1 = new OracleCommand(strySQl, OracleConn1);
-                                    cmd1.Parameters.AddWithValue("refValue", refItemValue);
+                                    cmd1.Parameters.Add("refValue", refItemValue);
                                     OracleConn1.Open();
                                     OracleDataReader reader1 = cmd1.ExecuteReader();
                                     if (!reader1.HasRows)
