@@ -324,7 +324,8 @@ namespace ExternalConnector
                         }
 
                         ListItem target;
-                        if (existing.Count > 0 && overwrite.Contains("Update"))
+                        bool updating = existing.Count > 0 && overwrite.Contains("Update");
+                        if (updating)
                         {
                             RecordstobeModified++;
                             target = existing[0];
@@ -376,7 +377,7 @@ namespace ExternalConnector
                             }
                         }
 
-                        if (target == (existing.Count > 0 ? existing[0] : null))
+                        if (updating)
                         {
                             ModifiedRecords++;
                         }
