@@ -20,12 +20,6 @@ using System.Web.Services.Protocols;
 using Pelvera.Windows.Application;
 using Pelvera.Windows.Application.Logging;
 using Pelvera.Common;
-using Pelvera.Common.Credentials;
-using Pelvera.Common.Serialization;
-using Pelvera.Common.Security;
-using Pelvera.Common.ActiveDirectory;
-using Pelvera.ExchangeMailExtractorLib;
-using AEIConnector;
 namespace ExternalConnector
 {
     public partial class DBtoSPLibrary : System.Windows.Forms.Form
@@ -113,12 +107,11 @@ namespace ExternalConnector
                 string configfolderPath = string.Format("{0}\\{1}\\{2}\\{3}",
                                                        Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera",
                                                        "ExternalDataConnector", "2x");
-                Pelvera.Common.EvalCheck.EVAL eval = new Pelvera.Common.EvalCheck.EVAL();
-                eval.ConfigFolderLocation = configfolderPath;
-                eval.ProductName = Product.FullName;
-                eval.SenderName = "External Data Connector";
-                eval.ProductVersion = Product.Version;
-                int evalReturn = eval.EvalCheck("EDC", Product.Version, 1);
+                Licensing.LicenseManager eval = new Licensing.LicenseManager();
+                eval.SetLicensePath(configfolderPath);
+                eval.ProductTitle = Product.FullName;
+                eval.ProductVersionKey = Product.Version;
+                int evalReturn = (int)eval.Evaluate("EDC", Product.Version, 1);
                 Product.EvalType = (Product.EvalTypeEnum)evalReturn;
 
                 if (Product.EvalType != Product.EvalTypeEnum.Expired)
@@ -178,7 +171,7 @@ namespace ExternalConnector
                 else
                 {
                     MessageBox.Show("You have reached Day 30 in this 30-day evaluation version. Please purchase and register the product for further use", "External Data Connector license expired", MessageBoxButtons.OK, MessageBoxIcon.Error);
-                    this.Close();
+                    this.Load += (closeSender, closeArgs) => this.Close();
                     return;
                 }
 

@@ -32,7 +32,7 @@ namespace ExternalConnector
                 
                 if (!File.Exists(connectionSettingsFile))
                 {
-                    oldTaskPath = $@"{Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments)}\{"ExternalDataConnector2x"}\{"RunnowTasks"}";
+                    oldTaskPath = $@"{Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments)}\{"ExternalDataConnector2x"}\{taskFolderName}";
                     templateFilterSaveFolder = $@"{Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments)}\{"ExternalDataConnector2x"}\{"FilterTemplates"}";
                 
                 }
@@ -44,7 +44,7 @@ namespace ExternalConnector
                     {
                         try
                         {
-                            oldTaskPath = $@"{connectionSetting.Element("Location").Value}\{"RunnowTasks"}";
+                            oldTaskPath = $@"{connectionSetting.Element("Location").Value}\{taskFolderName}";
                             templateFilterSaveFolder = $@"{connectionSetting.Element("Location").Value}\{"FilterTemplates"}";
                         }
                         catch (Exception ex)
@@ -464,8 +464,8 @@ namespace ExternalConnector
                                     XRow["folderName"] = item.Tag;
                                     XRow["folderStringName"] = nodex.Cells[0].Value;
                                     XRow["lstName"] = nodex.Cells[1].Value;
-                                    XRow["lstColumn"] = node.Cells[0].Value;
-                                    XRow["folderColumn"] = node.Cells[1].Value;
+                                    XRow["lstColumn"] = node.Cells[1].Value;
+                                    XRow["folderColumn"] = node.Cells[0].Value;
                                     XRow["refColumn"] = node.Cells[2].Value;
                                     MultilistTable.Rows.Add(XRow);
                                     MultilistTable.AcceptChanges();
@@ -816,6 +816,7 @@ namespace ExternalConnector
 
                 Logger.getInstance().WriteToLog("ExchangeConnector", "TempTaskCreation()", "Task " + myTask + " is scheduled");
 
+                if (taskFolderName != "RunnowTasks") { RegisterScheduledTask(myTask); return; }
                 TempTaskRunner tp = new TempTaskRunner(txtConnectionName.Text.Trim());
                 tp.Show();
                 this.Close();

@@ -8,8 +8,6 @@ using Pelvera.Windows.Application.Logging;
 
 namespace ExternalConnector
 {
-    public static class ExceptionLogger { public static LogManager GetExceptionLogger() { return LogManager.GetInstance(); } }
-
     public class LoggerAlias
     {
         public string ErrorLogPath { get { return LogManager.GetInstance().ErrorLogPath; } set { LogManager.GetInstance().ErrorLogPath = value; } }
@@ -71,9 +69,4 @@ namespace Pelvera.Common.Logger
 namespace __na20a411797ef57c2117596ae
 {
     public static class __n0f2a9dcd9667be9004505617 { public static LogManager eWkNW() { return LogManager.GetInstance(); } }
-}
-
-namespace ExternalConnector.Tracer
-{
-    public static class LogCreator { public static LogManager GetLogObject() { return LogManager.GetInstance(); } }
 }

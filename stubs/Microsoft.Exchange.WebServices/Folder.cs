@@ -111,17 +111,11 @@ namespace Microsoft.Exchange.WebServices.Data
             return new FindFoldersResults(all, view);
         }
 
-        /// <summary>
-        /// A folder search with a filter. The store keeps no folder properties to filter on, so an
-        /// empty filter collection (every sub-folder) is answered and any condition is refused, as
-        /// EWS refuses conditions on item properties in a folder search.
-        /// </summary>
+        /// <summary>The child folders the filter holds for (a filter without conditions holds for all).</summary>
         public FindFoldersResults FindFolders(SearchFilter searchFilter, FolderView view)
         {
-            SearchFilter.SearchFilterCollection collection = searchFilter as SearchFilter.SearchFilterCollection;
-            if (searchFilter != null && (collection == null || collection.Count > 0))
-                throw new Exception("The property can not be used with this type of restriction.");
-            return FindFolders(view);
+            FindFoldersResults children = FindFolders(new FolderView(int.MaxValue) { Traversal = view.Traversal });
+            return new FindFoldersResults(children.Folders.Where(f => searchFilter == null || searchFilter.Matches(f)).ToList(), view);
         }
 
         public FindItemsResults<Item> FindItems(ItemView view) { return FindItems(null, view); }

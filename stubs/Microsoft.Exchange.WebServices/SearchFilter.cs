@@ -65,6 +65,12 @@ namespace Microsoft.Exchange.WebServices.Data
     {
         internal abstract bool Matches(Item item);
 
+        /// <summary>No property definition of the stand-in reads a folder: only conditions on items are known.</summary>
+        internal virtual bool Matches(Folder folder)
+        {
+            throw new Exception("The property used in the search filter is not valid for a folder search.");
+        }
+
         /// <summary>Compares an item's value with the filter's, in the value's own type.</summary>
         static int Compare(object actual, object value)
         {
@@ -159,12 +165,15 @@ namespace Microsoft.Exchange.WebServices.Data
                 return logicalOperator == LogicalOperator.And ? filters.All(f => f.Matches(item)) : filters.Count == 0 || filters.Any(f => f.Matches(item));
             }
 
-            public void Add(SearchFilter searchFilter) { filters.Add(searchFilter); }
+            internal override bool Matches(Folder folder)
+            {
+                return logicalOperator == LogicalOperator.And ? filters.All(f => f.Matches(folder)) : filters.Count == 0 || filters.Any(f => f.Matches(folder));
+            }
 
-            public int Count { get { return filters.Count; } }
+            public void Add(SearchFilter searchFilter) { filters.Add(searchFilter); }
         }
 
-        /// <summary>Matches the items the inner filter does not.</summary>
+        /// <summary>Matches what the inner filter does not.</summary>
         public class Not : SearchFilter
         {
             SearchFilter searchFilter;
@@ -172,6 +181,8 @@ namespace Microsoft.Exchange.WebServices.Data
             public Not(SearchFilter searchFilter) { this.searchFilter = searchFilter; }
 
             internal override bool Matches(Item item) { return !searchFilter.Matches(item); }
+
+            internal override bool Matches(Folder folder) { return !searchFilter.Matches(folder); }
         }
     }
 
