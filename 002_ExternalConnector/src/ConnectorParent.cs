@@ -814,13 +814,11 @@ namespace ExternalConnector
                     }
                     else
                     {
-#if TEMPTASKRUNNER // set once TempTaskRunner is in the build (its own branch)
                         TempTaskRunner TaskRun = new TempTaskRunner(taskName);
                         if (!TaskRun.IsDisposed)
                         {
                             TaskRun.Show();
                         }
-#endif
                     }
                     this.LoadScheduledTasks();
                 }

@@ -383,6 +383,7 @@ namespace ExternalConnector
 
                         foreach (ListItem listItem in listItemCollection)
                         {
+                            if (ciu.CancellationPending) break;
 
                             try
                             {
@@ -467,7 +468,7 @@ namespace ExternalConnector
                                         strySQl = strySQl.Replace(@"]", "\"");
                                     }
                                     OracleCommand cmd1 = new OracleCommand(strySQl, OracleConn1);
-                                    cmd1.Parameters.AddWithValue("refValue", refItemValue);
+                                    cmd1.Parameters.Add("refValue", refItemValue);
                                     OracleConn1.Open();
                                     OracleDataReader reader1 = cmd1.ExecuteReader();
                                     if (!reader1.HasRows)
@@ -642,6 +643,7 @@ namespace ExternalConnector
                     }
                     for (int rowIndex = 0; rowIndex <= dtCompare.Rows.Count - 1; rowIndex++)
                     {
+                        if (ciu.CancellationPending) break;
                         try
                         {
                             string refItemValue = dtCompare.Rows[rowIndex][refColumnName.ToList()[0].dbColumn].ToString();
@@ -747,6 +749,7 @@ namespace ExternalConnector
 
                             foreach (ListItem listitems in ll1)
                             {
+                                if (ciu.CancellationPending) break;
                                 cc.Load(listitems, fldValueasText => fldValueasText.FieldValuesAsText);
                                 cc.Load(l.Fields);
                                 cc.ExecuteQuery();

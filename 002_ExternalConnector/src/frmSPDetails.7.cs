@@ -649,10 +649,8 @@ namespace ExternalConnector
                     taskProperties.Rows.Add(taskRow);
                     taskProperties.WriteXml(runNowFolder + "\\" + TaskName + "\\" + TaskName + ".xml");
                     Logger.getInstance().WriteToLog("frmSPDetails", "TempTaskCreation()", "Task " + TaskName + " is scheduled");
-#if TEMPTASKRUNNER // set once TempTaskRunner is in the build (its own branch)
                     TempTaskRunner objRunner = new TempTaskRunner(tbxConnectionName.Text.Trim());
                     objRunner.Show();
-#endif
                     this.Close();
                 }
             }

@@ -93,7 +93,6 @@ namespace ExternalConnector.Tests
             Assert.Equal("Contracts", (string)properties.Element("DestList"));
             Assert.Equal(Query, (string)properties.Element("SelectStatement"));
             AssertMappings(Path.Combine(task, "Mappings.xml"));
-            if (!RunnerInBuild) return;
             // the runner matched the document on CustomerId, filled Title and the new column Region
             XElement item = XDocument.Load(Path.Combine(root, "sharepoint", "sp.example.local", "sites", "docs", "Lists", "Contracts", "list.xml")).Descendants("Item").Single();
             Assert.Equal("Alder Trading", (string)item.Element("Title"));
@@ -324,11 +323,6 @@ namespace ExternalConnector.Tests
             Assert.DoesNotContain(Application.OpenForms.Cast<Form>(), f => f.GetType().Name == "TempTaskRunner");
         }
 
-        /// <summary>TempTaskRunner comes in on its own branch; until then Finish saves the task without running it.</summary>
-        private static bool RunnerInBuild
-        {
-            get { return typeof(DBtoSPLibrary).Assembly.GetType("ExternalConnector.TempTaskRunner") != null; }
-        }
 
         private static void FillSource(DBtoSPLibrary wizard)
         {

@@ -143,8 +143,15 @@ namespace ExternalConnector.Tests
 
                 Assert.Equal(11, Tab(form));
                 Get<TextBox>(form, "arq").Text = "Sales2024";
+                // Mono posts the runner worker's reports through a control of the process's first UI thread: make it this one's
+                Control here = new Control();
+                here.CreateControl();
+                typeof(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.Static | BindingFlags.NonPublic).SetValue(null, here);
+                Ui.AnswerMessageBox("No");
                 Ui.Click(form, "lnkFinish_Click");
                 Assert.True(form.IsDisposed);
+                WaitWhile(() => Application.OpenForms.Cast<Form>().Any(f => f.GetType().Name == "TempTaskRunner" && !f.IsDisposed));
+                Assert.DoesNotContain(Application.OpenForms.Cast<Form>(), f => f.GetType().Name == "TempTaskRunner" && !f.IsDisposed);
             });
 
             string task = Path.Combine(data, "RunnowTasks", "Sales2024");
@@ -314,7 +321,11 @@ namespace ExternalConnector.Tests
 
                 Assert.Equal(11, Tab(form));
                 Get<TextBox>(form, "arq").Text = "PublicToLists";
+                Control here = new Control();
+                here.CreateControl();
+                typeof(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.Static | BindingFlags.NonPublic).SetValue(null, here);
                 Ui.Click(form, "lnkFinish_Click");
+                WaitWhile(() => Application.OpenForms.Cast<Form>().Any(f => f.GetType().Name == "TempTaskRunner" && !f.IsDisposed));
             });
 
             string task = Path.Combine(data, "RunnowTasks", "PublicToLists");
