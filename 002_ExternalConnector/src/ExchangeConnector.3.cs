@@ -817,10 +817,8 @@ namespace ExternalConnector
                 Logger.getInstance().WriteToLog("ExchangeConnector", "TempTaskCreation()", "Task " + myTask + " is scheduled");
 
                 if (taskFolderName != "RunnowTasks") { RegisterScheduledTask(myTask); return; }
-#if TEMPTASKRUNNER // set once TempTaskRunner is in the build (its own branch)
                 TempTaskRunner tp = new TempTaskRunner(txtConnectionName.Text.Trim());
                 tp.Show();
-#endif
                 this.Close();
             }
             catch (Exception ex)

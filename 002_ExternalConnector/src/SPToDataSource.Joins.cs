@@ -69,9 +69,7 @@ namespace ExternalConnector
         /// </summary>
         private void jt(string url, string authType, string userName, string lstName, OneClickDataGrid mappings, string tableName, string password)
         {
-#if TEMPTASKRUNNER // set once TempTaskRunner is in the build (its own branch)
             new TempTaskRunner(txt_ConnName_Task.Text.Trim()).Show();
-#endif
         }
 
         /// <summary>Edit mode: lists the tables of the saved database and keeps the saved table chosen.</summary>

@@ -169,6 +169,20 @@ namespace Microsoft.Exchange.WebServices.Data
             {
                 return logicalOperator == LogicalOperator.And ? filters.All(f => f.Matches(folder)) : filters.Count == 0 || filters.Any(f => f.Matches(folder));
             }
+
+            public void Add(SearchFilter searchFilter) { filters.Add(searchFilter); }
+        }
+
+        /// <summary>Matches what the inner filter does not.</summary>
+        public class Not : SearchFilter
+        {
+            SearchFilter searchFilter;
+
+            public Not(SearchFilter searchFilter) { this.searchFilter = searchFilter; }
+
+            internal override bool Matches(Item item) { return !searchFilter.Matches(item); }
+
+            internal override bool Matches(Folder folder) { return !searchFilter.Matches(folder); }
         }
     }
 

@@ -96,7 +96,7 @@ namespace ExternalConnector.Tests
                 typeof(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.Static | BindingFlags.NonPublic).SetValue(null, here);
                 Ui.Click(form, "FinishButton_Click");
                 DateTime end = DateTime.Now.AddSeconds(60);
-                while (RunnerInBuild && Rows().Count < 2 && DateTime.Now < end)
+                while (Rows().Count < 2 && DateTime.Now < end)
                 {
                     Application.DoEvents();
                     System.Threading.Thread.Sleep(20);
@@ -123,7 +123,7 @@ namespace ExternalConnector.Tests
                 Assert.False(File.Exists(Path.Combine(folder, "ScheduleDetails.xml")));
                 Assert.False(Directory.Exists(Path.Combine(root, "scheduler")));
                 // the run-now runner the wizard opens copies the list into the table
-                if (RunnerInBuild) Assert.Equal(new[] { "Ann|E1|Oslo", "Bob|E2|Rome" }, Rows());
+                Assert.Equal(new[] { "Ann|E1|Oslo", "Bob|E2|Rome" }, Rows());
             });
         }
 
@@ -275,11 +275,6 @@ namespace ExternalConnector.Tests
             return timer;
         }
 
-        /// <summary>TempTaskRunner comes in on its own branch; until then Finish saves the run-now task without running it.</summary>
-        private static bool RunnerInBuild
-        {
-            get { return typeof(SPToDataSource).Assembly.GetType("ExternalConnector.TempTaskRunner") != null; }
-        }
 
         private static List<string> Rows()
         {
