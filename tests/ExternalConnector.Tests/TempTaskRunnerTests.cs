@@ -86,6 +86,32 @@ namespace ExternalConnector.Tests
             Assert.Equal(SiteUrl, Ui.Get<Label>(runner, "cio").Text);
         }
 
+        [Fact]
+        public void PublishTickedUploadsTheQueryRowsToTheLibraryAfterTheRun()
+        {
+            AddList("Customers", "<Field Name='CustomerId' DisplayName='CustomerId' Type='Number'/>", "");
+            AddList("Reports", "", "", 101);
+            Dictionary<string, object> task = DbToSp("Customers", 5, "SELECT customer_id, name FROM customers", "Add the list item");
+            task["RdbPublish"] = true;
+            task["PublishUrl"] = SiteUrl;
+            task["PublishListName"] = "Reports";
+            task["PublishFileName"] = "customers";
+            task["PublishFileFormat"] = ".csv";
+            task["PublishOverwriteConditions"] = "Overwrite";
+            task["PublishAuthType"] = 0;
+            task["PublishWndCredType"] = "Default";
+            task["PublishUsername"] = "edcuser";
+            WriteTask("Customers published", task);
+            WriteMappings("Customers published", Map("CustomerId (Number)", "customer_id (int)", "True"), Map("Title (Text)", "name (varchar)"));
+
+            Run("Customers published", "No");
+
+            Assert.Equal(5, Items("Customers").Length);
+            string report = File.ReadAllText(Path.Combine(SitePath, "Lists", "Reports", "Files", "customers.csv"));
+            Assert.Contains("Alder Trading", report);
+            Assert.Contains("Elm Street Cafe", report);
+        }
+
         [Theory]
         [InlineData("Skip the existing list item")]
         [InlineData("Overwrite the existing list item")]
