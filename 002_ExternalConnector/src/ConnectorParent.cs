@@ -634,7 +634,7 @@ namespace ExternalConnector
             }
         }
 
-        /// <summary>New connection: TaskOptions, then the wizard of the chosen type; the list is reloaded when the wizard saved a task.</summary>
+        /// <summary>New connection: TaskOptions, then the wizard of the chosen type; the list is reloaded when the wizard closes.</summary>
         private void newToolStripMenuItem_Click(object sender, EventArgs e)
         {
             try
@@ -657,16 +657,15 @@ namespace ExternalConnector
                     {
                         MainForm.DBLogger.WriteToLog("MainWindow", "dataSourceToSharePointToolStripMenuItem_Click()", ex.Message);
                     }
-                    DialogResult r = DialogResult.None;
                     if (taskOperation == "dbtosp")
                     {
-                        r = new frmSPDetails("", false, 0) { StartPosition = FormStartPosition.CenterScreen }.ShowDialog();
+                        new frmSPDetails("", false, 0) { StartPosition = FormStartPosition.CenterScreen }.ShowDialog();
                     }
                     else if (taskOperation == "sptodb")
                     {
                         try
                         {
-                            r = new SPToDataSource("", false, 0) { StartPosition = FormStartPosition.CenterScreen }.ShowDialog();
+                            new SPToDataSource("", false, 0) { StartPosition = FormStartPosition.CenterScreen }.ShowDialog();
                         }
                         catch (Exception ex)
                         {
@@ -675,20 +674,18 @@ namespace ExternalConnector
                     }
                     else if (taskOperation == "dbtosplibrary")
                     {
-                        r = new DBtoSPLibrary("", false, 0) { StartPosition = FormStartPosition.CenterScreen }.ShowDialog();
+                        new DBtoSPLibrary("", false, 0) { StartPosition = FormStartPosition.CenterScreen }.ShowDialog();
                     }
                     else if (taskOperation == "exchgtosp")
                     {
-                        r = new ExchangeConnector("", false, 0, "publicfolders") { StartPosition = FormStartPosition.CenterScreen }.ShowDialog();
+                        new ExchangeConnector("", false, 0, "publicfolders") { StartPosition = FormStartPosition.CenterScreen }.ShowDialog();
                     }
                     else
                     {
-                        r = new ExchangeConnector("", false, 0, "messagefolders") { StartPosition = FormStartPosition.CenterScreen }.ShowDialog();
+                        new ExchangeConnector("", false, 0, "messagefolders") { StartPosition = FormStartPosition.CenterScreen }.ShowDialog();
                     }
-                    if (r == DialogResult.OK)
-                    {
-                        LoadScheduledTasks();
-                    }
+                    // a wizard that saved a run-now task closes itself (Cancel), so the list is read again either way
+                    LoadScheduledTasks();
                 }
             }
             catch (Exception ex)
