@@ -294,53 +294,15 @@ namespace TaskRunner
                 case "hasattachments":
                     return new Ews.SearchFilter.IsEqualTo(Ews.ItemSchema.HasAttachments, value.ToLower().StartsWith("one") || value.ToLower() == "true");
                 case "size":
-                    return GetComparison(Ews.ItemSchema.Size, condition.condition, value, s => int.Parse(s.Trim(), CultureInfo.InvariantCulture));
+                    return TempTaskRunner.GetComparison(Ews.ItemSchema.Size, condition.condition, value, s => int.Parse(s.Trim(), CultureInfo.InvariantCulture));
                 case "received":
                 case "datetimereceived":
-                    return GetComparison(Ews.ItemSchema.DateTimeReceived, condition.condition, GetDateRange(condition.condition, value), s => DateTime.Parse(s.Trim()));
+                    return TempTaskRunner.GetComparison(Ews.ItemSchema.DateTimeReceived, condition.condition, GetDateRange(condition.condition, value), s => DateTime.Parse(s.Trim()));
                 case "sent":
                 case "datetimesent":
-                    return GetComparison(Ews.ItemSchema.DateTimeSent, condition.condition, GetDateRange(condition.condition, value), s => DateTime.Parse(s.Trim()));
+                    return TempTaskRunner.GetComparison(Ews.ItemSchema.DateTimeSent, condition.condition, GetDateRange(condition.condition, value), s => DateTime.Parse(s.Trim()));
                 default:
                     return null;
-            }
-        }
-
-        /// <summary>A comparison on a size or a date: "a to b" is a range, a single day the whole day.</summary>
-        private Ews.SearchFilter GetComparison(Ews.PropertyDefinitionBase property, string condition, string value, Func<string, object> parse)
-        {
-            string[] range = value.Split(new string[] { " to " }, StringSplitOptions.None);
-            object first = parse(range[0]);
-            bool isDate = first is DateTime;
-            if (range.Length == 2)
-            {
-                object last = parse(range[1]);
-                return new Ews.SearchFilter.SearchFilterCollection(Ews.LogicalOperator.And, new Ews.SearchFilter.IsGreaterThanOrEqualTo(property, first),
-                    isDate ? (Ews.SearchFilter)new Ews.SearchFilter.IsLessThan(property, ((DateTime)last).Date.AddDays(1)) : new Ews.SearchFilter.IsLessThanOrEqualTo(property, last));
-            }
-            switch ((condition ?? string.Empty).Trim().ToLower())
-            {
-                case "greater than":
-                case ">":
-                    return new Ews.SearchFilter.IsGreaterThan(property, isDate ? ((DateTime)first).Date.AddDays(1) : first);
-                case "greater than or equal to":
-                case ">=":
-                case "on or after":
-                    return new Ews.SearchFilter.IsGreaterThanOrEqualTo(property, isDate ? ((DateTime)first).Date : first);
-                case "less than":
-                case "<":
-                    return new Ews.SearchFilter.IsLessThan(property, isDate ? ((DateTime)first).Date : first);
-                case "less than or equal to":
-                case "<=":
-                case "on or before":
-                    return isDate ? (Ews.SearchFilter)new Ews.SearchFilter.IsLessThan(property, ((DateTime)first).Date.AddDays(1)) : new Ews.SearchFilter.IsLessThanOrEqualTo(property, first);
-                default:
-                    if (isDate)
-                    {
-                        return new Ews.SearchFilter.SearchFilterCollection(Ews.LogicalOperator.And, new Ews.SearchFilter.IsGreaterThanOrEqualTo(property, ((DateTime)first).Date),
-                            new Ews.SearchFilter.IsLessThan(property, ((DateTime)first).Date.AddDays(1)));
-                    }
-                    return new Ews.SearchFilter.IsEqualTo(property, first);
             }
         }
 

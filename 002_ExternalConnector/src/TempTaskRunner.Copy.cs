@@ -472,8 +472,8 @@ namespace ExternalConnector
             }
         }
 
-        /// <summary>A comparison on a size or date: "a to b" is a range; a single day is that whole day.</summary>
-        private Ews.SearchFilter GetComparison(Ews.PropertyDefinitionBase property, string condition, string value, Func<string, object> parse)
+        /// <summary>A comparison on a size or date: "a to b" is a range; a single day is that whole day. 001's runner uses it too.</summary>
+        public static Ews.SearchFilter GetComparison(Ews.PropertyDefinitionBase property, string condition, string value, Func<string, object> parse)
         {
             string op = (condition ?? string.Empty).Trim().ToLower();
             string[] range = value.Split(new string[] { " to " }, StringSplitOptions.None);
