@@ -308,11 +308,7 @@ namespace ExternalConnector.Tests
         /// <summary>Finish on a run-now task opens TempTaskRunner, which closes when the run ends.</summary>
         private static void FinishAndRun(DBtoSPLibrary wizard)
         {
-            // Mono's WindowsFormsSynchronizationContext posts through one control, made on the first
-            // UI thread of the process (an earlier test's): the runner's worker must report back here
-            Control here = new Control();
-            here.CreateControl();
-            typeof(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.Static | BindingFlags.NonPublic).SetValue(null, here);
+            Ui.PostToThisThread();
             Get<Button>(wizard, "kGm06").PerformClick();
             DateTime end = DateTime.Now.AddSeconds(60);
             while (Application.OpenForms.Cast<Form>().Any(f => f.GetType().Name == "TempTaskRunner") && DateTime.Now < end)

@@ -143,10 +143,6 @@ namespace ExternalConnector.Tests
 
                 Assert.Equal(11, Tab(form));
                 Get<TextBox>(form, "arq").Text = "Sales2024";
-                // Mono posts the runner worker's reports through a control of the process's first UI thread: make it this one's
-                Control here = new Control();
-                here.CreateControl();
-                typeof(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.Static | BindingFlags.NonPublic).SetValue(null, here);
                 Ui.AnswerMessageBox("No");
                 Ui.Click(form, "lnkFinish_Click");
                 Assert.True(form.IsDisposed);
@@ -321,9 +317,6 @@ namespace ExternalConnector.Tests
 
                 Assert.Equal(11, Tab(form));
                 Get<TextBox>(form, "arq").Text = "PublicToLists";
-                Control here = new Control();
-                here.CreateControl();
-                typeof(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.Static | BindingFlags.NonPublic).SetValue(null, here);
                 Ui.Click(form, "lnkFinish_Click");
                 WaitWhile(() => Application.OpenForms.Cast<Form>().Any(f => f.GetType().Name == "TempTaskRunner" && !f.IsDisposed));
             });
@@ -394,16 +387,7 @@ namespace ExternalConnector.Tests
 
         private static ExchangeConnector Open(string connectionType)
         {
-            // Mono's WindowsFormsSynchronizationContext posts through one control made on the first
-            // UI thread of the process; each test runs on a thread of its own, so the background
-            // worker's completion is posted through a control of this thread.
-            FieldInfo invokeControl = typeof(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.Static | BindingFlags.NonPublic);
-            if (invokeControl != null)
-            {
-                Control control = new Control();
-                control.CreateControl();
-                invokeControl.SetValue(null, control);
-            }
+            Ui.PostToThisThread();
             ExchangeConnector form = new ExchangeConnector("", false, 0, connectionType);
             form.Show();
             Application.DoEvents();

@@ -287,11 +287,7 @@ namespace ExternalConnector.Tests
                 Next(form);
 
                 Get<TextBox>(form, "txtTaskName").Text = "CsvPeople";
-                // Mono's WindowsFormsSynchronizationContext posts through one control made on the
-                // process's first UI thread: the runner's worker must report back to this one
-                Control here = new Control();
-                here.CreateControl();
-                typeof(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.Static | BindingFlags.NonPublic).SetValue(null, here);
+                Ui.PostToThisThread();
                 Ui.AnswerMessageBox("No");
                 Ui.Click(form, "btnFinish_Click");
                 Assert.True(form.IsDisposed);

@@ -89,11 +89,7 @@ namespace ExternalConnector.Tests
                 Ui.Get<CheckBox>(form, "ih").Checked = true;
                 Next(form, 4);
                 Ui.Get<TextBox>(form, "txt_ConnName_Task").Text = "StaffNow";
-                // Mono's WindowsFormsSynchronizationContext posts through one control made on the process's first
-                // UI thread (an earlier test's): the runner's worker must report back to this one
-                Control here = new Control();
-                here.CreateControl();
-                typeof(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.Static | BindingFlags.NonPublic).SetValue(null, here);
+                Ui.PostToThisThread();
                 Ui.Click(form, "FinishButton_Click");
                 DateTime end = DateTime.Now.AddSeconds(60);
                 while (Rows().Count < 2 && DateTime.Now < end)

@@ -484,20 +484,10 @@ namespace ExternalConnector.Tests
             return runner;
         }
 
-        /// <summary>
-        /// Lets the runner's worker report back to this UI thread: Mono's WindowsFormsSynchronizationContext
-        /// posts through one control, made on the first UI thread of the process (an earlier test's,
-        /// ended thread), so it is pointed at a control of this thread.
-        /// </summary>
+        /// <summary>Lets the runner's worker report back to this UI thread, which has no synchronization context of its own yet.</summary>
         private static void PostToThisThread()
         {
-            FieldInfo post = typeof(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.Static | BindingFlags.NonPublic);
-            if (post != null)
-            {
-                Control here = new Control();
-                here.CreateControl();
-                post.SetValue(null, here);
-            }
+            Ui.PostToThisThread();
             System.Threading.SynchronizationContext.SetSynchronizationContext(new WindowsFormsSynchronizationContext());
         }
 

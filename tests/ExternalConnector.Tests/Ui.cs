@@ -39,6 +39,18 @@ namespace ExternalConnector.Tests
             timer.Start();
         }
 
+        /// <summary>
+        /// Lets background workers report back to this UI thread: Mono's WindowsFormsSynchronizationContext
+        /// posts through one control, made on the first UI thread of the process (an earlier test's,
+        /// ended thread), so it is pointed at a control of this thread.
+        /// </summary>
+        public static void PostToThisThread()
+        {
+            Control here = new Control();
+            here.CreateControl();
+            typeof(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.Static | BindingFlags.NonPublic).SetValue(null, here);
+        }
+
         /// <summary>Presses the button with the given text (access-key ampersands ignored) on a message box.</summary>
         public static void AnswerMessageBox(string buttonText)
         {
