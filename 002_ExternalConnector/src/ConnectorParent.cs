@@ -488,11 +488,14 @@ namespace ExternalConnector
                         db.Add(new KeyValuePair<string, string>("Database Name", GetXmlValues.DataBaseName));
                         db.Add(new KeyValuePair<string, string>("Login Name", GetXmlValues.DbUserName));
                     }
-                    db.Add(new KeyValuePair<string, string>("Data Source", GetXmlValues.DataSource));
-                    if (GetXmlValues.DataSourceProvider != 2 && GetXmlValues.DataSourceProvider != 3)
+                    else
                     {
-                        db.Add(new KeyValuePair<string, string>("Login Name", GetXmlValues.DbUserName));
-                        db.Add(new KeyValuePair<string, string>("Database Name", GetXmlValues.DataBaseName));
+                        db.Add(new KeyValuePair<string, string>("Data Source", GetXmlValues.DataSource));
+                        if (GetXmlValues.DataSourceProvider != 2 && GetXmlValues.DataSourceProvider != 3)
+                        {
+                            db.Add(new KeyValuePair<string, string>("Login Name", GetXmlValues.DbUserName));
+                            db.Add(new KeyValuePair<string, string>("Database Name", GetXmlValues.DataBaseName));
+                        }
                     }
                     foreach (var row in db)
                     {
@@ -807,7 +810,7 @@ namespace ExternalConnector
                 {
                     if ((string)info.Tag == "schedule")
                     {
-                        System.Diagnostics.Process.Start(Application.StartupPath + "\\EDCTaskRunner.exe", string.Format("\"{0}\"", taskName));
+                        System.Diagnostics.Process.Start(Path.Combine(Application.StartupPath, "EDCTaskRunner.exe"), string.Format("\"{0}\"", taskName));
                     }
                     else
                     {

@@ -71,6 +71,7 @@ namespace ExternalConnector.Tests
                                      "Destination Details: ODBC Driver=MySQL ODBC MariaDB Driver", "Mapping Details: name (varchar)=Title (Text)",
                                      "Schedule Details: Schedule Type=Daily", "Schedule Details: Start Date=", "Schedule Details: Start Time=06:30" },
                              Details(parent).Where(d => d.Contains("URL") || d.Contains("List Name") || d.Contains("Driver") || d.StartsWith("Mapping") || d.StartsWith("Schedule")));
+                Assert.Equal(Details(parent).Distinct(), Details(parent));
                 list.Items[1].Selected = true;
                 Assert.Contains("Destination Details: Library Name=Customers", Details(parent));
                 Assert.DoesNotContain(Details(parent), d => d.StartsWith("Schedule"));
