@@ -155,6 +155,9 @@ Partial Friend Class ActivationForm
     Private Sub fLicense_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Me.Text = "Register " & LicenseUtilities.ProductName
+        ' The designed client area, which the controls below are placed in: Mono's font scaling and the caption that
+        ' the title adds to a form without a control box would cut Apply and Cancel off.
+        Me.ClientSize = New System.Drawing.Size(428, 254)
         Me.ApplyButton.Text = "&Apply"
 
         LicenseUtilities.IsEvaluationCopy = False
