@@ -173,6 +173,8 @@ namespace TaskRunner
                         ErrorHandler.WriteToLog("taskrunnerform", "RunExchangetoSP_online", holderr.Message);
                     }
                 }
+                if (xmlDetails.ListCreated == "true")
+                { CreateColumns(GetDestinationContext(xmlDetails), xmlDetails.DestList, mappingDetails); }
                 try
                 {
 

@@ -187,6 +187,10 @@ namespace ExternalConnector
 
                 }
                 
+                if (xmlDetails.ListCreated == "true")
+                {
+                    CreateColumns(GetDestinationContext(xmlDetails), xmlDetails.DestList, mappingDetails);
+                }
                 try
                 {
                     Microsoft.Exchange.WebServices.Data.FindFoldersResults fresults = null;

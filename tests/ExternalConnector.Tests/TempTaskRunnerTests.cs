@@ -204,16 +204,18 @@ namespace ExternalConnector.Tests
         }
 
         [Fact]
-        public void MailboxItemsTheConditionsSelectAreCopiedWithAttachmentsIntoTheTargetFolder()
+        public void MailboxItemsTheConditionsSelectAreCopiedWithAttachmentsIntoTheTargetFolderOfANewList()
         {
             AddMailbox("alice@contoso.com", "Inbox", "Junk Email");
             AddMail(@"Mailboxes/alice@contoso.com/Inbox/invoice1.eml", "Invoice 1001", "Bob Buyer <bob@fabrikam.com>", "invoice.pdf");
             AddMail(@"Mailboxes/alice@contoso.com/Inbox/invoice2.eml", "Invoice 1002 draft", "Bob Buyer <bob@fabrikam.com>", null);
             AddMail(@"Mailboxes/alice@contoso.com/Inbox/hello.eml", "Hello", "Carol <carol@fabrikam.com>", null);
             new ProfileManager().AddProfile("alice@contoso.com", "Secret1");
-            AddList("Mail", "<Field Name='Sender' DisplayName='Sender' Type='Text'/>", "");
-            WriteTask("Mail now", Exchange("msgtosp", "Mail", "foldertypes", "data and attachments", "specific"), "MailBoxType", "TargetFolderPath", "TargetSpecificFolder");
-            WriteMappings("Mail now", Map("Title (Text)", "Subject (System.String)", "True"), Map("Sender (Text)", "From (System.String)"));
+            AddList("Mail", "", "");
+            Dictionary<string, object> task = Exchange("msgtosp", "Mail", "foldertypes", "data and attachments", "specific");
+            task["ListCreated"] = "true";
+            WriteTask("Mail now", task, "MailBoxType", "TargetFolderPath", "TargetSpecificFolder");
+            WriteMappings("Mail now", Map("Title (Text)", "Subject (System.String)", "True"), Map("Sender (Text)", "From (System.String)"), Map("Received (DateTime)", "DateTimeReceived (System.DateTime)"));
             WriteFolders("Mail now", "inbox");
             ItemMappingList conditions = new ItemMappingList();
             conditions.mappingDetails.Add(new ExchangeItemMapping { property = "Subject", condition = "Contains", value = "Invoice", exclude = false });
@@ -230,6 +232,7 @@ namespace ExternalConnector.Tests
             XElement mail = items.Single(i => Value(i, "FSObjType") == "0");
             Assert.Equal("Invoice 1001", Value(mail, "Title"));
             Assert.Equal("Bob Buyer", Value(mail, "Sender"));
+            Assert.Equal("2024-05-06T09:00:00Z", Value(mail, "Received"));
             Assert.Equal("/sites/runner/Lists/Mail/alice@contoso.com/Inbox", Value(mail, "FileDirRef"));
             Assert.Equal("PDF", File.ReadAllText(Path.Combine(SitePath, "Lists", "Mail", "Attachments", (string)mail.Attribute("ID"), "invoice.pdf")));
             XElement history = History("Mail now");

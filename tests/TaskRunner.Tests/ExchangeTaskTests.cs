@@ -91,26 +91,26 @@ namespace TaskRunner.Tests
         }
 
         [Fact]
-        public void MsgToSpTaskCopiesARecipientsInboxWithAttachmentsIntoItsFolderTree()
+        public void MsgToSpTaskCopiesARecipientsInboxWithAttachmentsIntoItsFolderTreeInANewList()
         {
             Mail(Path.Combine(exchange, "Mailboxes", "ann@example.local", "Inbox"), "1.eml", "Carl <carl@example.local>", "Welcome");
             Mail(Path.Combine(exchange, "Mailboxes", "ann@example.local", "Inbox", "Projects"), "2.eml", "Dora <dora@example.local>", "Kick-off", "minutes.txt");
-            List("Ann Mail", "<Field Name=\"Topic\" DisplayName=\"Topic\" Type=\"Text\"/>");
+            List("Ann Mail", "");
             SaveTask("Ann inbox", new Dictionary<string, object>
             {
                 { "TaskType", "msgtosp" }, { "DestinationUrl", "http://sp.example.local/sites/mail" }, { "DestList", "Ann Mail" }, { "DataSourceProvider", 0 },
                 { "DataSource", "mail.example.local" }, { "DataBaseName", "Exchange 2010" }, { "DbAuthType", "Entered" }, { "DbUserName", "CONTOSO\\admin" },
                 { "OverWriteConditions", "Update the existing list item" }, { "SelectedFolderOption", "foldertypes" }, { "ItemFilterSettings", "and" },
-                { "MailItemSettings", "data and attachments" }, { "MailBoxType", "specific" }, { "TargetFolderPath", "" }, { "TargetSpecificFolder", true },
+                { "MailItemSettings", "data and attachments" }, { "MailBoxType", "specific" }, { "TargetFolderPath", "" }, { "TargetSpecificFolder", true }, { "ListCreated", "true" },
             });
-            SaveMappings("Ann inbox", "Topic (Text)|Subject (System.String)|True");
+            SaveMappings("Ann inbox", "Topic (Text)|Subject (System.String)|True", "Sender (Text)|From (System.String)|False", "Received (DateTime)|DateTimeReceived (System.DateTime)|False");
             SaveExchangeFiles("Ann inbox", new[] { "inbox" }, new ExchangeItemMapping[0], new RecipientDetails { displayName = "Ann Smith", smtpAddress = "ann@example.local" });
 
             RunRunner("Ann inbox");
 
             XElement[] items = Items(site, "Ann Mail");
-            Assert.Equal(new[] { "/sites/mail/Lists/Ann Mail/ann@example.local/Inbox|Welcome", "/sites/mail/Lists/Ann Mail/ann@example.local/Inbox/Projects|Kick-off" },
-                items.Where(i => (string)i.Element("FSObjType") == "0").Select(i => (string)i.Element("FileDirRef") + "|" + (string)i.Element("Topic")));
+            Assert.Equal(new[] { "/sites/mail/Lists/Ann Mail/ann@example.local/Inbox|Welcome|Carl|2026-12-14T10:00:00Z", "/sites/mail/Lists/Ann Mail/ann@example.local/Inbox/Projects|Kick-off|Dora|2026-12-14T10:00:00Z" },
+                items.Where(i => (string)i.Element("FSObjType") == "0").Select(i => string.Join("|", (string)i.Element("FileDirRef"), (string)i.Element("Topic"), (string)i.Element("Sender"), (string)i.Element("Received"))));
             string kickOff = items.Single(i => (string)i.Element("Topic") == "Kick-off").Attribute("ID").Value;
             Assert.Equal("minutes", File.ReadAllText(Path.Combine(site, "Lists", "Ann Mail", "Attachments", kickOff, "minutes.txt")).Trim());
             Dictionary<string, string> history = History(Runs("Ann inbox").Single());
