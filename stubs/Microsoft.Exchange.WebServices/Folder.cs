@@ -1,6 +1,8 @@
 // Stand-in for the EWS Managed API (Microsoft.Exchange.WebServices.Data): folders of the mailbox
 // store (see MailStore.cs). A folder is a directory; its sub-directories are its child folders and
 // its *.eml files its items. folder.xml may list permissions: <Permission User="Default" Level="Reviewer"/>.
+// A mailbox's well-known folder (Inbox, Junk E-mail, ...) always exists: binding one the store has no
+// directory for makes that directory, empty.
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -51,6 +53,8 @@ namespace Microsoft.Exchange.WebServices.Data
         {
             string box = service.Mailbox();
             string dir = name == WellKnownFolderName.PublicFoldersRoot ? MailStore.PublicDir : Path.Combine(MailStore.MailboxDir(box), WellKnown[name]);
+            if (name != WellKnownFolderName.PublicFoldersRoot)
+                Directory.CreateDirectory(dir); // a mailbox always has its well-known folders: one the store lacks is made, empty, at first use
             if (!Directory.Exists(dir))
                 throw new Exception("The specified folder could not be found in the store.");
             return new Folder(service, dir);

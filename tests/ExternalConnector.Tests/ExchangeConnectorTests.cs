@@ -37,7 +37,7 @@ namespace ExternalConnector.Tests
             }
             string exchange = Path.Combine(root, "EXCHANGE_STUB_ROOT");
             Mailbox(exchange, "admin@example.local", "Administrator", "admin", "Inbox", "Junk E-mail");
-            Mailbox(exchange, "ann@example.local", "Ann Smith", "ann", "Inbox", "Inbox/Projects", "Sent Items", "Junk E-mail");
+            Mailbox(exchange, "ann@example.local", "Ann Smith", "ann", "Inbox", "Inbox/Projects", "Sent Items"); // no "Junk E-mail": the wizard's impersonation check binds it
             Directory.CreateDirectory(Path.Combine(exchange, "PublicFolders", "Sales", "2024"));
             Directory.CreateDirectory(Path.Combine(exchange, "PublicFolders", "Support"));
             string site = Path.Combine(root, "SHAREPOINT_STUB_ROOT", "sp.example.local", "sites", "mail");
