@@ -174,7 +174,9 @@ namespace TaskRunner
                     }
                 }
                 if (xmlDetails.ListCreated == "true")
-                { CreateColumns(GetDestinationContext(xmlDetails), xmlDetails.DestList, mappingDetails); }
+                {
+                    CreateColumns(GetDestinationContext(xmlDetails), xmlDetails.DestList, mappingDetails);
+                }
                 try
                 {
 

@@ -54,7 +54,7 @@ namespace Microsoft.Exchange.WebServices.Data
             string box = service.Mailbox();
             string dir = name == WellKnownFolderName.PublicFoldersRoot ? MailStore.PublicDir : Path.Combine(MailStore.MailboxDir(box), WellKnown[name]);
             if (name != WellKnownFolderName.PublicFoldersRoot)
-                Directory.CreateDirectory(dir); // a mailbox always has its well-known folders: one the store lacks is made, empty, at first use
+                Directory.CreateDirectory(dir);
             if (!Directory.Exists(dir))
                 throw new Exception("The specified folder could not be found in the store.");
             return new Folder(service, dir);
