@@ -213,7 +213,7 @@ namespace ExternalConnector
             gRKPA = Put(tabs[9], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 160, 301, 300, null);
 
             // 10 column mapping
-            ti0Mn = Put(tabs[10], new OneClickDataGrid { Height = 280, RowHeadersVisible = false }, 12, 10, 700, null);
+            ti0Mn = Put(tabs[10], new OneClickDataGrid { Height = 280, RowHeadersVisible = false, EditMode = DataGridViewEditMode.EditOnKeystrokeOrF2 }, 12, 10, 700, null);
             Put(tabs[10], new Label { AutoSize = true }, 12, 304, 0, "If the item exists:");
             V1If3 = Put(tabs[10], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 160, 301, 300, null);
             rdbColumnsHavingDifferentNames = new RadioButton();

@@ -390,7 +390,7 @@ namespace ExternalConnector
             tabPage5.Controls.Add(dataGridView1);
 
             // Page 5: list column <-> source column (+ the key column flag).
-            oneClickDataGrid1 = new OneClickDataGrid { Dock = DockStyle.Fill };
+            oneClickDataGrid1 = new OneClickDataGrid { Dock = DockStyle.Fill, EditMode = DataGridViewEditMode.EditOnKeystrokeOrF2 };
             tabPage6.Controls.Add(oneClickDataGrid1);
             yW8wx = new CheckBox { Text = "Map the columns of the same name", Dock = DockStyle.Top };
             tabPage6.Controls.Add(yW8wx);

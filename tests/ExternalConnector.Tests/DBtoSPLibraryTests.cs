@@ -146,6 +146,8 @@ namespace ExternalConnector.Tests
                 Assert.Equal("Contracts", Get<ComboBox>(wizard, "cez").Text);
                 Next(wizard, 4);
                 DataGridView grid = Get<DataGridView>(wizard, "ti0Mn");
+                grid.CurrentCell = grid[2, 1];
+                Assert.Equal("Title (Text)", grid.Rows[0].Cells[0].Value);
                 Assert.Equal("CustomerId (Number)", grid.Rows[1].Cells[0].Value);
                 Assert.Equal(true, grid.Rows[1].Cells[2].Value);
                 wizard.Close();

@@ -170,6 +170,23 @@ namespace ExternalConnector.Tests
                 XElement.Load(Path.Combine(task, "Mappings.xml")).Descendants("Column").Select(c => string.Join("|", (string)c.Element("listColumn"), (string)c.Element("dbColumn"), (string)c.Element("refColumn"))));
             Assert.Equal(new[] { "Public Folders|From (System.String)", "Public Folders|Subject (System.String)" },
                 XElement.Load(Path.Combine(task, "AttributeMapping.xml")).Descendants("Join").Select(j => (string)j.Element("folderName") + "|" + (string)j.Element("folderColumnName")));
+
+            // edited, the saved mapping fills the grid; a click on another cell keeps its first row
+            Ui.Run(() =>
+            {
+                Ui.PostToThisThread();
+                ExchangeConnector edit = new ExchangeConnector("Sales2024", true, 1, "publicfolders");
+                edit.Show();
+                foreach (int tab in new[] { 2, 3, 4, 5, 6, 7, 8, 10 })
+                {
+                    Next(edit);
+                    Assert.Equal(tab, Tab(edit));
+                }
+                DataGridView mapping = Get<DataGridView>(edit, "ti0Mn");
+                mapping.CurrentCell = mapping[2, 1];
+                Assert.Equal(new object[] { "Sender (Text)", "From (System.String)", true }, mapping.Rows[0].Cells.Cast<DataGridViewCell>().Select(c => c.Value));
+                edit.Dispose();
+            });
         }
 
         [Fact]

@@ -99,6 +99,23 @@ namespace ExternalConnector.Tests
             box.Checked = true;
         }
 
+        /// <summary>
+        /// "Map the columns of the same name" ticked, unticked and ticked again (the grid fills while its
+        /// first cell is current), then a click on the first row's reference cell: the row keeps its mapping.
+        /// </summary>
+        private static void MapSameNamesAndTickFirstReference(Form form, int referenceColumn)
+        {
+            DataGridView grid = Get<DataGridView>(form, "ti0Mn");
+            CheckBox sameNames = Get<CheckBox>(form, "yW8wx");
+            Tick(sameNames);
+            sameNames.Checked = false;
+            sameNames.Checked = true;
+            object mapped = grid[0, 0].Value;
+            grid.CurrentCell = grid[referenceColumn, 0];
+            Assert.Equal(mapped, grid[0, 0].Value);
+            grid[referenceColumn, 0].Value = true;
+        }
+
         private static void Next(Form form)
         {
             Ui.Click(form, "btnNext_Click");
@@ -176,9 +193,7 @@ namespace ExternalConnector.Tests
                 }
                 Next(form);
                 Assert.Equal(5, Page(form));
-                DataGridView grid = Get<DataGridView>(form, "ti0Mn");
-                Tick(Get<CheckBox>(form, "yW8wx"));
-                grid[2, 0].Value = true;
+                MapSameNamesAndTickFirstReference(form, 2);
                 Next(form);
                 Assert.Equal(6, Page(form));
 
@@ -281,9 +296,7 @@ namespace ExternalConnector.Tests
                 Assert.Equal(2, Get<DataGridView>(form, "dataGridView1").Rows.Count);
                 Next(form);
                 Assert.Equal(5, Page(form));
-                DataGridView grid = Get<DataGridView>(form, "ti0Mn");
-                Tick(Get<CheckBox>(form, "yW8wx"));
-                grid[3, 0].Value = true;
+                MapSameNamesAndTickFirstReference(form, 3);
                 Next(form);
 
                 Get<TextBox>(form, "txtTaskName").Text = "CsvPeople";

@@ -221,9 +221,10 @@ namespace ExternalConnector.Tests
             Next(form, 1);
         }
 
-        /// <summary>Pages 0 and 1 filled (the MariaDB table over ODBC), Next to the mapping, columns matched by name.</summary>
+        /// <summary>Shown, pages 0 and 1 filled (the MariaDB table over ODBC), Next to the mapping, columns matched by name.</summary>
         private void WalkToMapping(SPToDataSource form)
         {
+            form.Show();
             ConnectToList(form);
             Ui.Get<ComboBox>(form, "LdOQr").SelectedIndex = 4;
             Ui.Get<ComboBox>(form, "fx").SelectedItem = "MySQL ODBC MariaDB Driver";
@@ -237,7 +238,13 @@ namespace ExternalConnector.Tests
             Assert.Contains("sptodb_staff", tables.Items.Cast<string>());
             tables.SelectedItem = "sptodb_staff";
             Next(form, 2);
-            Ui.Get<CheckBox>(form, "hw").Checked = true;
+            // ticked, unticked and ticked again (the grid fills while its first cell is current), then a click on another cell
+            CheckBox sameNames = Ui.Get<CheckBox>(form, "hw");
+            sameNames.Checked = true;
+            sameNames.Checked = false;
+            sameNames.Checked = true;
+            DataGridView grid = Ui.Get<DataGridView>(form, "dgvDataMappings");
+            grid.CurrentCell = grid[2, 1];
         }
 
         private static void Next(SPToDataSource form, int expectedPage)
