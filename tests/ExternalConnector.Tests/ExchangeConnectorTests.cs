@@ -136,7 +136,6 @@ namespace ExternalConnector.Tests
 
                 Assert.Equal(10, Tab(form));
                 DataGridView mapping = Get<DataGridView>(form, "ti0Mn");
-                mapping.EditMode = DataGridViewEditMode.EditProgrammatically;
                 mapping.Rows.Add("Sender (Text)", "From (System.String)", true);
                 mapping.Rows.Add("Title (Text)", "Subject (System.String)", false);
                 Next(form);
@@ -234,7 +233,6 @@ namespace ExternalConnector.Tests
                 Assert.Equal(10, Tab(form));
                 DataGridView mapping = Get<DataGridView>(form, "ti0Mn");
                 Assert.Equal(4, mapping.Columns.Count);
-                mapping.EditMode = DataGridViewEditMode.EditProgrammatically;
                 mapping.Rows.Add("Topic", "Single line of text", "Subject (System.String)", true);
                 Next(form);
 
