@@ -58,7 +58,7 @@ namespace ExternalConnector.Tests
                     // tables: both added
                     TreeView source = Ui.Get<TreeView>(form, "sourcetabeltree");
                     Assert.Equal(new[] { "customers", "orders" }, source.Nodes[0].Nodes.Cast<TreeNode>().Select(n => n.Text).Intersect(SampleTables));
-                    foreach (TreeNode table in source.Nodes[0].Nodes.Cast<TreeNode>().ToList())
+                    foreach (TreeNode table in source.Nodes[0].Nodes.Cast<TreeNode>().Where(n => SampleTables.Contains(n.Text)).ToList())
                     {
                         source.SelectedNode = table;
                         Ui.Click(form, "button1_Click");

@@ -30,6 +30,7 @@ namespace ExternalConnector.Tests
         {
             // The trial as an installer lays it down in the licence folder the wizard checks; the engine's expired flag starts clear.
             string licence = Path.GetDirectoryName(ConfigFolder);
+            Directory.CreateDirectory(ConfigFolder);
             foreach (string name in new[] { "Fennodex.cfg", "Fennodex.lic" })
                 if (!File.Exists(Path.Combine(licence, name)))
                     File.Copy(Path.Combine(Path.GetDirectoryName(typeof(SPToDataSourceTests).Assembly.Location), "LicenseTemplate", name), Path.Combine(licence, name));
@@ -45,7 +46,6 @@ namespace ExternalConnector.Tests
                 "<Items><Item ID=\"1\"><Title>Ann</Title><EmpCode>E1</EmpCode><City>Oslo</City></Item><Item ID=\"2\"><Title>Bob</Title><EmpCode>E2</EmpCode><City>Rome</City></Item></Items></List>");
 
             // The data root and the evaluation site lock live in the program's fixed config folder: keep what is there.
-            Directory.CreateDirectory(ConfigFolder);
             foreach (string name in new[] { "settings.xml", "eval.xml" })
             {
                 string path = Path.Combine(ConfigFolder, name);

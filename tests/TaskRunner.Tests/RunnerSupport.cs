@@ -28,10 +28,10 @@ namespace TaskRunner.Tests
 
         protected RunnerTest()
         {
+            Directory.CreateDirectory(ConfigFolder);
             foreach (string name in new[] { "Fennodex.cfg", "Fennodex.lic" })
                 if (!File.Exists(Path.Combine(LicenceFolder, name)))
                     File.Copy(Path.Combine(Bin, "LicenseTemplate", name), Path.Combine(LicenceFolder, name));
-            Directory.CreateDirectory(ConfigFolder);
             string settings = Path.Combine(ConfigFolder, "settings.xml");
             if (File.Exists(settings)) savedSettings = File.ReadAllBytes(settings);
             new XDocument(new XElement("Settings", new XElement("AppdataFolder", new XElement("Location", DataRoot)))).Save(settings);
