@@ -2,6 +2,7 @@ using System;
 using System.Data;
 using System.IO;
 using System.IO.Compression;
+using System.Linq;
 using System.Text;
 using Pelvera.Common.Logger;
 using Xunit;
@@ -65,7 +66,8 @@ namespace ExternalConnector.Tests
 
             Assert.Equal(0, csv.Columns.Count);
             Assert.Null(xlsx);
-            string log = File.ReadAllText(Path.Combine(folder, "ErrorLog", "ErrorLog.txt"));
+            // the log file is named after the product an earlier caller set, if any
+            string log = File.ReadAllText(Directory.GetFiles(Path.Combine(folder, "ErrorLog")).Single());
             Assert.Contains("CsvToTable\tGetDataTableFromCsv()", log);
             Assert.Contains("XlsxToTable\tGetExcelSheetNames()", log);
         }

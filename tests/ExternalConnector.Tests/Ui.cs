@@ -17,6 +17,8 @@ namespace ExternalConnector.Tests
             {
                 try { action(); }
                 catch (Exception e) { error = e; }
+                // forms a test showed and left open would be found by a later test's WhenShown
+                foreach (Form left in Application.OpenForms.Cast<Form>().Where(f => !f.InvokeRequired).ToList()) left.Dispose();
             });
             thread.SetApartmentState(ApartmentState.STA);
             thread.Start();
