@@ -91,9 +91,13 @@ Friend Class CheckNamesDialog
 
                 ' Any class other than user or group gets the Contact icon. The keys must match
                 ' the names given to the IconList images.
-                If oResult.GetDirectoryEntry().SchemaClassName.ToLower() = "user" Then
+                Dim sClassName As String
+                Using oEntry As DirectoryEntry = oResult.GetDirectoryEntry()
+                    sClassName = oEntry.SchemaClassName.ToLower()
+                End Using
+                If sClassName = "user" Then
                     sImageKey = "User"
-                ElseIf oResult.GetDirectoryEntry().SchemaClassName.ToLower() = "group" Then
+                ElseIf sClassName = "group" Then
                     sImageKey = "Group"
                 Else
                     sImageKey = "Contact"
@@ -190,6 +194,7 @@ Friend Class CheckNamesDialog
                 oForm.SearchName = Me.RecipientTree.SelectedNode.Name
                 oForm.SearchEmail = CStr(Me.RecipientTree.SelectedNode.Tag)
                 oForm.ShowDialog()
+                oForm.Dispose()
                 oForm = Nothing
 
             End If
