@@ -148,6 +148,9 @@ Friend Class ContactPropertiesDialog
 
                     End If
 
+                    ' Release object
+                    objSrchResultCol.Dispose()
+
                 End If
 
                 ' Release object
