@@ -63,6 +63,7 @@ Public Class DirectoryLookup
                     ' Reset on every pass, because a VB local declared in a loop body keeps its
                     ' value from the previous iteration.
                     displayName = String.Empty
+                    deleteRequested = False
 
                     If LicenseUtilities.IsValidMailAddress(entry) Then
                         ' Valid addresses also go through the replace branch below, so they end up
@@ -75,7 +76,7 @@ Public Class DirectoryLookup
                     End If
 
                     If deleteRequested Then
-                        recipientBox.Select(recipientBox.Text.IndexOf(entry), entry.Length)
+                        recipientBox.Select(recipientBox.Text.IndexOf(entry, position), entry.Length)
                         ' The next search resumes where the removed text was.
                         position = recipientBox.SelectionStart
                         recipientBox.SelectedText = String.Empty
@@ -90,7 +91,7 @@ Public Class DirectoryLookup
                             ' name makes the next search start at 22.
                             position = recipientBox.SelectionStart + displayName.Length
                             recipientBox.SelectedText = displayName
-                            recipientBox.SelectionStart = recipientBox.Text.IndexOf(displayName)
+                            recipientBox.SelectionStart = position - displayName.Length
                             recipientBox.SelectionLength = displayName.Length
                             recipientBox.SelectionColor = System.Drawing.SystemColors.WindowText
                             recipientBox.SelectionFont = entryFont
@@ -126,11 +127,11 @@ Public Class DirectoryLookup
 
         Dim shown As Boolean = False
         Dim dialog As CheckNamesDialog
+        Dim results As SearchResultCollection = Nothing
 
         Try
             If Not String.IsNullOrEmpty(searchName) Then
                 Dim found As SearchResult
-                Dim results As SearchResultCollection = Nothing
 
                 If SearchNames(results, searchName) Then
                     If results.Count = 0 Or results.Count > 1 Then
@@ -171,6 +172,8 @@ Public Class DirectoryLookup
             System.Windows.Forms.MessageBox.Show(ex.Message, LicenseUtilities.ProductName & " - SCND", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Finally
             ShowCheckNameDialog = shown
+            If dialog IsNot Nothing Then dialog.Dispose()
+            If results IsNot Nothing Then results.Dispose()
             dialog = Nothing
         End Try
 
@@ -182,7 +185,7 @@ Public Class DirectoryLookup
     Public Function ShowBrowseForRecipients(ByVal text1 As String, ByVal text2 As String, ByVal text3 As String, ByVal text4 As String, ByVal text5 As String, ByVal flags As Long, ByRef recipients As Collection(Of EndpointInfo)) As Boolean
 
         Try
-            Dim dialog As New RecipientPickerDialog(text1, text2, text3, text4, text5, flags)
+            Using dialog As New RecipientPickerDialog(text1, text2, text3, text4, text5, flags)
             dialog.SelectedRecipients = recipients
 
             dialog.ShowDialog()
@@ -193,6 +196,7 @@ Public Class DirectoryLookup
             Else
                 ShowBrowseForRecipients = False
             End If
+            End Using
         Catch ex As Exception
             LicenseUtilities.WriteLog(LicenseUtilities.LogFilePath, Err.Number, ex.Message, ModuleName, "ShowBrowseForReceipients")
             System.Windows.Forms.MessageBox.Show(ex.Message, LicenseUtilities.ProductName & " - SBFRD", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -209,7 +213,7 @@ Public Class DirectoryLookup
     Public Function ShowBrowseForRecipients(ByVal text1 As String, ByVal text2 As String, ByVal text3 As String, ByVal text4 As String, ByVal text5 As String, ByVal flags As Long, ByRef value1 As String, ByRef value2 As String, ByRef value3 As String, ByRef recipients As Collection(Of EndpointInfo), Optional ByVal extra1 As String = Nothing, Optional ByVal extra2 As String = Nothing) As Boolean
 
         Try
-            Dim dialog As New RecipientPickerDialog(text1, text2, text3, text4, text5, value1, value2, value3, flags, extra1, extra2)
+            Using dialog As New RecipientPickerDialog(text1, text2, text3, text4, text5, value1, value2, value3, flags, extra1, extra2)
             dialog.SelectedRecipients = recipients
 
             dialog.ShowDialog()
@@ -220,6 +224,7 @@ Public Class DirectoryLookup
             Else
                 Return False
             End If
+            End Using
 
         Catch ex As Exception
             LicenseUtilities.WriteLog(LicenseUtilities.LogFilePath, Err.Number, ex.Message, ModuleName, "ShowBrowseForReceipientsDialog")
@@ -292,7 +297,7 @@ Public Class DirectoryLookup
             If Not String.IsNullOrEmpty(nameFilter) Then
                 ' Admits users with a mailbox, plus users and groups that have a mailnickname but
                 ' no mailbox.
-                filter = "(&(|(&(objectCategory=person)(objectClass=user)(|(homeMDB=*)(msExchHomeServerName=*)))(&(mailnickname=*)(|(&(objectCategory=person)(objectClass=user)(!(homeMDB=*))(!(msExchHomeServerName=*)))))(&(mailnickname=*)(|(&(objectCategory=group)(!(homeMDB=*))(!(msExchHomeServerName=*))))))(" & nameFilter & "))"
+                filter = "(&(|(&(objectCategory=person)(objectClass=user)(|(homeMDB=*)(msExchHomeServerName=*)))(&(mailnickname=*)(|(&(objectCategory=person)(objectClass=user)(!(homeMDB=*))(!(msExchHomeServerName=*)))))(&(mailnickname=*)(|(&(objectCategory=group)(!(homeMDB=*))(!(msExchHomeServerName=*))))))" & nameFilter & ")"
             Else
                 filter = "(|(&(objectCategory=person)(objectClass=user)(|(homeMDB=*)(msExchHomeServerName=*)))(&(mailnickname=*)(|(&(objectCategory=person)(objectClass=user)(!(homeMDB=*))(!(msExchHomeServerName=*)))))(&(mailnickname=*)(|(&(objectCategory=group)(!(homeMDB=*))(!(msExchHomeServerName=*))))))"
             End If
@@ -323,16 +328,19 @@ Public Class DirectoryLookup
                     End If
                 End If
 
-                searcher.Dispose()
+                If searcher IsNot Nothing Then searcher.Dispose()
             End If
 
-            entry.Close()
+            If entry IsNot Nothing Then entry.Close()
 
         Catch ex As Exception
             LicenseUtilities.WriteLog(LicenseUtilities.LogFilePath, Err.Number, ex.Message, ModuleName, "GetEMailAddressForADObjects")
             System.Windows.Forms.MessageBox.Show(ex.Message, LicenseUtilities.ProductName & " - GMADO", MessageBoxButtons.OK, MessageBoxIcon.Information)
             result = False
         Finally
+            If results IsNot Nothing Then results.Dispose()
+            If searcher IsNot Nothing Then searcher.Dispose()
+            If entry IsNot Nothing Then entry.Close()
             searcher = Nothing
             entry = Nothing
             results = Nothing
@@ -364,7 +372,7 @@ Public Class DirectoryLookup
 
             ' Escaping turns a "*" in the address into a literal, so it cannot act as a wildcard.
             mailFilter = "(|(mail=" & EscapeLdapFilterValue(mailAddress) & "))"
-            filter = "(&(|(&(objectCategory=person)(objectClass=user)(|(homeMDB=*)(msExchHomeServerName=*)))(&(mailnickname=*)(|(&(objectCategory=person)(objectClass=user)(!(homeMDB=*))(!(msExchHomeServerName=*)))))(&(mailnickname=*)(|(&(objectCategory=group)(!(homeMDB=*))(!(msExchHomeServerName=*))))))(" & mailFilter & "))"
+            filter = "(&(|(&(objectCategory=person)(objectClass=user)(|(homeMDB=*)(msExchHomeServerName=*)))(&(mailnickname=*)(|(&(objectCategory=person)(objectClass=user)(!(homeMDB=*))(!(msExchHomeServerName=*)))))(&(mailnickname=*)(|(&(objectCategory=group)(!(homeMDB=*))(!(msExchHomeServerName=*))))))" & mailFilter & ")"
 
             namingContext = LicenseUtilities.GetDefaultNamingContext(String.Empty)
 
@@ -379,16 +387,19 @@ Public Class DirectoryLookup
                     End If
                 End If
 
-                searcher.Dispose()
+                If searcher IsNot Nothing Then searcher.Dispose()
             End If
 
-            entry.Close()
+            If entry IsNot Nothing Then entry.Close()
 
         Catch ex As Exception
             LicenseUtilities.WriteLog(LicenseUtilities.LogFilePath, Err.Number, ex.Message, ModuleName, "GetDisplayNameofEmailAddress")
             System.Windows.Forms.MessageBox.Show(ex.Message, LicenseUtilities.ProductName & " - GDNEA", MessageBoxButtons.OK, MessageBoxIcon.Information)
             found = False
         Finally
+            If results IsNot Nothing Then results.Dispose()
+            If searcher IsNot Nothing Then searcher.Dispose()
+            If entry IsNot Nothing Then entry.Close()
             searcher = Nothing
             entry = Nothing
             results = Nothing
@@ -421,6 +432,7 @@ Public Class DirectoryLookup
                 dialog.ShowDialog()
             End If
 
+            dialog.Dispose()
             dialog = Nothing
         Catch ex As Exception
             LicenseUtilities.WriteLog(LicenseUtilities.LogFilePath, Err.Number, ex.Message, ModuleName, "ShowAddressBookDialog")
@@ -454,16 +466,18 @@ Public Class DirectoryLookup
                     success = True
                 End If
 
-                searcher.Dispose()
+                If searcher IsNot Nothing Then searcher.Dispose()
             End If
 
-            entry.Close()
+            If entry IsNot Nothing Then entry.Close()
 
         Catch ex As Exception
             LicenseUtilities.WriteLog(LicenseUtilities.LogFilePath, Err.Number, ex.Message, ModuleName, "SearchNames")
             System.Windows.Forms.MessageBox.Show(ex.Message, LicenseUtilities.ProductName & " - SN", MessageBoxButtons.OK, MessageBoxIcon.Information)
             success = False
         Finally
+            If searcher IsNot Nothing Then searcher.Dispose()
+            If entry IsNot Nothing Then entry.Close()
             searcher = Nothing
             entry = Nothing
             SearchNames = success
