@@ -94,7 +94,7 @@ Partial Class FindNamesDialog
         Me.LblDisplayName.Location = New System.Drawing.Point(7, 47)
         Me.LblDisplayName.Name = "lblDisplayName"
         Me.LblDisplayName.Size = New System.Drawing.Size(72, 13)
-        Me.LblDisplayName.TabIndex = 10
+        Me.LblDisplayName.TabIndex = 11
         Me.LblDisplayName.Text = "&Display Name"
         Me.LblDisplayName.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
@@ -114,7 +114,7 @@ Partial Class FindNamesDialog
         Me.LblTitle.Location = New System.Drawing.Point(52, 106)
         Me.LblTitle.Name = "lblTitle"
         Me.LblTitle.Size = New System.Drawing.Size(27, 13)
-        Me.LblTitle.TabIndex = 14
+        Me.LblTitle.TabIndex = 15
         Me.LblTitle.Text = "&Title"
         Me.LblTitle.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
@@ -124,7 +124,7 @@ Partial Class FindNamesDialog
         Me.Label7.Location = New System.Drawing.Point(28, 131)
         Me.Label7.Name = "Label7"
         Me.Label7.Size = New System.Drawing.Size(51, 13)
-        Me.Label7.TabIndex = 15
+        Me.Label7.TabIndex = 17
         Me.Label7.Text = "&Company"
         Me.Label7.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
@@ -134,7 +134,7 @@ Partial Class FindNamesDialog
         Me.Label8.Location = New System.Drawing.Point(44, 161)
         Me.Label8.Name = "Label8"
         Me.Label8.Size = New System.Drawing.Size(35, 13)
-        Me.Label8.TabIndex = 16
+        Me.Label8.TabIndex = 19
         Me.Label8.Text = "&Office"
         Me.Label8.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
@@ -144,7 +144,7 @@ Partial Class FindNamesDialog
         Me.Label9.Location = New System.Drawing.Point(266, 77)
         Me.Label9.Name = "Label9"
         Me.Label9.Size = New System.Drawing.Size(55, 13)
-        Me.Label9.TabIndex = 17
+        Me.Label9.TabIndex = 21
         Me.Label9.Text = "First &name"
         Me.Label9.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
@@ -154,7 +154,7 @@ Partial Class FindNamesDialog
         Me.Label10.Location = New System.Drawing.Point(292, 104)
         Me.Label10.Name = "Label10"
         Me.Label10.Size = New System.Drawing.Size(29, 13)
-        Me.Label10.TabIndex = 18
+        Me.Label10.TabIndex = 23
         Me.Label10.Text = "&Alias"
         Me.Label10.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
@@ -164,7 +164,7 @@ Partial Class FindNamesDialog
         Me.Label11.Location = New System.Drawing.Point(260, 129)
         Me.Label11.Name = "Label11"
         Me.Label11.Size = New System.Drawing.Size(62, 13)
-        Me.Label11.TabIndex = 19
+        Me.Label11.TabIndex = 25
         Me.Label11.Text = "De&partment"
         Me.Label11.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
@@ -174,7 +174,7 @@ Partial Class FindNamesDialog
         Me.Label12.Location = New System.Drawing.Point(297, 155)
         Me.Label12.Name = "Label12"
         Me.Label12.Size = New System.Drawing.Size(24, 13)
-        Me.Label12.TabIndex = 20
+        Me.Label12.TabIndex = 27
         Me.Label12.Text = "C&ity"
         Me.Label12.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
@@ -183,63 +183,63 @@ Partial Class FindNamesDialog
         Me.TxtDisplayName.Location = New System.Drawing.Point(82, 44)
         Me.TxtDisplayName.Name = "txtDisplayName"
         Me.TxtDisplayName.Size = New System.Drawing.Size(406, 20)
-        Me.TxtDisplayName.TabIndex = 21
+        Me.TxtDisplayName.TabIndex = 12
         '
         'TxtLastName
         '
         Me.TxtLastName.Location = New System.Drawing.Point(82, 75)
         Me.TxtLastName.Name = "txtLastName"
         Me.TxtLastName.Size = New System.Drawing.Size(166, 20)
-        Me.TxtLastName.TabIndex = 22
+        Me.TxtLastName.TabIndex = 14
         '
         'TxtTitle
         '
         Me.TxtTitle.Location = New System.Drawing.Point(82, 102)
         Me.TxtTitle.Name = "txtTitle"
         Me.TxtTitle.Size = New System.Drawing.Size(166, 20)
-        Me.TxtTitle.TabIndex = 23
+        Me.TxtTitle.TabIndex = 16
         '
         'TxtCompany
         '
         Me.TxtCompany.Location = New System.Drawing.Point(82, 128)
         Me.TxtCompany.Name = "txtCompany"
         Me.TxtCompany.Size = New System.Drawing.Size(166, 20)
-        Me.TxtCompany.TabIndex = 24
+        Me.TxtCompany.TabIndex = 18
         '
         'TxtOffice
         '
         Me.TxtOffice.Location = New System.Drawing.Point(82, 157)
         Me.TxtOffice.Name = "txtOffice"
         Me.TxtOffice.Size = New System.Drawing.Size(166, 20)
-        Me.TxtOffice.TabIndex = 25
+        Me.TxtOffice.TabIndex = 20
         '
         'TxtFirstName
         '
         Me.TxtFirstName.Location = New System.Drawing.Point(324, 74)
         Me.TxtFirstName.Name = "txtFirstName"
         Me.TxtFirstName.Size = New System.Drawing.Size(164, 20)
-        Me.TxtFirstName.TabIndex = 26
+        Me.TxtFirstName.TabIndex = 22
         '
         'TxtAlias
         '
         Me.TxtAlias.Location = New System.Drawing.Point(324, 100)
         Me.TxtAlias.Name = "txtAlias"
         Me.TxtAlias.Size = New System.Drawing.Size(164, 20)
-        Me.TxtAlias.TabIndex = 27
+        Me.TxtAlias.TabIndex = 24
         '
         'TxtDepartment
         '
         Me.TxtDepartment.Location = New System.Drawing.Point(324, 126)
         Me.TxtDepartment.Name = "txtDepartment"
         Me.TxtDepartment.Size = New System.Drawing.Size(164, 20)
-        Me.TxtDepartment.TabIndex = 28
+        Me.TxtDepartment.TabIndex = 26
         '
         'TxtCity
         '
         Me.TxtCity.Location = New System.Drawing.Point(324, 152)
         Me.TxtCity.Name = "txtCity"
         Me.TxtCity.Size = New System.Drawing.Size(164, 20)
-        Me.TxtCity.TabIndex = 29
+        Me.TxtCity.TabIndex = 28
         '
         'CboFindNamesin
         '
@@ -248,7 +248,7 @@ Partial Class FindNamesDialog
         Me.CboFindNamesin.Location = New System.Drawing.Point(82, 12)
         Me.CboFindNamesin.Name = "cboFindNamesin"
         Me.CboFindNamesin.Size = New System.Drawing.Size(406, 21)
-        Me.CboFindNamesin.TabIndex = 30
+        Me.CboFindNamesin.TabIndex = 10
         '
         'LvwRecipients
         '
