@@ -199,7 +199,7 @@ Public Class FindNamesDialog
     Private Sub FindRecipients(ByVal ServerFilter As String)
         Dim DESearcher As DirectorySearcher = Nothing
         Dim DEPath As DirectoryEntry = Nothing
-        Dim sr As SearchResultCollection
+        Dim sr As SearchResultCollection = Nothing
         Dim srResult As SearchResult
         Dim lvRecipientList As ListViewItem
         Dim strImageKey As String
@@ -224,9 +224,13 @@ Public Class FindNamesDialog
 
                         For i As Integer = 0 To sr.Count - 1
                             srResult = sr.Item(i)
-                            If srResult.GetDirectoryEntry.SchemaClassName.ToLower = "user" Then
+                            Dim strClassName As String
+                            Using deResult As DirectoryEntry = srResult.GetDirectoryEntry
+                                strClassName = deResult.SchemaClassName.ToLower
+                            End Using
+                            If strClassName = "user" Then
                                 strImageKey = "user"
-                            ElseIf srResult.GetDirectoryEntry.SchemaClassName.ToLower = "group" Then
+                            ElseIf strClassName = "group" Then
                                 strImageKey = "group"
                             Else
                                 strImageKey = "contact"
@@ -279,17 +283,20 @@ Public Class FindNamesDialog
                     End If
 
                 End If
-                DESearcher.Dispose()
+                If DESearcher IsNot Nothing Then DESearcher.Dispose()
             End If
 
-            DEPath.Close()
+            If DEPath IsNot Nothing Then DEPath.Close()
         Catch ex As Exception
             LicenseUtilities.WriteLog(LicenseUtilities.LogFilePath, Err().Number, ex.Message, "FindNameDialog", "FindRecipients")
             Windows.Forms.MessageBox.Show(ex.Message, LicenseUtilities.ProductName & " - FR", _
                         MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         Finally
-            ' This only drops the references. Disposal and Close happen inside the Try.
+            ' This releases the results, searcher and entry even when the Try stops early, then drops the references.
+            If sr IsNot Nothing Then sr.Dispose()
+            If DESearcher IsNot Nothing Then DESearcher.Dispose()
+            If DEPath IsNot Nothing Then DEPath.Close()
             DESearcher = Nothing
             DEPath = Nothing
         End Try
@@ -350,6 +357,7 @@ Public Class FindNamesDialog
                 ' filled.
                 objProp.SearchEmail = LvwRecipients.SelectedItems(0).Name
                 objProp.ShowDialog()
+                objProp.Dispose()
                 objProp = Nothing
             End If
         Catch ex As Exception
