@@ -1808,7 +1808,13 @@ FENNODEX_ModNxt:
         Catch ex As Exception
             WriteLog(LogFilePath, Err.Number, ex.Message, "mMain-FennodexStartModule", "GetDefaultNamingContextEx")
             MessageBox.Show(ex.Message, ProductName & "GDNCEX", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            strLdapPath = String.Empty
         Finally
+            If objParameterRootdse IsNot Nothing Then
+                objParameterRootdse.Close()
+                objParameterRootdse = Nothing
+            End If
+            If String.IsNullOrEmpty(strDefaultNamingContext) Then strLdapPath = String.Empty
             GetDefaultNamingContextEx = strLdapPath
         End Try
     End Function
