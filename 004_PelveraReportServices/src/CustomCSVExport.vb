@@ -170,9 +170,11 @@ Public Class CustomCSVExport
                                     ' handle quote characters in report data
                                     Dim Splitarray() As String = strBuffer.Split(""""c)
                                     strBuffer = ""
+                                    Dim IsFirstPart As Boolean = True
                                     For Each strValue As String In Splitarray
-                                        If Not String.IsNullOrEmpty(strBuffer) Then strBuffer = strBuffer & """"""
+                                        If Not IsFirstPart Then strBuffer = strBuffer & """"""
                                         strBuffer = strBuffer & strValue
+                                        IsFirstPart = False
                                     Next
 
                                 End If
@@ -206,9 +208,11 @@ Public Class CustomCSVExport
                                     ' handle quote characters in report data
                                     Dim Splitarray() As String = strBuffer.Split(""""c)
                                     strBuffer = ""
+                                    Dim IsFirstPart As Boolean = True
                                     For Each strValue As String In Splitarray
-                                        If Not String.IsNullOrEmpty(strBuffer) Then strBuffer = strBuffer & """"""
+                                        If Not IsFirstPart Then strBuffer = strBuffer & """"""
                                         strBuffer = strBuffer & strValue
+                                        IsFirstPart = False
                                     Next
                                 End If
                                 ' Cells without a CRLF always get the "***SELECTED " prefix,
@@ -292,6 +296,7 @@ Public Class CustomCSVExport
         Catch ex As Exception
 
             Call WriteToLog(Err.Number, Err.Description, lsMessage, "AppendDataReaderforSQL")
+            If CSVWriter IsNot Nothing Then CSVWriter.Close()
 
         End Try
 
@@ -366,9 +371,11 @@ Public Class CustomCSVExport
                                     ' handle quote characters in report data
                                     Dim Splitarray() As String = strBuffer.Split(""""c)
                                     strBuffer = ""
+                                    Dim IsFirstPart As Boolean = True
                                     For Each strValue As String In Splitarray
-                                        If Not String.IsNullOrEmpty(strBuffer) Then strBuffer = strBuffer & """"""
+                                        If Not IsFirstPart Then strBuffer = strBuffer & """"""
                                         strBuffer = strBuffer & strValue
+                                        IsFirstPart = False
                                     Next
 
                                 End If
@@ -398,9 +405,11 @@ Public Class CustomCSVExport
                                     ' handle quote characters in report data
                                     Dim Splitarray() As String = strBuffer.Split(""""c)
                                     strBuffer = ""
+                                    Dim IsFirstPart As Boolean = True
                                     For Each strValue As String In Splitarray
-                                        If Not String.IsNullOrEmpty(strBuffer) Then strBuffer = strBuffer & """"""
+                                        If Not IsFirstPart Then strBuffer = strBuffer & """"""
                                         strBuffer = strBuffer & strValue
+                                        IsFirstPart = False
                                     Next
                                 End If
                                 If IsRowHasPermissions Then
@@ -465,6 +474,7 @@ Public Class CustomCSVExport
         Catch ex As Exception
 
             Call WriteToLog(Err.Number, Err.Description, lsMessage, "AppendDataReaderforMDB")
+            If CSVWriter IsNot Nothing Then CSVWriter.Close()
 
         End Try
 
@@ -607,9 +617,11 @@ Public Class CustomCSVExport
                                     ' handle quote characters in report data
                                     Dim Splitarray() As String = strBuffer.Split(""""c)
                                     strBuffer = ""
+                                    Dim IsFirstPart As Boolean = True
                                     For Each strValue As String In Splitarray
-                                        If Not String.IsNullOrEmpty(strBuffer) Then strBuffer = strBuffer & """"""
+                                        If Not IsFirstPart Then strBuffer = strBuffer & """"""
                                         strBuffer = strBuffer & strValue
+                                        IsFirstPart = False
                                     Next
 
                                 End If
@@ -645,9 +657,11 @@ Public Class CustomCSVExport
                                     ' handle quote characters in report data
                                     Dim Splitarray() As String = strBuffer.Split(""""c)
                                     strBuffer = ""
+                                    Dim IsFirstPart As Boolean = True
                                     For Each strValue As String In Splitarray
-                                        If Not String.IsNullOrEmpty(strBuffer) Then strBuffer = strBuffer & """"""
+                                        If Not IsFirstPart Then strBuffer = strBuffer & """"""
                                         strBuffer = strBuffer & strValue
+                                        IsFirstPart = False
                                     Next
                                 End If
                                 ' Folder paths are grouped here. A Folder Path or Sub-Folders cell
@@ -743,6 +757,7 @@ Public Class CustomCSVExport
             ' Logged under the same name as AppendDatareaderforSQL, so log entries do not tell the
             ' two apart.
             Call WriteToLog(Err.Number, Err.Description, lsMessage, "AppendDataReaderforSQL")
+            If CSVWriter IsNot Nothing Then CSVWriter.Close()
 
         End Try
 
@@ -866,9 +881,11 @@ Public Class CustomCSVExport
                                     ' handle quote characters in report data
                                     Dim Splitarray() As String = strBuffer.Split(""""c)
                                     strBuffer = ""
+                                    Dim IsFirstPart As Boolean = True
                                     For Each strValue As String In Splitarray
-                                        If Not String.IsNullOrEmpty(strBuffer) Then strBuffer = strBuffer & """"""
+                                        If Not IsFirstPart Then strBuffer = strBuffer & """"""
                                         strBuffer = strBuffer & strValue
+                                        IsFirstPart = False
                                     Next
 
                                 End If
@@ -904,9 +921,11 @@ Public Class CustomCSVExport
                                     ' handle quote characters in report data
                                     Dim Splitarray() As String = strBuffer.Split(""""c)
                                     strBuffer = ""
+                                    Dim IsFirstPart As Boolean = True
                                     For Each strValue As String In Splitarray
-                                        If Not String.IsNullOrEmpty(strBuffer) Then strBuffer = strBuffer & """"""
+                                        If Not IsFirstPart Then strBuffer = strBuffer & """"""
                                         strBuffer = strBuffer & strValue
+                                        IsFirstPart = False
                                     Next
                                 End If
                                 If String.Equals(Header, "Folder Path", StringComparison.InvariantCultureIgnoreCase) Or String.Equals(Header, "Sub-Folders", StringComparison.InvariantCultureIgnoreCase) Then
@@ -986,6 +1005,7 @@ Public Class CustomCSVExport
         Catch ex As Exception
 
             Call WriteToLog(Err.Number, Err.Description, lsMessage, "AppendDataReaderforMDB")
+            If CSVWriter IsNot Nothing Then CSVWriter.Close()
 
         End Try
 
@@ -1016,6 +1036,7 @@ Public Class CustomCSVExport
 
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, lsMessage, "EndReportProcessing")
+            If CSVWriter IsNot Nothing Then CSVWriter.Close()
         End Try
 
     End Sub
@@ -1054,6 +1075,7 @@ Public Class CustomCSVExport
             CSVWriter.Close()
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, lsMessage, "StartReportProcessing")
+            If CSVWriter IsNot Nothing Then CSVWriter.Close()
         End Try
     End Sub
 
@@ -1104,16 +1126,15 @@ Public Class CustomCSVExport
                     ' run through the rows adding values to the StringBuilder
                     For icol = 0 To grd.Columns.Count - 1
                         If grd.Columns.Count >= 1 Then
-                            ' A CRLF becomes a space; embedded double quotes pass through
-                            ' unchanged.
+                            ' A CRLF becomes a space; embedded double quotes are doubled.
                             If row.Cells(icol).Value.ToString.Contains(vbCrLf) Then
                                 'remove new line
                                 Dim strYear As String = String.Empty
-                                strYear = row.Cells(icol).Value.ToString.Replace(vbCrLf, " ")
+                                strYear = row.Cells(icol).Value.ToString.Replace(vbCrLf, " ").Replace("""", """""")
                                 strbuild1.Append(DblQuotes(strYear)).Append(",")
                             Else
 
-                                strbuild1.Append(DblQuotes(row.Cells(icol).Value.ToString)).Append(",")
+                                strbuild1.Append(DblQuotes(row.Cells(icol).Value.ToString.Replace("""", """"""))).Append(",")
                             End If
                         End If
                     Next
@@ -1156,6 +1177,7 @@ Public Class CustomCSVExport
             End With
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, lsMessage, "AppendDataFromGridView")
+            If CSVWriter IsNot Nothing Then CSVWriter.Close()
         End Try
 
     End Sub
@@ -1208,11 +1230,11 @@ Public Class CustomCSVExport
                             If row(icol).ToString.Contains(vbCrLf) Then
                                 'remove new line
                                 Dim strYear As String = String.Empty
-                                strYear = row(icol).ToString.Replace(vbCrLf, " ")
+                                strYear = row(icol).ToString.Replace(vbCrLf, " ").Replace("""", """""")
                                 strbuild1.Append(DblQuotes(strYear)).Append(",")
                             Else
 
-                                strbuild1.Append(DblQuotes(row(icol).ToString)).Append(",")
+                                strbuild1.Append(DblQuotes(row(icol).ToString.Replace("""", """"""))).Append(",")
                             End If
 
 
@@ -1258,6 +1280,7 @@ Public Class CustomCSVExport
         Catch ex As Exception
             ' Logged under the name AppendDataFromGridView.
             Call WriteToLog(Err.Number, Err.Description, lsMessage, "AppendDataFromGridView")
+            If CSVWriter IsNot Nothing Then CSVWriter.Close()
         End Try
 
     End Sub
@@ -1445,11 +1468,11 @@ Public Class CustomCSVExport
                                 If row(icol).ToString.Contains(vbCrLf) Then
                                     'remove new line
                                     Dim strYear As String = String.Empty
-                                    strYear = row(icol).ToString.Replace(vbCrLf, " ")
+                                    strYear = row(icol).ToString.Replace(vbCrLf, " ").Replace("""", """""")
                                     sb.Append(DblQuotes(strYear)).Append(",")
                                 Else
 
-                                    sb.Append(DblQuotes(row(icol).ToString)).Append(",")
+                                    sb.Append(DblQuotes(row(icol).ToString.Replace("""", """"""))).Append(",")
                                 End If
                             End If
                         End If
@@ -1495,6 +1518,7 @@ Public Class CustomCSVExport
             End With
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, lsMessage, "AppendUserReportDataFromGridView")
+            If CSVWriter IsNot Nothing Then CSVWriter.Close()
         End Try
 
     End Sub

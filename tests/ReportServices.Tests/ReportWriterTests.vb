@@ -89,6 +89,15 @@ Public Class ReportWriterTests
     End Sub
 
     <Fact>
+    Public Sub CsvCell_WithQuotes_KeepsEveryQuoteDoubled()
+        Dim table = Staff(0)
+        table.Rows.Add("""Quoted"" start", "5"" disk")
+        Export("CSV", table, False, 10)
+
+        Assert.Contains("""""""Quoted"""" start"",""5"""" disk""", File.ReadAllLines(Path.Combine(Dir, "Staff.CSV")))
+    End Sub
+
+    <Fact>
     Public Sub FailedExport_IsLoggedInTheErrorLogFolder_AndDoesNotThrow()
         Dim errorLog = Path.Combine(Dir, "ErrorLog")
         Directory.CreateDirectory(errorLog)
