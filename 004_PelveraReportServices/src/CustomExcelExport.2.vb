@@ -63,6 +63,7 @@ Partial Public Class CustomExcelExport
                 Dim oBlankRow As New Row()
                 m_oOpenXmlWriter.WriteStartElement(oBlankRow)
                 m_oOpenXmlWriter.WriteEndElement()
+                m_i64RecordCount += 2
                 oTitleRow = Nothing : oTitleCell = Nothing : oTitleValue = Nothing : oBlankRow = Nothing
             End If
             If Not m_bReportHeadersInitialized Then
@@ -86,12 +87,14 @@ Partial Public Class CustomExcelExport
                     m_oOpenXmlWriter.WriteElement(oNewCell)
 
                     m_oOpenXmlWriter.WriteEndElement()
+                    m_i64RecordCount += 1
                     newCellvalue = Nothing
                     newRow = Nothing : oNewCell = Nothing
 
                 Next
                 m_oOpenXmlWriter.WriteStartElement(oRow) 'new row
                 m_oOpenXmlWriter.WriteEndElement() 'end row
+                m_i64RecordCount += 1
                 oRow = Nothing
             End If
 
@@ -124,6 +127,7 @@ Partial Public Class CustomExcelExport
                 End If
                 oRow = Nothing
                 m_oOpenXmlWriter.WriteEndElement()
+                m_i64RecordCount += 1
 
             End If
 
@@ -179,6 +183,7 @@ Partial Public Class CustomExcelExport
                             Next
                             oRow = Nothing
                             m_oOpenXmlWriter.WriteEndElement() 'end row
+                            m_i64RecordCount += 1
                             If GlobalddlValue = "No" Then
                                 GlobalddlValue = "Yes"
                             ElseIf GlobalddlValue = "Yes" Then
@@ -197,10 +202,11 @@ Partial Public Class CustomExcelExport
                 m_oOpenXmlWriter.WriteStartElement(oDatarow)
                 needtoAddnewRow = False
                 ispresentinList = False
+                needBgHighlighter = ""
 
                 ' Sets the row background from the "Yes" or "No" rule keys. When several match,
-                ' the last one checked wins. needBgHighlighter is not reset between records, so
-                ' the Blue styles below can use a previous record's background colour.
+                ' the last one checked wins. needBgHighlighter is reset for each record, so a
+                ' record with no matching rule has no background colour.
                 For Each header As String In Headers
 
                     If IsHighlightNeeded And Not IsNothing(ItemstoHighlightwithBackColor) Then
@@ -379,32 +385,37 @@ Partial Public Class CustomExcelExport
 
 
                         ' IsReportInitialized was just cleared, so this header row is always
-                        ' written on a new sheet. Unlike the first sheet, it lists every header,
-                        ' including ColumnName and the headers after it. The title and report
+                        ' written on a new sheet. Like the first sheet, it stops before
+                        ' ColumnName. The title and report
                         ' header rows are not repeated.
                         If Not IsReportInitialized Then
                             IsReportInitialized = True
                             Dim oRow As New Row()
                             m_oOpenXmlWriter.WriteStartElement(oRow)
                             For Each header As String In Headers
+                                If String.Equals(header, ColumnName, StringComparison.InvariantCultureIgnoreCase) Then Exit For
                                 Dim objCello As New Cell()
                                 objCello.DataType = CellValues.String
 
                                 Dim oCellValue = New CellValue()
+                                objCello.StyleIndex = 14UI
                                 oCellValue.Text = header
                                 objCello.Append(oCellValue)
                                 m_oOpenXmlWriter.WriteElement(objCello)
                                 objCello = Nothing : oCellValue = Nothing
                             Next
                             m_oOpenXmlWriter.WriteEndElement()
+                            m_i64RecordCount += 1
                             oRow = Nothing
                         End If
                         ' This empty row gives the end element below a row to close, because the
                         ' current record's row was already ended before the sheet switched.
                         m_oOpenXmlWriter.WriteStartElement(New Row())
+                        m_i64RecordCount += 1
 
                     Else
                         mGlob.WriteToLog(Err.Number, "Exiting since there are no more sheets to fill data", MODULE_NAME, "AppendDatareaderforMDB")
+                        m_oOpenXmlWriter.WriteEndElement() 'end row
                         Exit Sub
                     End If
                 End If
