@@ -66,6 +66,7 @@ Partial Public Class CustomExcelExport
                 row = New Row()
                 oxw.WriteStartElement(row)
                 oxw.WriteEndElement()
+                rowCount = rowCount + 2
                 row = Nothing
                 cell = Nothing
                 cellValue = Nothing
@@ -99,6 +100,7 @@ Partial Public Class CustomExcelExport
                     oxw.WriteElement(cell)
 
                     oxw.WriteEndElement()
+                    rowCount = rowCount + 1
                     TheValue = Nothing
                     row = Nothing
 
@@ -107,6 +109,7 @@ Partial Public Class CustomExcelExport
                 ' A blank row separates the report details from the column headings.
                 oxw.WriteStartElement(emptyRow)
                 oxw.WriteEndElement()
+                rowCount = rowCount + 1
                 emptyRow = Nothing
 
             End If
@@ -161,6 +164,7 @@ Partial Public Class CustomExcelExport
                 row1 = Nothing
 
                 oxw.WriteEndElement()
+                rowCount = rowCount + 1
 
             End If
 
@@ -222,6 +226,7 @@ Partial Public Class CustomExcelExport
                             row = Nothing
 
                             oxw.WriteEndElement()
+                            rowCount = rowCount + 1
 
                             If (HeaderProjectname = "No") Then
                                 HeaderProjectname = "Yes"
@@ -441,9 +446,14 @@ Partial Public Class CustomExcelExport
                             oxw.WriteStartElement(row1)
                             For Each header As String In Headers
 
+                                If (String.Equals(header, ColumnName, StringComparison.InvariantCultureIgnoreCase)) Then
+                                    Exit For
+                                End If
+
                                 cell1 = New Cell()
                                 cell1.DataType = CellValues.String
                                 cellvalue1 = New CellValue()
+                                cell1.StyleIndex = 14
                                 cellvalue1.Text = header
 
                                 cell1.Append(cellvalue1)
@@ -453,13 +463,16 @@ Partial Public Class CustomExcelExport
                                 cellvalue1 = Nothing
                             Next
                             oxw.WriteEndElement()
+                            rowCount = rowCount + 1
 
                             row1 = Nothing
                         End If
                         oxw.WriteStartElement(New Row)
+                        rowCount = rowCount + 1
 
                     Else
                         WriteToLog(Err.Number, "Exiting since there are no more sheets to fill data", MODULE_NAME, "AppendDatareaderforMDB")
+                        oxw.WriteEndElement()
                         Return
                     End If
 
