@@ -57,6 +57,7 @@ Partial Public Class CustomExcelExport
                 Dim rw As New Row()
                 sheetWriter.WriteStartElement(rw)
                 sheetWriter.WriteEndElement()
+                rowCount = rowCount + 2
                 row = Nothing
                 c = Nothing
                 v = Nothing
@@ -82,12 +83,14 @@ Partial Public Class CustomExcelExport
                     c.Append(v)
                     sheetWriter.WriteElement(c)
                     sheetWriter.WriteEndElement()
+                    rowCount = rowCount + 1
                     v = Nothing
                     r = Nothing
                     c = Nothing
                 Next
                 sheetWriter.WriteStartElement(row)
                 sheetWriter.WriteEndElement()
+                rowCount = rowCount + 1
                 row = Nothing
             End If
 
@@ -122,6 +125,7 @@ Partial Public Class CustomExcelExport
                 End If
                 rw = Nothing
                 sheetWriter.WriteEndElement()
+                rowCount = rowCount + 1
 
             End If
 
@@ -291,7 +295,7 @@ WriteRow:
 
                 rw = Nothing
                 rowCount = rowCount + 1
-                ' rowCount counts data rows only, not title or header rows. The move to a new
+                ' rowCount counts every row on the current sheet, title and header rows too. The move to a new
                 ' sheet happens only while worksheetParts holds another part. Otherwise the
                 ' remaining reader rows are not written.
                 If rowCount >= MAX_RECORD_PER_SHEET Then
@@ -336,6 +340,7 @@ WriteRow:
 
                             Next
                             sheetWriter.WriteEndElement()
+                            rowCount = rowCount + 1
                             r = Nothing
                         End If
 
@@ -344,8 +349,10 @@ WriteRow:
                         ' the old sheet, so the new sheet gets its column titles followed by one
                         ' empty row.
                         sheetWriter.WriteStartElement(New Row())
+                        rowCount = rowCount + 1
                     Else
                         WriteToLog(Err.Number, "Exiting since there are no more sheets to fill data", MODULE_NAME, "AppendDatareaderforSQL")
+                        sheetWriter.WriteEndElement()
                         Exit Sub
                     End If
 
