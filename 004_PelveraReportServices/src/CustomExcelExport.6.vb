@@ -130,9 +130,9 @@ Partial Public Class CustomExcelExport
                         writer.WriteStartElement(row)
 
                         Dim strLine As String = sr.ReadLine
-                        ' Empty fields are dropped, so a line "a,,b" gives two cells and "b" lands
-                        ' in the second column. Commas inside quotes are split as well.
-                        Dim fields As IEnumerable(Of String) = strLine.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(u) u)
+                        ' Empty fields are kept, so a line "a,,b" gives three cells and "b" lands
+                        ' in the third column. Commas inside quotes stay in the value.
+                        Dim fields As IEnumerable(Of String) = SplitCsvLine(strLine)
 
                         For Each field As String In fields
                             Dim c As Cell = New Cell()
@@ -166,6 +166,10 @@ Partial Public Class CustomExcelExport
                                 writer.WriteStartElement(New Row())
                             Else
                                 WriteToLog(Err.Number, "Exiting since there are no more sheets to fill data", MODULE_NAME, "ExportContentsToExcelUsingCSV")
+                                writer.WriteEndElement()
+                                writer.WriteEndElement()
+                                writer.WriteEndElement()
+                                writer.Close()
                                 Return
                             End If
                         End If
@@ -183,6 +187,41 @@ Partial Public Class CustomExcelExport
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "ExportContentsToExcelUsingCSV")
         End Try
     End Sub
+
+    Private Shared Function SplitCsvLine(ByVal line As String) As List(Of String)
+        Dim result As New List(Of String)
+        If String.IsNullOrEmpty(line) Then
+            Return result
+        End If
+        Dim current As New StringBuilder
+        Dim inQuotes As Boolean = False
+        Dim idx As Integer = 0
+        While idx < line.Length
+            Dim ch As Char = line(idx)
+            If inQuotes Then
+                If ch = """"c Then
+                    If idx + 1 < line.Length AndAlso line(idx + 1) = """"c Then
+                        current.Append(""""c)
+                        idx += 1
+                    Else
+                        inQuotes = False
+                    End If
+                Else
+                    current.Append(ch)
+                End If
+            ElseIf ch = """"c Then
+                inQuotes = True
+            ElseIf ch = ","c Then
+                result.Add(current.ToString())
+                current.Length = 0
+            Else
+                current.Append(ch)
+            End If
+            idx += 1
+        End While
+        result.Add(current.ToString())
+        Return result
+    End Function
 
     Public Sub GetRowsPerSheetInfo(ByRef XLSFormat As String)
         Try
@@ -237,6 +276,7 @@ Partial Public Class CustomExcelExport
                 objRowForHeader = New Row()
                 writer.WriteStartElement(objRowForHeader)
                 writer.WriteEndElement()
+                rowCounter += 2
                 objRow = Nothing
                 objCellValue = Nothing
                 objCell = Nothing
@@ -263,6 +303,7 @@ Partial Public Class CustomExcelExport
                     cell.Append(cellValue)
                     writer.WriteElement(cell)
                     writer.WriteEndElement()
+                    rowCounter += 1
                     cellValue = Nothing
                     objRowForHeader = Nothing
                     cell = Nothing
@@ -271,6 +312,7 @@ Partial Public Class CustomExcelExport
                 ' An empty row separates the report headers from the column headers.
                 writer.WriteStartElement(objRowForHeaderText)
                 writer.WriteEndElement()
+                rowCounter += 1
 
                 objRowForHeaderText = Nothing
 
@@ -293,6 +335,7 @@ Partial Public Class CustomExcelExport
                 Next
                 objRowForColumnHeaders = Nothing
                 writer.WriteEndElement()
+                rowCounter += 1
             End If
 
             For Each row As DataGridViewRow In grd.Rows
@@ -337,8 +380,8 @@ Partial Public Class CustomExcelExport
                     objRow = Nothing
                     rowCounter += 1
 
-                    ' rowCounter counts data rows only; the product, report header, blank and
-                    ' column header rows are not included.
+                    ' rowCounter counts every row written to the current sheet, including the
+                    ' product, report header, blank and column header rows.
                     If rowCounter >= rowsPerSheet Then
                         workbookCounter = workbookCounter + 1
                         rowCounter = 0
@@ -376,6 +419,7 @@ Partial Public Class CustomExcelExport
                                     objCellValue = Nothing
                                 Next
                                 writer.WriteEndElement()
+                                rowCounter += 1
                                 objRowForColumnHeaders = Nothing
                             End If
 
@@ -383,9 +427,11 @@ Partial Public Class CustomExcelExport
                             ' matching start on the new sheet and the writer's elements stay
                             ' balanced.
                             writer.WriteStartElement(New Row())
+                            rowCounter += 1
 
                         Else
                             WriteToLog(Err.Number, "Exiting since there are no more sheets to fill data", MODULE_NAME, "AppendDataFromGridView")
+                            writer.WriteEndElement()
                             Return
                         End If
 
