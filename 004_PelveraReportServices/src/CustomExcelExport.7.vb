@@ -26,6 +26,7 @@ Partial Public Class CustomExcelExport
                 Dim row_space_above As New Row()
                 oxw.WriteStartElement(row_space_above)
                 oxw.WriteEndElement()
+                dr_counter = dr_counter + 2
             End If
 
             'write report headers first
@@ -46,11 +47,13 @@ Partial Public Class CustomExcelExport
                     dataCell.Append(cellValue1)
                     oxw.WriteElement(dataCell)
                     oxw.WriteEndElement()
+                    dr_counter = dr_counter + 1
                 Next
                 'add a space here
                 Dim row_space_above_cols As Row = New Row()
                 oxw.WriteStartElement(row_space_above_cols)
                 oxw.WriteEndElement()
+                dr_counter = dr_counter + 1
 
             End If
             'write header
@@ -67,6 +70,7 @@ Partial Public Class CustomExcelExport
                     oxw.WriteElement(dataCell)
                 Next
                 oxw.WriteEndElement()
+                dr_counter = dr_counter + 1
             End If
             For Each dr As DataRow In grd.Rows
                 If (dataviewDisposed = False) Then
@@ -92,8 +96,8 @@ Partial Public Class CustomExcelExport
                         sb.Length = 0
                     Next
                     dr_counter = dr_counter + 1
-                    ' Only data rows count toward the limit. Title, product and header rows come
-                    ' on top of ROWS_PER_WORKSHEET.
+                    ' Every row on the current sheet counts toward the limit, title, product and
+                    ' header rows too.
                     If dr_counter >= ROWS_PER_WORKSHEET Then
                         ' Crossing the limit ends this worksheet. The row just written stays on
                         ' the old sheet, and the later rows go to the sheet at position
@@ -117,10 +121,6 @@ Partial Public Class CustomExcelExport
                             oxw.Close()
                             InsertNewSheetAndUpdateSheetsIndex()
                             tmpWorksheetpart1_ = listofDatas(CInt(sheet_counter))
-                            'load the respective sheets
-                            oxw = OpenXmlWriter.Create(tmpWorksheetpart1_)
-                            oxw.WriteStartElement(New Worksheet())
-                            oxw.WriteStartElement(New SheetData())
 
                             If (IsReportInitialized = False) Then
                                 IsReportInitialized = True
@@ -135,13 +135,16 @@ Partial Public Class CustomExcelExport
                                     oxw.WriteElement(dataCell)
                                 Next
                                 oxw.WriteEndElement()
+                                dr_counter = dr_counter + 1
                             End If
                             ' This empty row gives the WriteEndElement below a start to match, so
                             ' every new sheet gets one blank row after its titles.
                             oxw.WriteStartElement(New Row())
+                            dr_counter = dr_counter + 1
                         Else
                             WriteToLog(Err.Number, "Exiting since there are no more sheets to fill data", MODULE_NAME, "AppendDatafromDataTable")
-                            ' Returning here leaves the row started above still open on oxw.
+                            ' The row started above is closed before returning.
+                            oxw.WriteEndElement()
                             Return
                         End If
                     End If
@@ -279,7 +282,6 @@ Partial Public Class CustomExcelExport
             For sheetcounter = 1 To 1
                 InsertWorksheet(InputFileName)
             Next
-            listofDatas = tmpWorkbookpart1.WorksheetParts.Select(Function(k) k).ToList()
             ' Reopening makes the earlier part references stale, so the workbook part and the
             ' worksheet list are loaded again.
             tmpWorkbookpart2 = SpreadsheetDocument.Open(InputFileName, True)
@@ -300,7 +302,7 @@ Partial Public Class CustomExcelExport
                 attrs.Add(New OpenXmlAttribute("min", Nothing, "1"))
                 attrs.Add(New OpenXmlAttribute("max", Nothing, CStr(ExcelColumnCount)))
                 attrs.Add(New OpenXmlAttribute("width", Nothing, "25"))
-                attrs.Add(New OpenXmlAttribute("bestfit", Nothing, "1"))
+                attrs.Add(New OpenXmlAttribute("bestFit", Nothing, "1"))
                 oxw.WriteStartElement(New Column, attrs)
                 oxw.WriteEndElement()
                 oxw.WriteEndElement()
@@ -309,6 +311,7 @@ Partial Public Class CustomExcelExport
             oxw.WriteStartElement(New SheetData())
         Catch e As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "InsertNewSheetAndUpdateSheetsIndex")
+            Throw
         End Try
     End Sub
 
