@@ -16,6 +16,8 @@ Partial Public Class CustomExcelExport
              .Ignorable = "x14ac" _
             } _
         }
+        styleSheetElement.AddNamespaceDeclaration("mc", "http://schemas.openxmlformats.org/markup-compatibility/2006")
+        styleSheetElement.AddNamespaceDeclaration("x14ac", "http://schemas.microsoft.com/office/spreadsheetml/2009/9/ac")
 
         ' Each Count must equal the number of children appended, so change both together.
         Dim fontsElement As Fonts = New Fonts() With { _
