@@ -45,6 +45,7 @@ Partial Public Class CustomExcelExport
                 Dim row5 As New Row
                 objOpenXmlWriter.WriteStartElement(row5)
                 objOpenXmlWriter.WriteEndElement() ''END OF THE ROW 5
+                intRowCount += 2L
             End If
             If Not blnReportHeadersWritten Then
                 blnReportHeadersWritten = True
@@ -60,10 +61,12 @@ Partial Public Class CustomExcelExport
                     cell5.Append(cellValue9)
                     objOpenXmlWriter.WriteElement(cell5)
                     objOpenXmlWriter.WriteEndElement() ''END OF THE ROW 4
+                    intRowCount += 1L
                 Next
                 Dim emptyRow As New Row
                 objOpenXmlWriter.WriteStartElement(emptyRow)
                 objOpenXmlWriter.WriteEndElement() ''END OF THE ROW 5
+                intRowCount += 1L
             End If
 
             ' On the first sheet this row holds one empty cell per column; sheets reached by
@@ -82,6 +85,7 @@ Partial Public Class CustomExcelExport
                     objOpenXmlWriter.WriteElement(cell1)
                 Next
                 objOpenXmlWriter.WriteEndElement()
+                intRowCount += 1L
             End If
             Dim hlp As Integer = 0
             'Changed to carry the report-> report->report for nested expander table data and column table
@@ -169,6 +173,7 @@ Partial Public Class CustomExcelExport
                                     cellValue1 = Nothing
                                 Next i
                                 objOpenXmlWriter.WriteEndElement() ''row end
+                                intRowCount += 1L
                                 Dim row17 As New Row ''new row addition for child element
                                 objOpenXmlWriter.WriteStartElement(row17)
 
@@ -201,6 +206,7 @@ Partial Public Class CustomExcelExport
                                     Next i
 
                                     objOpenXmlWriter.WriteEndElement()
+                                    intRowCount += 1L
 
                                     Dim row11 As New Row
                                     objOpenXmlWriter.WriteStartElement(row11)
@@ -230,6 +236,7 @@ Partial Public Class CustomExcelExport
                                     Next i
 
                                     objOpenXmlWriter.WriteEndElement()
+                                    intRowCount += 1L
 
                                     Dim row16 As New Row ''new row addition for child element
                                     objOpenXmlWriter.WriteStartElement(row16)
@@ -253,7 +260,7 @@ Partial Public Class CustomExcelExport
                             Else
                                 ' Once a cell matches ParentColumnName, ignoring case, it and
                                 ' every later cell in the row take style 17.
-                                If rw(i).ToString.ToLower = ParentColumnName.ToLower Then
+                                If ParentColumnName IsNot Nothing AndAlso rw(i).ToString.ToLower = ParentColumnName.ToLower Then
                                     sb.Append(rw(i).ToString)
                                     cell.StyleIndex = 17
 
@@ -275,7 +282,7 @@ Partial Public Class CustomExcelExport
                     Next
 
                     intRowCount += 1L
-                    ' intRowCount counts data rows on the current sheet only. Reaching intRowLimit
+                    ' intRowCount counts every row on the current sheet. Reaching intRowLimit
                     ' moves output to the next prepared sheet in openxmlSheets.
                     If intRowCount >= intRowLimit Then
                         Dim strRelID As String
@@ -304,6 +311,7 @@ Partial Public Class CustomExcelExport
                                 Dim rw4 As New Row() '---starts the Row 4
                                 objOpenXmlWriter.WriteStartElement(rw4)
                                 For Each col As DataColumn In grd.Columns
+                                    If col.Ordinal < parentColumnIndex Then Continue For
                                     Dim cl1 As New Cell()
                                     cl1.DataType = CellValues.String
                                     Dim clValue1 As New CellValue()
@@ -312,16 +320,19 @@ Partial Public Class CustomExcelExport
                                     objOpenXmlWriter.WriteElement(cl1)
                                 Next
                                 objOpenXmlWriter.WriteEndElement() '----Ends the row4
+                                intRowCount += 1L
                             End If
 
                             ' A fresh empty row is opened here because the WriteEndElement after
                             ' this block always closes one row; without it that call would close
                             ' SheetData instead.
                             objOpenXmlWriter.WriteStartElement(New Row())
+                            intRowCount += 1L
                         Else
                             ' With no sheet left, the rest of this table is not written and the
                             ' method returns.
                             WriteToLog(Err.Number, "Exiting since there are no more sheets to fill data", MODULE_NAME, "AppendUserReportDatafromDataTable")
+                            objOpenXmlWriter.WriteEndElement() ''ENDS THE ROW ELEMENT
                             Exit Sub
                         End If
 
