@@ -185,7 +185,7 @@ Partial Public Class CustomExcelExport
                 ' columns A through E a width of 25.
                 attributes1.Add(New OpenXmlAttribute("max", Nothing, ExcelColumnCount))
                 attributes1.Add(New OpenXmlAttribute("width", Nothing, "25"))
-                attributes1.Add(New OpenXmlAttribute("bestfit", Nothing, "1"))
+                attributes1.Add(New OpenXmlAttribute("bestFit", Nothing, "1"))
                 ExcelReportwriter.WriteStartElement(New Column(), attributes1)
                 ' The first end element closes the Column and the second closes Columns, leaving
                 ' Worksheet open.
@@ -197,9 +197,10 @@ Partial Public Class CustomExcelExport
             ExcelReportwriter.WriteStartElement(New SheetData())
 
         Catch ex As Exception
-            ' The exception is logged and not rethrown. The caller gets no signal, and
+            ' The exception is logged and then rethrown, so the caller sees the failure.
             ' ExcelReportwriter may be Nothing or may hold only part of the opening elements.
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "StartReportProcessing")
+            Throw
         End Try
     End Sub
 #Region "Property's For Excel Report Writer and Worksheet Part"
