@@ -103,6 +103,7 @@ Public Class CustomHTMLExport
             HTMLWriter.Close()
         Catch
             WriteToLog(Err.Number, Err.Description, mModuleName, "EndReportProcessing")
+            If HTMLWriter IsNot Nothing Then HTMLWriter.Close()
         End Try
     End Sub
 
@@ -189,6 +190,7 @@ Public Class CustomHTMLExport
             HTMLWriter.Close()
         Catch
             WriteToLog(Err.Number, Err.Description, mModuleName, "StartReportProcessing")
+            If HTMLWriter IsNot Nothing Then HTMLWriter.Close()
         End Try
     End Sub
 
@@ -285,6 +287,7 @@ Public Class CustomHTMLExport
 
         Catch
             WriteToLog(Err.Number, Err.Description, mModuleName, "AppendDataFromGridView")
+            If HTMLWriter IsNot Nothing Then HTMLWriter.Close()
         End Try
 
     End Sub
@@ -371,6 +374,7 @@ Public Class CustomHTMLExport
 
         Catch
             WriteToLog(Err.Number, Err.Description, mModuleName, "AppendDataFromGridView")
+            If HTMLWriter IsNot Nothing Then HTMLWriter.Close()
         End Try
 
     End Sub
@@ -608,6 +612,7 @@ Public Class CustomHTMLExport
 
         Catch
             WriteToLog(Err.Number, Err.Description, mModuleName, "AppendUserReportDataFromGridView")
+            If HTMLWriter IsNot Nothing Then HTMLWriter.Close()
         End Try
     End Sub
 
@@ -833,6 +838,7 @@ Public Class CustomHTMLExport
             HTMLWriter.Close()
         Catch
             WriteToLog(Err.Number, Err.Description, mModuleName, "AppendDataReaderforSql")
+            If HTMLWriter IsNot Nothing Then HTMLWriter.Close()
         End Try
 
 
@@ -1042,6 +1048,7 @@ Public Class CustomHTMLExport
             HTMLWriter.Close()
         Catch
             WriteToLog(Err.Number, Err.Description, mModuleName, "AppendDataReaderforMDB")
+            If HTMLWriter IsNot Nothing Then HTMLWriter.Close()
         End Try
 
 
@@ -1282,6 +1289,13 @@ Public Class CustomHTMLExport
                         objVal.Length = 0
                     Next
 
+                    If BoolAddedCommentsColumn Then
+                        If ishighlight Then
+                            .WriteLine("     <Td> <font color=red>" & GetHighlightcomments(isItemToHighlight, isPermissionToHighlight, isselectedaccountHighlight) & "</font></Td>")
+                        Else
+                            .WriteLine("     <Td> </Td>")
+                        End If
+                    End If
                     .WriteLine("    </Tr>")
                     iCounter = iCounter + 1
                     If IsEval Then
@@ -1316,6 +1330,7 @@ Public Class CustomHTMLExport
             HTMLWriter.Close()
         Catch
             WriteToLog(Err.Number, Err.Description, mModuleName, "AppendDataReaderComparisonforSQL")
+            If HTMLWriter IsNot Nothing Then HTMLWriter.Close()
         End Try
 
 
@@ -1537,6 +1552,13 @@ Public Class CustomHTMLExport
                         objVal.Length = 0
                     Next
 
+                    If BoolAddedCommentsColumn Then
+                        If ishighlight Then
+                            .WriteLine("     <Td> <font color=red>" & GetHighlightcomments(isItemToHighlight, isPermissionToHighlight, isselectedaccountHighlight) & "</font></Td>")
+                        Else
+                            .WriteLine("     <Td> </Td>")
+                        End If
+                    End If
                     .WriteLine("    </Tr>")
                     iCounter = iCounter + 1
                     If IsEval Then
@@ -1570,6 +1592,7 @@ Public Class CustomHTMLExport
             HTMLWriter.Close()
         Catch
             WriteToLog(Err.Number, Err.Description, mModuleName, "AppendDataReaderComparisonforMDB")
+            If HTMLWriter IsNot Nothing Then HTMLWriter.Close()
         End Try
 
 
