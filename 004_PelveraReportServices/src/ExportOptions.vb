@@ -131,8 +131,9 @@ Public Class ExportOptions
                 ' Year.ToString("00") keeps all four digits, and the other parts are padded to
                 ' two, giving a folder name shaped like "yyyy-MM-dd HH.mm.ss". Dots stand in
                 ' for colons because Windows does not allow a colon in a folder name. Now is
-                ' read separately for each part.
-                strFilePath = strFilePath & "\" & System.DateTime.Now.Year.ToString("00") & "-" & System.DateTime.Now.Month.ToString("00") & "-" & System.DateTime.Now.Day.ToString("00") & " " & System.DateTime.Now.Hour.ToString("00") & "." & System.DateTime.Now.Minute.ToString("00") & "." & System.DateTime.Now.Second.ToString("00")
+                ' read once for all parts.
+                Dim dtNow As System.DateTime = System.DateTime.Now
+                strFilePath = strFilePath & "\" & dtNow.Year.ToString("00") & "-" & dtNow.Month.ToString("00") & "-" & dtNow.Day.ToString("00") & " " & dtNow.Hour.ToString("00") & "." & dtNow.Minute.ToString("00") & "." & dtNow.Second.ToString("00")
                 ' For SQL the subfolder is not created, but the time stamp is still added to
                 ' the path stored in ApplicationDirectoryPath.
                 If Not String.Equals(strFileType, "SQL", StringComparison.InvariantCultureIgnoreCase) Then
@@ -288,7 +289,7 @@ Public Class ExportOptions
 
             TableExists = False
             If Len(Path_To_File) = 0 Then Exit Function
-            conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Path_To_File)
+            conn.Open(New System.Data.OleDb.OleDbConnectionStringBuilder() With {.Provider = "Microsoft.Jet.OLEDB.4.0", .DataSource = Path_To_File}.ConnectionString)
 
             If Not conn Is Nothing Then
                 ' A state of 1 is the ADO value for an open connection.
@@ -345,7 +346,7 @@ Public Class ExportOptions
 
             ' Leaving here returns False, because the return value has not been set yet.
             If Len(Path_To_File) = 0 Then Exit Function
-            conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Path_To_File)
+            conn.Open(New System.Data.OleDb.OleDbConnectionStringBuilder() With {.Provider = "Microsoft.Jet.OLEDB.4.0", .DataSource = Path_To_File}.ConnectionString)
 
             If Not conn Is Nothing Then
                 If conn.state = 1 Then
@@ -401,12 +402,14 @@ Public Class ExportOptions
             If DefaultName <> "" Then
                 txtFileName.Text = DefaultName
             End If
-            ' A saved format is selected only if it is in the list. With no saved format, the
-            ' first item (HTML) is used. Changing the selection runs
+            ' A saved format is selected only if it is in the list. With no saved format, or one
+            ' not in the list, the first item (HTML) is used. Changing the selection runs
             ' cmbFileType_SelectedIndexChanged, which sets which controls are shown.
             If Not String.IsNullOrEmpty(_exporSettingsInfo.ExportFormat) Then
                 If cmbFileType.Items.Contains(_exporSettingsInfo.ExportFormat) Then
                     cmbFileType.Text = _exporSettingsInfo.ExportFormat
+                Else
+                    cmbFileType.Text = cmbFileType.Items(0).ToString
                 End If
             Else
                 cmbFileType.Text = cmbFileType.Items(0).ToString
