@@ -217,6 +217,7 @@ Public Class InteractiveExportProcess
             conBuilder.DataSource = If(MDBfilename, String.Empty)
             ConnStr = conBuilder.ConnectionString
             con.ConnectionString = ConnStr
+            Try
             con.Open()
             cmd.Connection = con
             ' strQuery is executed as given. This method adds no parameters to it.
@@ -234,8 +235,8 @@ Public Class InteractiveExportProcess
                 _listofColumns.Add(dc.ColumnName.ToString())
             Next
 
-            ' When the query returns no rows, the report has been started but
-            ' EndReportProcessing is never called for it.
+            ' When the query returns no rows, the Else branch below still calls
+            ' EndReportProcessing for the started report.
             If dr IsNot Nothing AndAlso dr.HasRows Then
                 ' Read moves the reader onto the first row before it is handed over, so the
                 ' append routine receives a reader already positioned on a row, not one at its
@@ -253,6 +254,14 @@ Public Class InteractiveExportProcess
                     objExcelExport.EndReportProcessing("")
                 End If
 
+            Else
+                If objExportSettingsInfo.ExportFormat = "HTML" Then
+                    objHTMLExport.EndReportProcessing("")
+                ElseIf objExportSettingsInfo.ExportFormat = "CSV" Then
+                    objCSVExport.EndReportProcessing("")
+                ElseIf objExportSettingsInfo.ExportFormat = "XLS" Or objExportSettingsInfo.ExportFormat = "XLSX" Then
+                    objExcelExport.EndReportProcessing("")
+                End If
             End If
 
             dr.Close()
@@ -260,6 +269,10 @@ Public Class InteractiveExportProcess
             _reportData = Nothing
             cmd = Nothing
             con.Close()
+            Finally
+                If dr IsNot Nothing Then dr.Close()
+                con.Close()
+            End Try
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, ModuleName, "ExportFromGridView")
@@ -345,20 +358,21 @@ Public Class InteractiveExportProcess
             Dim _listofColumns As New List(Of String)
 
             Dim sqlBuilder As New SqlClient.SqlConnectionStringBuilder()
-            sqlBuilder.DataSource = If(mGlob.strSQLServerName, String.Empty)
+            sqlBuilder.DataSource = If(SqlServername, String.Empty)
             sqlBuilder.InitialCatalog = If(DatabaseName, String.Empty)
             ' Any mode other than SQLAuthentication uses Windows integrated security, and no
             ' user name or password goes into the string.
-            If mGlob.CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication Then
-                sqlBuilder.UserID = If(mGlob.strSQLServerUserName, String.Empty)
+            If AuthenticationMode = mGlob.AuthenticationMode.SQLAuthentication Then
+                sqlBuilder.UserID = If(UserName, String.Empty)
                 ' The builder quotes values as needed, so a password containing ";" or "="
                 ' stays a single value in the connection string.
-                sqlBuilder.Password = If(mGlob.strSQLServerUserPassword, String.Empty)
+                sqlBuilder.Password = If(Password, String.Empty)
             Else
                 sqlBuilder.IntegratedSecurity = True
             End If
             Strconnect = sqlBuilder.ConnectionString
             sCon = New SqlClient.SqlConnection(Strconnect)
+            Try
             sCon.Open()
             ' The adapter runs on the already open sCon instead of opening a second
             ' connection.
@@ -399,6 +413,10 @@ Public Class InteractiveExportProcess
             _reportData.Dispose()
 
             sCon.Close()
+            Finally
+                If dr IsNot Nothing Then dr.Close()
+                sCon.Close()
+            End Try
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, ModuleName, "ExportFromGridView")
