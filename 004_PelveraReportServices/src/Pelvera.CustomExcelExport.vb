@@ -144,14 +144,14 @@ Partial Public Class CustomExcelExport
                 New CellFormat() With {.FontId = 4UI, .FillId = 0UI, .BorderId = 0UI, .ApplyFont = True},
                 New CellFormat() With {.FontId = 5UI, .FillId = 0UI, .BorderId = 0UI, .ApplyFont = True},
                 New CellFormat() With {.FontId = 0UI, .FillId = 3UI, .BorderId = 0UI, .ApplyFill = True},
-                New CellFormat() With {.FontId = 5UI, .FillId = 3UI, .BorderId = 0UI, .ApplyFill = True},
+                New CellFormat() With {.FontId = 5UI, .FillId = 3UI, .BorderId = 0UI, .ApplyFont = True, .ApplyFill = True},
                 New CellFormat() With {.FontId = 0UI, .FillId = 4UI, .BorderId = 0UI, .ApplyFill = True},
-                New CellFormat() With {.FontId = 5UI, .FillId = 4UI, .BorderId = 0UI, .ApplyFill = True},
-                New CellFormat() With {.FontId = 7UI, .FillId = 3UI, .BorderId = 0UI, .ApplyFont = True},
+                New CellFormat() With {.FontId = 5UI, .FillId = 4UI, .BorderId = 0UI, .ApplyFont = True, .ApplyFill = True},
+                New CellFormat() With {.FontId = 7UI, .FillId = 3UI, .BorderId = 0UI, .ApplyFont = True, .ApplyFill = True},
                 New CellFormat() With {.FontId = 7UI, .FillId = 0UI, .BorderId = 0UI, .ApplyFont = True},
-                New CellFormat() With {.FontId = 7UI, .FillId = 5UI, .BorderId = 0UI, .ApplyFont = True},
-                New CellFormat() With {.FontId = 7UI, .FillId = 6UI, .BorderId = 0UI, .ApplyFont = True},
-                New CellFormat() With {.FontId = 7UI, .FillId = 7UI, .BorderId = 0UI, .ApplyFont = True}
+                New CellFormat() With {.FontId = 7UI, .FillId = 5UI, .BorderId = 0UI, .ApplyFont = True, .ApplyFill = True},
+                New CellFormat() With {.FontId = 7UI, .FillId = 6UI, .BorderId = 0UI, .ApplyFont = True, .ApplyFill = True},
+                New CellFormat() With {.FontId = 7UI, .FillId = 7UI, .BorderId = 0UI, .ApplyFont = True, .ApplyFill = True}
             )
         )
     End Function
