@@ -214,6 +214,8 @@ Public Class ScheduleExporter
                                          Optional ByVal ItemstoHighlightwithBackColor As Dictionary(Of String, String) = Nothing, Optional ByVal ColumnName As String = "")
 
 
+        Dim dtrReader As SqlDataReader = Nothing
+        Dim conn As SqlConnection = Nothing
         Try
             ' The limit is checked once, before the query runs. This method never increments
             ' EvalCounter, so the row limit within a call depends on the exporter.
@@ -251,21 +253,28 @@ Public Class ScheduleExporter
             objExportSettings.CurrentDateTime = CurrentDateTime
             objExportSettings.ReportHeadervalues = ReportHeadervalues
 
-            Dim dtrReader As SqlDataReader = Nothing
             Dim connString As String = String.Empty
 
             Dim cmdSql As New SqlCommand
-            Dim conn As New SqlConnection
             Dim colNameList As New List(Of String)()
 
             ' SQL authentication sends the given user name and password. Any other mode uses the
             ' Windows identity of the running process.
             If CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication Then
 
-                connString = "Data Source=" + strSQLServerName + ";Initial Catalog=" + DatabaseName + ";User ID=" + strSQLServerUserName + ";Password=" + strSQLServerUserPassword
+                Dim csb As New SqlConnectionStringBuilder()
+                csb.DataSource = If(strSQLServerName, String.Empty)
+                csb.InitialCatalog = If(DatabaseName, String.Empty)
+                csb.UserID = If(strSQLServerUserName, String.Empty)
+                csb.Password = If(strSQLServerUserPassword, String.Empty)
+                connString = csb.ConnectionString
 
             Else
-                connString = "Data Source=" + strSQLServerName + ";Initial Catalog=" + DatabaseName + ";Integrated Security=SSPI"
+                Dim csb As New SqlConnectionStringBuilder()
+                csb.DataSource = If(strSQLServerName, String.Empty)
+                csb.InitialCatalog = If(DatabaseName, String.Empty)
+                csb.IntegratedSecurity = True
+                connString = csb.ConnectionString
 
             End If
 
@@ -309,6 +318,10 @@ Public Class ScheduleExporter
             Dim errNumber As Integer
             errNumber = Err.Number
             WriteToLog(errNumber.ToString, ex.Message, ModuleName, "ScheduleReportExportSQL")
+            Throw
+        Finally
+            If dtrReader IsNot Nothing Then dtrReader.Close()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
     End Sub
 
@@ -337,6 +350,8 @@ Public Class ScheduleExporter
         Dim Key As String = ""
         Dim ColArray() As String = Nothing
         Dim HighLightRecord As Boolean = False
+        Dim dtrReader As OleDbDataReader = Nothing
+        Dim con As OleDbConnection = Nothing
         Try
             If IsEval Then
                 If EvalCounter >= mGlob.EVAL_RECORD_COUNT Then
@@ -358,9 +373,7 @@ Public Class ScheduleExporter
             ' The wait cursor is set before opening the database so it shows while the query runs.
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
-            Dim dtrReader As OleDbDataReader
             Dim cmd As OleDbCommand
-            Dim con As OleDbConnection
             Dim colNameList As List(Of String)
             Dim constring As String
 
@@ -372,7 +385,10 @@ Public Class ScheduleExporter
             constring = String.Empty
             ' The Jet 4.0 OLE DB provider reads .mdb files and is available only in 32-bit
             ' processes.
-            constring = "Provider=Microsoft.Jet.OLEDB.4.0;Data source=" + MDBFilename + ";"
+            Dim ocsb As New OleDbConnectionStringBuilder()
+            ocsb.Provider = "Microsoft.Jet.OLEDB.4.0"
+            ocsb.DataSource = If(MDBFilename, String.Empty)
+            constring = ocsb.ConnectionString
             con.ConnectionString = constring
             con.Open()
 
@@ -406,6 +422,10 @@ Public Class ScheduleExporter
             Dim errNumber As Integer
             errNumber = Err.Number
             WriteToLog(errNumber.ToString, ex.Message, ModuleName, "ScheduleReportExportMDB")
+            Throw
+        Finally
+            If dtrReader IsNot Nothing Then dtrReader.Close()
+            If con IsNot Nothing Then con.Dispose()
         End Try
     End Sub
 
