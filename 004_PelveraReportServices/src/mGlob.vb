@@ -149,10 +149,15 @@ ERRHAND:
         If objRecordset Is Nothing Then Exit Sub
 
         If objRecordset.State = 1 Then
+            On Error Resume Next
             objRecordset.Close()
             If Err.Number Then
+                WriteToLog(Err.Number, Err.Description, cn, "CloseRecordset")
+                On Error GoTo ERRHAND
                 objRecordset.CancelUpdate()
+                objRecordset.Close()
             End If
+            On Error GoTo ERRHAND
         End If
 
         If blnSetNothing Then objRecordset = Nothing
@@ -244,8 +249,11 @@ ERRHAND:
             objCnSrc = CreateObject("ADODB.Connection")
             If CurrentAuthMode = AuthenticationMode.SQLAuthentication Then
 
-                objCnSrc.ConnectionString = "Provider=sqloledb;Data Source=" & strSQLServerName & ";Initial Catalog=" & strDestDBId _
-                                                & ";User ID=" & strSQLServerUserName & ";Password=" & strSQLServerUserPassword
+                Dim csb As New System.Data.OleDb.OleDbConnectionStringBuilder() With {.Provider = "sqloledb", .DataSource = If(strSQLServerName, String.Empty)}
+                csb("Initial Catalog") = If(strDestDBId, String.Empty)
+                csb("User ID") = If(strSQLServerUserName, String.Empty)
+                csb("Password") = If(strSQLServerUserPassword, String.Empty)
+                objCnSrc.ConnectionString = csb.ConnectionString
 
             Else
                 ' If CurrentAuthMode is neither value, the connection string stays empty, Open
@@ -253,8 +261,10 @@ ERRHAND:
                 ' authentication.
                 If CurrentAuthMode = AuthenticationMode.WindowsAuthentication Then
 
-                    objCnSrc.ConnectionString = "Provider=sqloledb;Data Source=" & strSQLServerName & ";Initial Catalog=" & strDestDBId _
-                                                    & ";Integrated Security=SSPI"
+                    Dim csb As New System.Data.OleDb.OleDbConnectionStringBuilder() With {.Provider = "sqloledb", .DataSource = If(strSQLServerName, String.Empty)}
+                    csb("Initial Catalog") = If(strDestDBId, String.Empty)
+                    csb("Integrated Security") = "SSPI"
+                    objCnSrc.ConnectionString = csb.ConnectionString
                 End If
             End If
             objCnSrc.open()
