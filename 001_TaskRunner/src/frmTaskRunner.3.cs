@@ -213,7 +213,8 @@ namespace TaskRunner
                                             {
                                                 FolderView view = new FolderView(pageSize, offset);
                                                 Folder _folder = Microsoft.Exchange.WebServices.Data.Folder.Bind(Service, GetWellKnowmFolderNameEnum(fn));
-                                                filteredCollection.Add(_folder);
+                                                if (offset == 0)
+                                                    filteredCollection.Add(_folder);
                                                 findfolderResults = Service.FindFolders(GetWellKnowmFolderNameEnum(fn), view);
                                                 foreach (Folder ofld in findfolderResults.Folders)
                                                 {
@@ -229,8 +230,10 @@ namespace TaskRunner
                                                             }
                                                         }
                                                     }
-                                                    catch
+                                                    catch (Exception recursiveErr)
                                                     {
+                                                        ErrorHandler.ErrorLogPath = logFolder + "\\ErrorLog";
+                                                        ErrorHandler.WriteToLog("taskrunnerform", "RunExchangetoSP_foldertypeselse_publicfolders", recursiveErr.Message);
                                                     }
                                                 }
                                                 if (!findfolderResults.MoreAvailable)
@@ -295,7 +298,8 @@ namespace TaskRunner
                                                     }
                                                     Folder _folder = Microsoft.Exchange.WebServices.Data.Folder.Bind(Service, GetWellKnowmFolderNameEnum(fn));
 
-                                                    filteredCollection.Add(_folder);
+                                                    if (offset == 0)
+                                                        filteredCollection.Add(_folder);
 
                                                     findfolderResults = Service.FindFolders(GetWellKnowmFolderNameEnum(fn), view);
                                                     foreach (Folder ofld in findfolderResults.Folders)
@@ -412,7 +416,8 @@ namespace TaskRunner
                                             {
                                                 FolderView view = new FolderView(pageSize, offset);
                                                 Folder _folder = Microsoft.Exchange.WebServices.Data.Folder.Bind(Service, GetWellKnowmFolderNameEnum(fn));
-                                                filteredCollection.Add(_folder);
+                                                if (offset == 0)
+                                                    filteredCollection.Add(_folder);
                                                 findfolderResults = Service.FindFolders(GetWellKnowmFolderNameEnum(fn), view);
                                                 foreach (Folder ofld in findfolderResults.Folders)
                                                 {
@@ -428,8 +433,10 @@ namespace TaskRunner
                                                             }
                                                         }
                                                     }
-                                                    catch
+                                                    catch (Exception recursiveErr)
                                                     {
+                                                        ErrorHandler.ErrorLogPath = logFolder + "\\ErrorLog";
+                                                        ErrorHandler.WriteToLog("taskrunnerform", "RunExchangetoSP_foldertypeselse_publicfolders", recursiveErr.Message);
                                                     }
                                                 }
                                                 if (!findfolderResults.MoreAvailable)
@@ -494,14 +501,15 @@ namespace TaskRunner
                                                     }
                                                     Folder _folder = Microsoft.Exchange.WebServices.Data.Folder.Bind(Service, GetWellKnowmFolderNameEnum(fn));
 
-                                                    filteredCollection.Add(_folder);
+                                                    if (offset == 0)
+                                                        filteredCollection.Add(_folder);
                                                     findfolderResults = Service.FindFolders(GetWellKnowmFolderNameEnum(fn), view);
                                                     foreach (Folder ofld in findfolderResults.Folders)
                                                     {
                                                         Folder fld = ofld;
                                                         try
                                                         {
-                                                            if (colmaping.fldName == "custom")
+                                                            if (fn == "custom" || colmaping.fldName == "custom")
                                                             {
                                                                 if (!ignoreList.Contains(fld.DisplayName.ToLower()))
                                                                 {
