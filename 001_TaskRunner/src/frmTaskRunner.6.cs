@@ -40,43 +40,59 @@ namespace TaskRunner
             {
                 if (xmlDetails.DataSourceProvider == 0) // 0 : MSSQL
                 {
-                    SqlConnection MyConnection = new SqlConnection(connString);
-                    SqlCommand myCommand = new SqlCommand(selectStatement, MyConnection);
-                    MyConnection.Open();
-                    SqlDataAdapter da = new SqlDataAdapter(myCommand);
-                    da.Fill(dt);
-                    MyConnection.Close();
-                    da.Dispose();
+                    using (SqlConnection MyConnection = new SqlConnection(connString))
+                    {
+                        SqlCommand myCommand = new SqlCommand(selectStatement, MyConnection);
+                        MyConnection.Open();
+                        using (SqlDataAdapter da = new SqlDataAdapter(myCommand))
+                        {
+                            da.Fill(dt);
+                            MyConnection.Close();
+                            da.Dispose();
+                        }
+                    }
                 }
                 else if (xmlDetails.DataSourceProvider == 1)//1: ORACLE
                 {
-                    System.Data.OracleClient.OracleConnection MyConnection = new System.Data.OracleClient.OracleConnection(connString);
-                    System.Data.OracleClient.OracleCommand myCommand = new System.Data.OracleClient.OracleCommand(selectStatement, MyConnection);
-                    MyConnection.Open();
-                    System.Data.OracleClient.OracleDataAdapter da = new System.Data.OracleClient.OracleDataAdapter(myCommand);
-                    da.Fill(dt);
-                    MyConnection.Close();
-                    da.Dispose();
+                    using (System.Data.OracleClient.OracleConnection MyConnection = new System.Data.OracleClient.OracleConnection(connString))
+                    {
+                        System.Data.OracleClient.OracleCommand myCommand = new System.Data.OracleClient.OracleCommand(selectStatement, MyConnection);
+                        MyConnection.Open();
+                        using (System.Data.OracleClient.OracleDataAdapter da = new System.Data.OracleClient.OracleDataAdapter(myCommand))
+                        {
+                            da.Fill(dt);
+                            MyConnection.Close();
+                            da.Dispose();
+                        }
+                    }
                 }
                 else if (xmlDetails.DataSourceProvider == 5) //5: ODBC
                 {
-                    System.Data.Odbc.OdbcConnection MyConnection = new System.Data.Odbc.OdbcConnection(connString);
-                    System.Data.Odbc.OdbcCommand myCommand = new System.Data.Odbc.OdbcCommand(selectStatement, MyConnection);
-                    MyConnection.Open();
-                    System.Data.Odbc.OdbcDataAdapter da = new System.Data.Odbc.OdbcDataAdapter(myCommand);
-                    da.Fill(dt);
-                    MyConnection.Close();
-                    da.Dispose();
+                    using (System.Data.Odbc.OdbcConnection MyConnection = new System.Data.Odbc.OdbcConnection(connString))
+                    {
+                        System.Data.Odbc.OdbcCommand myCommand = new System.Data.Odbc.OdbcCommand(selectStatement, MyConnection);
+                        MyConnection.Open();
+                        using (System.Data.Odbc.OdbcDataAdapter da = new System.Data.Odbc.OdbcDataAdapter(myCommand))
+                        {
+                            da.Fill(dt);
+                            MyConnection.Close();
+                            da.Dispose();
+                        }
+                    }
                 }
                 else if (xmlDetails.DataSourceProvider == 4)
                 {
-                    System.Data.Odbc.OdbcConnection MyConnection = new System.Data.Odbc.OdbcConnection(connString);
-                    System.Data.Odbc.OdbcCommand myCommand = new System.Data.Odbc.OdbcCommand(selectStatement, MyConnection);
-                    MyConnection.Open();
-                    System.Data.Odbc.OdbcDataAdapter da = new System.Data.Odbc.OdbcDataAdapter(myCommand);
-                    da.Fill(dt);
-                    MyConnection.Close();
-                    da.Dispose();
+                    using (System.Data.Odbc.OdbcConnection MyConnection = new System.Data.Odbc.OdbcConnection(connString))
+                    {
+                        System.Data.Odbc.OdbcCommand myCommand = new System.Data.Odbc.OdbcCommand(selectStatement, MyConnection);
+                        MyConnection.Open();
+                        using (System.Data.Odbc.OdbcDataAdapter da = new System.Data.Odbc.OdbcDataAdapter(myCommand))
+                        {
+                            da.Fill(dt);
+                            MyConnection.Close();
+                            da.Dispose();
+                        }
+                    }
                 }
                 else if (xmlDetails.DataSourceProvider == 2)// 2: CSV
                 {
@@ -234,7 +250,7 @@ namespace TaskRunner
 
         private string GetNumberValue(Guid listId, ClientContext clientContext, string fieldInternalName, string value)
         {
-            string fieldVal = string.Empty;
+            string fieldVal = null;
             try
             {
                 IEnumerable<FieldDetails> fd = from field in FieldDetailList.Cast<FieldDetails>()
@@ -254,6 +270,10 @@ namespace TaskRunner
                     {
                         fieldVal = val.ToString();
                     }
+                }
+                else
+                {
+                    fieldVal = double.Parse(value).ToString();
                 }
 
             }
@@ -346,12 +366,18 @@ namespace TaskRunner
                     value = "";
                     foreach (string user in userValue)
                     {
-                        value = value + web.EnsureUser(user).LoginName + ";";
+                        User ensuredUser = web.EnsureUser(user);
+                        clientContext.Load(ensuredUser, u => u.LoginName);
+                        clientContext.ExecuteQuery();
+                        value = value + ensuredUser.LoginName + ";";
                     }
                 }
                 else
                 {
-                    value = web.EnsureUser(value).LoginName + ";";
+                    User ensuredUser = web.EnsureUser(value);
+                    clientContext.Load(ensuredUser, u => u.LoginName);
+                    clientContext.ExecuteQuery();
+                    value = ensuredUser.LoginName + ";";
                 }
             }
             catch (Exception ex)
@@ -582,6 +608,7 @@ namespace TaskRunner
 
                 eDivision.WriteToLog("TaskRunnerForm", "bgWorker_DoWok", ex.Message);
                 #endregion
+                throw;
             }
         }
 
