@@ -100,9 +100,12 @@ namespace TaskRunner
                                     dbQuery = dbQuery.Replace("]]", "]");
                                 sqlCommand = new System.Data.SqlClient.SqlCommand(dbQuery, sqlConnection);
                                 sqlConnection.Open();
-                                rec = sqlCommand.ExecuteNonQuery();
-                                ModifiedRecords += rec;
-                                sqlConnection.Close();
+                                try {
+                                    rec = sqlCommand.ExecuteNonQuery();
+                                    ModifiedRecords += rec;
+                                } finally {
+                                    sqlConnection.Close();
+                                }
                             } else if (TaskRunnerGlobal.DataSourceProvider == 1) {
                                 oracleConnection = new System.Data.OracleClient.OracleConnection(connectionString);
                                 columnValue = string.Empty;
@@ -141,9 +144,12 @@ namespace TaskRunner
                                     dbQuery = dbQuery.Replace("]", "\"");
                                 oracleCommand = new System.Data.OracleClient.OracleCommand(dbQuery, oracleConnection);
                                 oracleConnection.Open();
-                                rec = oracleCommand.ExecuteNonQuery();
-                                ModifiedRecords += rec;
-                                oracleConnection.Close();
+                                try {
+                                    rec = oracleCommand.ExecuteNonQuery();
+                                    ModifiedRecords += rec;
+                                } finally {
+                                    oracleConnection.Close();
+                                }
                             } else if (TaskRunnerGlobal.DataSourceProvider == 4) {
                                 odbcConnection = new System.Data.Odbc.OdbcConnection(connectionString);
                                 columnValue = string.Empty;
@@ -189,11 +195,14 @@ namespace TaskRunner
                                 }
                                 odbcCommand = new System.Data.Odbc.OdbcCommand(dbQuery, odbcConnection);
                                 odbcConnection.Open();
-                                rec = odbcCommand.ExecuteNonQuery();
-                                ModifiedRecords += rec;
-                                odbcConnection.Close();
+                                try {
+                                    rec = odbcCommand.ExecuteNonQuery();
+                                    ModifiedRecords += rec;
+                                } finally {
+                                    odbcConnection.Close();
+                                }
                             }
-                            progress = totalCount > 1 ? currentCount * 100 / (totalCount - 1) : 100;
+                            progress = totalCount > 1 ? currentCount * 100 / totalCount : 100;
                             if (progress > 100)
                                 progress = 100;
                             bgw_Update_Import.ReportProgress(progress);
@@ -260,9 +269,12 @@ namespace TaskRunner
                                     dbQuery = dbQuery.Replace("]]", "]");
                                 sqlCommand = new System.Data.SqlClient.SqlCommand(dbQuery, sqlConnection);
                                 sqlConnection.Open();
-                                rec = sqlCommand.ExecuteNonQuery();
-                                AddedRecords += rec;
-                                sqlConnection.Close();
+                                try {
+                                    rec = sqlCommand.ExecuteNonQuery();
+                                    AddedRecords += rec;
+                                } finally {
+                                    sqlConnection.Close();
+                                }
                             } else if (TaskRunnerGlobal.DataSourceProvider == 1) {
                                 oracleConnection = new System.Data.OracleClient.OracleConnection(connectionString);
                                 columnValue = string.Empty;
@@ -307,9 +319,12 @@ namespace TaskRunner
                                     dbQuery = dbQuery.Replace("]", "\"");
                                 oracleCommand = new System.Data.OracleClient.OracleCommand(dbQuery, oracleConnection);
                                 oracleConnection.Open();
-                                rec = oracleCommand.ExecuteNonQuery();
-                                AddedRecords += rec;
-                                oracleConnection.Close();
+                                try {
+                                    rec = oracleCommand.ExecuteNonQuery();
+                                    AddedRecords += rec;
+                                } finally {
+                                    oracleConnection.Close();
+                                }
                             } else if (TaskRunnerGlobal.DataSourceProvider == 4) {
                                 odbcConnection = new System.Data.Odbc.OdbcConnection(connectionString);
                                 columnValue = string.Empty;
@@ -381,11 +396,14 @@ namespace TaskRunner
                                     dbQuery = dbQuery.Replace("]]", "]");
                                 odbcCommand = new System.Data.Odbc.OdbcCommand(dbQuery, odbcConnection);
                                 odbcConnection.Open();
-                                rec = odbcCommand.ExecuteNonQuery();
-                                AddedRecords += rec;
-                                odbcConnection.Close();
+                                try {
+                                    rec = odbcCommand.ExecuteNonQuery();
+                                    AddedRecords += rec;
+                                } finally {
+                                    odbcConnection.Close();
+                                }
                             }
-                            progress = totalCount > 1 ? currentCount * 100 / (totalCount - 1) : 100;
+                            progress = totalCount > 1 ? currentCount * 100 / totalCount : 100;
                             if (progress > 100)
                                 progress = 100;
                             bgw_Update_Import.ReportProgress(progress);
@@ -430,9 +448,12 @@ namespace TaskRunner
                                     dbQuery = dbQuery.Replace("]]", "]");
                                 sqlCommand = new System.Data.SqlClient.SqlCommand(dbQuery, sqlConnection);
                                 sqlConnection.Open();
-                                rec = sqlCommand.ExecuteNonQuery();
-                                DeletedRecords += rec;
-                                sqlConnection.Close();
+                                try {
+                                    rec = sqlCommand.ExecuteNonQuery();
+                                    DeletedRecords += rec;
+                                } finally {
+                                    sqlConnection.Close();
+                                }
                             } else if (TaskRunnerGlobal.DataSourceProvider == 1) {
                                 oracleConnection = new System.Data.OracleClient.OracleConnection(connectionString);
                                 sbInsertQuery = new System.Text.StringBuilder();
@@ -459,9 +480,12 @@ namespace TaskRunner
                                     dbQuery = dbQuery.Replace("]", "\"");
                                 oracleCommand = new System.Data.OracleClient.OracleCommand(dbQuery, oracleConnection);
                                 oracleConnection.Open();
-                                rec = oracleCommand.ExecuteNonQuery();
-                                DeletedRecords += rec;
-                                oracleConnection.Close();
+                                try {
+                                    rec = oracleCommand.ExecuteNonQuery();
+                                    DeletedRecords += rec;
+                                } finally {
+                                    oracleConnection.Close();
+                                }
                             } else if (TaskRunnerGlobal.DataSourceProvider == 4) {
                                 odbcConnection = new System.Data.Odbc.OdbcConnection(connectionString);
                                 sbInsertQuery = new System.Text.StringBuilder();
@@ -483,11 +507,14 @@ namespace TaskRunner
                                     dbQuery = dbQuery.Replace("]]", "]");
                                 odbcCommand = new System.Data.Odbc.OdbcCommand(dbQuery, odbcConnection);
                                 odbcConnection.Open();
-                                rec = odbcCommand.ExecuteNonQuery();
-                                DeletedRecords += rec;
-                                odbcConnection.Close();
+                                try {
+                                    rec = odbcCommand.ExecuteNonQuery();
+                                    DeletedRecords += rec;
+                                } finally {
+                                    odbcConnection.Close();
+                                }
                             }
-                            progress = totalCount > 1 ? currentCount * 100 / (totalCount - 1) : 100;
+                            progress = totalCount > 1 ? currentCount * 100 / totalCount : 100;
                             if (progress > 100)
                                 progress = 100;
                             bgw_Update_Import.ReportProgress(progress);
