@@ -41,9 +41,8 @@ namespace TaskRunner
                         propertySet_8_val.Add(extendedPropertyDefinition_senderEmail);
                         e.Load(propertySet_8_val);
 
-                        e.TryGetProperty(extendedPropertyDefinition_senderEmail, out getProValue);
-
-                        ex_mailunhashed = getProValue.ToString();
+                        if (e.TryGetProperty(extendedPropertyDefinition_senderEmail, out getProValue) && getProValue != null)
+                            ex_mailunhashed = getProValue.ToString();
 
 						break;
 					case "To" :
@@ -504,7 +503,7 @@ namespace TaskRunner
                         if (e is Contact)
 						{
 							Contact getContact_val = Contact.Bind(_exchangeService, e.Id);
-							ex_mailunhashed = getContact_val.PhoneticFullName;
+							ex_mailunhashed = getContact_val.DisplayName;
 						}
 						break;
 					case "Last Name":
