@@ -74,6 +74,8 @@ namespace TaskRunner
                     catch
                     {
                         MessageBox.Show("Command line missing", "Connection", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                        this.Close();
+                        return;
                     }
 
                     if (Taskname == string.Empty || Taskname == "" || Taskname == null)
@@ -595,7 +597,7 @@ namespace TaskRunner
         #region Common_Variables
 
         //extosp
-        string TimeStamp = System.DateTime.Now.ToString("yyyyMMddhhmmss");
+        string TimeStamp = System.DateTime.Now.ToString("yyyyMMddHHmmss");
         string ScheduleRunTime = System.DateTime.Now.ToString("MM/dd/yyyy HH:mm:ss", CultureInfo.InvariantCulture);
         List<string> senButUserList = new List<string>();
         string pstFilePath = string.Empty;

@@ -14,21 +14,18 @@ namespace TaskRunner.Tests
     public class RunnerStartTests : RunnerTest
     {
         [Fact]
-        public void MissingTaskNameIsReportedAndTheDefaultTaskIsNotFound()
+        public void MissingTaskNameIsReportedAndTheRunStops()
         {
             ProcessStartInfo start = new ProcessStartInfo("mono", "\"" + Path.Combine(Bin, "EDCTaskRunner.exe") + "\"") { UseShellExecute = false };
             start.EnvironmentVariables["MONO_IOMAP"] = "all";
             using (Process runner = Process.Start(start))
             {
-                // Two message boxes: the missing name, then the leftover default task that is not there.
+                // The missing name is reported and the runner closes; no task runs under a made-up name.
                 PressReturnOn("Connection");
-                PressReturnOn("Synchronizer");
                 Assert.True(runner.WaitForExit(30000));
             }
 
-            string run = Runs("test pst schedule").Single();
-            Assert.Contains("TaskRunner\tFormLoad\t", Log(run));
-            Assert.False(File.Exists(Path.Combine(run, "TaskHistory.xml")));
+            Assert.Empty(Runs("test pst schedule"));
         }
 
         [Fact]
