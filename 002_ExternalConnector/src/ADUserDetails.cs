@@ -129,7 +129,7 @@ namespace ExternalConnector
                 // For more information, see the about_Remote_Troubleshooting Help topic.
 
                 connectionInfo.AuthenticationMechanism = System.Management.Automation.Runspaces.AuthenticationMechanism.Basic;
-                connectionInfo.SkipRevocationCheck = true;  // this seems to be working for production server
+                connectionInfo.SkipRevocationCheck = false;  // check the server certificate against its revocation list
                 connectionInfo.MaximumConnectionRedirectionCount = 4;
 
                 Runspace runspace = RunspaceFactory.CreateRunspace(connectionInfo);
@@ -138,7 +138,7 @@ namespace ExternalConnector
                 try
                 {
                     runspace.Open();
-                    powerShell = PowerShell.Create().AddCommand("Get-Mailbox");
+                    powerShell = PowerShell.Create().AddCommand("Get-Mailbox").AddParameter("ResultSize", "Unlimited");
                     powerShell.Runspace = runspace;
 
                     Collection<PSObject> PSOutput = powerShell.Invoke();

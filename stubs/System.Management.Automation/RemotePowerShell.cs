@@ -68,6 +68,9 @@ namespace System.Management.Automation
             return this;
         }
 
+        // Get-Mailbox here returns every mailbox, so its ResultSize has nothing to widen.
+        public PowerShell AddParameter(string parameterName, object value) { return this; }
+
         public Collection<PSObject> Invoke()
         {
             if (Runspace == null || !Runspace.opened)
