@@ -71,11 +71,12 @@ namespace ExternalConnector
                 DirectoryEntry entry = GetDirectoryObject(AdsPath1);
                 string filter = "(objectCategory=msExchExchangeServer)";
 
+                using (entry)
                 if (entry != null)
                 {
                     using (DirectorySearcher userSearcher = new DirectorySearcher(entry, filter, new string[] { "Name", "legacyexchangedn"}))
                     {
-                        SearchResultCollection resultCol = userSearcher.FindAll();
+                        using (SearchResultCollection resultCol = userSearcher.FindAll())
                         if (resultCol.Count > 0)
                         {
                             foreach (SearchResult result in resultCol)
@@ -119,7 +120,7 @@ namespace ExternalConnector
 
             try
             {
-                DirectoryEntry entry = GetDirectoryObject(defaultNamingPath);
+                using (DirectoryEntry entry = GetDirectoryObject(defaultNamingPath))
                 if (entry != null)
                 {
                     domainQualifiedName = entry.Properties[defaultNamingContextName].Value.ToString();
@@ -175,6 +176,7 @@ namespace ExternalConnector
             try
             {
                 DirectoryEntry entry = GetDirectoryObject(AdsPath);                                         
+                using (entry)
                 if (entry != null)
                 {
                     using (DirectorySearcher userSearcher = new DirectorySearcher(entry, Query, new string[] {"name", "displayName","objectsid", "mail", "department", "description" ,"msExchHomeServerName" }))
@@ -184,7 +186,7 @@ namespace ExternalConnector
                         // Otherwise, it will return only 50 users.
                         //
                         userSearcher.PageSize = 1000;
-                        SearchResultCollection searchResult = userSearcher.FindAll();
+                        using (SearchResultCollection searchResult = userSearcher.FindAll())
                         if (searchResult.Count > 0)
                         {
                             foreach (SearchResult sresult in searchResult)
@@ -199,6 +201,7 @@ namespace ExternalConnector
             {
                 FileLogger logger = FileLogger.GetSingletonInstance();
                 logger.WriteToLog(this.GetType().Name, "getusers()", cex.Message);
+                throw;
             }
             catch (Exception ex)
             {
