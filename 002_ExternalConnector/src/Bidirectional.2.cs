@@ -33,7 +33,8 @@ namespace ExternalConnector
                 {
                     if (tbSiteURL.Text != "")
                     {
-                        ClientContext clientContext = new ClientContext(tbSiteURL.Text);
+                        using (ClientContext clientContext = new ClientContext(tbSiteURL.Text))
+                        {
 
                         #region For Enterprise Mode
 
@@ -57,7 +58,7 @@ namespace ExternalConnector
                                         if (tbSPUserName.Text.Trim().Contains(@"\"))
                                         {
                                             string[] str = tbSPUserName.Text.Trim().Split('\\');
-                                            clientContext.Credentials = new NetworkCredential(str[1], cbctlUsePropsCred.Text, str[0]);
+                                            clientContext.Credentials = new NetworkCredential(str[1], cbctlUsePropsCred.Text.Trim(), str[0]);
                                         }
                                         else
                                         {
@@ -145,7 +146,7 @@ namespace ExternalConnector
 
                                         #endregion
                                     }
-                                    else
+                                    else if (drpListNames.Items.Count > 0)
                                         drpListNames.SelectedIndex = 0;
 
                                     proceed = true;
@@ -237,7 +238,7 @@ namespace ExternalConnector
                                         else
                                             EventLogger.SharePointtoSQL_Log.EventLog.WriteToLog("EditTask()", "fldsValidation", "Ensure whether the destination list exists");
                                     }
-                                    else
+                                    else if (drpListNames.Items.Count > 0)
                                         drpListNames.SelectedIndex = 0;
 
                                     proceed = true;
@@ -340,7 +341,7 @@ namespace ExternalConnector
                                         else
                                             EventLogger.SharePointtoSQL_Log.EventLog.WriteToLog("EditTask()", "fldsValidation", "Ensure whether the destination list exists");
                                     }
-                                    else
+                                    else if (drpListNames.Items.Count > 0)
                                         drpListNames.SelectedIndex = 0;
                                     proceed = true;
                                 }
@@ -423,7 +424,7 @@ namespace ExternalConnector
                                     else
                                         EventLogger.SharePointtoSQL_Log.EventLog.WriteToLog("EditTask()", "fldsValidation", "Ensure whether the destination list exists");
                                 }
-                                else
+                                else if (drpListNames.Items.Count > 0)
                                     drpListNames.SelectedIndex = 0;
 
                                 proceed = true;
@@ -531,6 +532,7 @@ namespace ExternalConnector
                                 }
                             }
                             #endregion
+                        }
                         }
                     }
                     else
@@ -656,6 +658,7 @@ namespace ExternalConnector
                     {
                         EventLogger.SharePointtoSQL_Log.EventLog.WriteToLog("SQLAuthentication", "TabIndex1", ex.Message);
                         MessageBox.Show(ex.Message, "Validation", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                        proceed = false;
                     }
 
                     #endregion
@@ -673,7 +676,12 @@ namespace ExternalConnector
                         }
                         else if (ctlchkSQLConnOptions.Checked)
                         {
-                            connString = "Data Source=" + ctltxtServerName.Text.Trim() + "; Initial Catalog=" + txtTableView.Text.Trim() + "; User ID=" + ctltxtUserName.Text.Trim() + "; Password=" + tbPassword.Text.Trim() + ";";
+                            SqlConnectionStringBuilder sqlBuilder = new SqlConnectionStringBuilder();
+                            sqlBuilder.DataSource = ctltxtServerName.Text.Trim();
+                            sqlBuilder.InitialCatalog = txtTableView.Text.Trim();
+                            sqlBuilder.UserID = ctltxtUserName.Text.Trim();
+                            sqlBuilder.Password = tbPassword.Text.Trim();
+                            connString = sqlBuilder.ConnectionString;
                             displayConnString = "Data Source=" + ctltxtServerName.Text.Trim() + "; Initial Catalog=" + txtTableView.Text.Trim() + "; User ID=" + ctltxtUserName.Text.Trim() + ";";
                             ProfileManager profile1 = new ProfileManager();
                             string[] Userlist = profile1.GetProfiles();
@@ -690,7 +698,11 @@ namespace ExternalConnector
                         }
                         else if (ctlchkSQLConnOptions.Checked)
                         {
-                            connString = "Data Source=" + ctltxtServerName.Text.Trim() + "; User ID=" + ctltxtUserName.Text.Trim() + "; Password=" + tbPassword.Text.Trim() + ";";
+                            OracleConnectionStringBuilder orclBuilder = new OracleConnectionStringBuilder();
+                            orclBuilder.DataSource = ctltxtServerName.Text.Trim();
+                            orclBuilder.UserID = ctltxtUserName.Text.Trim();
+                            orclBuilder.Password = tbPassword.Text.Trim();
+                            connString = orclBuilder.ConnectionString;
                             displayConnString = "Data Source=" + ctltxtServerName.Text.Trim() + "; User ID=" + ctltxtUserName.Text.Trim() + ";";
 
                             ProfileManager profile1 = new ProfileManager();
@@ -735,7 +747,7 @@ namespace ExternalConnector
                         {
                             if (Directory.Exists(Path.GetDirectoryName(txtExport.Text.Trim())))
                             {
-                                proceed = true;
+                                // the export folder exists; earlier results stand
                             }
                             else
                             {
@@ -765,8 +777,6 @@ namespace ExternalConnector
                             MessageBox.Show("List already exists. Specify an unique name", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                             proceed = false;
                         }
-                        else
-                            proceed = true;
                     }
 
                     if (cbDBServer.SelectedIndex == 4 && btnCreateNewList.Checked)
@@ -799,9 +809,9 @@ namespace ExternalConnector
 
                     if (countQuery == string.Empty)
                     {
-                        string[] queryTextAfterFrom = queryTextValue.ToLower().Split(new string[] { "from" }, StringSplitOptions.RemoveEmptyEntries);
-                        if (queryTextAfterFrom.Length > 1)
-                            countQuery = "select count(*) from" + queryTextAfterFrom[1];
+                        System.Text.RegularExpressions.Match fromMatch = System.Text.RegularExpressions.Regex.Match(queryTextValue, @"\bfrom\b", System.Text.RegularExpressions.RegexOptions.IgnoreCase);
+                        if (fromMatch.Success)
+                            countQuery = "select count(*) " + queryTextValue.Substring(fromMatch.Index);
                     }
 
                     if (ConnStringBox.Text.Trim() != "" && queryTextValue != "")
@@ -840,6 +850,7 @@ namespace ExternalConnector
                         catch (Exception ex)
                         {
                             EventLogger.SharePointtoSQL_Log.EventLog.WriteToLog("frmSPDetails", "Fldsvalidation_QueryVerify", ex.Message);
+                            proceed = false;
                         }
                     }
 
