@@ -18,10 +18,10 @@ namespace ExternalConnector
         public void loadMappings()
         {
             Loading p = new Loading();
+            ClientContext cntx = null, destCtx1 = null;
             try
             {
                 cbReferenceColumn.Checked = false;
-                ClientContext cntx = null;
                 if (drpDatabases.SelectedIndex == 4) //ClientContext as Database connection type
                 {
                     try
@@ -103,6 +103,7 @@ namespace ExternalConnector
                     catch (Exception ex)
                     {
                         Logger.Log.WriteToLog("LoadMappings", "LoadMappings_Index=4", ex.Message);
+                        throw;
                     }
                 }
                 dgvColumnMappings.Columns.Clear();
@@ -121,10 +122,19 @@ namespace ExternalConnector
                         }
                         else if (rdbtnSqlAuth.Checked == true)
                         {
-                            sqlConnString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2}; Password={3};", txtServerName.Text.Trim(), cmbDBName.Text.Trim(), cbSqlUsername.Text, cbSQLPassword.Text);
+                            SqlConnectionStringBuilder sqlBuilder = new SqlConnectionStringBuilder();
+                            sqlBuilder.DataSource = txtServerName.Text.Trim();
+                            sqlBuilder.InitialCatalog = cmbDBName.Text.Trim();
+                            sqlBuilder.UserID = cbSqlUsername.Text;
+                            sqlBuilder.Password = cbSQLPassword.Text;
+                            sqlConnString = sqlBuilder.ConnectionString;
                             if (drpDatabases.SelectedIndex == 1)
                             {
-                                sqlConnString = string.Format("Data Source={0}; User ID={1}; Password={2};", txtServerName.Text.Trim(), cbSqlUsername.Text, cbSQLPassword.Text);
+                                OracleConnectionStringBuilder orclBuilder = new OracleConnectionStringBuilder();
+                                orclBuilder.DataSource = txtServerName.Text.Trim();
+                                orclBuilder.UserID = cbSqlUsername.Text;
+                                orclBuilder.Password = cbSQLPassword.Text;
+                                sqlConnString = orclBuilder.ConnectionString;
                             }
                             ProfileManager manager = new ProfileManager();
                             string[] profiles = manager.GetProfiles();
@@ -190,7 +200,7 @@ namespace ExternalConnector
                 }
                 #endregion
                 #region Destination Library
-                ClientContext destCtx1 = new ClientContext(txtDestinationListURL.Text);//Destination 
+                destCtx1 = new ClientContext(txtDestinationListURL.Text);//Destination 
                 if (cmbDestinationAuthMode.SelectedIndex == 3) //ADFS Credentials
                 {
                     destCtx1.ExecutingWebRequest
@@ -551,6 +561,12 @@ namespace ExternalConnector
             catch (Exception ex)
             {
                 Logger.Log.WriteToLog("LoadMappings", "LoadColumnMappings", ex.Message);
+                MessageBox.Show("Unable to load column mappings: " + ex.Message);
+            }
+            finally
+            {
+                if (cntx != null) cntx.Dispose();
+                if (destCtx1 != null) destCtx1.Dispose();
             }
         }
         private bool validateServerCertificate(object sender, X509Certificate certificate, X509Chain chain, SslPolicyErrors sslPolicyErrors)
