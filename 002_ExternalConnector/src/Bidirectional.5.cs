@@ -243,7 +243,7 @@ namespace ExternalConnector
                         taskRow["RdbPublish"] = tVjtMZ.Checked;
                         taskRow["AutoSync"] = yg.Checked;
                         taskRow["TableName"] = string.Empty;
-                        taskRow["ExportChecked"] = xp.Text.Trim();
+                        taskRow["ExportChecked"] = xv.Checked;
 
                         if (ze.Text.Trim() == string.Empty)
                         {
@@ -320,11 +320,11 @@ namespace ExternalConnector
                                 taskRow["WndCredType"] = "Entered";
                                 ProfileManager profileManager = new ProfileManager();
                                 Users = profileManager.GetProfiles();
-                                if (!(profileManager.IsProfileExists(xh.Text.Trim())))
+                                if (!(profileManager.IsProfileExists(iQYILZ.Text.Trim())))
                                 {
                                     try
                                     {
-                                        profileManager.AddProfile(xh.Text.Trim(), xi.Text.Trim());
+                                        profileManager.AddProfile(iQYILZ.Text.Trim(), wv.Text.Trim());
                                     }
                                     catch (Exception ex)
                                     {
@@ -349,11 +349,11 @@ namespace ExternalConnector
                                 taskRow["WndCredType"] = "Entered";
                                 ProfileManager profileManager = new ProfileManager();
                                 Users = profileManager.GetProfiles();
-                                if (!(profileManager.IsProfileExists(xh.Text.Trim())))
+                                if (!(profileManager.IsProfileExists(iQYILZ.Text.Trim())))
                                 {
                                     try
                                     {
-                                        profileManager.AddProfile(xh.Text.Trim(), xi.Text.Trim());
+                                        profileManager.AddProfile(iQYILZ.Text.Trim(), wv.Text.Trim());
                                     }
                                     catch (Exception ex)
                                     {
@@ -378,11 +378,11 @@ namespace ExternalConnector
                                 taskRow["WndCredType"] = "Entered";
                                 ProfileManager profileManager = new ProfileManager();
                                 Users = profileManager.GetProfiles();
-                                if (!(profileManager.IsProfileExists(xh.Text.Trim())))
+                                if (!(profileManager.IsProfileExists(iQYILZ.Text.Trim())))
                                 {
                                     try
                                     {
-                                        profileManager.AddProfile(xh.Text.Trim(), xi.Text.Trim());
+                                        profileManager.AddProfile(iQYILZ.Text.Trim(), wv.Text.Trim());
                                     }
                                     catch (Exception ex)
                                     {
@@ -500,7 +500,7 @@ namespace ExternalConnector
                                 taskRow["SrcWndUserName"] = xh.Text.Trim();
                                 aae.Text = xh.Text.Trim();
                                 taskRow["SrcList"] = xc.SelectedItem.ToString();
-                                if (xi.Text.Trim() == "storedcredentials")
+                                if (xi.Text.ToLower() == "storedcredentials")
                                 {
                                     taskRow["SrcWndCredType"] = "Default";
                                 }
@@ -529,7 +529,7 @@ namespace ExternalConnector
                                 taskRow["SrcWndUserName"] = xh.Text.Trim();
                                 aae.Text = xh.Text.Trim();
                                 taskRow["SrcList"] = xc.SelectedItem.ToString();
-                                if (xi.Text.Trim() == "storedcredentials")
+                                if (xi.Text.ToLower() == "storedcredentials")
                                 {
                                     taskRow["SrcWndCredType"] = "Default";
                                 }
@@ -667,6 +667,7 @@ namespace ExternalConnector
                                 catch (Exception ex)
                                 {
                                     new ProcessEvents().WriteToLog("TaskSchedule", "Schedule_Save()", ex.Message);
+                                    MessageBox.Show("Column mapping in row " + (i + 1) + " could not be saved: " + ex.Message, "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                 }
 
 
@@ -793,6 +794,7 @@ namespace ExternalConnector
             catch (Exception ex)
             {
                 new ProcessEvents().WriteToLog("TaskSchedule", "TaskScheduler()", ex.Message);
+                MessageBox.Show("Connection could not be created: " + ex.Message, "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Error);
 
             }
 
