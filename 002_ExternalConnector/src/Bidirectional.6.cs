@@ -708,6 +708,7 @@ namespace ExternalConnector
             catch (Exception ex)
             {
                 AppLogger.GetInstance().WriteToLog("TaskSchedule", "TaskScheduler()", ex.Message);
+                MessageBox.Show(ex.Message, "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
     }
