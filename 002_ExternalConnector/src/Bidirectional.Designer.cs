@@ -117,6 +117,7 @@ namespace ExternalConnector
             catch (Exception ex)
             {
                 LogWriter.GetInstance().WriteToLog("ScheduleCreation", "CreateSchedule", ex.Message);
+                throw;
             }
             return schedule_TaskSettings;
         }
