@@ -453,7 +453,12 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    connString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2}; Password={3};", ccp.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text, ccl.Text);
+                    SqlConnectionStringBuilder sqlBuilder = new SqlConnectionStringBuilder();
+                    sqlBuilder.DataSource = ccp.Text.Trim();
+                    sqlBuilder.InitialCatalog = W90IGZ.Text.Trim();
+                    sqlBuilder.UserID = su3w1.Text;
+                    sqlBuilder.Password = ccl.Text;
+                    connString = sqlBuilder.ConnectionString;
                     displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", ccp.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text);
                     if (providerIndex == 1)
                     {
@@ -466,6 +471,7 @@ namespace ExternalConnector
                         displayConnString = string.Format("Data Source={0}; User ID={1}; ", ccp.Text.Trim(), su3w1.Text);
                     }
                 }
+                aan4YZ.Text = displayConnString;
 
                 if (ccp.Text == "")
                 {
@@ -567,6 +573,7 @@ namespace ExternalConnector
                 W90IGZ.Text = xmlDetails.DataBaseName;                
                 string driverName = string.Empty;
                 driverName = cgh(cch.Text);
+                aan4YZ.Text = displayConnString;
                 if (ccp.Text == "")
                 {
                     System.Windows.Forms.MessageBox.Show("Database server name cannot be null", "Connection Wizard", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);

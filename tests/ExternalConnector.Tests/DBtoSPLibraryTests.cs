@@ -137,6 +137,8 @@ namespace ExternalConnector.Tests
                 Assert.Equal("MySQL ODBC MariaDB Driver", Get<ComboBox>(wizard, "cch").Text);
                 Assert.Equal("edcsample", Get<ComboBox>(wizard, "W90IGZ").Text);
                 Assert.Equal("edcpass", Get<TextBox>(wizard, "ccl").Text);
+                // the connection summary shows the saved connection, not what the page held before
+                Assert.Equal("Driver=MySQL ODBC MariaDB Driver; Server=localhost; Database=edcsample; User=edcuser; Option=3", Get<TextBox>(wizard, "aan4YZ").Text);
                 Assert.Equal(Query, Get<TextBox>(wizard, "hFj3oZ").Text);
                 Assert.True(Get<RadioButton>(wizard, "cdw").Checked);
                 Assert.Equal(2, Get<NumericUpDown>(wizard, "cep").Value);
