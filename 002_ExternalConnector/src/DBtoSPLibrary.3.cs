@@ -36,8 +36,8 @@ namespace ExternalConnector
 							accessType,
 							this.ccp.Text.Trim(),
 							this.W90IGZ.Text.Trim(),
-							this.su3w1.Text,
-							this.ccl.Text.Trim() 
+							OdbcValue(this.su3w1.Text),
+							OdbcValue(this.ccl.Text.Trim())
 						});
                     this.displayConnString = string.Format("Driver={0};Server={1};Database={2};UID={3};", new object[]
 						{
@@ -55,8 +55,8 @@ namespace ExternalConnector
 					accessType,
 					this.ccp.Text.Trim(),
 					this.W90IGZ.Text.Trim(),
-					this.su3w1.Text.Trim(),
-					this.ccl.Text.Trim()
+					OdbcValue(this.su3w1.Text.Trim()),
+					OdbcValue(this.ccl.Text.Trim())
 				});
                 this.displayConnString = string.Format("Driver={0}; Server={1}; Database={2}; User={3}; Option=3", new object[]
 				{
@@ -79,8 +79,8 @@ namespace ExternalConnector
 						{
 							accessType,
 							this.ccp.Text.Trim(),
-							this.su3w1.Text,
-							ccl.Text.Trim()
+							OdbcValue(this.su3w1.Text),
+							OdbcValue(ccl.Text.Trim())
 						});
 
                     this.displayConnString = string.Format("Driver={0};Server={1};UID={2};", accessType, this.ccp.Text.Trim(), this.su3w1.Text);
@@ -115,8 +115,8 @@ namespace ExternalConnector
 							accessType,
 							this.ccp.Text.Trim(),
 							this.W90IGZ.Text.Trim(),
-							this.su3w1.Text,
-							ccl.Text.Trim()
+							OdbcValue(this.su3w1.Text),
+							OdbcValue(ccl.Text.Trim())
 						});
 
                     this.displayConnString = string.Format("Driver={0};Server={1};Database={2};UID={3};", new object[]
@@ -129,6 +129,12 @@ namespace ExternalConnector
                 }
             }
             return this.connString;
+        }
+
+        /// <summary>An ODBC connection string value, braced when it holds ; { or } so that it stays one value.</summary>
+        private static string OdbcValue(string value)
+        {
+            return value.IndexOfAny(new[] { ';', '{', '}' }) == -1 ? value : "{" + value.Replace("}", "}}") + "}";
         }
 
         /// <summary>
@@ -367,6 +373,7 @@ namespace ExternalConnector
             }
             catch (Exception ex)
             {
+                this.Cursor = Cursors.Default;
                 new LogWriter().WriteToLog("WizardNextButton", "btnNext-Click()", ex.Message);
             }
 
@@ -377,7 +384,7 @@ namespace ExternalConnector
             try
             {
                 bool validName = true;
-                if (this.cew.Text.Trim().IndexOfAny(Path.GetInvalidFileNameChars()) != -1 && !this.cew.Text.Trim().Contains('.'))
+                if (this.cew.Text.Trim().IndexOfAny(Path.GetInvalidFileNameChars()) != -1)
                 {
                     validName = false;
                 }
@@ -403,6 +410,7 @@ namespace ExternalConnector
             catch (Exception ex)
             {
                 new LogWriter().WriteToLog("WizardFinishButton", "btnFinishClick", ex.Message);
+                MessageBox.Show(ex.Message, "Connection", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
 
