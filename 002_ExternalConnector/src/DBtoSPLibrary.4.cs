@@ -27,7 +27,8 @@ namespace ExternalConnector
             {
                 try
                 {
-                    ClientContext clt = new ClientContext(tltru.Text.Trim());
+                    using (ClientContext clt = new ClientContext(tltru.Text.Trim()))
+                    {
 
                     if (ccv.SelectedIndex == 0)
                     {
@@ -48,7 +49,7 @@ namespace ExternalConnector
                                     if (iQYILZ.Text.Trim().Contains("\\"))
                                     {
                                         string[] userID = (iQYILZ.Text.Trim()).Split('\\');
-                                        clt.Credentials = new NetworkCredential(userID[1], ccy.Text, userID[0]);
+                                        clt.Credentials = new NetworkCredential(userID[1], ccy.Text.Trim(), userID[0]);
                                     }
                                     else
                                     {
@@ -103,7 +104,7 @@ namespace ExternalConnector
                                         ErrMsg.CreateErrorLog().WriteToLog("fldValidation_drpSrcListColl_Add", "TabIndex2", err.Message);
                                     }
                                 }
-                                if (isEditMode == false)
+                                if (isEditMode == false && cez.Items.Count > 0)
                                 {
                                     cez.SelectedIndex = 0;
                                 }
@@ -176,7 +177,7 @@ namespace ExternalConnector
                                         ErrMsg.CreateErrorLog().WriteToLog("fldValidation_drpSrcListColl_Add", "TabIndex2", err.Message);
                                     }
                                 }
-                                if (isEditMode == false)
+                                if (isEditMode == false && cez.Items.Count > 0)
                                 {
                                     cez.SelectedIndex = 0;
                                 }
@@ -254,7 +255,7 @@ namespace ExternalConnector
                                         ErrMsg.CreateErrorLog().WriteToLog("fldValidation_drpSrcListColl_Add", "TabIndex2", err.Message);
                                     }
                                 }
-                                if (isEditMode == false)
+                                if (isEditMode == false && cez.Items.Count > 0)
                                 {
                                     cez.SelectedIndex = 0;
                                 }
@@ -312,7 +313,7 @@ namespace ExternalConnector
                                 }
                             }
 
-                            if (isEditMode == false)
+                            if (isEditMode == false && cez.Items.Count > 0)
                             {
                                 cez.SelectedIndex = 0;
                             }
@@ -420,6 +421,7 @@ namespace ExternalConnector
                     catch (Exception err)
                     {
                         ErrMsg.CreateErrorLog().WriteToLog("fldValidation_SrcContextLoad", "TabIndex2", err.Message);
+                    }
                     }
                 }
                 catch (Exception err)
