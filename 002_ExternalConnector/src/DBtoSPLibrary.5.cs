@@ -70,23 +70,27 @@ namespace ExternalConnector
             {
                 if (sourceIndex == 0)
                 {
-                    SqlConnection selectConnection = new SqlConnection(connString);
-                    SqlCommand selectCommand = new SqlCommand(selectStatement, selectConnection);
-                    selectConnection.Open();
-                    SqlDataAdapter da = new SqlDataAdapter(selectCommand);
-                    da.Fill(dt);
-                    selectConnection.Close();
-                    da.Dispose();
+                    using (SqlConnection selectConnection = new SqlConnection(connString))
+                    using (SqlCommand selectCommand = new SqlCommand(selectStatement, selectConnection))
+                    using (SqlDataAdapter da = new SqlDataAdapter(selectCommand))
+                    {
+                        selectConnection.Open();
+                        da.Fill(dt);
+                        selectConnection.Close();
+                        da.Dispose();
+                    }
                 }
                 else if (sourceIndex == 1)
                 {
-                    OracleConnection connection2 = new OracleConnection(connString);
-                    OracleCommand command2 = new OracleCommand(selectStatement, connection2);
-                    connection2.Open();
-                    OracleDataAdapter adapter2 = new OracleDataAdapter(command2);
-                    adapter2.Fill(dt);
-                    connection2.Close();
-                    adapter2.Dispose();
+                    using (OracleConnection connection2 = new OracleConnection(connString))
+                    using (OracleCommand command2 = new OracleCommand(selectStatement, connection2))
+                    using (OracleDataAdapter adapter2 = new OracleDataAdapter(command2))
+                    {
+                        connection2.Open();
+                        adapter2.Fill(dt);
+                        connection2.Close();
+                        adapter2.Dispose();
+                    }
                 }
                 else if (sourceIndex == 2)
                 {
@@ -100,13 +104,15 @@ namespace ExternalConnector
                 }
                 else if (sourceIndex == 4)
                 {
-                    OdbcConnection connection3 = new OdbcConnection(connString);
-                    OdbcCommand command3 = new OdbcCommand(selectStatement, connection3);
-                    connection3.Open();
-                    OdbcDataAdapter adapter3 = new OdbcDataAdapter(command3);
-                    adapter3.Fill(dt);
-                    connection3.Close();
-                    adapter3.Dispose();
+                    using (OdbcConnection connection3 = new OdbcConnection(connString))
+                    using (OdbcCommand command3 = new OdbcCommand(selectStatement, connection3))
+                    using (OdbcDataAdapter adapter3 = new OdbcDataAdapter(command3))
+                    {
+                        connection3.Open();
+                        adapter3.Fill(dt);
+                        connection3.Close();
+                        adapter3.Dispose();
+                    }
                 }
             }
             catch (Exception ex)
@@ -163,10 +169,10 @@ namespace ExternalConnector
         public void loadMappings()
         {
             Loading loading = new Loading();
+            ClientContext _clientContext = null;
             try
             {
                 yW8wx.Checked = false;
-                ClientContext _clientContext = null;
                 ti0Mn.Columns.Clear();
                 cfc.Columns.Clear();
                 string connectionString = string.Empty;
@@ -185,10 +191,19 @@ namespace ExternalConnector
                         }
                         else if (SGg0YZ.Checked)
                         {
-                            connectionString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2}; Password={3};", new object[] { ccp.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text, ccl.Text });
+                            SqlConnectionStringBuilder sqlBuilder = new SqlConnectionStringBuilder();
+                            sqlBuilder.DataSource = ccp.Text.Trim();
+                            sqlBuilder.InitialCatalog = W90IGZ.Text.Trim();
+                            sqlBuilder.UserID = su3w1.Text;
+                            sqlBuilder.Password = ccl.Text;
+                            connectionString = sqlBuilder.ConnectionString;
                             if (LdOQr.SelectedIndex == 1)
                             {
-                                connectionString = string.Format("Data Source={0}; User ID={1}; Password={2};", ccp.Text.Trim(), su3w1.Text, ccl.Text);
+                                OracleConnectionStringBuilder orclBuilder = new OracleConnectionStringBuilder();
+                                orclBuilder.DataSource = ccp.Text.Trim();
+                                orclBuilder.UserID = su3w1.Text;
+                                orclBuilder.Password = ccl.Text;
+                                connectionString = orclBuilder.ConnectionString;
                             }
                             ProfileManager manager = new ProfileManager();
                             string[] profiles = manager.GetProfiles();
@@ -504,6 +519,11 @@ namespace ExternalConnector
             catch (Exception exception11)
             {
                 PassportHelper.GetInstance().WriteToLog("LoadMappings", "LoadColumnMappings", exception11.Message);
+                MessageBox.Show(exception11.Message);
+            }
+            finally
+            {
+                if (_clientContext != null) _clientContext.Dispose();
             }
         }
     }
