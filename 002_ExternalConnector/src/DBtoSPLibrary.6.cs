@@ -78,6 +78,7 @@ namespace ExternalConnector
                         if (taskExists(string.Format(@"{0}\{1}", taskfilepath, cew.Text.Trim())) && !isEditMode)
                         {
                             MessageBox.Show("Connection with the same name already exists. Create a connection with an unique name", "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                            return;
                         }
                         else
                         {
@@ -361,6 +362,7 @@ namespace ExternalConnector
                                 catch (Exception ex)
                                 {
                                     LogHelper.log.WriteToLog("TaskSchedule", "Schedule_Save()", ex.Message);
+                                    MessageBox.Show("Column mapping in row " + (i + 1) + " could not be saved: " + ex.Message, "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                 }
                             }
 
@@ -383,6 +385,7 @@ namespace ExternalConnector
                                 catch (Exception ex)
                                 {
                                     LogHelper.log.WriteToLog("TaskSchedule", "Schedule_Save()", ex.Message);
+                                    MessageBox.Show("New column in row " + (i + 1) + " could not be saved: " + ex.Message, "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                 }
                             }
 
@@ -520,6 +523,7 @@ namespace ExternalConnector
             catch (Exception ex)
             {
                 LogHelper.log.WriteToLog("TaskSchedule", "TaskScheduler()", ex.Message);
+                MessageBox.Show(ex.Message, "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
 
 
@@ -786,6 +790,7 @@ namespace ExternalConnector
             {
 
                 LogHelper.log.WriteToLog("ScheduleCreation", "CreateSchedule", ex.Message);
+                throw;
             }
 
             return ScheduleSettings;
