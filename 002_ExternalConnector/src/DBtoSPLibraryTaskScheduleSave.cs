@@ -457,6 +457,7 @@ namespace ExternalConnector
                     catch (Exception ex)
                     {
                         Logger.WriteToLog("TaskSchedule", "Schedule_Save()", ex.Message);
+                        MessageBox.Show("Column mapping in row " + (i + 1) + " could not be saved: " + ex.Message, "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                     }
                 }
                 try
@@ -492,6 +493,7 @@ namespace ExternalConnector
                         catch (Exception ex)
                         {
                             Logger.WriteToLog("TaskSchedule", "Schedule_Save()", ex.Message);
+                            MessageBox.Show("New column in row " + (i + 1) + " could not be saved: " + ex.Message, "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                         }
                     }
                 }
@@ -636,6 +638,7 @@ namespace ExternalConnector
             catch (Exception ex)
             {
                 Logger.WriteToLog("TaskSchedule", "TaskScheduler()", ex.Message);
+                MessageBox.Show(ex.Message, "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
         #endregion
