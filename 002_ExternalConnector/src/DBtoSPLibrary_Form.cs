@@ -179,6 +179,7 @@ namespace ExternalConnector
             catch (Exception ex)
             {
                 Gateway.Instance.WriteToLog("NewTaskInitialize", "DbToSPLibrary()", ex.Message);
+                throw;
             }
         }
         private void clickActions()
