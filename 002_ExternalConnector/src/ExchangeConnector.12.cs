@@ -52,6 +52,8 @@ namespace ExternalConnector
                 catch (Exception Ex)
                 {
                     CommonLogger.Instance().WriteToLog("Exchangeconnector_fldValidation_EntCred", "TabIndex5", Ex.Message);
+                    _ctx.Dispose();
+                    return null;
                 }
             }
             else if (atu.SelectedIndex == 1)
@@ -79,6 +81,8 @@ namespace ExternalConnector
                 catch (Exception Ex)
                 {
                     CommonLogger.Instance().WriteToLog("fldValidation_EntCred", "TabIndex0", Ex.Message);
+                    _ctx.Dispose();
+                    return null;
                 }
             }
             else if (atu.SelectedIndex == 2)
@@ -106,6 +110,8 @@ namespace ExternalConnector
                 catch (Exception Ex)
                 {
                     CommonLogger.Instance().WriteToLog("fldValidation_EntCred", "TabIndex0", Ex.Message);
+                    _ctx.Dispose();
+                    return null;
                 }
             }
             else if (atu.SelectedIndex == 3)
@@ -139,6 +145,8 @@ namespace ExternalConnector
                 catch (Exception Ex)
                 {
                     CommonLogger.Instance().WriteToLog("fldValidation_FedAuth", "TabIndex0", Ex.Message);
+                    _ctx.Dispose();
+                    return null;
                 }
             }
             return _ctx;
