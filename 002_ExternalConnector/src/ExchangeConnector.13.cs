@@ -347,11 +347,13 @@ namespace ExternalConnector
                 FolderColumnMapping folderColMap = new FolderColumnMapping(multiFolderColumnItems, multiListColumnItems);
                 folderColMap.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent;
                 folderColMap.ShowDialog();
+                folderColMap.Dispose();
                 if (folderColMap.DialogResult == DialogResult.OK) { multiListMapping = folderColMap.ColumnMappings; }
             }
             catch (Exception ex)
             {
                 Logging.GetLogger().WriteToLog("exchangeconnector", "drpMultiList_SelectedIndexChanged", ex.Message);
+                multiListMapping = new List<ColumnMapping>();
             }
 
             if (multiListMapping.Count > 0)
@@ -390,7 +392,7 @@ namespace ExternalConnector
                                 else
                                 {
                                     IEnumerable<TreeGridNode> duplicateContainer = from TreeGridNode node in tvgContainerListMapping.Nodes
-                                                                                   where node.Tag.ToString().Contains(string.Format("{0}", cmbFolders.Text.Trim())) && node.RowIndex != -1
+                                                                                   where node.Tag.ToString().StartsWith(string.Format("{0}|", cmbFolders.Text.Trim())) && node.RowIndex != -1
                                                                                    select node;
 
                                     if (duplicateContainer.ToList().Count > 0)
@@ -455,7 +457,7 @@ namespace ExternalConnector
                                 else
                                 {
                                     IEnumerable<TreeGridNode> duplicateContainer = from TreeGridNode node in tvgContainerListMapping.Nodes
-                                                                                   where node.Tag.ToString().Contains(string.Format("{0}", cmbFolders.Text.Trim()))
+                                                                                   where node.Tag.ToString().StartsWith(string.Format("{0}|", cmbFolders.SelectedValue.ToString()))
                                                                                    select node;
 
                                     if (duplicateContainer.ToList().Count > 0)
