@@ -17,9 +17,11 @@ namespace ExternalConnector
         private void tvAllTypes_ItemCheck(object sender, ItemCheckEventArgs e)
         {
             CheckedListBox chkboxList = (CheckedListBox)sender;
-            if (chkboxList.SelectedIndex == 0)
+            if (e.Index == 0)
             {
-                CheckItems(chkboxList, chkboxList.GetItemChecked(0));
+                chkboxList.ItemCheck -= tvAllTypes_ItemCheck;
+                CheckItems(chkboxList, e.NewValue == CheckState.Checked);
+                chkboxList.ItemCheck += tvAllTypes_ItemCheck;
             }
         }
 
@@ -103,6 +105,7 @@ namespace ExternalConnector
         {
             DateRangeFilter dateRangeFilter = new DateRangeFilter();
             DialogResult result = dateRangeFilter.ShowDialog();
+            dateRangeFilter.Dispose();
 
             if (result == DialogResult.OK)
             {
@@ -131,6 +134,7 @@ namespace ExternalConnector
         {
             ContentFilter contentFilter = new ContentFilter();
             DialogResult result = contentFilter.ShowDialog();
+            contentFilter.Dispose();
 
             if (result == DialogResult.OK)
             {
@@ -158,6 +162,7 @@ namespace ExternalConnector
         {
             RecipientFilter recipientFilter = new RecipientFilter(adusers);
             DialogResult result = recipientFilter.ShowDialog();
+            recipientFilter.Dispose();
 
             if (result == DialogResult.OK)
             {
@@ -185,6 +190,7 @@ namespace ExternalConnector
         {
             HeaderFilter headerFilter = new HeaderFilter();
             DialogResult result = headerFilter.ShowDialog();
+            headerFilter.Dispose();
 
             if (result == DialogResult.OK)
             {
@@ -248,6 +254,7 @@ namespace ExternalConnector
         {
             axi.Enabled = false;
             axc.Enabled = false;
+            axb.Enabled = false;
             if (G0r0h.Checked)
             {
                 axi.Enabled = true;
@@ -270,6 +277,7 @@ namespace ExternalConnector
             NewQueryName dateRangeFilter = new NewQueryName();
             dateRangeFilter.ShowDialog();
             SearchQueryName = dateRangeFilter.SearchQueryName;
+            dateRangeFilter.Dispose();
         }
         #endregion
 
@@ -358,14 +366,14 @@ namespace ExternalConnector
         #endregion
         private void chkAll_CheckedChanged(object sender, EventArgs e)
         {
-            if (!axw.Checked)
+            if (!(ava.Checked && enUpqZ.Checked && avd.Checked && auz.Checked && auy.Checked && ROIMa.Checked && XtVWH.Checked &&
+                ave.Checked && aux.Checked && axw.Checked))
             {
                 HLPls.CheckedChanged -= chkSelectAll_CheckedChanged;
                 HLPls.Checked = false;
                 HLPls.CheckedChanged += chkSelectAll_CheckedChanged;
             }
-            else if (ava.Checked && enUpqZ.Checked && avd.Checked && auz.Checked && auy.Checked && ROIMa.Checked && XtVWH.Checked &&
-                ave.Checked && aux.Checked && axw.Checked)
+            else
             {
                 HLPls.Checked = true;
             }
