@@ -111,6 +111,10 @@ namespace ExternalConnector
                         }
                     }
                 }
+                if (string.IsNullOrEmpty(logFolder))
+                {
+                    logFolder = string.Format("{0}\\{1}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x");
+                }
                 if (!Directory.Exists(logFolder))
                 {
                     Directory.CreateDirectory(logFolder);
@@ -489,6 +493,7 @@ namespace ExternalConnector
                         else
                         {
                             Service.ImpersonatedUserId = null;
+                            continue;
                         }
                         exmail.GetAllFolders(specialFolders, Service);
                         List<folderCollection> folderCOll = exmail.FolderCollection;
