@@ -485,14 +485,14 @@ namespace ExternalConnector
                             }
                                 into g
                                 select new XElement("Mapping",
-                                    new XAttribute("lstName", g.Key.lstName),
-                                    new XAttribute("folderName", g.Key.folderName),
-                                    new XAttribute("folderStringName", g.Key.folderstringName),
+                                    new XAttribute("lstName", g.Key.lstName ?? string.Empty),
+                                    new XAttribute("folderName", g.Key.folderName ?? string.Empty),
+                                    new XAttribute("folderStringName", g.Key.folderstringName ?? string.Empty),
                                     from row in g
                                     select new XElement("Column",
-                                        new XAttribute("lstColumn", row.Field<string>("lstColumn")),
-                                        new XAttribute("folderColumn", row.Field<string>("folderColumn")),
-                                        new XAttribute("refColumn", row.Field<string>("refColumn")))));
+                                        new XAttribute("lstColumn", row.Field<string>("lstColumn") ?? string.Empty),
+                                        new XAttribute("folderColumn", row.Field<string>("folderColumn") ?? string.Empty),
+                                        new XAttribute("refColumn", row.Field<string>("refColumn") ?? "false"))));
 
                         //Save the mappings
                         if (!Directory.Exists($@"{oldTaskPath}\{myTask}"))
@@ -824,6 +824,7 @@ namespace ExternalConnector
             catch (Exception ex)
             {
                 Logger.getInstance().WriteToLog("TaskSchedule", "TaskScheduler()", ex.Message);
+                MessageBox.Show(ex.Message, "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
     }
