@@ -364,6 +364,10 @@ namespace ExternalConnector
 				Logger.GetInstance().WriteToLog("ExchangeConnector", "btnNext_Click"
 				, s.Message);
 			}
+			finally
+			{
+				Cursor = Cursors.Default;
+			}
 		}
 		private void btnCancel_Click(object e, System.EventArgs g)
 		{
