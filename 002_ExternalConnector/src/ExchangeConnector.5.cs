@@ -129,7 +129,9 @@ namespace ExternalConnector
                                     }
                                     Service.Url = new System.Uri(string.Format("HTTPS://{0}/EWS/Exchange.asmx", ExchangeServername.Text.Trim()));
                                     exchangeMail.Servername = ExchangeServername.Text.Trim();
+                                    exchangeMail.Exchangeversion = cmbExchangeVersion.Text.Trim();
                                     exchangeMail.GetInput();
+                                    exchangeMail.Connect(Service);
                                     ewe = exchangeMail.strError;
                                 }
                             }
@@ -474,7 +476,8 @@ namespace ExternalConnector
                                         }
                                         else
                                         {
-                                            Cmb_LName.SelectedIndex = 0;
+                                            if (Cmb_LName.Items.Count > 0)
+                                                Cmb_LName.SelectedIndex = 0;
                                         }
                                         isBufferOut = true;
                                     }
@@ -584,7 +587,8 @@ namespace ExternalConnector
                                         }
                                         else
                                         {
-                                            Cmb_LName.SelectedIndex = 0;
+                                            if (Cmb_LName.Items.Count > 0)
+                                                Cmb_LName.SelectedIndex = 0;
                                         }
                                         isBufferOut = true;
                                     }
@@ -697,7 +701,8 @@ namespace ExternalConnector
                                         }
                                         else
                                         {
-                                            Cmb_LName.SelectedIndex = 0;
+                                            if (Cmb_LName.Items.Count > 0)
+                                                Cmb_LName.SelectedIndex = 0;
                                         }
                                         isBufferOut = true;
                                     }
@@ -795,7 +800,8 @@ namespace ExternalConnector
                                     }
                                     else
                                     {
-                                        Cmb_LName.SelectedIndex = 0;
+                                        if (Cmb_LName.Items.Count > 0)
+                                            Cmb_LName.SelectedIndex = 0;
                                     }
                                     isBufferOut = true;
                                 }

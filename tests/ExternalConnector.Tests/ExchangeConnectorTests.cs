@@ -345,14 +345,16 @@ namespace ExternalConnector.Tests
             Assert.Equal(new[] { "publicfolders" }, XElement.Load(Path.Combine(task, "SelectedFolders.xml")).Descendants("FolderId").Select(e => e.Value));
         }
 
-        [Fact]
-        public void WrongExchangePasswordIsRefusedWithTheServersMessage()
+        [Theory]
+        [InlineData("CONTOSO\\admin")]
+        [InlineData("admin")]
+        public void WrongExchangePasswordIsRefusedWithTheServersMessage(string user)
         {
             Ui.Run(() =>
             {
                 ExchangeConnector form = Open("messagefolders");
                 Get<TextBox>(form, "aqo").Text = "mail.example.local";
-                Get<ComboBox>(form, "aqn").Text = "CONTOSO\\admin";
+                Get<ComboBox>(form, "aqn").Text = user;
                 Get<TextBox>(form, "aqk").Text = "wrong";
                 string message = null;
                 Ui.WhenShown(f => f.GetType().Name.Contains("MessageBox"), f =>
@@ -363,7 +365,7 @@ namespace ExternalConnector.Tests
                 Next(form);
                 Assert.Equal("Exchange login: The request failed. The remote server returned an error: (401) Unauthorized.", message);
                 Assert.Equal(0, Tab(form));
-                Assert.False(new ProfileManager().IsProfileExists("CONTOSO\\admin"));
+                Assert.False(new ProfileManager().IsProfileExists(user));
                 form.Close();
             });
         }
