@@ -220,6 +220,7 @@ namespace ExternalConnector
                 catch (Exception ex)
                 {
                     Logger.ExternalConnnectorLogWriter.GetInstance().WriteToLog("Exchangeconnector", "rdbExistingListSelection", ex.Message + " User: " + txtUserName.Text);
+                    MessageBox.Show("Unable to load the columns of the selected list: " + ex.Message, "Exchange Connector", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 }
             }
             else
