@@ -269,6 +269,7 @@ namespace ExternalConnector
             {
                 RecipientPicker recipientPicker = new RecipientPicker(adusers, this.txtExchangeLocation.Text.Trim());
                 recipientPicker.ShowDialog();
+                recipientPicker.Dispose();
                 if (recipientPicker.DialogResult == DialogResult.OK)
                 {
                     foreach (RecipientPicker.SelectedUsers lvItem in RecipientPicker.selectedUsers)
@@ -323,6 +324,7 @@ namespace ExternalConnector
             {
                 RecipientPicker recipientPicker = new RecipientPicker(adusers, this.txtExchangeLocation.Text.Trim());
                 recipientPicker.ShowDialog();
+                recipientPicker.Dispose();
                 if (recipientPicker.DialogResult == DialogResult.OK)
                 {
                     string userName = string.Empty;
@@ -344,7 +346,7 @@ namespace ExternalConnector
             try
             {
                 ListView.SelectedIndexCollection idxList = this.lvRecipient.SelectedIndices;
-                foreach (int index in idxList)
+                foreach (int index in idxList.Cast<int>().OrderByDescending(i => i).ToList())
                 {
                     try
                     {
@@ -380,6 +382,7 @@ namespace ExternalConnector
             {
                 ManagedProfiles objProfile = new ManagedProfiles();
                 objProfile.ShowDialog();
+                objProfile.Dispose();
                 drpDirUserName.Items.Clear();
                 ProfileManager _Profilemgmt = new ProfileManager();
                 string[] getprofiles = _Profilemgmt.GetProfiles();
@@ -399,6 +402,7 @@ namespace ExternalConnector
                 StartPosition = FormStartPosition.CenterScreen
             };
             objUserTemplates.ShowDialog();
+            objUserTemplates.Dispose();
         }
 
         private void btnDirCncl_Click(object sender, EventArgs e)
@@ -446,6 +450,7 @@ namespace ExternalConnector
                 }
                 if (chkContacts.Checked)
                 {
+                    Count = Count + 1;
                     folderTypesSelected.Add(chkContacts.Tag.ToString());
                 }
                 if (chkDeletedItems.Checked && !chkAllItems.Checked)
