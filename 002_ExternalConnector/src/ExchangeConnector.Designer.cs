@@ -35,9 +35,11 @@ namespace ExternalConnector
 
         private void lnkSPOList_Click(object sender, EventArgs e)
         {
-            FilterTemplate objSPOListFilter = new FilterTemplate(false, null);
-            objSPOListFilter.StartPosition = FormStartPosition.CenterScreen;
-            objSPOListFilter.ShowDialog();
+            using (FilterTemplate objSPOListFilter = new FilterTemplate(false, null))
+            {
+                objSPOListFilter.StartPosition = FormStartPosition.CenterScreen;
+                objSPOListFilter.ShowDialog();
+            }
         }
     }
 }
