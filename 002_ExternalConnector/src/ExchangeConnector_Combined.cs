@@ -282,7 +282,7 @@ namespace ExternalConnector
             try
             {
                 bool checkNamingConventionsObj = true;
-                if (arq.Text.Trim().IndexOfAny(Path.GetInvalidFileNameChars()) != -1 && !arq.Text.Trim().Contains("."))
+                if (arq.Text.Trim().IndexOfAny(Path.GetInvalidFileNameChars()) != -1)
                 {
                     checkNamingConventionsObj = false;
                     MessageBox.Show("Connection name contains some special characters. Remove them and click Finish to save the connection", "Connection", MessageBoxButtons.OK, MessageBoxIcon.Warning);
@@ -528,6 +528,7 @@ namespace ExternalConnector
             {
                 ManagedProfiles profilesform = new ManagedProfiles();
                 profilesform.ShowDialog();
+                profilesform.Dispose();
                 aqn.Items.Clear();
                 ProfileManager profrman = new ProfileManager();
                 string[] users = profrman.GetProfiles();
