@@ -231,6 +231,8 @@ namespace ExternalConnector
                         catch (Exception ex)
                         {
                             Pelvera.Common.Logger.LogManager.GetInstance().WriteToLog("Exchangefilter", "btnSave_CLick_FolderConditions_write", ex.Message);
+                            MessageBox.Show(ex.Message);
+                            return;
                         }
                     }
                     #endregion
@@ -276,6 +278,8 @@ namespace ExternalConnector
                         catch (Exception ex)
                         {
                             Pelvera.Common.Logger.LogManager.GetInstance().WriteToLog("Exchangefilter", "btnSave_CLick_ItemConditions_write", ex.Message);
+                            MessageBox.Show(ex.Message);
+                            return;
                         }
                     }
                     
@@ -383,7 +387,7 @@ namespace ExternalConnector
             {
                 ListView.SelectedIndexCollection selectedidex = lvBasic.SelectedIndices;
 
-                foreach (var item in selectedidex)
+                foreach (var item in selectedidex.Cast<int>().OrderByDescending(i => i).ToList())
                 {
                     try
                     {
@@ -507,7 +511,7 @@ namespace ExternalConnector
             {
                 ListView.SelectedIndexCollection selectedidex = lvBasic.SelectedIndices;
 
-                foreach (var item in selectedidex)
+                foreach (var item in selectedidex.Cast<int>().OrderByDescending(i => i).ToList())
                 {
                     ListViewItem selectedItem = lvBasic.Items[int.Parse(item.ToString())];
                     lvBasic.Items.Remove(selectedItem);
@@ -604,7 +608,7 @@ namespace ExternalConnector
             {
                 ListView.SelectedIndexCollection selectedidex = lvBasic.SelectedIndices;
 
-                foreach (var item in selectedidex)
+                foreach (var item in selectedidex.Cast<int>().OrderByDescending(i => i).ToList())
                 {
                     try
                     {
@@ -773,7 +777,7 @@ namespace ExternalConnector
             {
                 ListView.SelectedIndexCollection selectedidex = lvBasic.SelectedIndices;
 
-                foreach (var item in selectedidex)
+                foreach (var item in selectedidex.Cast<int>().OrderByDescending(i => i).ToList())
                 {
                     ListViewItem selectedItem = lvBasic.Items[int.Parse(item.ToString())];
                     lvBasic.Items.Remove(selectedItem);
@@ -925,7 +929,7 @@ namespace ExternalConnector
             {
                 ListView.SelectedIndexCollection selectedidex = lvBasic.SelectedIndices;
 
-                foreach (var item in selectedidex)
+                foreach (var item in selectedidex.Cast<int>().OrderByDescending(i => i).ToList())
                 {
                     ListViewItem selectedItem = lvBasic.Items[int.Parse(item.ToString())];
                     lvBasic.Items.Remove(selectedItem);
@@ -1122,7 +1126,7 @@ namespace ExternalConnector
         {
             try
             {
-                if (!Char.IsNumber(e.KeyChar))
+                if (!Char.IsNumber(e.KeyChar) && !Char.IsControl(e.KeyChar))
                 {
                     e.Handled = true;
                 }
@@ -1137,7 +1141,7 @@ namespace ExternalConnector
         {
             try
             {
-                if (!Char.IsNumber(e.KeyChar))
+                if (!Char.IsNumber(e.KeyChar) && !Char.IsControl(e.KeyChar))
                 {
                     e.Handled = true;
                 }
@@ -1206,7 +1210,7 @@ namespace ExternalConnector
             {
                 ListView.SelectedIndexCollection selectedidex = lstFolderSearch.SelectedIndices;
 
-                foreach (var item in selectedidex)
+                foreach (var item in selectedidex.Cast<int>().OrderByDescending(i => i).ToList())
                 {
                     try
                     {
@@ -1426,7 +1430,7 @@ namespace ExternalConnector
             {
                 ListView.SelectedIndexCollection selectedidex = lvBasic.SelectedIndices;
 
-                foreach (var item in selectedidex)
+                foreach (var item in selectedidex.Cast<int>().OrderByDescending(i => i).ToList())
                 {
                    try
                    {
@@ -1685,7 +1689,7 @@ namespace ExternalConnector
                     ListViewItem newitem = new ListViewItem("Read Or Unread");
                     newitem.SubItems.Add("Equals");
                     newitem.SubItems.Add(drpReadUnread.Text.Trim());
-                    newitem.SubItems.Add("False");
+                    newitem.SubItems.Add("True");
                     string key = string.Format("{0}{1}{2}", "Read Or Unread", "Equals", drpReadUnread.Text.Trim());
                     newitem.Name = key;
                     if (!lvBasic.Items.ContainsKey(key))
@@ -1699,7 +1703,7 @@ namespace ExternalConnector
                     ListViewItem newitem = new ListViewItem("HasAttachments");
                     newitem.SubItems.Add("Equals");
                     newitem.SubItems.Add(drpHasAttachments.Text.Trim());
-                    newitem.SubItems.Add("False");
+                    newitem.SubItems.Add("True");
                     string key = string.Format("{0}{1}{2}", "HasAttachments", "Equals", drpHasAttachments.Text.Trim());
                     newitem.Name = key;
                     if (!lvBasic.Items.ContainsKey(key))
@@ -1769,7 +1773,7 @@ namespace ExternalConnector
             {
                 ListView.SelectedIndexCollection selectedidex = lvBasic.SelectedIndices;
 
-                foreach (var item in selectedidex)
+                foreach (var item in selectedidex.Cast<int>().OrderByDescending(i => i).ToList())
                 {
                     ListViewItem selectedItem = lvBasic.Items[int.Parse(item.ToString())];
                     lvBasic.Items.Remove(selectedItem);
