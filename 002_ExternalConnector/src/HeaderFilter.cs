@@ -28,6 +28,11 @@ namespace ExternalConnector
         {
             dgRowCollection.Clear();
             AddFilter(false);
+            if (drpMoreSize.SelectedIndex > 0 && (errorProvider1.GetError(txtFromSize) != String.Empty || errorProvider1.GetError(txtToSize) != String.Empty))
+            {
+                return;
+            }
+            this.DialogResult = DialogResult.OK;
             this.Close();
         }
 
@@ -444,7 +449,6 @@ namespace ExternalConnector
             // 
             // btnAdvancedAdd
             // 
-            this.btnAdvancedAdd.DialogResult = System.Windows.Forms.DialogResult.OK;
             this.btnAdvancedAdd.Location = new System.Drawing.Point(429, 8);
             this.btnAdvancedAdd.Name = "btnAdvancedAdd";
             this.btnAdvancedAdd.Size = new System.Drawing.Size(75, 23);

@@ -371,6 +371,31 @@ namespace ExternalConnector.Tests
         }
 
         [Fact]
+        public void MessageHeaderFilterWithAnInvalidSizeStaysOpenUntilTheSizeIsValid()
+        {
+            Ui.Run(() =>
+            {
+                ExchangeConnector form = Open("messagefolders");
+                DialogResult afterInvalid = DialogResult.Abort;
+                Ui.WhenShown(f => f is HeaderFilter, f =>
+                {
+                    ComboBox size = Get<ComboBox>(f, "drpMoreSize");
+                    size.SelectedIndex = size.FindStringExact("between");
+                    Get<TextBox>(f, "txtFromSize").Text = "x";
+                    Get<TextBox>(f, "txtToSize").Text = "5";
+                    Get<Button>(f, "btnAdvancedAdd").PerformClick();
+                    afterInvalid = f.DialogResult;
+                    Get<TextBox>(f, "txtFromSize").Text = "1";
+                    Get<Button>(f, "btnAdvancedAdd").PerformClick();
+                });
+                Ui.Click(form, "btnMessageheaderfilter_Click");
+                Assert.Equal(DialogResult.None, afterInvalid);
+                Assert.Contains(Get<DataGridView>(form, "ZKyqZZ").Rows.Cast<DataGridViewRow>(), r => (string)r.Cells[0].Value == "Size");
+                form.Close();
+            });
+        }
+
+        [Fact]
         public void ExpiredTrialStopsTheWizard()
         {
             string usageFile = Path.Combine(LicenceFolder, "Fennodex.lic");
