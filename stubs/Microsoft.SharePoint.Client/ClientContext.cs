@@ -29,7 +29,7 @@ namespace Microsoft.SharePoint.Client
 
         public ClientContext(Uri webFullUrl) : this(webFullUrl == null ? null : webFullUrl.ToString()) { }
 
-        internal string Url { get; private set; }
+        public string Url { get; private set; }
         public ICredentials Credentials { get; set; }
         public ClientAuthenticationMode AuthenticationMode { get; set; }
         public FormsAuthenticationLoginInfo FormsAuthenticationLoginInfo { get; set; }

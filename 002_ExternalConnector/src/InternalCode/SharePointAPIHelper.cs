@@ -15,10 +15,23 @@ namespace InternalCode
             : base(webFullUrl)
         { }
 
+        private CookieCollection authCookies;
+
         protected override void OnExecutingWebRequest(WebRequestEventArgs args)
         {
-            string targetSiteUrl = "https://tenant.example/sites/clouddev/";
-            CookieCollection cookies = GetAuthenticatedCookies(targetSiteUrl, 925, 525);
+            string targetSiteUrl = this.Url;
+            if (authCookies == null)
+                authCookies = GetAuthenticatedCookies(targetSiteUrl, 925, 525);
+            CookieCollection cookies = authCookies;
+            if (cookies != null)
+            {
+                args.WebRequestExecutor.WebRequest.CookieContainer = new CookieContainer();
+                foreach (Cookie cookie in cookies)
+                {
+                    args.WebRequestExecutor.WebRequest.CookieContainer.Add(cookie);
+                }
+            }
+            base.OnExecutingWebRequest(args);
         }
         public static CookieCollection GetAuthenticatedCookies(string targetSiteUrl, int popUpWidth, int popUpHeight)
         {
