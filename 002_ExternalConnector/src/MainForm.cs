@@ -221,6 +221,10 @@ namespace ExternalConnector
 
             }
 
+            if (string.IsNullOrEmpty(appDataPath))
+            {
+                appDataPath = string.Format("{0}\\{1}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x");
+            }
             if (!System.IO.Directory.Exists(appDataPath))
             {
                 System.IO.Directory.CreateDirectory(appDataPath);
@@ -860,9 +864,9 @@ namespace ExternalConnector
                 selectedcolumns.Clear();
                 leftTables.Clear();
                 TreeNode Node = addedcolumntree.Nodes[0];
-                foreach (TreeNode rtnode in Node.Nodes)
+                while (Node.Nodes.Count > 0)
                 {
-                    rtnode.Remove();
+                    Node.Nodes[0].Remove();
                 }
 
             }
@@ -1124,6 +1128,7 @@ namespace ExternalConnector
                     if (firstquery.Contains("="))
                     {
                         columnconditionlist.Add(firstquery);
+                        leftTables.Add(drpLeftTable.Text.Trim());
                         firstquery = "";
                         join = "";
 
@@ -1157,7 +1162,6 @@ namespace ExternalConnector
                 {
                     joinRichTxt.AppendText(content.TrimStart());
                 }
-                leftTables.Add(drpLeftTable.Text.Trim());
             }
             catch (Exception ex)
             {
@@ -1240,7 +1244,7 @@ namespace ExternalConnector
                 foreach (DataGridViewRow row in grdAggregate.Rows)
                 {
                     string cellRowValue = string.Empty;
-                    if (row.Cells[1].Value != null)
+                    if (row.Cells[1].Value != null && row.Cells[1].Value.ToString() != "")
                     {
                         aggregateAdded = true;
                         cellRowValue = string.Format("{0} ({1})", row.Cells[1].Value, row.Cells[0].Value);
@@ -1295,10 +1299,11 @@ namespace ExternalConnector
 
                 if (aggregateAdded)
                 {
+                    List<string> sortKeys = dictorder.Keys.OrderBy(k => int.Parse(k)).ToList();
                     for (int i = 0; i <= dictorder.Count - 1; i++)
                     {
                         string str = string.Empty;
-                        dictorder.TryGetValue((i + 1).ToString(), out str);
+                        dictorder.TryGetValue(sortKeys[i], out str);
                         sortOrderClause = sortOrderClause + str + ",\r\n";
 
                     }
@@ -1670,7 +1675,10 @@ namespace ExternalConnector
         {
             if (System.Windows.Forms.MessageBox.Show("Do you want to generate query for the selected conditions?", "Query", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
             {
-                textBackgroundWorker.RunWorkerAsync();
+                if (!textBackgroundWorker.IsBusy)
+                {
+                    textBackgroundWorker.RunWorkerAsync();
+                }
                 lblHeadernew.Text = "Final Query";
                 lblSqlDesc.Text = "Shows the final query to process against database";
             }
@@ -1802,9 +1810,10 @@ namespace ExternalConnector
             if (!(tables.Count > 1))
             {
 
-                tabControl1.SelectedIndex -= 1;
+                tabControl1.SelectedIndex -= 2;
                 lblHeadernew.Text = "Select Tables/Views";
                 lblSqlDesc.Text = "Select tables/views from the list of available tables";
+                return;
             }
             lblHeadernew.Text = "Merge Tables/Views";
             lblSqlDesc.Text = "Specify conditions to join or merge tables/views";
@@ -1864,8 +1873,10 @@ namespace ExternalConnector
         //method to preview the join condition
         private void btJoinPreview_Click(object sender, EventArgs e)
         {
-            JoinPreview joinPre = new JoinPreview(joinPreviewDetails);
-            joinPre.ShowDialog();
+            using (JoinPreview joinPre = new JoinPreview(joinPreviewDetails))
+            {
+                joinPre.ShowDialog();
+            }
         }
         #endregion
 
@@ -1934,7 +1945,7 @@ namespace ExternalConnector
                 {
                     try
                     {
-                        if (queryTables.Count == 1 && i == 0)
+                        if (i == 0 && (queryTables.Count == 1 || columnconditionlist.Count == 0))
                         {
                             tableTree = tableTree + "[" + queryTables[i] + "]  \r\n   ";
                         }
@@ -1942,7 +1953,7 @@ namespace ExternalConnector
                         {
                             if (columnconditionlist.Count == 0)
                             {
-                                tableTree = tableTree + "[" + queryTables[i] + "]   \r\n   ";
+                                tableTree = tableTree + ", [" + queryTables[i] + "]   \r\n   ";
                             }
                             else
                             {
@@ -2036,7 +2047,7 @@ namespace ExternalConnector
                         generatedQuery = generatedQuery.Replace("]]", "]");
                     }
 
-                    countQueryText = "select count(*) \r\n from " + tableTree + where + groupByClause + sortOrderClause;
+                    countQueryText = "select count(*) \r\n from " + tableTree + where;
 
                     if (countQueryText.Contains("[["))
                     {
@@ -2149,7 +2160,7 @@ namespace ExternalConnector
                         {
                             if (columnconditionlist.Count == 0)
                             {
-                                tableTree = tableTree + DataBaseName + "." + queryTables[i] + "   \r\n   ";
+                                tableTree = tableTree + ", " + DataBaseName + "." + queryTables[i] + "   \r\n   ";
                             }
                             else
                             {
@@ -2187,7 +2198,7 @@ namespace ExternalConnector
                         generatedQuery = "select " + showcolumn(columnListOrderBy) + " \r\n from " + tableTree + where + groupByClause + sortOrderClause;
                     }
 
-                    countQueryText = "select count(*) \r\n from " + tableTree + where + groupByClause + sortOrderClause;
+                    countQueryText = "select count(*) \r\n from " + tableTree + where;
 
                     frmSPDetails.countQuery = countQueryText;
                 }
@@ -2303,7 +2314,7 @@ namespace ExternalConnector
                 {
                     try
                     {
-                        if (queryTables.Count == 1 && i == 0)
+                        if (i == 0 && (queryTables.Count == 1 || columnconditionlist.Count == 0))
                         {
                             tableTree = tableTree + "[" + queryTables[i] + "]  \r\n   ";
                         }
@@ -2311,7 +2322,7 @@ namespace ExternalConnector
                         {
                             if (columnconditionlist.Count == 0)
                             {
-                                tableTree = tableTree + "[" + queryTables[i] + "]   \r\n   ";
+                                tableTree = tableTree + ", [" + queryTables[i] + "]   \r\n   ";
                             }
                             else
                             {
@@ -2453,7 +2464,7 @@ namespace ExternalConnector
                         generatedQuery = generatedQuery.Replace("]", "\"");
                     }
 
-                    countQueryText = "select count(*) \r\n from " + tableTree + where + groupByClause + sortOrderClause;
+                    countQueryText = "select count(*) \r\n from " + tableTree + where;
 
                     if (countQueryText.Contains("[["))
                     {
@@ -2703,8 +2714,12 @@ namespace ExternalConnector
                 DataGridViewCell c = row.Cells[2];
                 if (c.Value != null && c.Value.ToString() != "")
                 {
-                    int sortValue = int.Parse(c.Value.ToString());
-                    if (!sortOrder.Contains(sortValue) && sortValue <= grdSorting.Rows.Count)
+                    int sortValue;
+                    if (!int.TryParse(c.Value.ToString(), out sortValue))
+                    {
+                        error = "Sort Order must be a number";
+                    }
+                    else if (!sortOrder.Contains(sortValue) && sortValue <= grdSorting.Rows.Count)
                     {
                         sortOrder.Add(sortValue);
                     }

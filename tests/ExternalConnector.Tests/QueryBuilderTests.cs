@@ -123,6 +123,53 @@ namespace ExternalConnector.Tests
         }
 
         [Fact]
+        public void TablesWithoutAMergeConditionAreCrossedInTheQueryAndItsCount()
+        {
+            Directory.CreateDirectory(Path.GetDirectoryName(settingsFile));
+            File.WriteAllText(settingsFile, "<DocumentElement><AppdataFolder><Location>" + folder + "</Location></AppdataFolder></DocumentElement>");
+            MainForm.where = string.Empty;
+            MainForm.columnconditionlist.Clear();
+            MainForm.tables.Clear();
+            MainForm.selectedcolumns.Clear();
+            string result = null;
+            Ui.Run(() =>
+            {
+                MainForm form = new MainForm(MariaDb, 5, "edcsample", "dbtosp");
+                Ui.WhenShown(f => f == form, f =>
+                {
+                    TreeView source = Ui.Get<TreeView>(form, "sourcetabeltree");
+                    foreach (TreeNode table in source.Nodes[0].Nodes.Cast<TreeNode>().Where(n => SampleTables.Contains(n.Text)).ToList())
+                    {
+                        source.SelectedNode = table;
+                        Ui.Click(form, "button1_Click");
+                    }
+                    // no merge condition and no filter
+                    Ui.Click(form, "ColumnMappinClick");
+                    Ui.Click(form, "FilterNext");
+                    Ui.Click(form, "button13_Click");
+                    TreeView columns = Ui.Get<TreeView>(form, "basecolumntree");
+                    columns.SelectedNode = columns.Nodes[0].Nodes.Cast<TreeNode>().First(n => n.Text == "name");
+                    Ui.Click(form, "button9_Click");
+                    Ui.Click(form, "selectedColumnsFill");
+                    Ui.Click(form, "button12_Click_2");
+                    Ui.Click(form, "button29_Click");
+                    Ui.Click(form, "button12_Click_4");
+                    Ui.AnswerMessageBox("Yes");
+                    Ui.Click(form, "radbtnnext_CheckedChanged");
+                });
+                Ui.WhenShown(f => f == form && Ui.Get<TabControl>(form, "tabControl1").SelectedIndex == 8, f =>
+                {
+                    result = Ui.Get<TextBox>(form, "textBoxError").Text;
+                    form.Close();
+                });
+                form.ShowDialog();
+            });
+
+            // 5 customers by 10 orders
+            Assert.Equal("50 record(s) matches your query", result);
+        }
+
+        [Fact]
         public void MySqlCatalogGivesTablesColumnsAndTheRelationEitherWay()
         {
             interfaceclass source = new interfaceclass();
