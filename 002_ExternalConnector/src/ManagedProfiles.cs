@@ -50,8 +50,10 @@ namespace ExternalConnector
         {
             try
             {
-                NewUserProfile objNewUserProfile = new NewUserProfile();
-                objNewUserProfile.ShowDialog();
+                using (NewUserProfile objNewUserProfile = new NewUserProfile())
+                {
+                    objNewUserProfile.ShowDialog();
+                }
 
                 this.lstProfiles.Items.Clear();
                 ProfileManager objProfileMgr = new ProfileManager();
