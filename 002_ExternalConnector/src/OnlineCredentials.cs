@@ -11,7 +11,8 @@ namespace ExternalConnector
 
             try
             {
-                ClientContext ctx = new ClientContext(url);
+                using (ClientContext ctx = new ClientContext(url))
+                {
                 MsOnlineClaimsHelper co = new MsOnlineClaimsHelper(url, userName, password);
                 System.Net.CookieContainer cContainer = co.getCookieContainer();
                 ctx.ExecutingWebRequest += new EventHandler<WebRequestEventArgs>((websender, webe) =>
@@ -27,6 +28,7 @@ namespace ExternalConnector
                 ctx.Load(ctx.Web, webTitle => webTitle.Title);
                 ctx.ExecuteQuery();
                 MessageBox.Show(ctx.Web.Title);
+                }
             }
             catch (Exception ex)
             {
