@@ -41,6 +41,7 @@ namespace ExternalConnector
                     }
                     finally
                     {
+                        Marshal.ZeroFreeBSTR(bstr);
                     }
                     string domainandUserName = storedCredential.UserName;
                     if (domainandUserName.Contains(@"\"))
@@ -193,6 +194,19 @@ namespace ExternalConnector
                 catch (Exception ex)
                 {                    
                     DBLogger.GetLogger().WriteToLog("ProfileManager", "UpdateProfile()", ex.Message);
+                }
+                finally
+                {
+                    if (storedCredential != null)
+                    {
+                        storedCredential.Dispose();
+                        storedCredential = null;
+                    }
+                    if (securePassword != null)
+                    {
+                        securePassword.Dispose();
+                        securePassword = null;
+                    }
                 }
             }
             return blnResult;
