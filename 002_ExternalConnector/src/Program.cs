@@ -10,7 +10,8 @@ namespace ExternalConnector {
                 System.Windows.Forms.Application.SetCompatibleTextRenderingDefault(false);
                 System.Windows.Forms.Application.Run(new ExternalConnector.ConnectorParent());
             }
-            catch {
+            catch (System.Exception ex) {
+                System.Windows.Forms.MessageBox.Show(ex.ToString(), "ExternalConnector", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
             }
         }
     }
