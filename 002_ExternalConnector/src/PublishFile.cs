@@ -50,6 +50,7 @@ namespace ExternalConnector
             {
                 LogManager log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
                 log.WriteToLog("PublishUrl", "PublishUrl()", ex.Message);
+                return;
             }
             StartPublish( filteredTable, publishFormat, pubUrl, listName, fileName, authSettings, overwriteConditions, exportChecked, exportPath,publishtoLibrary);
         }
@@ -145,6 +146,7 @@ namespace ExternalConnector
             {
                 LogManager log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
                 log.WriteToLog("PublishFile", "listPublish()", ex.Message);
+                return;
             }
             StartPublish(filteredTable, publishFormat, pubUrl, listName, fileName, authSettings, overwriteConditions, exportChecked, exportPath, publishtoLibrary);
         }
@@ -259,11 +261,15 @@ namespace ExternalConnector
                     }
                 }
             }
+            if (string.IsNullOrEmpty(appdataLocationPath))
+            {
+                appdataLocationPath = string.Format("{0}\\{1}\\{2}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x", "Export");
+            }
             if (!Directory.Exists(appdataLocationPath))
             {
                 Directory.CreateDirectory(appdataLocationPath);
             }
-            string destFilename = string.Format("{0}\\exportcsv_{1}.csv", appdataLocationPath, DateTime.Now.ToString("yyyy-MM-dd-hh-mm-ss"));
+            string destFilename = string.Format("{0}\\exportcsv_{1}.csv", appdataLocationPath, DateTime.Now.ToString("yyyy-MM-dd-HH-mm-ss"));
             Pelvera.ReportServices.CustomCSVExport csvobj = new Pelvera.ReportServices.CustomCSVExport();
             csvobj.Productname = "External Data Connector for SharePoint";
             csvobj.ProductVersion = Product.Version;
@@ -284,7 +290,7 @@ namespace ExternalConnector
                     string sourceDir = Path.GetDirectoryName(exportPath);
                     string sourcefilename1 = Path.GetFileNameWithoutExtension(exportPath);
                     string sourceExt1 = Path.GetExtension(exportPath);
-                    string existingFilename = string.Format("{0}\\{1}_{2}{3}", sourceDir, sourcefilename1, DateTime.Now.ToString("yyyy-MM-dd-hh-mm-ss"), sourceExt1);
+                    string existingFilename = string.Format("{0}\\{1}_{2}{3}", sourceDir, sourcefilename1, DateTime.Now.ToString("yyyy-MM-dd-HH-mm-ss"), sourceExt1);
                     File.Copy(destFilename, existingFilename);
                 }
             }
@@ -333,12 +339,16 @@ namespace ExternalConnector
                     }
                 }
             }
+            if (string.IsNullOrEmpty(appdataLocationPath))
+            {
+                appdataLocationPath = string.Format("{0}\\{1}\\{2}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x", "Export");
+            }
             string savePath = appdataLocationPath;
             if (!Directory.Exists(savePath))
             {
                 Directory.CreateDirectory(savePath);
             }
-            string destFilename = string.Format("{0}\\exportxlsx_{1}.xlsx", savePath, DateTime.Now.ToString("yyyy-MM-dd-hh-mm-ss"));
+            string destFilename = string.Format("{0}\\exportxlsx_{1}.xlsx", savePath, DateTime.Now.ToString("yyyy-MM-dd-HH-mm-ss"));
             Pelvera.ReportServices.CustomExcelExport excelobj = new Pelvera.ReportServices.CustomExcelExport();
             excelobj.Productname = "External Data Connector for SharePoint";
             excelobj.productVersion = Product.Version;
@@ -359,7 +369,7 @@ namespace ExternalConnector
                     string sourceDir = Path.GetDirectoryName(exportPath);
                     string sourcefilename1 = Path.GetFileNameWithoutExtension(exportPath);
                     string sourceExt1 = Path.GetExtension(exportPath);
-                    string existingFilename = string.Format("{0}\\{1}_{2}{3}", sourceDir, sourcefilename1, DateTime.Now.ToString("yyyy-MM-dd-hh-mm-ss"), sourceExt1);
+                    string existingFilename = string.Format("{0}\\{1}_{2}{3}", sourceDir, sourcefilename1, DateTime.Now.ToString("yyyy-MM-dd-HH-mm-ss"), sourceExt1);
                     File.Copy(destFilename, existingFilename);
                 }
             }
@@ -408,12 +418,16 @@ namespace ExternalConnector
                     }
                 }
             }
+            if (string.IsNullOrEmpty(appdataLocationPath))
+            {
+                appdataLocationPath = string.Format("{0}\\{1}\\{2}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x", "Export");
+            }
             string savePath = appdataLocationPath;
             if (!Directory.Exists(savePath))
             {
                 Directory.CreateDirectory(savePath);
             }
-            string destFilename = string.Format("{0}\\exporthtml_{1}.html", savePath, DateTime.Now.ToString("yyyy-MM-dd-hh-mm-ss"));
+            string destFilename = string.Format("{0}\\exporthtml_{1}.html", savePath, DateTime.Now.ToString("yyyy-MM-dd-HH-mm-ss"));
             Pelvera.ReportServices.CustomHTMLExport htmlobj = new Pelvera.ReportServices.CustomHTMLExport();
             htmlobj.Productname = "External Data Connector for SharePoint";
             htmlobj.ProductVersion = Product.Version;
@@ -434,7 +448,7 @@ namespace ExternalConnector
                     string sourceDir = Path.GetDirectoryName(exportPath);
                     string sourcefilename1 = Path.GetFileNameWithoutExtension(exportPath);
                     string sourceExt1 = Path.GetExtension(exportPath);
-                    string existingFilename = string.Format("{0}\\{1}_{2}{3}", sourceDir, sourcefilename1, DateTime.Now.ToString("yyyy-MM-dd-hh-mm-ss"), sourceExt1);
+                    string existingFilename = string.Format("{0}\\{1}_{2}{3}", sourceDir, sourcefilename1, DateTime.Now.ToString("yyyy-MM-dd-HH-mm-ss"), sourceExt1);
                     File.Copy(destFilename, existingFilename);
                 }
             }
@@ -531,7 +545,7 @@ namespace ExternalConnector
                     clientContext.ExecuteQuery();
                     List oList = web.Lists.GetByTitle(listName);
                     CamlQuery oQuery = new CamlQuery();
-                    string caml = string.Format("<View><Query><Where><Eq><FieldRef Name='{0}'/><Value Type='Text'>{1}</Value></Eq></Where></Query></View>", "FileLeafRef", fileName+srcExtension);
+                    string caml = string.Format("<View><Query><Where><Eq><FieldRef Name='{0}'/><Value Type='Text'>{1}</Value></Eq></Where></Query></View>", "FileLeafRef", SecurityElement.Escape(fileName+srcExtension));
                     oQuery.ViewXml =caml;
                     ListItemCollection collListItem = oList.GetItems(oQuery);
                     clientContext.Load(collListItem);
@@ -551,7 +565,7 @@ namespace ExternalConnector
                     {
                         if (overwriteConditions.Contains("Overwrite"))
                         {
-                            foreach (ListItem oListItem in collListItem)
+                            foreach (ListItem oListItem in new List<ListItem>(collListItem))
                             {
                                 oListItem.DeleteObject();
                                 clientContext.ExecuteQuery();
@@ -568,7 +582,7 @@ namespace ExternalConnector
                     {
                         if (overwriteConditions.Contains("Add as new list item"))
                         {
-                            newFile.Url = string.Format("{0}_{1}{2}", fileName, DateTime.Now.ToString("yyyy-MM-dd-hh-mm-ss"), srcExtension);
+                            newFile.Url = string.Format("{0}_{1}{2}", fileName, DateTime.Now.ToString("yyyy-MM-dd-HH-mm-ss"), srcExtension);
                             clientContext.Load(oList.RootFolder.Files);
                             clientContext.ExecuteQuery();
                             Microsoft.SharePoint.Client.File uploadFile = oList.RootFolder.Files.Add(newFile);
@@ -596,6 +610,11 @@ namespace ExternalConnector
             {
                 LogManager log = Logger.JalnovexLoggingFactory.getJalnovexLoggingInstance();
                 log.WriteToLog("PublishUrl", "PublishFile()", ex.Message);
+                if (System.IO.File.Exists(exportFile))
+                {
+                    System.IO.File.Delete(exportFile);
+                }
+                throw;
             }
         }
 

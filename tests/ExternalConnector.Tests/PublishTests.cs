@@ -148,6 +148,15 @@ namespace ExternalConnector.Tests
         }
 
         [Fact]
+        public void FileNameWithAnAmpersandIsFoundAndOverwrittenInTheLibrary()
+        {
+            PublishAuthTypes auth = StoredWindowsCredentials();
+            new PublishFile().publish("", MariaDb, "select name from customers", 5, 0, Site, "Reports", "R&D", "Overwrite", auth, false, "", true);
+            new PublishFile().publish("", MariaDb, "select name from customers", 5, 0, Site, "Reports", "R&D", "Overwrite", auth, false, "", true);
+            Assert.Equal(new[] { "R&D.csv" }, LibraryFiles());
+        }
+
+        [Fact]
         public void ListItemsAreExportedThroughListPublish()
         {
             // a list of 1,001 items: read in pages of 1,000
@@ -175,16 +184,17 @@ namespace ExternalConnector.Tests
         }
 
         [Fact]
-        public void UnreachableLibraryIsLoggedAndTheReportKept()
+        public void UnreachableLibraryIsLoggedAndHandedBackAndItsUploadFileRemoved()
         {
-            new PublishFile().publish("", MariaDb, "select name from customers", 5, 0, "http://nowhere.example.local/sites/pub", "Reports", "customers", "Overwrite", StoredWindowsCredentials(), false, "", true);
+            // the caller (the task runner) is told, so it logs no "Schedule task completed"
+            Assert.ThrowsAny<Exception>(() => new PublishFile().publish("", MariaDb, "select name from customers", 5, 0, "http://nowhere.example.local/sites/pub", "Reports", "customers", "Overwrite", StoredWindowsCredentials(), false, "", true));
 
             string log = File.ReadAllText(Path.Combine(folder, "ErrorLog", "ExternalDataConnectorErrorLog.txt"));
             Assert.Contains("PublishFile()", log);
             Assert.Contains("nowhere.example.local", log);
             Assert.Empty(LibraryFiles());
-            // the report made for the upload stays in the Export folder
-            Assert.Single(Directory.GetFiles(Path.Combine(folder, "Export"), "exportcsv_*.csv"));
+            // the file made only for the upload does not stay in the Export folder
+            Assert.Empty(Directory.GetFiles(Path.Combine(folder, "Export"), "exportcsv_*.csv"));
         }
 
         [Fact]
