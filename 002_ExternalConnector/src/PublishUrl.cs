@@ -237,6 +237,10 @@ namespace ExternalConnector
                         }
                     }
                 }
+                if (string.IsNullOrEmpty(LogFolderLoc))
+                {
+                    LogFolderLoc = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonDocuments) + "\\" + "ExternalDataConnector2x";
+                }
                 if (!System.IO.Directory.Exists(LogFolderLoc))
                 {
                     System.IO.Directory.CreateDirectory(LogFolderLoc);
@@ -329,8 +333,10 @@ namespace ExternalConnector
         /// </summary>
         private void btnDestSrcBrowse_Click(object sender, EventArgs e)
         {
-            ManagedProfiles profile = new ManagedProfiles();
-            profile.ShowDialog();
+            using (ManagedProfiles profile = new ManagedProfiles())
+            {
+                profile.ShowDialog();
+            }
             this.drpUserName.Items.Clear();
             ProfileManager p = new ProfileManager();
             String[] profiles = p.GetProfiles();
