@@ -30,7 +30,8 @@ namespace ExternalConnector
             {
                 try
                 {
-                    var srcContext = new ClientContext(tltru.Text.Trim());
+                    using (var srcContext = new ClientContext(tltru.Text.Trim()))
+                    {
 
                     if (ge.SelectedIndex == 0)
                     {
@@ -54,7 +55,7 @@ namespace ExternalConnector
                                     if (iQYILZ.Text.Trim().Contains("\\"))
                                     {
                                         string[] credentials = iQYILZ.Text.Trim().Split('\\');
-                                        srcContext.Credentials = new NetworkCredential(credentials[1], gh.Text, credentials[0]);
+                                        srcContext.Credentials = new NetworkCredential(credentials[1], gh.Text.Trim(), credentials[0]);
                                     }
                                     else
                                     {
@@ -121,7 +122,7 @@ namespace ExternalConnector
                                 }
                                 else
                                 {
-                                    gd.SelectedIndex = 0;
+                                    if (gd.Items.Count > 0) gd.SelectedIndex = 0;
                                 }                                
                                 isSiteValid = true;
                             }
@@ -211,7 +212,7 @@ namespace ExternalConnector
                                 }
                                 else
                                 {
-                                    gd.SelectedIndex = 0;
+                                    if (gd.Items.Count > 0) gd.SelectedIndex = 0;
                                 }                                
                                 isSiteValid = true;
                             }
@@ -306,7 +307,7 @@ namespace ExternalConnector
                                 }
                                 else
                                 {
-                                    gd.SelectedIndex = 0;
+                                    if (gd.Items.Count > 0) gd.SelectedIndex = 0;
                                 }                                
                                 isSiteValid = true;
                             }
@@ -381,7 +382,7 @@ namespace ExternalConnector
                             }
                             else
                             {
-                                gd.SelectedIndex = 0;
+                                if (gd.Items.Count > 0) gd.SelectedIndex = 0;
                             }                          
                             isSiteValid = true;
                         }
@@ -507,6 +508,7 @@ namespace ExternalConnector
 
 
                     #endregion
+                    }
                 }
 
                 catch (Exception exp)
