@@ -38,7 +38,7 @@ namespace ExternalConnector
                         }
                         else if (rdbSqlAuth.Checked)
                         {
-                            connString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2}; Password={3};", txtDataSource.Text.Trim(), drpDatabases.SelectedItem, txtUsername.Text, txtPassword.Text);
+                            connString = new SqlConnectionStringBuilder { DataSource = txtDataSource.Text.Trim(), InitialCatalog = Convert.ToString(drpDatabases.SelectedItem), UserID = txtUsername.Text, Password = txtPassword.Text }.ConnectionString;
                             // Load Username and Password from Custom Credentials Managment file.
                             ProfileManager pm = new ProfileManager();
                             string[] keys = pm.GetProfiles();
@@ -113,7 +113,8 @@ namespace ExternalConnector
                 QueryStatement = selectStatement;
                 ConnectionString = connString;
                 table = PullData(connString, selectStatement, drpdbConnector.SelectedIndex);
-                ClientContext clientContext = new ClientContext(txtSiteCollection.Text);
+                using (ClientContext clientContext = new ClientContext(txtSiteCollection.Text))
+                {
                 if (drpAuthentication.SelectedIndex == 3)
                 {
                     clientContext.ExecutingWebRequest += (object sender, WebRequestEventArgs e) =>
@@ -150,7 +151,7 @@ namespace ExternalConnector
                         {
                             string[] spUser;
                             spUser = drpLoginName.Text.Trim().Split('\\');
-                            clientContext.Credentials = new NetworkCredential(spUser[1], txtPass.Text, spUser[0]);                                                        																		   
+                            clientContext.Credentials = new NetworkCredential(spUser[1], txtPass.Text.Trim(), spUser[0]);                                                        																		   
                         }
                         else
                         {
@@ -248,6 +249,7 @@ namespace ExternalConnector
                 this.dgvDataMappings.Columns.Add(spColumn);
                 this.dgvDataMappings.Columns.Add(dbColumn);
                 this.dgvDataMappings.Columns.Add(chkbox);
+                }
 
                 if (isEditMode)
                 {
@@ -274,23 +276,27 @@ namespace ExternalConnector
             {
                 if (sourceIndex == 0)
                 {
-                    SqlConnection sqlCn = new SqlConnection(connString);
-                    SqlCommand cmd = new SqlCommand(selectStatement, sqlCn);
-                    sqlCn.Open();
-                    SqlDataAdapter dataAdapter = new SqlDataAdapter(cmd);
-                    dataAdapter.Fill(dataTable);
-                    sqlCn.Close();
-                    dataAdapter.Dispose();
+                    using (SqlConnection sqlCn = new SqlConnection(connString))
+                    {
+                        SqlCommand cmd = new SqlCommand(selectStatement, sqlCn);
+                        sqlCn.Open();
+                        SqlDataAdapter dataAdapter = new SqlDataAdapter(cmd);
+                        dataAdapter.Fill(dataTable);
+                        sqlCn.Close();
+                        dataAdapter.Dispose();
+                    }
                 }
                 else if (sourceIndex == 1)
                 {
-                    OracleConnection oraCn = new OracleConnection(connString);
-                    OracleCommand cmd = new OracleCommand(selectStatement, oraCn);
-                    oraCn.Open();
-                    OracleDataAdapter dataAdapter = new OracleDataAdapter(cmd);
-                    dataAdapter.Fill(dataTable);
-                    oraCn.Close();
-                    dataAdapter.Dispose();
+                    using (OracleConnection oraCn = new OracleConnection(connString))
+                    {
+                        OracleCommand cmd = new OracleCommand(selectStatement, oraCn);
+                        oraCn.Open();
+                        OracleDataAdapter dataAdapter = new OracleDataAdapter(cmd);
+                        dataAdapter.Fill(dataTable);
+                        oraCn.Close();
+                        dataAdapter.Dispose();
+                    }
                 }
                 else if(sourceIndex == 2)
                 {
@@ -305,13 +311,15 @@ namespace ExternalConnector
                 // ODBC
                 else if (sourceIndex == 4)
                 {
-                    OdbcConnection sqlCn = new OdbcConnection(connString);
-                    OdbcCommand cmd = new OdbcCommand(selectStatement, sqlCn);
-                    sqlCn.Open();
-                    OdbcDataAdapter dataAdapter = new OdbcDataAdapter(cmd);
-                    dataAdapter.Fill(dataTable);
-                    sqlCn.Close();
-                    dataAdapter.Dispose();
+                    using (OdbcConnection sqlCn = new OdbcConnection(connString))
+                    {
+                        OdbcCommand cmd = new OdbcCommand(selectStatement, sqlCn);
+                        sqlCn.Open();
+                        OdbcDataAdapter dataAdapter = new OdbcDataAdapter(cmd);
+                        dataAdapter.Fill(dataTable);
+                        sqlCn.Close();
+                        dataAdapter.Dispose();
+                    }
                 }
             }
             catch (Exception Exa) { Logger.WriteToLog("PullData", "PullData()", Exa.Message); }
@@ -343,7 +351,7 @@ namespace ExternalConnector
                         var index = comboItems.IndexOf(itemToCheck.ToLower());
                         if (index != -1)
                         {
-                            dgvDataMappings.Rows.Add();
+                            count = dgvDataMappings.Rows.Add();
                             combo2 = (DataGridViewComboBoxCell)this.dgvDataMappings[1, count];
                             combo1 = (DataGridViewComboBoxCell)this.dgvDataMappings[0, count];
                             combo2.Value = item;
