@@ -53,7 +53,7 @@ namespace ExternalConnector
                                         if (iQYILZ.Text.Trim().Contains(@"\"))
                                         {
                                             string[] username = iQYILZ.Text.Trim().Split('\\');
-                                            objContext.Credentials = new NetworkCredential(username[1], gh.Text, username[0]);
+                                            objContext.Credentials = new NetworkCredential(username[1], gh.Text.Trim(), username[0]);
                                         }
                                         else
                                         {
@@ -247,6 +247,8 @@ namespace ExternalConnector
                                 result = false;
                             }
                         }
+
+                        objContext.Dispose();
                     }
                     else
                     {
@@ -426,6 +428,7 @@ namespace ExternalConnector
                     {
                         this.LogHandler.WriteToLog("SQLAuthentication", "TabIndex1", Ex.Message);
                         MessageBox.Show(Ex.Message, "Validation", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                        result = false;
                     }
                 }
                 else if (tab == 2)
