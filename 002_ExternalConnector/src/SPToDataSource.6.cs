@@ -176,12 +176,12 @@ namespace ExternalConnector
                         }
                         else if (SGg0YZ.Checked)
                         {
-                            connString = "Data Source=" +
-                                          fz.Text.Trim() +
-                                          "; Initial Catalog=" +
-                                          W90IGZ.Text.Trim() + "; User ID="
-                                          + su3w1.Text.Trim() + "; Password=" +
-                                          hr.Text.Trim() + ";";
+                            SqlConnectionStringBuilder builder = new SqlConnectionStringBuilder();
+                            builder.DataSource = fz.Text.Trim();
+                            builder.InitialCatalog = W90IGZ.Text.Trim();
+                            builder.UserID = su3w1.Text.Trim();
+                            builder.Password = hr.Text.Trim();
+                            connString = builder.ConnectionString;
                             ProfileManager prof = new ProfileManager();
                             var addedProfiles = prof.GetProfiles();
                             if (!prof.IsProfileExists(su3w1.Text.Trim()))
@@ -206,10 +206,7 @@ namespace ExternalConnector
                                          fz.Text.Trim() + "; Integrated Security=yes;";
                         else if (SGg0YZ.Checked)
                         {
-                            connString = "Data Source=" +
-                                         fz.Text.Trim() +
-                                         "; User ID=" + su3w1.Text.Trim()
-                                         + "; Password=" + hr.Text.Trim() + ";";
+                            connString = new OracleConnectionStringBuilder { DataSource = fz.Text.Trim(), UserID = su3w1.Text.Trim(), Password = hr.Text.Trim() }.ConnectionString;
                             ProfileManager prof = new ProfileManager();
                             var addedProfiles = prof.GetProfiles();
                             if (!prof.IsProfileExists(su3w1.Text.Trim()))
@@ -317,12 +314,13 @@ namespace ExternalConnector
                                     else
                                         if (connString.ToLower().Contains("*.mdb") || connString.ToLower().Contains("*.accdb") || connString.ToLower().Contains("*.dbf") || connString.ToLower().Contains("*.db"))
                                         {
-                                            string sql = string.Format("use [{0}] select name from sys.tables", W90IGZ.Text.Replace("]", "]]"));
-                                            OdbcCommand cmd = new OdbcCommand(sql, conn);
-                                            OdbcDataReader r = cmd.ExecuteReader();
-                                            while (r.Read())
+                                            DataTable schema = conn.GetSchema("Tables");
+                                            foreach (DataRow row in schema.Rows)
                                             {
-                                                hv.Items.Add(r.GetString(0));
+                                                if (row["TABLE_TYPE"].ToString() == "TABLE")
+                                                {
+                                                    hv.Items.Add(row["TABLE_NAME"].ToString());
+                                                }
                                             }
                                         }
                                         else
@@ -355,6 +353,7 @@ namespace ExternalConnector
                     catch (Exception ex)
                     {
                         ManagingLogs.GetInstance().WriteToLog("TablesNamesAdd", "drpTables_Add", ex.Message);
+                        MessageBox.Show(ex.Message, "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Error);
                     }
                 }
                 catch (Exception exc)
@@ -400,12 +399,12 @@ namespace ExternalConnector
                     }
                     else if (SGg0YZ.Checked)
                     {
-                        connString = "Data Source=" +
-                                      fz.Text.Trim() +
-                                      "; Initial Catalog=" +
-                                      W90IGZ.Text.Trim() + "; User ID="
-                                      + su3w1.Text.Trim() + "; Password=" +
-                                      hr.Text.Trim() + ";";
+                        SqlConnectionStringBuilder builder = new SqlConnectionStringBuilder();
+                        builder.DataSource = fz.Text.Trim();
+                        builder.InitialCatalog = W90IGZ.Text.Trim();
+                        builder.UserID = su3w1.Text.Trim();
+                        builder.Password = hr.Text.Trim();
+                        connString = builder.ConnectionString;
                         ProfileManager prof = new ProfileManager();
                         var addedProfiles = prof.GetProfiles();
                         if (!prof.IsProfileExists(su3w1.Text.Trim()))
@@ -519,6 +518,10 @@ namespace ExternalConnector
                                     {
                                         names.Add(reader.GetString(0));
                                     }
+                                }
+                                else if (fx.Text.ToLower().Contains("*.mdb") || fx.Text.ToLower().Contains("*.accdb") || fx.Text.ToLower().Contains("*.dbf") || fx.Text.ToLower().Contains("*.db"))
+                                {
+                                    names.Add(conn.Database);
                                 }
                                 else
                                 {
