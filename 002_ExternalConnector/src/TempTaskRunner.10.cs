@@ -227,7 +227,8 @@ namespace ExternalConnector
                                             {
                                                 Microsoft.Exchange.WebServices.Data.FolderView view = new Microsoft.Exchange.WebServices.Data.FolderView(_pagesize, _offset);
                                                 Microsoft.Exchange.WebServices.Data.Folder folders = Microsoft.Exchange.WebServices.Data.Folder.Bind(Service, GetSelectedFolderCategory(folder));
-                                                filteredCollection.Add(folders);
+                                                if (_offset == 0)
+                                                    filteredCollection.Add(folders);
 
                                                 fresults = Service.FindFolders(GetSelectedFolderCategory(folder), view);
                                                 foreach (Microsoft.Exchange.WebServices.Data.Folder exchangeFolder in fresults.Folders)
@@ -245,8 +246,10 @@ namespace ExternalConnector
 
 
                                                     }
-                                                    catch
+                                                    catch (Exception exception1)
                                                     {
+                                                        ScribeMessage.ErrorLogPath = logFolder + "\\" + "ErrorLog";
+                                                        ScribeMessage.WriteToLog("TempTaskRunner", "RunExchangetoSP_publicfolders_subfolders", exception1.Message);
                                                     }
                                                 }
                                                 if (!fresults.MoreAvailable)
@@ -332,9 +335,11 @@ namespace ExternalConnector
                                                     else
                                                     {
                                                         Service.ImpersonatedUserId = null;
+                                                        continue;
                                                     }
                                                     filteredCollection = new System.Collections.ObjectModel.Collection<Microsoft.Exchange.WebServices.Data.Folder>();
                                                     moreitems = true;
+                                                    _offset = 0;
                                                     while (moreitems)
                                                     {
                                                         Microsoft.Exchange.WebServices.Data.FolderView view = new Microsoft.Exchange.WebServices.Data.FolderView(_pagesize, _offset);
@@ -345,7 +350,8 @@ namespace ExternalConnector
                                                         }
 
                                                         Microsoft.Exchange.WebServices.Data.Folder folders = Microsoft.Exchange.WebServices.Data.Folder.Bind(Service, GetSelectedFolderCategory(folder));
-                                                        filteredCollection.Add(folders);
+                                                        if (_offset == 0)
+                                                            filteredCollection.Add(folders);
 
                                                         fresults = Service.FindFolders(GetSelectedFolderCategory(folder), view);
 
@@ -507,7 +513,8 @@ namespace ExternalConnector
                                             {
                                                 Microsoft.Exchange.WebServices.Data.FolderView view = new Microsoft.Exchange.WebServices.Data.FolderView(_pagesize, _offset);
                                                 Microsoft.Exchange.WebServices.Data.Folder folders = Microsoft.Exchange.WebServices.Data.Folder.Bind(Service, GetSelectedFolderCategory(folder));
-                                                filteredCollection.Add(folders);
+                                                if (_offset == 0)
+                                                    filteredCollection.Add(folders);
 
                                                 fresults = Service.FindFolders(GetSelectedFolderCategory(folder), view);
                                                 foreach (Microsoft.Exchange.WebServices.Data.Folder exchangeFolder in fresults.Folders)
@@ -525,8 +532,10 @@ namespace ExternalConnector
 
 
                                                     }
-                                                    catch
+                                                    catch (Exception exception1)
                                                     {
+                                                        ScribeMessage.ErrorLogPath = logFolder + "\\" + "ErrorLog";
+                                                        ScribeMessage.WriteToLog("TempTaskRunner", "RunExchangetoSP_publicfolders_subfolders", exception1.Message);
                                                     }
                                                 }
                                                 if (!fresults.MoreAvailable)
@@ -613,9 +622,11 @@ namespace ExternalConnector
                                                     else
                                                     {
                                                         Service.ImpersonatedUserId = null;
+                                                        continue;
                                                     }
                                                     filteredCollection = new System.Collections.ObjectModel.Collection<Microsoft.Exchange.WebServices.Data.Folder>();
                                                     moreitems = true;
+                                                    _offset = 0;
                                                     while (moreitems)
                                                     {
                                                         Microsoft.Exchange.WebServices.Data.FolderView view = new Microsoft.Exchange.WebServices.Data.FolderView(_pagesize, _offset);
@@ -627,7 +638,8 @@ namespace ExternalConnector
                                                         }
 
                                                         Microsoft.Exchange.WebServices.Data.Folder folders = Microsoft.Exchange.WebServices.Data.Folder.Bind(Service, GetSelectedFolderCategory(folder));
-                                                        filteredCollection.Add(folders);
+                                                        if (_offset == 0)
+                                                            filteredCollection.Add(folders);
 
                                                         fresults = Service.FindFolders(GetSelectedFolderCategory(folder), view);
 
@@ -637,7 +649,7 @@ namespace ExternalConnector
                                                         {
                                                             try
                                                             {
-                                                                if (MapDetails.fldName == "custom")
+                                                                if (folder == "custom")
                                                                 {
 
                                                                     if (!secondaryfolderlist.Contains(exchangeFolder.DisplayName.ToLower()))

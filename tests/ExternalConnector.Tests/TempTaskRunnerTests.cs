@@ -223,6 +223,8 @@ namespace ExternalConnector.Tests
             Serialize(Path.Combine(TaskFolder("Mail now"), "ItemConditions.xml"), conditions);
             RecipientMappingList recipients = new RecipientMappingList();
             recipients.mappingDetails.Add(new RecipientDetails { smtpAddress = "alice@contoso.com", displayName = "Alice Smith" });
+            // a recipient with no mailbox the account can open is skipped, not given the account's own mail
+            recipients.mappingDetails.Add(new RecipientDetails { smtpAddress = "bob@contoso.com", displayName = "Bob Jones" });
             Serialize(Path.Combine(TaskFolder("Mail now"), "Recipients.xml"), recipients);
 
             Run("Mail now", "No");
