@@ -121,7 +121,7 @@ namespace ExternalConnector
                         string Email = string.Empty;
                         foreach (Microsoft.Office.Interop.Outlook.Recipient recipient in appitem.Recipients)
                         {
-                            Email = string.Format("{0}; {1}", Email, recipient);
+                            Email = string.Format("{0}; {1}", Email, recipient.Address);
                             Email = Email.TrimStart(';').TrimEnd(';');
                             objmetadata = Email;
                         }
