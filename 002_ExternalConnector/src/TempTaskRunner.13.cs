@@ -32,8 +32,8 @@ namespace ExternalConnector
 
                         item.Load(propSet);
 
-                        item.TryGetProperty(senderFromEmails, out val1);
-                        val = val1.ToString();
+                        if (item.TryGetProperty(senderFromEmails, out val1) && val1 != null)
+                            val = val1.ToString();
                         break;
                     case "To":
                         val = item.DisplayTo;
@@ -553,7 +553,7 @@ namespace ExternalConnector
                         {
                             Microsoft.Exchange.WebServices.Data.Contact section;
                             section = Microsoft.Exchange.WebServices.Data.Contact.Bind(service, item.Id);
-                            val = section.PhoneticFullName;
+                            val = section.DisplayName;
                         }
 
                         break;

@@ -256,6 +256,7 @@ namespace Microsoft.Exchange.WebServices.Data
         public string Profession { get { return S("Profession"); } }
         public string Mileage { get { return S("Mileage"); } }
         public string Notes { get { return S("Notes") ?? Body.Text; } }
+        public string DisplayName { get { return S("DisplayName"); } }
         public string PhoneticFullName { get { return S("PhoneticFullName"); } }
         public PhoneNumberDictionary PhoneNumbers { get { return new PhoneNumberDictionary(this); } }
         public EmailAddressDictionary EmailAddresses { get { return new EmailAddressDictionary(this); } }
