@@ -56,7 +56,7 @@ namespace ExternalConnector
 
         TimeSpan tsFormatdate = TimeSpan.Zero;
 
-        string currentTimestamp = System.DateTime.Now.ToString("yyyyMMddhhmmss");
+        string currentTimestamp = System.DateTime.Now.ToString("yyyyMMddHHmmss");
 
         string currentTime = System.DateTime.Now.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture);
         string _TaskName = string.Empty;
