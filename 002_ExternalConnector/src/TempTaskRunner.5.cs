@@ -35,46 +35,50 @@ namespace ExternalConnector
 
                 if (xmlDetails.DataSourceProvider == 0)
                 {
-                    SqlConnection connDB = new SqlConnection(connString);
-                    SqlCommand cmd = new SqlCommand(selectStatement, connDB);
-                    connDB.Open();
-                    SqlDataAdapter sqlAdap = new SqlDataAdapter(cmd);
-                    sqlAdap.Fill(dTable);
-                    connDB.Close();
-                    sqlAdap.Dispose();
+                    using (SqlConnection connDB = new SqlConnection(connString))
+                    using (SqlCommand cmd = new SqlCommand(selectStatement, connDB))
+                    using (SqlDataAdapter sqlAdap = new SqlDataAdapter(cmd))
+                    {
+                        connDB.Open();
+                        sqlAdap.Fill(dTable);
+                        connDB.Close();
+                    }
                 }
 
                 else if (xmlDetails.DataSourceProvider == 1)
                 {
-                    System.Data.OracleClient.OracleConnection connDB = new System.Data.OracleClient.OracleConnection(connString);
-                    System.Data.OracleClient.OracleCommand cmd = new System.Data.OracleClient.OracleCommand(selectStatement, connDB);
-                    connDB.Open();
-                    System.Data.OracleClient.OracleDataAdapter oraAdap = new System.Data.OracleClient.OracleDataAdapter(cmd);
-                    oraAdap.Fill(dTable);
-                    connDB.Close();
-                    oraAdap.Dispose();
+                    using (System.Data.OracleClient.OracleConnection connDB = new System.Data.OracleClient.OracleConnection(connString))
+                    using (System.Data.OracleClient.OracleCommand cmd = new System.Data.OracleClient.OracleCommand(selectStatement, connDB))
+                    using (System.Data.OracleClient.OracleDataAdapter oraAdap = new System.Data.OracleClient.OracleDataAdapter(cmd))
+                    {
+                        connDB.Open();
+                        oraAdap.Fill(dTable);
+                        connDB.Close();
+                    }
                 }
 
                 else if (xmlDetails.DataSourceProvider == 5)
                 {
-                    System.Data.Odbc.OdbcConnection connDB = new System.Data.Odbc.OdbcConnection(connString);
-                    System.Data.Odbc.OdbcCommand cmd = new System.Data.Odbc.OdbcCommand(selectStatement, connDB);
-                    connDB.Open();
-                    System.Data.Odbc.OdbcDataAdapter odbcAdap = new System.Data.Odbc.OdbcDataAdapter(cmd);
-                    odbcAdap.Fill(dTable);
-                    connDB.Close();
-                    odbcAdap.Dispose();
+                    using (System.Data.Odbc.OdbcConnection connDB = new System.Data.Odbc.OdbcConnection(connString))
+                    using (System.Data.Odbc.OdbcCommand cmd = new System.Data.Odbc.OdbcCommand(selectStatement, connDB))
+                    using (System.Data.Odbc.OdbcDataAdapter odbcAdap = new System.Data.Odbc.OdbcDataAdapter(cmd))
+                    {
+                        connDB.Open();
+                        odbcAdap.Fill(dTable);
+                        connDB.Close();
+                    }
                 }
 
                 else if (xmlDetails.DataSourceProvider == 4)
                 {
-                    System.Data.Odbc.OdbcConnection connDB = new System.Data.Odbc.OdbcConnection(connString);
-                    System.Data.Odbc.OdbcCommand cmd = new System.Data.Odbc.OdbcCommand(selectStatement, connDB);
-                    connDB.Open();
-                    System.Data.Odbc.OdbcDataAdapter odbcAdap = new System.Data.Odbc.OdbcDataAdapter(cmd);
-                    odbcAdap.Fill(dTable);
-                    connDB.Close();
-                    odbcAdap.Dispose();
+                    using (System.Data.Odbc.OdbcConnection connDB = new System.Data.Odbc.OdbcConnection(connString))
+                    using (System.Data.Odbc.OdbcCommand cmd = new System.Data.Odbc.OdbcCommand(selectStatement, connDB))
+                    using (System.Data.Odbc.OdbcDataAdapter odbcAdap = new System.Data.Odbc.OdbcDataAdapter(cmd))
+                    {
+                        connDB.Open();
+                        odbcAdap.Fill(dTable);
+                        connDB.Close();
+                    }
                 }
 
                 else if (xmlDetails.DataSourceProvider == 2)
@@ -308,7 +312,7 @@ namespace ExternalConnector
         {
 
 
-            String convertedNumber = String.Empty;
+            String convertedNumber = null;
 
             try
             {
@@ -335,6 +339,10 @@ namespace ExternalConnector
                         convertedNumber = num.ToString();
                     }
 
+                }
+                else
+                {
+                    convertedNumber = Double.Parse(attrValue).ToString();
                 }
             }
 
@@ -514,7 +522,7 @@ namespace ExternalConnector
                         {
                             if (choices.Contains(s.Trim()))
                             {
-                                convertedChoiceColl.Add(s);
+                                convertedChoiceColl.Add(s.Trim());
                             }
                         }
                     }
@@ -546,6 +554,7 @@ namespace ExternalConnector
                 if (ciu.CancellationPending)
                 {
                     e.Cancel = true;
+                    return;
                 }
 
                 if (chz.TaskType.ToLower() == "dbtosp")
