@@ -44,18 +44,39 @@ namespace ExternalConnector
                     cin.Text = "Fetching Folder and Item collection...";
                 }
 
+                Outlook.NameSpace mapiNamespace = null;
+                Outlook.Store pstStore = null;
+                bool storeAdded = false;
                 try
                 {
                     Outlook.Application outlookApp = (Outlook.Application)Activator.CreateInstance(Type.GetTypeFromCLSID(new Guid("0006F03A-0000-0000-C000-000000000046")));
-                    Outlook.NameSpace mapiNamespace = outlookApp.GetNamespace("MAPI");
-                    mapiNamespace.AddStore(taskDetails.DataSource);
+                    mapiNamespace = outlookApp.GetNamespace("MAPI");
+                    bool storeAlreadyOpen = false;
+                    foreach (Outlook.Store openStore in mapiNamespace.Stores)
+                    {
+                        try
+                        {
+                            if (string.Equals(openStore.FilePath, taskDetails.DataSource, StringComparison.OrdinalIgnoreCase))
+                            {
+                                storeAlreadyOpen = true;
+                            }
+                        }
+                        catch (Exception)
+                        {
+                        }
+                    }
 
-                    Outlook.Store pstStore = null;
+                    if (!storeAlreadyOpen)
+                    {
+                        mapiNamespace.AddStore(taskDetails.DataSource);
+                        storeAdded = true;
+                    }
+
                     foreach (Outlook.Store store in mapiNamespace.Stores)
                     {
                         try
                         {
-                            if (store.FilePath == taskDetails.DataSource)
+                            if (string.Equals(store.FilePath, taskDetails.DataSource, StringComparison.OrdinalIgnoreCase))
                             {
                                 pstStore = store;
                             }
@@ -141,8 +162,6 @@ namespace ExternalConnector
                                 ErrorLogger.GetInstance().WriteToLog(ModuleName, "Runpstimport_foldertypeselse_filteredCollection", ex.Message);
                             }
                         }
-
-                        mapiNamespace.RemoveStore(rootFolder);
                     }
                     else
                     {
@@ -154,6 +173,21 @@ namespace ExternalConnector
                 {
                     ErrorLogger.GetInstance().ErrorLogPath = logFolder + "\\ErrorLog";
                     ErrorLogger.GetInstance().WriteToLog(ModuleName, "Runpstimport_FolderCollStart", ex.Message);
+                }
+                finally
+                {
+                    if (storeAdded && pstStore != null)
+                    {
+                        try
+                        {
+                            mapiNamespace.RemoveStore(pstStore.GetRootFolder());
+                        }
+                        catch (Exception ex)
+                        {
+                            ErrorLogger.GetInstance().ErrorLogPath = logFolder + "\\ErrorLog";
+                            ErrorLogger.GetInstance().WriteToLog(ModuleName, "Runpstimport_RemoveStore", ex.Message);
+                        }
+                    }
                 }
 
                 OoTRW();
