@@ -78,7 +78,7 @@ namespace ExternalConnector
                             {
                                 ProfileManager pm = new ProfileManager();
                                 NetworkCredential dbNetcred = (NetworkCredential)pm.GetNetworkCredential(taskDetails.DbUserName);
-                                dbConnectionString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2}; Password={3};", taskDetails.DataSource, taskDetails.DataBaseName, dbNetcred.UserName, dbNetcred.Password);
+                                dbConnectionString = new SqlConnectionStringBuilder { DataSource = taskDetails.DataSource, InitialCatalog = taskDetails.DataBaseName, UserID = dbNetcred.UserName, Password = dbNetcred.Password }.ConnectionString;
                                 if (taskDetails.DataSourceProvider == Convert.ToInt32(DataSource.Oracle))
                                 {
                                     dbConnectionString = string.Format("Data Source={0}; User ID={2}; Password={3};", taskDetails.DataSource, taskDetails.DataBaseName, dbNetcred.UserName, dbNetcred.Password);
@@ -99,6 +99,7 @@ namespace ExternalConnector
                             FennodexLoggerLib.Logger objLogger = FennodexLoggerLib.Logger.GetLogger();
                             objLogger.ErrorLogPath = logFolder + "\\ErrorLog";
                             objLogger.WriteToLog("LoadMappings", "LoadMappings_Index<=1", ex.Message);
+                            return;
                         }
                     }
                     else if (taskDetails.DataSourceProvider == Convert.ToInt32(DataSource.Oracle))
@@ -147,6 +148,7 @@ namespace ExternalConnector
                             FennodexLoggerLib.Logger objLogger = FennodexLoggerLib.Logger.GetLogger();
                             objLogger.ErrorLogPath = logFolder + "\\ErrorLog";
                             objLogger.WriteToLog("LoadMappings", "LoadMappings_Index<=1", ex.Message);
+                            return;
                         }
                     }
                     else if (taskDetails.DataSourceProvider == Convert.ToInt32(DataSource.ODBC))
@@ -404,7 +406,8 @@ namespace ExternalConnector
 
                                 if (currentTaskDetails.DataSourceProvider == Convert.ToInt32(DataSource.MSSql))
                                 {
-                                    SqlConnection SqlConn1 = new SqlConnection(dbConnectionString);
+                                    using (SqlConnection SqlConn1 = new SqlConnection(dbConnectionString))
+                                    {
                                     strySQl = string.Format("select * from [{0}] where [{1}]=@refValue", taskDetails.TableName, refColumnName.ToList()[0].dbColumn);
                                     if (strySQl.ToLower().Contains(@"[["))
                                     {
@@ -446,10 +449,12 @@ namespace ExternalConnector
                                     }
                                     reader1.Close();
                                     SqlConn1.Close();
+                                    }
                                 }
                                 else if (currentTaskDetails.DataSourceProvider == Convert.ToInt32(DataSource.Oracle))
                                 {
-                                    OracleConnection OracleConn1 = new OracleConnection(dbConnectionString);
+                                    using (OracleConnection OracleConn1 = new OracleConnection(dbConnectionString))
+                                    {
                                     strySQl = string.Format("select * from [{0}] where [{1}]=:refValue", taskDetails.TableName, refColumnName.ToList()[0].dbColumn);
                                     if (strySQl.ToLower().Contains(@"[["))
                                     {
@@ -499,10 +504,12 @@ namespace ExternalConnector
                                     }
                                     reader1.Close();
                                     OracleConn1.Close();
+                                    }
                                 }
                                 else if (currentTaskDetails.DataSourceProvider == Convert.ToInt32(DataSource.ODBC))
                                 {
-                                    OdbcConnection OdbcConn1 = new OdbcConnection(dbConnectionString);
+                                    using (OdbcConnection OdbcConn1 = new OdbcConnection(dbConnectionString))
+                                    {
                                     strySQl = string.Empty;
                                     if (dbConnectionString.ToLower().Contains("mysql odbc"))
                                     {
@@ -552,6 +559,7 @@ namespace ExternalConnector
                                     }
                                     reader1.Close();
                                     OdbcConn1.Close();
+                                    }
                                 } //Code Ended For checking to available items in Destination
                             }
                             catch (Exception ex)
@@ -570,7 +578,8 @@ namespace ExternalConnector
                     DataTable dtCompare = new DataTable();
                     if (currentTaskDetails.DataSourceProvider == Convert.ToInt32(DataSource.MSSql))
                     {
-                        SqlConnection SqlConn1 = new SqlConnection(dbConnectionString);
+                        using (SqlConnection SqlConn1 = new SqlConnection(dbConnectionString))
+                        {
                         strySQl = string.Format("select * from [{0}] ", taskDetails.TableName);
                         if (strySQl.ToLower().Contains(@"[["))
                         {
@@ -586,10 +595,12 @@ namespace ExternalConnector
                         da.Fill(dtCompare);
                         SqlConn1.Close();
                         da.Dispose();
+                        }
                     }
                     else if (currentTaskDetails.DataSourceProvider == Convert.ToInt32(DataSource.Oracle))
                     {
-                        OracleConnection OracleConn1 = new OracleConnection(dbConnectionString);
+                        using (OracleConnection OracleConn1 = new OracleConnection(dbConnectionString))
+                        {
                         strySQl = string.Format("select * from [{0}] ", taskDetails.TableName);
                         if (strySQl.ToLower().Contains(@"[["))
                         {
@@ -613,10 +624,12 @@ namespace ExternalConnector
                         da.Fill(dtCompare);
                         OracleConn1.Close();
                         da.Dispose();
+                        }
                     }
                     else if (currentTaskDetails.DataSourceProvider == Convert.ToInt32(DataSource.ODBC))
                     {
-                        OdbcConnection OdbcConn1 = new OdbcConnection(dbConnectionString);
+                        using (OdbcConnection OdbcConn1 = new OdbcConnection(dbConnectionString))
+                        {
                         strySQl = string.Empty;
                         if (dbConnectionString.ToLower().Contains("mysql odbc"))
                         {
@@ -640,6 +653,7 @@ namespace ExternalConnector
                         da.Fill(dtCompare);
                         OdbcConn1.Close();
                         da.Dispose();
+                        }
                     }
                     for (int rowIndex = 0; rowIndex <= dtCompare.Rows.Count - 1; rowIndex++)
                     {
