@@ -81,7 +81,7 @@ namespace TaskRunner
                                 // the following code is used to get username and pwd for the database
                                 ProfileManager obj = new ProfileManager();
                                 NetworkCredential dbCredential = (NetworkCredential)obj.GetNetworkCredential(xmlDetails.DbUserName);
-                                connectionString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2}; Password={3};", xmlDetails.DataSource, xmlDetails.DataBaseName, dbCredential.UserName, dbCredential.Password);
+                                connectionString = new SqlConnectionStringBuilder { DataSource = xmlDetails.DataSource, InitialCatalog = xmlDetails.DataBaseName, UserID = dbCredential.UserName, Password = dbCredential.Password }.ConnectionString;
                             }
                         selStatement = xmlDetails.SelectStatement;
                         sqlConnection = new SqlConnection(connectionString);
