@@ -333,13 +333,17 @@ namespace TaskRunner
                             AddSubFolders( childFolders, folderlist );
                         }
                     }
-                    catch
+                    catch ( Exception subFolderErr )
                     {
+                        AlertHandler.GetInstance().ErrorLogPath = logFolder + @"\ErrorLog";
+                        AlertHandler.GetInstance().WriteToLog( "taskrunnerform", "AddSubFolders_childFolders", subFolderErr.Message );
                     }
                 }
             }
-            catch
+            catch ( Exception folderErr )
             {
+                AlertHandler.GetInstance().ErrorLogPath = logFolder + @"\ErrorLog";
+                AlertHandler.GetInstance().WriteToLog( "taskrunnerform", "AddSubFolders", folderErr.Message );
             }
             return folderlist;
         }
@@ -360,13 +364,17 @@ namespace TaskRunner
                             GetSubFolders( childFolders, folderlist, searchFolderCondition );
                         }
                     }
-                    catch
+                    catch ( Exception subFolderErr )
                     {
+                        AlertHandler.GetInstance().ErrorLogPath = logFolder + @"\ErrorLog";
+                        AlertHandler.GetInstance().WriteToLog( "taskrunnerform", "GetSubFolders_childFolders", subFolderErr.Message );
                     }
                 }
             }
-            catch
+            catch ( Exception folderErr )
             {
+                AlertHandler.GetInstance().ErrorLogPath = logFolder + @"\ErrorLog";
+                AlertHandler.GetInstance().WriteToLog( "taskrunnerform", "GetSubFolders", folderErr.Message );
             }
             return folderlist;
         }
