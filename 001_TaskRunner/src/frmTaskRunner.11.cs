@@ -283,8 +283,8 @@ namespace TaskRunner
         private void StartProcessPSTFiles(List<ColumnMapping> mappingCollection, TaskXmlDetails taskDetails)
         {
             Microsoft.Office.Interop.Outlook.Application app ;
-            Microsoft.Office.Interop.Outlook.NameSpace ns;
-            Microsoft.Office.Interop.Outlook.Store storeToImport;
+            Microsoft.Office.Interop.Outlook.NameSpace ns = null;
+            Microsoft.Office.Interop.Outlook.Store storeToImport = null;
             try
             {
                 totalRecords = 0;
@@ -321,12 +321,32 @@ namespace TaskRunner
 
                 #region "One Account..."
                 string folder = string.Empty;
+                bool storeAdded = false;
                 try
                 {
                     app = (Microsoft.Office.Interop.Outlook.Application)Activator.CreateInstance(Type.GetTypeFromCLSID(new Guid("0006F03A-0000-0000-C000-000000000046")));
                     ns = app.GetNamespace("MAPI");
 
-                    ns.AddStore(taskDetails.DataSource);
+                    bool storeAlreadyOpen = false;
+                    foreach (Microsoft.Office.Interop.Outlook.Store openStore in ns.Stores)
+                    {
+                        try
+                        {
+                            if (string.Equals(openStore.FilePath, taskDetails.DataSource, StringComparison.OrdinalIgnoreCase))
+                            {
+                                storeAlreadyOpen = true;
+                            }
+                        }
+                        catch (Exception)
+                        {
+                        }
+                    }
+
+                    if (!storeAlreadyOpen)
+                    {
+                        ns.AddStore(taskDetails.DataSource);
+                        storeAdded = true;
+                    }
 
                     storeToImport = null;
 
@@ -334,7 +354,7 @@ namespace TaskRunner
                     {
                         try
                         {
-                            if (store.FilePath == taskDetails.DataSource)
+                            if (string.Equals(store.FilePath, taskDetails.DataSource, StringComparison.OrdinalIgnoreCase))
                             {
                                 storeToImport = store;
                             }
@@ -429,8 +449,6 @@ namespace TaskRunner
                                 LogCreator.WriteToLog(ModuleName, "Runpstimport_foldertypeselse_filteredCollection", ex.Message);
                             }
                         }
-
-                        ns.RemoveStore(rootFolder);
                     }
                     else
                     {
@@ -442,6 +460,21 @@ namespace TaskRunner
                 {
                     LogCreator.ErrorLogPath = (logFolder + "\\ErrorLog");
                     LogCreator.WriteToLog(ModuleName, "Runpstimport_FolderCollStart", ex.Message);
+                }
+                finally
+                {
+                    if (storeAdded && storeToImport != null)
+                    {
+                        try
+                        {
+                            ns.RemoveStore(storeToImport.GetRootFolder());
+                        }
+                        catch (Exception ex)
+                        {
+                            LogCreator.ErrorLogPath = (logFolder + "\\ErrorLog");
+                            LogCreator.WriteToLog(ModuleName, "Runpstimport_RemoveStore", ex.Message);
+                        }
+                    }
                 }
                 #endregion
                 CompletedAllWork();
