@@ -114,11 +114,11 @@ namespace ExternalConnector
                         {
                             // SQL logins come from ProfileManager, looked up by the stored
                             // DbUserName, so the task settings hold only the profile name. The
-                            // user name and password are then formatted straight into the
+                            // user name and password then go through a builder into the
                             // connection string.
                             ProfileManager prof = new ProfileManager();
                             NetworkCredential nc = (System.Net.NetworkCredential)prof.GetNetworkCredential(xmlDetails.DbUserName);
-                            connectionString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2}; Password={3};", xmlDetails.DataSource, xmlDetails.DataBaseName, nc.UserName, nc.Password);
+                            connectionString = new SqlConnectionStringBuilder { DataSource = xmlDetails.DataSource, InitialCatalog = xmlDetails.DataBaseName, UserID = nc.UserName, Password = nc.Password }.ConnectionString;
                         }
                         commandText = xmlDetails.SelectStatement;
                         // sqlConn and readsqlData are form fields rather than locals. This is what
