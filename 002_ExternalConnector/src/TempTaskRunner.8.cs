@@ -121,9 +121,15 @@ namespace ExternalConnector
                                     
                                     SqlCommand myCommand1 = new SqlCommand(query, idConnection);
                                     idConnection.Open();
-                                    int rowsAffected = myCommand1.ExecuteNonQuery();
-                                    ModifiedRecords = ModifiedRecords + rowsAffected;
-                                    idConnection.Close();
+                                    try
+                                    {
+                                        int rowsAffected = myCommand1.ExecuteNonQuery();
+                                        ModifiedRecords = ModifiedRecords + rowsAffected;
+                                    }
+                                    finally
+                                    {
+                                        idConnection.Close();
+                                    }
                                 }
                                 else if (ckRunImport.DataSourceProvider == 1)
                                 {
@@ -179,9 +185,15 @@ namespace ExternalConnector
                                     
                                     OracleCommand myCommand1 = new OracleCommand(query, idConnection);
                                     idConnection.Open();
-                                    int rowsAffected = myCommand1.ExecuteNonQuery();
-                                    ModifiedRecords = ModifiedRecords + rowsAffected;
-                                    idConnection.Close();
+                                    try
+                                    {
+                                        int rowsAffected = myCommand1.ExecuteNonQuery();
+                                        ModifiedRecords = ModifiedRecords + rowsAffected;
+                                    }
+                                    finally
+                                    {
+                                        idConnection.Close();
+                                    }
                                 }
                                 else if (ckRunImport.DataSourceProvider == 4)
                                 {
@@ -211,9 +223,15 @@ namespace ExternalConnector
                                         query = string.Format("{0} {1}", query, string.Format(" WHERE {0}.{1}.{2} = {3}", xmlDetails.DataBaseName, xmlDetails.TableName, result.ToList()[0].dbColumn, id1));
                                         OdbcCommand myCommand1 = new OdbcCommand(query, idConnection);
                                         idConnection.Open();
-                                        int rowsAffected = myCommand1.ExecuteNonQuery();
-                                        ModifiedRecords = ModifiedRecords + rowsAffected;
-                                        idConnection.Close();
+                                        try
+                                        {
+                                            int rowsAffected = myCommand1.ExecuteNonQuery();
+                                            ModifiedRecords = ModifiedRecords + rowsAffected;
+                                        }
+                                        finally
+                                        {
+                                            idConnection.Close();
+                                        }
                                     }
                                     else
                                     {
@@ -248,12 +266,18 @@ namespace ExternalConnector
                                         
                                         OdbcCommand myCommand1 = new OdbcCommand(query, idConnection);
                                         idConnection.Open();
-                                        int rowsAffected = myCommand1.ExecuteNonQuery();
-                                        ModifiedRecords = ModifiedRecords + rowsAffected;
-                                        idConnection.Close();
+                                        try
+                                        {
+                                            int rowsAffected = myCommand1.ExecuteNonQuery();
+                                            ModifiedRecords = ModifiedRecords + rowsAffected;
+                                        }
+                                        finally
+                                        {
+                                            idConnection.Close();
+                                        }
                                     }
                                 }
-                                int progressCount = totalCount > 1 ? (currentCount * 100 / (totalCount - 1)) : 100;
+                                int progressCount = totalCount > 1 ? (currentCount * 100 / totalCount) : 100;
                                 if (progressCount > 100)
                                 {
                                     progressCount = 100;
@@ -368,9 +392,15 @@ namespace ExternalConnector
                                     
                                     SqlCommand myCommand1 = new SqlCommand(query, idConnection);
                                     idConnection.Open();
-                                    int rowsAffected = myCommand1.ExecuteNonQuery();
-                                    AddedRecords = AddedRecords + rowsAffected;
-                                    idConnection.Close();
+                                    try
+                                    {
+                                        int rowsAffected = myCommand1.ExecuteNonQuery();
+                                        AddedRecords = AddedRecords + rowsAffected;
+                                    }
+                                    finally
+                                    {
+                                        idConnection.Close();
+                                    }
                                 }
                                 else if (ckRunImport.DataSourceProvider == 1)
                                 {
@@ -434,9 +464,15 @@ namespace ExternalConnector
                                     
                                     OracleCommand myCommand1 = new OracleCommand(query, idConnection);
                                     idConnection.Open();
-                                    int rowsAffected = myCommand1.ExecuteNonQuery();
-                                    AddedRecords = AddedRecords + rowsAffected;
-                                    idConnection.Close();
+                                    try
+                                    {
+                                        int rowsAffected = myCommand1.ExecuteNonQuery();
+                                        AddedRecords = AddedRecords + rowsAffected;
+                                    }
+                                    finally
+                                    {
+                                        idConnection.Close();
+                                    }
                                 }
                                 else if (ckRunImport.DataSourceProvider == 4)
                                 {
@@ -537,11 +573,17 @@ namespace ExternalConnector
                                     
                                     OdbcCommand myCommand1 = new OdbcCommand(query, idConnection);
                                     idConnection.Open();
-                                    int rowsAffected = myCommand1.ExecuteNonQuery();
-                                    AddedRecords = AddedRecords + rowsAffected;
-                                    idConnection.Close();
+                                    try
+                                    {
+                                        int rowsAffected = myCommand1.ExecuteNonQuery();
+                                        AddedRecords = AddedRecords + rowsAffected;
+                                    }
+                                    finally
+                                    {
+                                        idConnection.Close();
+                                    }
                                 }
-                                int progressCount = totalCount > 1 ? (currentCount * 100 / (totalCount - 1)) : 100;
+                                int progressCount = totalCount > 1 ? (currentCount * 100 / totalCount) : 100;
                                 if (progressCount > 100)
                                 {
                                     progressCount = 100;
@@ -626,9 +668,15 @@ namespace ExternalConnector
                                     }
                                     SqlCommand myCommand1 = new SqlCommand(query, idConnection);
                                     idConnection.Open();
-                                    int rowsAffected = myCommand1.ExecuteNonQuery();
-                                    DeletedRecords = DeletedRecords + rowsAffected;
-                                    idConnection.Close();
+                                    try
+                                    {
+                                        int rowsAffected = myCommand1.ExecuteNonQuery();
+                                        DeletedRecords = DeletedRecords + rowsAffected;
+                                    }
+                                    finally
+                                    {
+                                        idConnection.Close();
+                                    }
                                 }
                                 else if (ckRunImport.DataSourceProvider == 1)
                                 {
@@ -669,9 +717,15 @@ namespace ExternalConnector
                                     }
                                     OracleCommand myCommand1 = new OracleCommand(query, idConnection);
                                     idConnection.Open();
-                                    int rowsAffected = myCommand1.ExecuteNonQuery();
-                                    DeletedRecords = DeletedRecords + rowsAffected;
-                                    idConnection.Close();
+                                    try
+                                    {
+                                        int rowsAffected = myCommand1.ExecuteNonQuery();
+                                        DeletedRecords = DeletedRecords + rowsAffected;
+                                    }
+                                    finally
+                                    {
+                                        idConnection.Close();
+                                    }
                                 }
                                 else if (ckRunImport.DataSourceProvider == 4)
                                 {
@@ -704,11 +758,17 @@ namespace ExternalConnector
                                     
                                     OdbcCommand myCommand1 = new OdbcCommand(query, idConnection);
                                     idConnection.Open();
-                                    int rowsAffected = myCommand1.ExecuteNonQuery();
-                                    DeletedRecords = DeletedRecords + rowsAffected;
-                                    idConnection.Close();
+                                    try
+                                    {
+                                        int rowsAffected = myCommand1.ExecuteNonQuery();
+                                        DeletedRecords = DeletedRecords + rowsAffected;
+                                    }
+                                    finally
+                                    {
+                                        idConnection.Close();
+                                    }
                                 }
-                                int progressCount = totalCount > 1 ? (currentCount * 100 / (totalCount - 1)) : 100;
+                                int progressCount = totalCount > 1 ? (currentCount * 100 / totalCount) : 100;
                                 if (progressCount > 100)
                                 {
                                     progressCount = 100;
