@@ -383,13 +383,13 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    connectionString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2}; Password={3};", fz.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text, hr.Text);
+                    connectionString = new System.Data.SqlClient.SqlConnectionStringBuilder { DataSource = fz.Text.Trim(), InitialCatalog = W90IGZ.Text.Trim(), UserID = su3w1.Text, Password = hr.Text }.ConnectionString;
                     databaseDisplayName = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", fz.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text);
 
 
                     if (tmpindex == 1)
                     {
-                        connectionString = string.Format("Data Source={0}; User ID={1}; Password={2};", fz.Text.Trim(), su3w1.Text, hr.Text);
+                        connectionString = new System.Data.OracleClient.OracleConnectionStringBuilder { DataSource = fz.Text.Trim(), UserID = su3w1.Text, Password = hr.Text }.ConnectionString;
                         databaseDisplayName = string.Format("Data Source={0}; User ID={1}; ", fz.Text.Trim(), su3w1.Text);
                     }
                 }
@@ -416,7 +416,7 @@ namespace ExternalConnector
                         }
                         else if (SGg0YZ.Checked)
                         {
-                            connectionstring = "Data Source=" + fz.Text.Trim() + "; Initial Catalog=" + W90IGZ.Text.Trim() + "; User ID=" + su3w1.Text.Trim() + "; Password=" + hr.Text.Trim() + ";";
+                            connectionstring = new System.Data.SqlClient.SqlConnectionStringBuilder { DataSource = fz.Text.Trim(), InitialCatalog = W90IGZ.Text.Trim(), UserID = su3w1.Text.Trim(), Password = hr.Text.Trim() }.ConnectionString;
                             profilemanager = new ProfileManager();
                             string[] _Profiles = profilemanager.GetProfiles();
 
