@@ -189,7 +189,7 @@ namespace ExternalConnector
             }
             else
             {
-                connString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2}; Password={3};", ccp.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text.Trim(), ccl.Text.Trim());
+                connString = new SqlConnectionStringBuilder { DataSource = ccp.Text.Trim(), InitialCatalog = W90IGZ.Text.Trim(), UserID = su3w1.Text.Trim(), Password = ccl.Text.Trim() }.ConnectionString;
                 displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", ccp.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text.Trim());
             }
             return connString;
