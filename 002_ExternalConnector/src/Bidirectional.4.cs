@@ -497,11 +497,11 @@ namespace ExternalConnector
 				}
 				else
 				{
-					connString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2}; Password={3};", xp.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text, xl.Text);
+					connString = new SqlConnectionStringBuilder { DataSource = xp.Text.Trim(), InitialCatalog = W90IGZ.Text.Trim(), UserID = su3w1.Text, Password = xl.Text }.ConnectionString;
 					displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", xp.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text);
 					if (drpDestProvider == 1)
 					{
-						connString = string.Format("Data Source={0}; User ID={1}; Password={2};", xp.Text.Trim(), su3w1.Text, xl.Text);
+						connString = new OracleConnectionStringBuilder { DataSource = xp.Text.Trim(), UserID = su3w1.Text, Password = xl.Text }.ConnectionString;
 						displayConnString = string.Format("Data Source={0}; User ID={1}; ", xp.Text.Trim(), su3w1.Text);
 					}
 				}
