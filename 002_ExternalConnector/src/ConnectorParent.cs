@@ -70,6 +70,10 @@ namespace ExternalConnector
                     }
                 }
             }
+            if (string.IsNullOrEmpty(AppDataPath))
+            {
+                AppDataPath = string.Format("{0}\\{1}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), Product.ProductName + Product.ShortVersion);
+            }
             return AppDataPath;
         }
 
@@ -694,6 +698,7 @@ namespace ExternalConnector
             catch (Exception ex)
             {
                 MainForm.DBLogger.WriteToLog("mainwindowxaml", "btnconfigurationsettings_click", ex.Message);
+                MessageBox.Show(ex.Message, "New", MessageBoxButtons.OK);
             }
         }
 
@@ -734,6 +739,7 @@ namespace ExternalConnector
             catch (Exception ex)
             {
                 MainForm.DBLogger.WriteToLog("MainWindow", "EditTask_Click", ex.Message);
+                MessageBox.Show(ex.Message, "Edit", MessageBoxButtons.OK);
             }
         }
 
