@@ -628,7 +628,7 @@ Namespace Licensing
             Dim strNamingContext As String = String.Empty
             Dim objEntry As DirectoryEntry
             Dim objSearcher As DirectorySearcher
-            Dim objResults As SearchResultCollection
+            Dim objResults As SearchResultCollection = Nothing
             Dim objResult As SearchResult
 
             Try
@@ -659,6 +659,9 @@ Namespace Licensing
                 LicenseUtilities.WriteLog(LicenseUtilities.LogFilePath, Err.Number, objException.Message, "E-MailWindow", "CurrentlyLoggedonUserName")
                 strUserName = String.Empty
             Finally
+                If objResults IsNot Nothing Then objResults.Dispose()
+                If objSearcher IsNot Nothing Then objSearcher.Dispose()
+                If objEntry IsNot Nothing Then objEntry.Close()
                 CurrentlyLoggedonUserName = strUserName
             End Try
 
