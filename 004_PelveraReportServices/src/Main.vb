@@ -201,6 +201,8 @@ L0:
         Dim arrValues() As String = Nothing
         Dim blnIsExcludeSpecialChar As Boolean = False
         Dim shtDriveCount As Short = Nothing
+        Dim objGlobRead As SqlDataReader = Nothing
+        Dim objSQLConn As SqlConnection = Nothing
         Try
 
             ' Once the evaluation limit is reached, returns before connecting, so nothing more is
@@ -217,17 +219,15 @@ L0:
             strSQLServerUserPassword = Password
             CurrentAuthMode = AuthenticationMode
             strSqlQuery = SQLQuery
-            Dim objGlobRead As SqlDataReader = Nothing
             Dim strGlobalConn As String = String.Empty
             Dim objSQLCmd As New SqlClient.SqlCommand
-            Dim objSQLConn As New SqlClient.SqlConnection
             Dim strSQLColumn As New List(Of String)
             ' SQL authentication puts the user name and password in the connection string. Any
             ' other mode uses integrated Windows security. All values are inserted as given.
             If CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication Then
-                strGlobalConn = "Data Source=" & strSQLServerName & ";" & "Initial Catalog=" & DatabaseName & ";" & "User ID=" & strSQLServerUserName & ";" & "Password=" & strSQLServerUserPassword
+                strGlobalConn = New SqlConnectionStringBuilder With {.DataSource = If(strSQLServerName, String.Empty), .InitialCatalog = If(DatabaseName, String.Empty), .UserID = If(strSQLServerUserName, String.Empty), .Password = If(strSQLServerUserPassword, String.Empty)}.ConnectionString
             Else
-                strGlobalConn = "Data Source=" & strSQLServerName & ";" & "Initial Catalog=" & DatabaseName & ";" & "Integrated Security=SSPI"
+                strGlobalConn = New SqlConnectionStringBuilder With {.DataSource = If(strSQLServerName, String.Empty), .InitialCatalog = If(DatabaseName, String.Empty), .IntegratedSecurity = True}.ConnectionString
             End If
             objSQLConn = New SqlConnection(strGlobalConn)
             objSQLConn.Open()
@@ -259,8 +259,8 @@ L0:
                 End If
             End If
             objSQLCmd = Nothing
-            ' The reader is closed before its connection. An exception earlier in the Try skips
-            ' both closes.
+            ' The reader is closed before its connection. An exception earlier in the Try leaves
+            ' both to the Finally.
             objGlobRead.Close()
             objSQLConn.Close()
 
@@ -268,6 +268,9 @@ L0:
         Catch ex As Exception
             Dim lngErr_Code As Integer = Err.Number
             Call WriteToLog(lngErr_Code.ToString, ex.Message, mstrModuleName, "ExportReportsInteractivewithSQL")
+        Finally
+            If objGlobRead IsNot Nothing Then objGlobRead.Close()
+            If objSQLConn IsNot Nothing Then objSQLConn.Dispose()
         End Try
 
 
@@ -293,6 +296,8 @@ L0:
         Dim strTemp As String = ""
         Dim arrTemp() As String = Nothing
         Dim blnCheck As Boolean = False
+        Dim OleDBCon As System.Data.OleDb.OleDbConnection = Nothing
+        Dim OleDbReader As System.Data.OleDb.OleDbDataReader = Nothing
         Try
 
             ' Same evaluation limit check as the SQL path.
@@ -302,13 +307,12 @@ L0:
                 End If
             End If
             Dim shtColCount As Short = Nothing
-            Dim OleDBCon As New System.Data.OleDb.OleDbConnection
+            OleDBCon = New System.Data.OleDb.OleDbConnection
             Dim OleCom As New System.Data.OleDb.OleDbCommand
-            Dim OleDbReader As System.Data.OleDb.OleDbDataReader
             Dim strOleDBConnection As String = String.Empty
             Dim strOleDBColumn As New List(Of String)
             'connection string to database
-            strOleDBConnection = "Provider=Microsoft.Jet.OLEDB.4.0;Data source=" + MDBFilename + ";"
+            strOleDBConnection = New OleDbConnectionStringBuilder With {.Provider = "Microsoft.Jet.OLEDB.4.0", .DataSource = If(MDBFilename, String.Empty)}.ConnectionString
             'assigning connection string
             OleDBCon.ConnectionString = strOleDBConnection
             'open connection
@@ -343,6 +347,9 @@ L0:
         Catch ex As Exception
             Dim lngErr_Code As Integer = Err.Number
             Call WriteToLog(lngErr_Code.ToString, ex.Message, mstrModuleName, "ExportReportsInteractivewithMDB")
+        Finally
+            If OleDbReader IsNot Nothing Then OleDbReader.Close()
+            If OleDBCon IsNot Nothing Then OleDBCon.Dispose()
         End Try
 
     End Sub
