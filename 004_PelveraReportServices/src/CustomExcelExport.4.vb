@@ -50,6 +50,7 @@ Partial Public Class CustomExcelExport
                 Dim firstemptyrow As New Row()
                 myWriter.WriteStartElement(firstemptyrow)
                 myWriter.WriteEndElement()
+                rowcount += 2
                 hdrRow = Nothing
                 firstcell = Nothing
                 firstcellval = Nothing
@@ -71,12 +72,14 @@ Partial Public Class CustomExcelExport
                     miscellcell.Append(miscellCellValue)
                     myWriter.WriteElement(miscellcell)
                     myWriter.WriteEndElement()
+                    rowcount += 1
                     miscellCellValue = Nothing
                     headerData = Nothing
                     miscellcell = Nothing
                 Next
                 myWriter.WriteStartElement(headerrow)
                 myWriter.WriteEndElement()
+                rowcount += 1
                 headerrow = Nothing
             End If
             If Not IsReportInitialized Then
@@ -108,6 +111,7 @@ Partial Public Class CustomExcelExport
                 End If
                 headerrow = Nothing
                 myWriter.WriteEndElement()
+                rowcount += 1
             End If
             If IsHighlightNeeded And (Not IsNothing(ItemstoHighlightwithColor)) Then
                 For Each ItemtoHiglightKey As String In ItemstoHighlightwithColor.Keys
@@ -290,15 +294,18 @@ Partial Public Class CustomExcelExport
                                 headerCellValue = Nothing
                             Next
                             myWriter.WriteEndElement()
+                            rowcount += 1
                             headerrow = Nothing
                         End If
                         ' The row for this record is still open at this point. A new row is
                         ' started so that the WriteEndElement after this block has an element to
                         ' close on the new sheet.
                         myWriter.WriteStartElement(New Row())
+                        rowcount += 1
                     Else
                         ' With no sheet left, the remaining records are not written.
                         WriteToLog(Err.Number, "Exiting since there are no more sheets to fill data", MODULE_NAME, "AppendDatareaderforMDB")
+                        myWriter.WriteEndElement()
                         Return
                     End If
                 End If
