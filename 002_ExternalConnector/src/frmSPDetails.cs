@@ -524,7 +524,7 @@ namespace ExternalConnector
 			try
 			{
 				bool charValidationFlag = true;
-				if (txtTaskName.Text.Trim().IndexOfAny(Path.GetInvalidFileNameChars()) != -1 && !txtTaskName.Text.Trim().Contains("."))
+				if (txtTaskName.Text.Trim().IndexOfAny(Path.GetInvalidFileNameChars()) != -1)
 				{
 					charValidationFlag = false;
 				}
