@@ -35,7 +35,8 @@ namespace ExternalConnector
                 {
                     if (tltru.Text != "")
                     {
-                        ClientContext clientContext = new ClientContext(tltru.Text);
+                        using (ClientContext clientContext = new ClientContext(tltru.Text))
+                        {
                         if (cmboAuthType.SelectedIndex == 0)
                         {
                             #region Windows Auth
@@ -58,7 +59,7 @@ namespace ExternalConnector
                                         if (txtUser.Text.Trim().Contains("\\"))
                                         {
                                             string[] value = txtUser.Text.Trim().Split('\\');
-                                            clientContext.Credentials = new NetworkCredential(value[1], txtpwd.Text, value[0]);
+                                            clientContext.Credentials = new NetworkCredential(value[1], txtpwd.Text.Trim(), value[0]);
                                         }
                                         else
                                         {
@@ -520,6 +521,7 @@ namespace ExternalConnector
                                 Logger.GetLogger().WriteToLog("fldValidation_WebLoad", "TabIndex0", ex.Message);
                             }
                         }
+                        }
                     }
                     else
                     {
@@ -698,6 +700,7 @@ namespace ExternalConnector
                     {
                         Logger.GetLogger().WriteToLog("SQLAuthentication", "TabIndex1", ex.Message);
                         MessageBox.Show(ex.Message, "Validation", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                        flag = false;
                     }
                 }
                 else if (PageIndex == 2)
@@ -715,8 +718,7 @@ namespace ExternalConnector
                         }
                         else if (rbSQLAuthentication.Checked)
                         {
-                            connString = "Data Source=" + txt_servername.Text.Trim() + "; Initial Catalog=" + txt_dbname.Text.Trim() +
-                                "; User ID=" + txt_username.Text.Trim() + "; Password=" + rtf_password.Text.Trim() + ";";
+                            connString = new System.Data.SqlClient.SqlConnectionStringBuilder { DataSource = txt_servername.Text.Trim(), InitialCatalog = txt_dbname.Text.Trim(), UserID = txt_username.Text.Trim(), Password = rtf_password.Text.Trim() }.ConnectionString;
                             displayConnString = "Data Source=" + txt_servername.Text.Trim() + "; Initial Catalog=" + txt_dbname.Text.Trim() +
                                 "; User ID=" + txt_username.Text.Trim() + ";";
                             ProfileManager objprofiles = new ProfileManager();
@@ -752,8 +754,7 @@ namespace ExternalConnector
                         }
                         else if (rbSQLAuthentication.Checked)
                         {
-                            connString = "Data Source=" + txt_servername.Text.Trim() + "; User ID=" + txt_username.Text.Trim() +
-                                "; Password=" + rtf_password.Text.Trim() + ";";
+                            connString = new System.Data.OracleClient.OracleConnectionStringBuilder { DataSource = txt_servername.Text.Trim(), UserID = txt_username.Text.Trim(), Password = rtf_password.Text.Trim() }.ConnectionString;
                             displayConnString = "Data Source=" + txt_servername.Text.Trim() + "; User ID=" + txt_username.Text.Trim() + ";";
 
                             ProfileManager objprofiles = new ProfileManager();
@@ -826,7 +827,7 @@ namespace ExternalConnector
                         ep.SetError(this.txtsiteFile, "Publish file name cannot be empty");
                         flag = false;
                     }
-                    if ((chkNextExstList.Checked) && txtsiteFile.Text.Trim().IndexOfAny(Path.GetInvalidFileNameChars()) != -1 && !(txtsiteFile.Text.Trim().Contains('.')))
+                    if ((chkNextExstList.Checked) && txtsiteFile.Text.Trim().IndexOfAny(Path.GetInvalidFileNameChars()) != -1)
                     {
                         flag = false;
                         MessageBox.Show("Publish file name contains some invalid characters. Remove them and click Next", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
@@ -880,20 +881,19 @@ namespace ExternalConnector
                             if (!(cmb_databasename.SelectedIndex == 1))
                             {
                                 query = txt_query.Text.Trim();
-                                string lowerText = query.ToLower();
-                                string[] split = lowerText.Split(new string[] { "from" }, StringSplitOptions.RemoveEmptyEntries);
-                                if (split.Length > 1)
+                                Match fromMatch = Regex.Match(query, @"\bfrom\b", RegexOptions.IgnoreCase);
+                                if (fromMatch.Success)
                                 {
-                                    countQuery = "select count(*) from" + split[1];
+                                    countQuery = "select count(*) " + query.Substring(fromMatch.Index);
                                 }
                             }
                             else
                             {
                                 query = txt_query.Text.Trim();
-                                string[] split = Regex.Split(query, "from", RegexOptions.IgnoreCase);
-                                if (split.Length > 1)
+                                Match fromMatch = Regex.Match(query, @"\bfrom\b", RegexOptions.IgnoreCase);
+                                if (fromMatch.Success)
                                 {
-                                    countQuery = "select count(*) from" + split[1];
+                                    countQuery = "select count(*) " + query.Substring(fromMatch.Index);
                                 }
 
                             }
@@ -912,20 +912,19 @@ namespace ExternalConnector
                             if (!(cmb_databasename.SelectedIndex == 1))
                             {
                                 query = txt_stp.Text.Trim();
-                                string lowerText = query.ToLower();
-                                string[] split = lowerText.Split(new string[] { "from" }, StringSplitOptions.RemoveEmptyEntries);
-                                if (split.Length > 1)
+                                Match fromMatch = Regex.Match(query, @"\bfrom\b", RegexOptions.IgnoreCase);
+                                if (fromMatch.Success)
                                 {
-                                    countQuery = "select count(*) from" + split[1];
+                                    countQuery = "select count(*) " + query.Substring(fromMatch.Index);
                                 }
                             }
                             else
                             {
                                 query = txt_stp.Text.Trim();
-                                string[] split = Regex.Split(query, "from", RegexOptions.IgnoreCase);
-                                if (split.Length > 1)
+                                Match fromMatch = Regex.Match(query, @"\bfrom\b", RegexOptions.IgnoreCase);
+                                if (fromMatch.Success)
                                 {
-                                    countQuery = "select count(*) from" + split[1];
+                                    countQuery = "select count(*) " + query.Substring(fromMatch.Index);
                                 }
 
                             }
@@ -942,21 +941,20 @@ namespace ExternalConnector
                         if (!(cmb_databasename.SelectedIndex == 1))
                         {
 
-                            string lowerText = query.ToLower();
-                            string[] split = lowerText.Split(new string[] { "from" }, StringSplitOptions.RemoveEmptyEntries);
-                            if (split.Length > 1)
+                            Match fromMatch = Regex.Match(query, @"\bfrom\b", RegexOptions.IgnoreCase);
+                            if (fromMatch.Success)
                             {
-                                countQuery = "select count(*) from" + split[1];
+                                countQuery = "select count(*) " + query.Substring(fromMatch.Index);
                             }
 
                         }
                         else
                         {
 
-                            string[] split = Regex.Split(query, "from", RegexOptions.IgnoreCase);
-                            if (split.Length > 1)
+                            Match fromMatch = Regex.Match(query, @"\bfrom\b", RegexOptions.IgnoreCase);
+                            if (fromMatch.Success)
                             {
-                                countQuery = "select count(*) from" + split[1];
+                                countQuery = "select count(*) " + query.Substring(fromMatch.Index);
                             }
                         }
                     }
@@ -982,6 +980,7 @@ namespace ExternalConnector
                         catch (System.Exception ex)
                         {
                             Logger.GetLogger().WriteToLog("frmSPDetails", "Fldsvalidation_QueryVerify", ex.Message);
+                            flag = false;
                         }
                     }
                 }
@@ -1113,6 +1112,7 @@ namespace ExternalConnector
                     catch (System.Exception ex)
                     {
                         Logger.GetLogger().WriteToLog("fldValidation", "fldValidation_Tab7", ex.Message);
+                        flag = false;
                     }
                 }
 
