@@ -25,7 +25,8 @@ namespace ExternalConnector
             {
                 try
                 {
-                    ClientContext ctx = new ClientContext(txtSrcSiteURL.Text.Trim());
+                    using (ClientContext ctx = new ClientContext(txtSrcSiteURL.Text.Trim()))
+                    {
                     if (rdbSrcOffice.SelectedIndex == 0)
                     {
                         //Windows Auth Credentials for SP Source.
@@ -48,7 +49,7 @@ namespace ExternalConnector
                                     if (txtSrcUserName.Text.Trim().Contains("\\"))
                                     {
                                         string[] slash = txtSrcUserName.Text.Trim().Split('\\');
-                                        ctx.Credentials = new NetworkCredential(slash[1], txtSrcPassword.Text, slash[0]);
+                                        ctx.Credentials = new NetworkCredential(slash[1], txtSrcPassword.Text.Trim(), slash[0]);
                                     }
                                     else
                                     {
@@ -110,7 +111,7 @@ namespace ExternalConnector
                                     drpSrcListCollection.SelectedIndex = index;
                                 }
                                
-                                else
+                                else if (drpSrcListCollection.Items.Count > 0)
                                 {
                                     drpSrcListCollection.SelectedIndex = 0;
                                 }
@@ -191,7 +192,7 @@ namespace ExternalConnector
                                     int index = drpSrcListCollection.Items.IndexOf(val);
                                     drpSrcListCollection.SelectedIndex = index;
                                 }
-                                else
+                                else if (drpSrcListCollection.Items.Count > 0)
                                 {
                                     drpSrcListCollection.SelectedIndex = 0;
                                 }
@@ -274,7 +275,7 @@ namespace ExternalConnector
                                     int index = drpSrcListCollection.Items.IndexOf(val);
                                     drpSrcListCollection.SelectedIndex = index;
                                 }
-                                else
+                                else if (drpSrcListCollection.Items.Count > 0)
                                 {
                                     drpSrcListCollection.SelectedIndex = 0;
                                 }
@@ -339,7 +340,7 @@ namespace ExternalConnector
                                 int index = drpSrcListCollection.Items.IndexOf(val);
                                 drpSrcListCollection.SelectedIndex = index;
                             }
-                            else
+                            else if (drpSrcListCollection.Items.Count > 0)
                             {
                                 drpSrcListCollection.SelectedIndex = 0;
                             }
@@ -365,6 +366,7 @@ namespace ExternalConnector
                     catch (Exception ex)
                     {
                         Logger.GetInstance().WriteToLog("fldValidation_SrcContextLoad", "TabIndex2", ex.Message);
+                    }
                     }
 
                 }
