@@ -77,6 +77,7 @@ namespace ExternalConnector
                         if (taskExists(string.Format("{0}\\{1}", rootFolderLocation, pg.Text.Trim())) && !isEditMode)
                         {
                             MessageBox.Show("Connection with the same name already exists. Create a connection with an unique name", "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                            return;
                         }
                         else
                         {
@@ -611,6 +612,7 @@ namespace ExternalConnector
                                     catch (Exception ex)
                                     {
                                         clsExceptionLog.GetInstance().WriteToLog("TaskSchedule", "Schedule_Save()", ex.Message);
+                                        MessageBox.Show("Column mapping in row " + (i + 1) + " could not be saved: " + ex.Message, "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                     }
                                 }
 
@@ -741,6 +743,7 @@ namespace ExternalConnector
             catch (Exception ex)
             {
                 clsExceptionLog.GetInstance().WriteToLog("TaskSchedule", "TaskScheduler()", ex.Message);
+                MessageBox.Show(ex.Message, "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
     }
