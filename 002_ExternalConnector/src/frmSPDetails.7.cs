@@ -544,6 +544,7 @@ namespace ExternalConnector
                             catch (Exception ex)
                             {
                                 Logger.getInstance().WriteToLog("TaskSchedule", "Schedule_Save()", ex.Message);
+                                MessageBox.Show("Column mapping in row " + (i + 1) + " could not be saved: " + ex.Message, "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                             }
                         }
                         Directory.CreateDirectory(String.Format("{0}\\{1}", runNowFolder, TaskName));
@@ -657,6 +658,7 @@ namespace ExternalConnector
             catch (Exception ex)
             {
                 Logger.getInstance().WriteToLog("TaskSchedule", "TaskScheduler()", ex.Message);
+                MessageBox.Show(ex.Message, "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
 
