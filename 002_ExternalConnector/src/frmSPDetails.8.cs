@@ -139,6 +139,7 @@ namespace ExternalConnector
             catch (Exception ex)
             {
               ConnectorException.Logger().WriteToLog("ScheduleCreation", "CreateSchedule", ex.Message);
+              throw;
             }
             return ScheduleSettingObj;
         }
