@@ -502,7 +502,7 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    connString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2}; Password={3};", txtDbServername.Text.Trim(), drpDataBaseName.Text.Trim(), cboDBUserName.Text, txtDbPassword.Text);
+                    connString = new SqlConnectionStringBuilder { DataSource = txtDbServername.Text.Trim(), InitialCatalog = drpDataBaseName.Text.Trim(), UserID = cboDBUserName.Text, Password = txtDbPassword.Text }.ConnectionString;
                     displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", txtDbServername.Text.Trim(), drpDataBaseName.Text.Trim(), cboDBUserName.Text);
                     if (index == 1)
                     {
