@@ -117,7 +117,7 @@ namespace ExternalConnector
                         }
                         else if (rdbSQLAuthentication.Checked)
                         {
-                            DBConnString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2}; Password={3};", txtDBServer.Text.Trim(), txtDBCatalog.Text.Trim(), txtDBUserName.Text, txtDBPassword.Text);
+                            DBConnString = new SqlConnectionStringBuilder { DataSource = txtDBServer.Text.Trim(), InitialCatalog = txtDBCatalog.Text.Trim(), UserID = txtDBUserName.Text, Password = txtDBPassword.Text }.ConnectionString;
                             if (drpDatabases.SelectedIndex == 1)
                             {
                                 DBConnString = string.Format("Data Source={0}; User ID={1}; Password={2};", txtDBServer.Text.Trim(), txtDBUserName.Text, txtDBPassword.Text);
