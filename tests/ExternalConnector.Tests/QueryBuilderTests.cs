@@ -41,6 +41,86 @@ namespace ExternalConnector.Tests
         [Fact]
         public void QueryWithJoinAndFilterIsBuiltAndCounted()
         {
+            string result = BuildQuery(form =>
+            {
+                Ui.Click(form, "ColumnMappinClick");
+
+                // merge: customers.customer_id = orders.customer_id, the relation the database has
+                Ui.Get<ComboBox>(form, "drpLeftTable").SelectedItem = "customers";
+                Ui.Get<ComboBox>(form, "drpRightTable").SelectedItem = "orders";
+                Ui.Get<ComboBox>(form, "drpLeftColumn").SelectedValue = "customer_id";
+                Ui.Get<ComboBox>(form, "drpRightColumn").SelectedValue = "customer_id";
+                Ui.AnswerMessageBox("Yes");
+                Ui.Click(form, "btnadd_Click");
+                Ui.Click(form, "FilterNext");
+
+                // filter: customers in Leeds, a value the column offers
+                Ui.Get<ComboBox>(form, "cmbfiltercolumn").SelectedItem = "city";
+                ComboBox values = Ui.Get<ComboBox>(form, "cmbfiltervalue");
+                Assert.Equal(new[] { "Bradford", "Hull", "Leeds", "York" }, values.Items.Cast<string>());
+                values.SelectedItem = "Leeds";
+                Ui.Click(form, "cmbfiltervalue_SelectedIndexChanged");
+                Ui.Click(form, "button13_Click");
+
+                // columns: customers.name and orders.amount; then aggregate, group and order left as they are
+                TreeView columns = Ui.Get<TreeView>(form, "basecolumntree");
+                columns.SelectedNode = columns.Nodes[0].Nodes.Cast<TreeNode>().First(n => n.Text == "name");
+                Ui.Click(form, "button9_Click");
+                columns.SelectedNode = columns.Nodes[1].Nodes.Cast<TreeNode>().First(n => n.Text == "amount");
+                Ui.Click(form, "button9_Click");
+                Ui.Click(form, "selectedColumnsFill");
+                Ui.Click(form, "button12_Click_2");
+                Ui.Click(form, "button29_Click");
+                Ui.Click(form, "button12_Click_4");
+
+                // summary: generate the query
+                Assert.Equal(7, Ui.Get<TabControl>(form, "tabControl1").SelectedIndex);
+            });
+
+            Assert.Equal("4 record(s) matches your query", result);
+            Assert.Equal(new[] { "customers", "orders" }, MainForm.tables);
+            Assert.Equal(new[] { "edcsample.customers.name", "edcsample.orders.amount" }, MainForm.selectedcolumns);
+            Assert.Equal(" Where edcsample.customers.city = 'Leeds' ", MainForm.where);
+            Assert.Equal("Inner Join edcsample.orders ON   edcsample.orders.customer_id = edcsample.customers.customer_id", MainForm.columnconditionlist.Single().Trim());
+            JoinMapping join = MainForm.joinPreviewDetails.Single();
+            Assert.Equal(new[] { "customers", "customer_id", "orders", "customer_id", "Inner" }, new[] { join.leftTable, join.leftColumn, join.rightTable, join.rightCOlumn, join.joinType });
+            Assert.StartsWith("select", MainForm.FinalQuery);
+            string log = File.ReadAllText(Path.Combine(folder, "ErrorLog", "ExternalDataConnectorErrorLog.txt"));
+            Assert.Contains("Query Builder Start", log);
+            Assert.DoesNotContain("\tMainForm\t", log);
+            Assert.DoesNotContain("\tinterfaceclass\t", log);
+            Assert.Equal("4", new interfaceclass().Getfinalresult(frmSPDetails.countQuery, MariaDb, 5));
+            Assert.Equal(4, new interfaceclass().returnCount(MainForm.FinalQuery, MariaDb, 5));
+        }
+
+        [Fact]
+        public void TablesWithoutAMergeConditionAreCrossedInTheQueryAndItsCount()
+        {
+            string result = BuildQuery(form =>
+            {
+                // no merge condition and no filter
+                Ui.Click(form, "ColumnMappinClick");
+                Ui.Click(form, "FilterNext");
+                Ui.Click(form, "button13_Click");
+                TreeView columns = Ui.Get<TreeView>(form, "basecolumntree");
+                columns.SelectedNode = columns.Nodes[0].Nodes.Cast<TreeNode>().First(n => n.Text == "name");
+                Ui.Click(form, "button9_Click");
+                Ui.Click(form, "selectedColumnsFill");
+                Ui.Click(form, "button12_Click_2");
+                Ui.Click(form, "button29_Click");
+                Ui.Click(form, "button12_Click_4");
+            });
+
+            // 5 customers by 10 orders
+            Assert.Equal("50 record(s) matches your query", result);
+        }
+
+        /// <summary>
+        /// Opens the query builder on the sample database, adds customers and orders, runs <paramref name="steps"/>
+        /// on the pages after, generates the query and hands back the count line of its last page.
+        /// </summary>
+        private string BuildQuery(Action<MainForm> steps)
+        {
             // the data folder the form logs to, as the program's settings name it
             Directory.CreateDirectory(Path.GetDirectoryName(settingsFile));
             File.WriteAllText(settingsFile, "<DocumentElement><AppdataFolder><Location>" + folder + "</Location></AppdataFolder></DocumentElement>");
@@ -63,38 +143,7 @@ namespace ExternalConnector.Tests
                         source.SelectedNode = table;
                         Ui.Click(form, "button1_Click");
                     }
-                    Ui.Click(form, "ColumnMappinClick");
-
-                    // merge: customers.customer_id = orders.customer_id, the relation the database has
-                    Ui.Get<ComboBox>(form, "drpLeftTable").SelectedItem = "customers";
-                    Ui.Get<ComboBox>(form, "drpRightTable").SelectedItem = "orders";
-                    Ui.Get<ComboBox>(form, "drpLeftColumn").SelectedValue = "customer_id";
-                    Ui.Get<ComboBox>(form, "drpRightColumn").SelectedValue = "customer_id";
-                    Ui.AnswerMessageBox("Yes");
-                    Ui.Click(form, "btnadd_Click");
-                    Ui.Click(form, "FilterNext");
-
-                    // filter: customers in Leeds, a value the column offers
-                    Ui.Get<ComboBox>(form, "cmbfiltercolumn").SelectedItem = "city";
-                    ComboBox values = Ui.Get<ComboBox>(form, "cmbfiltervalue");
-                    Assert.Equal(new[] { "Bradford", "Hull", "Leeds", "York" }, values.Items.Cast<string>());
-                    values.SelectedItem = "Leeds";
-                    Ui.Click(form, "cmbfiltervalue_SelectedIndexChanged");
-                    Ui.Click(form, "button13_Click");
-
-                    // columns: customers.name and orders.amount; then aggregate, group and order left as they are
-                    TreeView columns = Ui.Get<TreeView>(form, "basecolumntree");
-                    columns.SelectedNode = columns.Nodes[0].Nodes.Cast<TreeNode>().First(n => n.Text == "name");
-                    Ui.Click(form, "button9_Click");
-                    columns.SelectedNode = columns.Nodes[1].Nodes.Cast<TreeNode>().First(n => n.Text == "amount");
-                    Ui.Click(form, "button9_Click");
-                    Ui.Click(form, "selectedColumnsFill");
-                    Ui.Click(form, "button12_Click_2");
-                    Ui.Click(form, "button29_Click");
-                    Ui.Click(form, "button12_Click_4");
-
-                    // summary: generate the query
-                    Assert.Equal(7, Ui.Get<TabControl>(form, "tabControl1").SelectedIndex);
+                    steps(form);
                     Ui.AnswerMessageBox("Yes");
                     Ui.Click(form, "radbtnnext_CheckedChanged");
                 });
@@ -105,68 +154,7 @@ namespace ExternalConnector.Tests
                 });
                 form.ShowDialog();
             });
-
-            Assert.Equal("4 record(s) matches your query", result);
-            Assert.Equal(new[] { "customers", "orders" }, MainForm.tables);
-            Assert.Equal(new[] { "edcsample.customers.name", "edcsample.orders.amount" }, MainForm.selectedcolumns);
-            Assert.Equal(" Where edcsample.customers.city = 'Leeds' ", MainForm.where);
-            Assert.Equal("Inner Join edcsample.orders ON   edcsample.orders.customer_id = edcsample.customers.customer_id", MainForm.columnconditionlist.Single().Trim());
-            JoinMapping join = MainForm.joinPreviewDetails.Single();
-            Assert.Equal(new[] { "customers", "customer_id", "orders", "customer_id", "Inner" }, new[] { join.leftTable, join.leftColumn, join.rightTable, join.rightCOlumn, join.joinType });
-            Assert.StartsWith("select", MainForm.FinalQuery);
-            string log = File.ReadAllText(Path.Combine(folder, "ErrorLog", "ExternalDataConnectorErrorLog.txt"));
-            Assert.Contains("Query Builder Start", log);
-            Assert.DoesNotContain("\tMainForm\t", log);
-            Assert.DoesNotContain("\tinterfaceclass\t", log);
-            Assert.Equal("4", new interfaceclass().Getfinalresult(frmSPDetails.countQuery, MariaDb, 5));
-            Assert.Equal(4, new interfaceclass().returnCount(MainForm.FinalQuery, MariaDb, 5));
-        }
-
-        [Fact]
-        public void TablesWithoutAMergeConditionAreCrossedInTheQueryAndItsCount()
-        {
-            Directory.CreateDirectory(Path.GetDirectoryName(settingsFile));
-            File.WriteAllText(settingsFile, "<DocumentElement><AppdataFolder><Location>" + folder + "</Location></AppdataFolder></DocumentElement>");
-            MainForm.where = string.Empty;
-            MainForm.columnconditionlist.Clear();
-            MainForm.tables.Clear();
-            MainForm.selectedcolumns.Clear();
-            string result = null;
-            Ui.Run(() =>
-            {
-                MainForm form = new MainForm(MariaDb, 5, "edcsample", "dbtosp");
-                Ui.WhenShown(f => f == form, f =>
-                {
-                    TreeView source = Ui.Get<TreeView>(form, "sourcetabeltree");
-                    foreach (TreeNode table in source.Nodes[0].Nodes.Cast<TreeNode>().Where(n => SampleTables.Contains(n.Text)).ToList())
-                    {
-                        source.SelectedNode = table;
-                        Ui.Click(form, "button1_Click");
-                    }
-                    // no merge condition and no filter
-                    Ui.Click(form, "ColumnMappinClick");
-                    Ui.Click(form, "FilterNext");
-                    Ui.Click(form, "button13_Click");
-                    TreeView columns = Ui.Get<TreeView>(form, "basecolumntree");
-                    columns.SelectedNode = columns.Nodes[0].Nodes.Cast<TreeNode>().First(n => n.Text == "name");
-                    Ui.Click(form, "button9_Click");
-                    Ui.Click(form, "selectedColumnsFill");
-                    Ui.Click(form, "button12_Click_2");
-                    Ui.Click(form, "button29_Click");
-                    Ui.Click(form, "button12_Click_4");
-                    Ui.AnswerMessageBox("Yes");
-                    Ui.Click(form, "radbtnnext_CheckedChanged");
-                });
-                Ui.WhenShown(f => f == form && Ui.Get<TabControl>(form, "tabControl1").SelectedIndex == 8, f =>
-                {
-                    result = Ui.Get<TextBox>(form, "textBoxError").Text;
-                    form.Close();
-                });
-                form.ShowDialog();
-            });
-
-            // 5 customers by 10 orders
-            Assert.Equal("50 record(s) matches your query", result);
+            return result;
         }
 
         [Fact]
