@@ -113,7 +113,7 @@ namespace ExternalConnector
                 }
                 if (string.IsNullOrEmpty(logFolder))
                 {
-                    logFolder = string.Format("{0}\\{1}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x");
+                    logFolder = ConnectorParent.AppDataPath();
                 }
                 if (!Directory.Exists(logFolder))
                 {

@@ -223,7 +223,7 @@ namespace ExternalConnector
 
             if (string.IsNullOrEmpty(appDataPath))
             {
-                appDataPath = string.Format("{0}\\{1}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x");
+                appDataPath = ConnectorParent.AppDataPath();
             }
             if (!System.IO.Directory.Exists(appDataPath))
             {

@@ -263,7 +263,7 @@ namespace ExternalConnector
             }
             if (string.IsNullOrEmpty(appdataLocationPath))
             {
-                appdataLocationPath = string.Format("{0}\\{1}\\{2}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x", "Export");
+                appdataLocationPath = ConnectorParent.AppDataPath() + "\\Export";
             }
             if (!Directory.Exists(appdataLocationPath))
             {
@@ -341,7 +341,7 @@ namespace ExternalConnector
             }
             if (string.IsNullOrEmpty(appdataLocationPath))
             {
-                appdataLocationPath = string.Format("{0}\\{1}\\{2}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x", "Export");
+                appdataLocationPath = ConnectorParent.AppDataPath() + "\\Export";
             }
             string savePath = appdataLocationPath;
             if (!Directory.Exists(savePath))
@@ -420,7 +420,7 @@ namespace ExternalConnector
             }
             if (string.IsNullOrEmpty(appdataLocationPath))
             {
-                appdataLocationPath = string.Format("{0}\\{1}\\{2}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x", "Export");
+                appdataLocationPath = ConnectorParent.AppDataPath() + "\\Export";
             }
             string savePath = appdataLocationPath;
             if (!Directory.Exists(savePath))

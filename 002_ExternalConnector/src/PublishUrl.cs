@@ -239,7 +239,7 @@ namespace ExternalConnector
                 }
                 if (string.IsNullOrEmpty(LogFolderLoc))
                 {
-                    LogFolderLoc = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonDocuments) + "\\" + "ExternalDataConnector2x";
+                    LogFolderLoc = ConnectorParent.AppDataPath();
                 }
                 if (!System.IO.Directory.Exists(LogFolderLoc))
                 {
