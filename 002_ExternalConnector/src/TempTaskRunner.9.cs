@@ -80,9 +80,10 @@ namespace ExternalConnector
                 DialogResult resultDest = MessageBox.Show("Do you wish to view the list where the list items are added?", "Copy Completed", MessageBoxButtons.YesNo, MessageBoxIcon.Question);
                 if (resultDest == System.Windows.Forms.DialogResult.Yes)
                 {
+                    ClientContext myList = null;
                     try
                     {
-                        ClientContext myList = new ClientContext(getDetails.DestinationUrl);
+                        myList = new ClientContext(getDetails.DestinationUrl);
 
                         if (getDetails.DestSPAuthenticationType.ToLower() == "windowsauthentication")
                         {
@@ -197,6 +198,11 @@ namespace ExternalConnector
                         GenericLogger logerrorEnableLogging = GenericLogger.Instance;
                         logerrorEnableLogging.ErrorLogPath = logFolder + "\\ErrorLog";
                         logerrorEnableLogging.WriteToLog("frmSPDetails", "btnFinish_Click- List Load", exCopyToSPList.Message);
+                    }
+                    finally
+                    {
+                        if (myList != null)
+                            myList.Dispose();
                     }
 
                 }
