@@ -33,7 +33,7 @@ namespace ExternalConnector
                 string conn = string.Empty;
                 if (excelSheets.Length > 0)
                 {
-                    if (FilePath.Trim().EndsWith(".xlsx"))
+                    if (FilePath.Trim().EndsWith(".xlsx", StringComparison.OrdinalIgnoreCase))
                         conn = FilePath;
                     IExcelDataReader connection = null;
                     try
@@ -45,8 +45,9 @@ namespace ExternalConnector
                         
                     }
                     catch(Exception ex)
-                    { Console.WriteLine(ex.ToString());
-                      Console.ReadLine();
+                    {
+                        LogFile.Current().WriteToLog("XlsxToTable", "ConvertExcelToDataTable()", ex.Message);
+                        return null;
                     }
                     finally
                     {

@@ -38,10 +38,12 @@ namespace ExternalConnector.Tests
             Assert.Equal("Rome, Italy", table.Rows[1]["City"]);
         }
 
-        [Fact]
-        public void XlsxFileIsReadFromItsFirstSheet()
+        [Theory]
+        [InlineData("orders.xlsx")]
+        [InlineData("ORDERS.XLSX")]
+        public void XlsxFileIsReadFromItsFirstSheet(string fileName)
         {
-            string path = Path.Combine(folder, "orders.xlsx");
+            string path = Path.Combine(folder, fileName);
             WriteWorkbook(path,
                 "<row r=\"1\"><c r=\"A1\" t=\"inlineStr\"><is><t>Item</t></is></c><c r=\"B1\" t=\"inlineStr\"><is><t>Amount</t></is></c></row>" +
                 "<row r=\"2\"><c r=\"A2\" t=\"inlineStr\"><is><t>Pen</t></is></c><c r=\"B2\"><v>12.5</v></c></row>" +
