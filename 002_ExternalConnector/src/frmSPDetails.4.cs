@@ -26,23 +26,27 @@ namespace ExternalConnector
             {
                 if (sourceIndex == 0)
                 {
-                    SqlConnection conn = new SqlConnection(connString);                    
-                    SqlCommand cmd = new SqlCommand(selectStatement, conn);
-                    conn.Open();
-                    SqlDataAdapter da = new SqlDataAdapter(cmd);
-                    da.Fill(dt);
-                    conn.Close();
-                    da.Dispose();
+                    using (SqlConnection conn = new SqlConnection(connString))
+                    using (SqlCommand cmd = new SqlCommand(selectStatement, conn))
+                    using (SqlDataAdapter da = new SqlDataAdapter(cmd))
+                    {
+                        conn.Open();
+                        da.Fill(dt);
+                        conn.Close();
+                        da.Dispose();
+                    }
                 }
                 else if (sourceIndex == 1)
                 {
-                    OracleConnection conn = new OracleConnection(connString);                    
-                    OracleCommand cmd = new OracleCommand(selectStatement, conn);
-                    conn.Open();
-                    OracleDataAdapter da = new OracleDataAdapter(cmd);
-                    da.Fill(dt);
-                    conn.Close();
-                    da.Dispose();
+                    using (OracleConnection conn = new OracleConnection(connString))
+                    using (OracleCommand cmd = new OracleCommand(selectStatement, conn))
+                    using (OracleDataAdapter da = new OracleDataAdapter(cmd))
+                    {
+                        conn.Open();
+                        da.Fill(dt);
+                        conn.Close();
+                        da.Dispose();
+                    }
                 }
                 else if (sourceIndex == 2) //csv file
                 {
@@ -56,23 +60,27 @@ namespace ExternalConnector
                 }
                 else if (sourceIndex == 5)
                 {
-                    OdbcConnection conn = new OdbcConnection(connString);                    
-                    OdbcCommand cmd = new OdbcCommand(selectStatement, conn);
-                    conn.Open();
-                    OdbcDataAdapter da = new OdbcDataAdapter(cmd);
-                    da.Fill(dt);
-                    conn.Close();
-                    da.Dispose();
+                    using (OdbcConnection conn = new OdbcConnection(connString))
+                    using (OdbcCommand cmd = new OdbcCommand(selectStatement, conn))
+                    using (OdbcDataAdapter da = new OdbcDataAdapter(cmd))
+                    {
+                        conn.Open();
+                        da.Fill(dt);
+                        conn.Close();
+                        da.Dispose();
+                    }
                 }
                 else if (sourceIndex == 4)
                 {
-                    OdbcConnection conn = new OdbcConnection(connString);                    
-                    OdbcCommand cmd = new OdbcCommand(selectStatement, conn);
-                    conn.Open();
-                    OdbcDataAdapter da = new OdbcDataAdapter(cmd);
-                    da.Fill(dt);
-                    conn.Close();
-                    da.Dispose();
+                    using (OdbcConnection conn = new OdbcConnection(connString))
+                    using (OdbcCommand cmd = new OdbcCommand(selectStatement, conn))
+                    using (OdbcDataAdapter da = new OdbcDataAdapter(cmd))
+                    {
+                        conn.Open();
+                        da.Fill(dt);
+                        conn.Close();
+                        da.Dispose();
+                    }
                 }
             }
             catch (Exception e)
@@ -253,11 +261,11 @@ namespace ExternalConnector
         }    
         private string GetNumberValue(Guid lstid, ClientContext clientContext, string fieldName, string fieldValue)
         {
+            string finalValue = null;
             try
             {
                 Web web = clientContext.Web;
                 List required = web.Lists.GetById(lstid);
-                string finalValue = null;
                 FieldNumber fieldToUpdate = clientContext.CastTo<FieldNumber>(required.Fields.GetByInternalNameOrTitle(fieldName));
                 clientContext.Load(fieldToUpdate, fldminValue => fldminValue.MinimumValue, fldminValue => fldminValue.MaximumValue);
                 clientContext.ExecuteQuery();
@@ -276,8 +284,9 @@ namespace ExternalConnector
             catch (Exception e)
             {
                 Traces.Log.GetInstance().WriteToLog("GetNumberValue", "GetNumberValue()", e.Message);
+                return null;
             }
-            return fieldValue;
+            return finalValue;
         }
         private FieldUserValue[] GetUserObject(string values, ClientContext clientContext)
         {
@@ -420,7 +429,7 @@ namespace ExternalConnector
                     {
                         if (availableChoices.Contains(innerItem.Trim()))
                         {
-                            finalValue.Add(innerItem);
+                            finalValue.Add(innerItem.Trim());
                         }
                     }
                 }
