@@ -80,6 +80,7 @@ namespace ExternalConnector
                             sqlConnection.Open();
                             sqlCmd.CommandTimeout = 0;
                             sqlDataExtractor = sqlCmd.ExecuteReader();
+                            dtSource.Load(sqlDataExtractor);
                         }
 
                         //// Oracle database
@@ -90,6 +91,7 @@ namespace ExternalConnector
                             oracleConnection.Open();
                             oracleCmd.CommandTimeout = 0;
                             oracleDataExtractor = oracleCmd.ExecuteReader();
+                            dtSource.Load(oracleDataExtractor);
                         }
                     }
                     //// Error
@@ -125,6 +127,7 @@ namespace ExternalConnector
                         ODBCConnection.Open();
                         oracleCmd.CommandTimeout = 0;
                         odbcDataExtractor = oracleCmd.ExecuteReader();
+                        dtSource.Load(odbcDataExtractor);
                     }
                     //// Error
                     catch (Exception ex)
@@ -533,16 +536,16 @@ namespace ExternalConnector
                             context.ExecuteQuery();
 
                             #region Overwrite on each item
-                            if (refItemColl.ToList().Count != 0 && cbOverwrite.SelectedIndex == 0)
+                            if (qry.Count != 0 && refItemColl.ToList().Count != 0 && cbOverwrite.SelectedIndex == 0)
                             {
                                 //// Do not update
                                 createNew = false;
                             }
 
                             //// Overwrite & Recycle the existing Item
-                            else if (refItemColl.ToList().Count != 0 && cbOverwrite.SelectedIndex == 1)
+                            else if (qry.Count != 0 && refItemColl.ToList().Count != 0 && cbOverwrite.SelectedIndex == 1)
                             {
-                                foreach (ListItem existingItem in refItemColl)
+                                foreach (ListItem existingItem in refItemColl.ToList())
                                 {
                                     existingItem.DeleteObject();
                                     context.ExecuteQuery();
@@ -550,7 +553,7 @@ namespace ExternalConnector
                                 createNew = true;
                             }
                             //// Update the existing Item
-                            else if (refItemColl.ToList().Count != 0 && cbOverwrite.SelectedIndex == 2)
+                            else if (qry.Count != 0 && refItemColl.ToList().Count != 0 && cbOverwrite.SelectedIndex == 2)
                             {
                                 createNew = false;
 
@@ -987,16 +990,16 @@ namespace ExternalConnector
                                 context.ExecuteQuery();
 
                                 #region Overwrite on each item
-                                if (refItemColl.ToList().Count != 0 && cbOverwrite.SelectedIndex == 0)
+                                if (qry.Count != 0 && refItemColl.ToList().Count != 0 && cbOverwrite.SelectedIndex == 0)
                                 {
                                     //// Do not update
                                     createNew = false;
                                 }
 
                                 //// Overwrite & Recycle the existing Item
-                                else if (refItemColl.ToList().Count != 0 && cbOverwrite.SelectedIndex == 1)
+                                else if (qry.Count != 0 && refItemColl.ToList().Count != 0 && cbOverwrite.SelectedIndex == 1)
                                 {
-                                    foreach (ListItem existingItem in refItemColl)
+                                    foreach (ListItem existingItem in refItemColl.ToList())
                                     {
                                         try
                                         {
@@ -1012,7 +1015,7 @@ namespace ExternalConnector
                                 }
 
                                 //// Update the existing Item
-                                else if (refItemColl.ToList().Count != 0 && cbOverwrite.SelectedIndex == 2)
+                                else if (qry.Count != 0 && refItemColl.ToList().Count != 0 && cbOverwrite.SelectedIndex == 2)
                                 {
                                     createNew = false;
 
