@@ -515,6 +515,7 @@ namespace ExternalConnector
                         displayConnString = string.Format("Data Source={0}; User ID={1}; ", txtDbServername.Text.Trim(), cboDBUserName.Text);
                     }
                 }
+                txtConString.Text = displayConnString;
 
                 if (txtDbServername.Text == "")
                 {
@@ -619,6 +620,7 @@ namespace ExternalConnector
                 string strConString = string.Empty;
 
                 strConString = getPostgreConnection(cboProvider.Text);
+                txtConString.Text = displayConnString;
 
                 if (txtDbServername.Text == "")
                 {
@@ -659,7 +661,7 @@ namespace ExternalConnector
                         }
                         try
                         {
-                            OdbcConnection odbccon = new OdbcConnection(strConString);
+                            OdbcConnection odbccon = new OdbcConnection(strConnString);
                             using (odbccon)
                             {
                                 odbccon.Open();

@@ -385,6 +385,7 @@ namespace ExternalConnector.Tests
                 Assert.Equal("edcuser", Get<ComboBox>(form, "cbMapping").Text);
                 Assert.Equal("edcpass", Get<TextBox>(form, "rf").Text);
                 Assert.Equal("edcsample", Get<ComboBox>(form, "W90IGZ").Text);
+                Assert.Equal("Driver=MySQL ODBC MariaDB Driver; Server=localhost; Database=edcsample; User=edcuser; Option=3", Get<Label>(form, "lbl_Conn_string").Text);
                 Assert.Equal(Site, Get<TextBox>(form, "tltru").Text);
                 Assert.Equal("alice-pw", Get<TextBox>(form, "qs").Text);
                 Assert.Equal("select customer_id, name, city from customers", Get<TextBox>(form, "txt_query").Text);
