@@ -675,7 +675,12 @@ namespace External_Data_Connector_Main
                 TabCloseUserControl.IsSelected = true;
                 TabCloseUserControl.Header = StackPanel;
                 // Like every tab, this one shows the shared ConnectionHistoryControl rather than a
-                // new control.
+                // new control, taken over from the tab that held it before.
+                System.Windows.Controls.ContentControl previousHolder = LogicalTreeHelper.GetParent(this.ConnectionHistoryControl) as System.Windows.Controls.ContentControl;
+                if (previousHolder != null)
+                {
+                    previousHolder.Content = null;
+                }
                 TabCloseUserControl.Content = this.ConnectionHistoryControl;
                 TabCloseUserControl.VerticalAlignment = VerticalAlignment.Stretch;
                 TabCloseUserControl.HorizontalAlignment = System.Windows.HorizontalAlignment.Stretch;
@@ -768,6 +773,7 @@ namespace External_Data_Connector_Main
             }
             catch (Exception ex)
             {
+                Mouse.OverrideCursor = null;
                 LogWriter.GetInstance().WriteToLog("mainwindowxaml", "btncopyconnection_click", ex.Message);
             }
         }
