@@ -836,7 +836,7 @@ namespace External_Data_Connector_Main.UserControls
                     SourceProperty.Add(new SourceDetailsView() { Property = "Login Name", Value = GetXmlValues.DbUserName });
                 }
 
-                if (GetXmlValues.DataSourceProvider == 2 || GetXmlValues.DataSourceProvider == 3)
+                else if (GetXmlValues.DataSourceProvider == 2 || GetXmlValues.DataSourceProvider == 3)
                 {
                     SourceProperty.Add(new SourceDetailsView() { Property = "Data Source", Value = GetXmlValues.DataSource });
                 }
@@ -948,7 +948,7 @@ namespace External_Data_Connector_Main.UserControls
                     DestProperty.Add(new DestinationDetailsView() { Property = "Database Name", Value = GetXmlValues.DataBaseName });
                     DestProperty.Add(new DestinationDetailsView() { Property = "Login Name", Value = GetXmlValues.DbUserName });
                 }
-                if (GetXmlValues.DataSourceProvider == 2 || GetXmlValues.DataSourceProvider == 3)
+                else if (GetXmlValues.DataSourceProvider == 2 || GetXmlValues.DataSourceProvider == 3)
                 {
                     DestProperty.Add(new DestinationDetailsView() { Property = "Data Source", Value = GetXmlValues.DataSource });
                 }
@@ -1041,7 +1041,7 @@ namespace External_Data_Connector_Main.UserControls
                     SourceProperty.Add(new SourceDetailsView() { Property = "Login Name", Value = GetXmlValues.DbUserName });
                 }
 
-                if (GetXmlValues.DataSourceProvider == 2 || GetXmlValues.DataSourceProvider == 3)
+                else if (GetXmlValues.DataSourceProvider == 2 || GetXmlValues.DataSourceProvider == 3)
                 {
                     SourceProperty.Add(new SourceDetailsView() { Property = "Data Source", Value = GetXmlValues.DataSource });
                 }
