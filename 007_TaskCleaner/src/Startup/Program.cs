@@ -1,6 +1,6 @@
 /*
  * Starts the wizard on an STA thread with visual styles; any exception escaping the form is
- * swallowed and the process ends.
+ * shown to the user and the process ends with a failure exit code.
  */
 using System;
 using System.Windows.Forms;
@@ -20,8 +20,10 @@ namespace TaskCleaner.Startup
 				Application.SetCompatibleTextRenderingDefault(false);
 				Application.Run(new frmUninstaller());
 			}
-			catch
+			catch (Exception ex)
 			{
+				Environment.ExitCode = 1;
+				MessageBox.Show(ex.ToString(), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 		}
 	}
