@@ -601,14 +601,16 @@ namespace TaskCleaner
                                         "Pelvera", "ExternalDataConnector", "2x",
                                         "Config"), true);
                                 }
-                                // The form is disposed before MsiExec starts. MsiExec's /x removes
+                                // The form is disposed once MsiExec has started, so a start that
+                                // fails is shown over a wizard that stays open. MsiExec's /x removes
                                 // the package named by the braced product code and /qr shows a
                                 // reduced interface; Close is not called on this path.
-                                Dispose(true);
                                 Process.Start("MsiExec.exe", "/x  {C15582A5-AA3A-4B08-8BDF-DCF1CCCF7E82} /qr");
+                                Dispose(true);
                             }
                             catch (Exception exception)
                             {
+                                MessageBox.Show(exception.Message, "External Data Connector Uninstall Wizard", MessageBoxButtons.OK, MessageBoxIcon.Error);
                             }
                         }
                         catch (Exception exception1)
@@ -616,7 +618,7 @@ namespace TaskCleaner
                         }
                     }
                     // Without the uninstall option the wizard closes once cleanup ends. Cleanup
-                    // failures are silent, so it closes even when files remain.
+                    // failures do not stop it, so it closes even when files remain.
                     if (!chkUninstall.Checked)
                     {
                         Close();
@@ -630,6 +632,7 @@ namespace TaskCleaner
             }
             catch (Exception exception)
             {
+                MessageBox.Show(exception.Message, "External Data Connector Uninstall Wizard", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
 
@@ -755,6 +758,7 @@ namespace TaskCleaner
             }
             catch (Exception exception)
             {
+                MessageBox.Show(exception.Message, "External Data Connector Uninstall Wizard", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
         /// <summary>

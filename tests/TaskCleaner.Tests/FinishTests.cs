@@ -108,10 +108,31 @@ namespace TaskCleaner.Tests
         public void FinishRemovesExactlyWhatTheOptionNames(string option, string[] left)
         {
             Assert.Equal(Seeded, Left());
-            Ui.Run(() => Finish(new frmUninstaller(), option));
+            string shown = null;
+            Ui.Run(() =>
+            {
+                // there is no Windows Installer here, so MsiExec.exe cannot be started and the user is told
+                if (option == "chkUninstall") Ui.AnswerMessageBox(caption => shown = caption);
+                Finish(new frmUninstaller(), option);
+            });
             Assert.Equal(left, Left());
             if (option == "chkAllTasks") Assert.False(Directory.Exists(root));
             if (option == "chkUninstall") Assert.False(Directory.Exists(configFolder));
+            Assert.Equal(option == "chkUninstall" ? "External Data Connector Uninstall Wizard" : null, shown);
+        }
+
+        [Fact]
+        public void UnreadableSettingsFileIsReportedAndNothingIsRemoved()
+        {
+            File.WriteAllText(Path.Combine(configFolder, "settings.xml"), "not xml");
+            string shown = null;
+            Ui.Run(() =>
+            {
+                Ui.AnswerMessageBox(caption => shown = caption);
+                Finish(new frmUninstaller(), "chkAllTasks");
+            });
+            Assert.Equal("External Data Connector Uninstall Wizard", shown);
+            Assert.Equal(Seeded, Left());
         }
 
         [Theory]
