@@ -291,6 +291,10 @@ namespace ExternalConnector
 						}
 					}
 				}
+				if (string.IsNullOrEmpty(logFolder))
+				{
+					logFolder = ConnectorParent.AppDataPath();
+				}
 				if (!System.IO.Directory.Exists(logFolder))
 				{
 					System.IO.Directory.CreateDirectory(logFolder);
