@@ -17,10 +17,11 @@ namespace ExternalConnector
         public void loadMappings()
         {
             Loading showLoading = new Loading();
+            ClientContext destinationClientContext = null;
+            ClientContext destinationClientContextWeb = null;
             try
             {
                 chkUseCredentials.Checked = false;
-                ClientContext destinationClientContext = null;
                 if (drpDatabases.SelectedIndex == 4)
                 {
                     try
@@ -247,7 +248,7 @@ namespace ExternalConnector
 
                 }
 
-                var destinationClientContextWeb = new ClientContext(txtSPSiteUrl.Text);
+                destinationClientContextWeb = new ClientContext(txtSPSiteUrl.Text);
 
                 if (drpSPAuthenticationWeb.SelectedIndex == 3)
                 {
@@ -514,7 +515,7 @@ namespace ExternalConnector
 
                     if (drpDatabases.SelectedIndex == 6)
                     {
-                        if (chkIsSourceList.Checked == false)
+                        if (chkIsSourceList.Checked == false && destList1 != null)
                         {
                             if (destList1.BaseTemplate == 100)
                             {
@@ -670,6 +671,18 @@ namespace ExternalConnector
             catch (Exception ex)
             {
                 ErrorLog.GetInstance().WriteToLog("LoadMappings", "LoadColumnMappings", ex.Message);
+                MessageBox.Show(ex.Message, "Load Mappings", MessageBoxButtons.OK, MessageBoxIcon.Error);
+            }
+            finally
+            {
+                if (destinationClientContext != null)
+                {
+                    destinationClientContext.Dispose();
+                }
+                if (destinationClientContextWeb != null)
+                {
+                    destinationClientContextWeb.Dispose();
+                }
             }
         }
     }
