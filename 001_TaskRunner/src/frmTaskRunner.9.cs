@@ -95,9 +95,9 @@ namespace TaskRunner
                                 dbQuery = sbInsertQuery.ToString().TrimEnd(new char[] { ',' });
                                 dbQuery = dbQuery + " " + string.Format(" WHERE [{0}] = {1}", searchColumnMapping.ToList()[0].dbColumn, refColumnValue_2);
                                 if (dbQuery.ToLower().Contains("[["))
-                                    dbQuery = dbQuery.Replace("[[", "[");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "[[", "[");
                                 if (dbQuery.ToLower().Contains("]]"))
-                                    dbQuery = dbQuery.Replace("]]", "]");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]]", "]");
                                 sqlCommand = new System.Data.SqlClient.SqlCommand(dbQuery, sqlConnection);
                                 sqlConnection.Open();
                                 try {
@@ -135,13 +135,13 @@ namespace TaskRunner
                                 dbQuery = sbInsertQuery.ToString().TrimEnd(new char[] { ',' });
                                 dbQuery = dbQuery + " " + string.Format(" WHERE [{0}] = {1}", searchColumnMapping.ToList()[0].dbColumn, refColumnValue_2);
                                 if (dbQuery.ToLower().Contains("[["))
-                                    dbQuery = dbQuery.Replace("[[", "\"");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "[[", "\"");
                                 if (dbQuery.ToLower().Contains("]]"))
-                                    dbQuery = dbQuery.Replace("]]", "\"");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]]", "\"");
                                 if (dbQuery.ToLower().Contains("["))
-                                    dbQuery = dbQuery.Replace("[", "\"");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "[", "\"");
                                 if (dbQuery.ToLower().Contains("]"))
-                                    dbQuery = dbQuery.Replace("]", "\"");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]", "\"");
                                 oracleCommand = new System.Data.OracleClient.OracleCommand(dbQuery, oracleConnection);
                                 oracleConnection.Open();
                                 try {
@@ -189,9 +189,9 @@ namespace TaskRunner
                                     dbQuery = sbInsertQuery.ToString().TrimEnd(new char[] { ',' });
                                     dbQuery = dbQuery + " " + string.Format(" WHERE [{0}] = {1}", searchColumnMapping.ToList()[0].dbColumn, refColumnValue_2);
                                     if (dbQuery.ToLower().Contains("[["))
-                                        dbQuery = dbQuery.Replace("[[", "[");
+                                        dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "[[", "[");
                                     if (dbQuery.ToLower().Contains("]]"))
-                                        dbQuery = dbQuery.Replace("]]", "]");
+                                        dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]]", "]");
                                 }
                                 odbcCommand = new System.Data.Odbc.OdbcCommand(dbQuery, odbcConnection);
                                 odbcConnection.Open();
@@ -264,9 +264,9 @@ namespace TaskRunner
                                 sbInsertQuery.Remove(sbInsertQuery.Length - 2, 1);
                                 dbQuery = sbInsertQuery.Append(");").ToString();
                                 if (dbQuery.ToLower().Contains("[["))
-                                    dbQuery = dbQuery.Replace("[[", "[");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "[[", "[");
                                 if (dbQuery.ToLower().Contains("]]"))
-                                    dbQuery = dbQuery.Replace("]]", "]");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]]", "]");
                                 sqlCommand = new System.Data.SqlClient.SqlCommand(dbQuery, sqlConnection);
                                 sqlConnection.Open();
                                 try {
@@ -310,13 +310,13 @@ namespace TaskRunner
                                 sbInsertQuery.Remove(sbInsertQuery.Length - 2, 1);
                                 dbQuery = sbInsertQuery.Append(")").ToString();
                                 if (dbQuery.ToLower().Contains("[["))
-                                    dbQuery = dbQuery.Replace("[[", "\"");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "[[", "\"");
                                 if (dbQuery.ToLower().Contains("]]"))
-                                    dbQuery = dbQuery.Replace("]]", "\"");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]]", "\"");
                                 if (dbQuery.ToLower().Contains("["))
-                                    dbQuery = dbQuery.Replace("[", "\"");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "[", "\"");
                                 if (dbQuery.ToLower().Contains("]"))
-                                    dbQuery = dbQuery.Replace("]", "\"");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]", "\"");
                                 oracleCommand = new System.Data.OracleClient.OracleCommand(dbQuery, oracleConnection);
                                 oracleConnection.Open();
                                 try {
@@ -391,9 +391,9 @@ namespace TaskRunner
                                 sbInsertQuery.Remove(sbInsertQuery.Length - 2, 1);
                                 dbQuery = sbInsertQuery.Append(")").ToString();
                                 if (dbQuery.ToLower().Contains("[["))
-                                    dbQuery = dbQuery.Replace("[[", "[");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "[[", "[");
                                 if (dbQuery.ToLower().Contains("]]"))
-                                    dbQuery = dbQuery.Replace("]]", "]");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]]", "]");
                                 odbcCommand = new System.Data.Odbc.OdbcCommand(dbQuery, odbcConnection);
                                 odbcConnection.Open();
                                 try {
@@ -443,9 +443,9 @@ namespace TaskRunner
                                 sbInsertQuery.Append(string.Format(" WHERE [{0}] = {1}", searchColumnMapping.ToList()[0].dbColumn, refColumnValue_2));
                                 dbQuery = sbInsertQuery.ToString();
                                 if (dbQuery.ToLower().Contains("[["))
-                                    dbQuery = dbQuery.Replace("[[", "[");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "[[", "[");
                                 if (dbQuery.ToLower().Contains("]]"))
-                                    dbQuery = dbQuery.Replace("]]", "]");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]]", "]");
                                 sqlCommand = new System.Data.SqlClient.SqlCommand(dbQuery, sqlConnection);
                                 sqlConnection.Open();
                                 try {
@@ -471,13 +471,13 @@ namespace TaskRunner
                                 sbInsertQuery.Append(string.Format(" WHERE [{0}] = {1}", searchColumnMapping.ToList()[0].dbColumn, refColumnValue_2));
                                 dbQuery = sbInsertQuery.ToString();
                                 if (dbQuery.ToLower().Contains("[["))
-                                    dbQuery = dbQuery.Replace("[[", "\"");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "[[", "\"");
                                 if (dbQuery.ToLower().Contains("]]"))
-                                    dbQuery = dbQuery.Replace("]]", "\"");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]]", "\"");
                                 if (dbQuery.ToLower().Contains("["))
-                                    dbQuery = dbQuery.Replace("[", "\"");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "[", "\"");
                                 if (dbQuery.ToLower().Contains("]"))
-                                    dbQuery = dbQuery.Replace("]", "\"");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]", "\"");
                                 oracleCommand = new System.Data.OracleClient.OracleCommand(dbQuery, oracleConnection);
                                 oracleConnection.Open();
                                 try {
@@ -502,9 +502,9 @@ namespace TaskRunner
                                 }
                                 dbQuery = sbInsertQuery.ToString();
                                 if (dbQuery.ToLower().Contains("[["))
-                                    dbQuery = dbQuery.Replace("[[", "[");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "[[", "[");
                                 if (dbQuery.ToLower().Contains("]]"))
-                                    dbQuery = dbQuery.Replace("]]", "]");
+                                    dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]]", "]");
                                 odbcCommand = new System.Data.Odbc.OdbcCommand(dbQuery, odbcConnection);
                                 odbcConnection.Open();
                                 try {

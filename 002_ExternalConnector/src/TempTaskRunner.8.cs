@@ -111,12 +111,12 @@ namespace ExternalConnector
                                     query = string.Format("{0} {1}", query, string.Format(" WHERE [{0}] = {1}", result.ToList()[0].dbColumn, id1));
                                     if (query.ToLower().Contains("[["))
                                     {
-                                        query = query.Replace("[[", "[");
+                                        query = Utility.ReplaceOutsideLiterals(query, "[[", "[");
                                     }
                                     
                                     if (query.ToLower().Contains("]]"))
                                     {
-                                        query = query.Replace("]]", "]");
+                                        query = Utility.ReplaceOutsideLiterals(query, "]]", "]");
                                     }
                                     
                                     SqlCommand myCommand1 = new SqlCommand(query, idConnection);
@@ -167,20 +167,20 @@ namespace ExternalConnector
                                     query = string.Format("{0} {1}", query, string.Format(" WHERE [{0}] = {1}", result.ToList()[0].dbColumn, id1));
                                     if (query.ToLower().Contains("[["))
                                     {
-                                        query = query.Replace("[[", "\"");
+                                        query = Utility.ReplaceOutsideLiterals(query, "[[", "\"");
                                     }
 
                                     if (query.ToLower().Contains("]]"))
                                     {
-                                        query = query.Replace("]]", "\"");
+                                        query = Utility.ReplaceOutsideLiterals(query, "]]", "\"");
                                     }
                                     if (query.ToLower().Contains("["))
                                     {
-                                        query = query.Replace("[", "\"");
+                                        query = Utility.ReplaceOutsideLiterals(query, "[", "\"");
                                     }
                                     if (query.ToLower().Contains("]"))
                                     {
-                                        query = query.Replace("]", "\"");
+                                        query = Utility.ReplaceOutsideLiterals(query, "]", "\"");
                                     }
                                     
                                     OracleCommand myCommand1 = new OracleCommand(query, idConnection);
@@ -256,12 +256,12 @@ namespace ExternalConnector
                                         query = string.Format("{0} {1}", query, string.Format(" WHERE [{0}] = {1}", result.ToList()[0].dbColumn, id1));
                                         if (query.ToLower().Contains("[["))
                                         {
-                                            query = query.Replace("[[", "[");
+                                            query = Utility.ReplaceOutsideLiterals(query, "[[", "[");
                                         }
                                         
                                         if (query.ToLower().Contains("]]"))
                                         {
-                                            query = query.Replace("]]", "]");
+                                            query = Utility.ReplaceOutsideLiterals(query, "]]", "]");
                                         }
                                         
                                         OdbcCommand myCommand1 = new OdbcCommand(query, idConnection);
@@ -382,12 +382,12 @@ namespace ExternalConnector
                                     string query = insertQuery.Append(");").ToString();
                                     if (query.ToLower().Contains("[["))
                                     {
-                                        query = query.Replace("[[", "[");
+                                        query = Utility.ReplaceOutsideLiterals(query, "[[", "[");
                                     }
                                     
                                     if (query.ToLower().Contains("]]"))
                                     {
-                                        query = query.Replace("]]", "]");
+                                        query = Utility.ReplaceOutsideLiterals(query, "]]", "]");
                                     }
                                     
                                     SqlCommand myCommand1 = new SqlCommand(query, idConnection);
@@ -446,20 +446,20 @@ namespace ExternalConnector
                                     string query = insertQuery.Append(")").ToString();
                                     if (query.ToLower().Contains("[["))
                                     {
-                                        query = query.Replace("[[", "\"");
+                                        query = Utility.ReplaceOutsideLiterals(query, "[[", "\"");
                                     }
                                     
                                     if (query.ToLower().Contains("]]"))
                                     {
-                                        query = query.Replace("]]", "\"");
+                                        query = Utility.ReplaceOutsideLiterals(query, "]]", "\"");
                                     }
                                     if (query.ToLower().Contains("["))
                                     {
-                                        query = query.Replace("[", "\"");
+                                        query = Utility.ReplaceOutsideLiterals(query, "[", "\"");
                                     }
                                     if (query.ToLower().Contains("]"))
                                     {
-                                        query = query.Replace("]", "\"");
+                                        query = Utility.ReplaceOutsideLiterals(query, "]", "\"");
                                     }
                                     
                                     OracleCommand myCommand1 = new OracleCommand(query, idConnection);
@@ -563,12 +563,12 @@ namespace ExternalConnector
                                     string query = insertQuery.Append(")").ToString();
                                     if (query.ToLower().Contains("[["))
                                     {
-                                        query = query.Replace("[[", "[");
+                                        query = Utility.ReplaceOutsideLiterals(query, "[[", "[");
                                     }
                                     
                                     if (query.ToLower().Contains("]]"))
                                     {
-                                        query = query.Replace("]]", "]");
+                                        query = Utility.ReplaceOutsideLiterals(query, "]]", "]");
                                     }
                                     
                                     OdbcCommand myCommand1 = new OdbcCommand(query, idConnection);
@@ -660,11 +660,11 @@ namespace ExternalConnector
                                     
                                     if (query.ToLower().Contains("[["))
                                     {
-                                        query = query.Replace("[[", "[");
+                                        query = Utility.ReplaceOutsideLiterals(query, "[[", "[");
                                     }
                                     if (query.ToLower().Contains("]]"))
                                     {
-                                        query = query.Replace("]]", "]");
+                                        query = Utility.ReplaceOutsideLiterals(query, "]]", "]");
                                     }
                                     SqlCommand myCommand1 = new SqlCommand(query, idConnection);
                                     idConnection.Open();
@@ -700,20 +700,20 @@ namespace ExternalConnector
                                     query = deleteQuery.ToString();
                                     if (query.ToLower().Contains("[["))
                                     {
-                                        query = query.Replace("[[", "\"");
+                                        query = Utility.ReplaceOutsideLiterals(query, "[[", "\"");
                                     }
                                     if (query.ToLower().Contains("]]"))
                                     {
-                                        query = query.Replace("]]", "\"");
+                                        query = Utility.ReplaceOutsideLiterals(query, "]]", "\"");
                                     }
 
                                     if (query.ToLower().Contains("["))
                                     {
-                                        query = query.Replace("[", "\"");
+                                        query = Utility.ReplaceOutsideLiterals(query, "[", "\"");
                                     }
                                     if (query.ToLower().Contains("]"))
                                     {
-                                        query = query.Replace("]", "\"");
+                                        query = Utility.ReplaceOutsideLiterals(query, "]", "\"");
                                     }
                                     OracleCommand myCommand1 = new OracleCommand(query, idConnection);
                                     idConnection.Open();
@@ -748,12 +748,12 @@ namespace ExternalConnector
                                     query = deleteQuery.ToString();
                                     if (query.ToLower().Contains("[["))
                                     {
-                                        query = query.Replace("[[", "[");
+                                        query = Utility.ReplaceOutsideLiterals(query, "[[", "[");
                                     }
                                     
                                     if (query.ToLower().Contains("]]"))
                                     {
-                                        query = query.Replace("]]", "]");
+                                        query = Utility.ReplaceOutsideLiterals(query, "]]", "]");
                                     }
                                     
                                     OdbcCommand myCommand1 = new OdbcCommand(query, idConnection);

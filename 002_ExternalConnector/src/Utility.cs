@@ -62,6 +62,20 @@ namespace ExternalConnector
             return originalString;
         }
 
+        /// <summary>
+        /// Replaces oldValue with newValue in a built statement outside its quoted values, so the
+        /// bracket fix-ups of table and column names leave the data as it is.
+        /// </summary>
+        public static string ReplaceOutsideLiterals(string query, string oldValue, string newValue)
+        {
+            string[] parts = query.Split('\'');
+            for (int i = 0; i < parts.Length; i += 2)
+            {
+                parts[i] = parts[i].Replace(oldValue, newValue);
+            }
+            return string.Join("'", parts);
+        }
+
         private static byte[] bytes = Encoding.ASCII.GetBytes("Organize");
 
         public static class CLog
