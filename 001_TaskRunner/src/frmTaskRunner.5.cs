@@ -1007,7 +1007,7 @@ namespace TaskRunner
                         // With Overwrite, every match is deleted one call at a time and the add
                         // below recreates the row. itemDeleted marks it as an overwrite for the
                         // counters.
-                        foreach (ListItem existItem in listItem)
+                        foreach (ListItem existItem in listItem.ToList())
                         {
                             existItem.DeleteObject();
                             clientContext.ExecuteQuery();

@@ -660,7 +660,7 @@ namespace ExternalConnector
                                         // ExecuteQuery per delete, and then lets the row fall
                                         // through to item creation below, so the row replaces its
                                         // matches.
-                                        foreach (ListItem oListItem in camlQueryListItems)
+                                        foreach (ListItem oListItem in camlQueryListItems.ToList())
                                         {
                                             oListItem.DeleteObject();
                                             ctx.ExecuteQuery();
@@ -1471,7 +1471,7 @@ namespace ExternalConnector
                                     {
                                         // Each match is deleted with its own ExecuteQuery before
                                         // the row is written again as a new item.
-                                        foreach (ListItem oListItem in camlQueryListItems)
+                                        foreach (ListItem oListItem in camlQueryListItems.ToList())
                                         {
                                             oListItem.DeleteObject();
                                             ctx.ExecuteQuery();
@@ -2203,7 +2203,7 @@ namespace ExternalConnector
                                     {
                                         // Each match is deleted in its own request; the row is
                                         // then created afresh.
-                                        foreach (ListItem oListItem in camlQueryListItems)
+                                        foreach (ListItem oListItem in camlQueryListItems.ToList())
                                         {
                                             oListItem.DeleteObject();
                                             ctx.ExecuteQuery();
@@ -2913,7 +2913,7 @@ namespace ExternalConnector
                                     {
                                         // Matches are deleted one request at a time before the row
                                         // is re-created.
-                                        foreach (ListItem oListItem in camlQueryListItems)
+                                        foreach (ListItem oListItem in camlQueryListItems.ToList())
                                         {
                                             oListItem.DeleteObject();
                                             ctx.ExecuteQuery();
