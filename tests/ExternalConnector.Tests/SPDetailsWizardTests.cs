@@ -430,9 +430,11 @@ namespace ExternalConnector.Tests
                     frmSPDetails form = new frmSPDetails("", false, 0);
                     Assert.StartsWith("You have reached Day 30 in this 30-day evaluation version", message());
                     Assert.Equal(Product.EvalTypeEnum.Expired, Product.EvalType);
-                    // it closes as it loads; were it to stay open, this closes it and the test fails
-                    bool shown = false;
-                    Ui.WhenShown(f => f == form, f => { shown = true; f.Close(); });
+                    // it closes as it loads; were it to stay open, this closes it and the test fails.
+                    // Mono paints the form once even when Load closes it, so only a form not closing counts.
+                    bool shown = false, closing = false;
+                    form.FormClosing += (s, e) => closing = true;
+                    Ui.WhenShown(f => f == form && !closing, f => { shown = true; f.Close(); });
                     form.ShowDialog();
                     Assert.False(shown);
                 });
