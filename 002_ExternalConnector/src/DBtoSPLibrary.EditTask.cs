@@ -30,8 +30,8 @@ namespace ExternalConnector
         {
             GetXmlDetails xmlDetails = new GetXmlDetails();
 
-            cew.Text = taskName;
-            bannerText(JbBUqZ.SelectedIndex);
+            textBoxTaskName.Text = taskName;
+            bannerText(tabControlWizard.SelectedIndex);
 
             List<ColumnMapping> columnMappings = new List<ColumnMapping>();
             GetScheduleDetails scheduleDetails = new GetScheduleDetails();
@@ -341,10 +341,10 @@ namespace ExternalConnector
                 }
             }
             int providerIndex = int.Parse(xmlDetails.DataSourceProvider.ToString());
-            tltru.Text = xmlDetails.DestinationUrl;
+            textBoxSiteUrl.Text = xmlDetails.DestinationUrl;
             if (xmlDetails.QueryType.ToLower() == "manual")
             {
-                hFj3oZ.Text = xmlDetails.SelectStatement;
+                textBoxQuery.Text = xmlDetails.SelectStatement;
                 cde.Checked = true;
             }
             else
@@ -354,21 +354,21 @@ namespace ExternalConnector
             }
             if (xmlDetails.DbAuthType.ToLower() == "sqlauthentication")
             {
-                SGg0YZ.Checked = true;
+                radioButtonSqlAuthentication.Checked = true;
                 su3w1.Enabled = true;
-                ccl.Enabled = true;
+                textBoxSourcePassword.Enabled = true;
             }
             else
             {
-                cco.Checked = true;
+                radioButtonWindowsAuthentication.Checked = true;
                 su3w1.Enabled = false;
-                ccl.Enabled = false;
+                textBoxSourcePassword.Enabled = false;
             }
 
             NetworkCredential credential;
             if (xmlDetails.DestSPAuthenticationType.ToLower() == "windowsauthentication")
             {
-                ccv.SelectedIndex = 0;
+                comboBoxAuthentication.SelectedIndex = 0;
                 if (xmlDetails.DestWndUserName.ToLower() == string.Concat(Environment.UserDomainName, "\\", Environment.UserName).ToLower())
                 {
                     iQYILZ.Text = xmlDetails.DestWndUserName;
@@ -383,7 +383,7 @@ namespace ExternalConnector
             }
             else if (xmlDetails.DestSPAuthenticationType.ToLower() == "formsauthentication")
             {
-                ccv.SelectedIndex = 1;
+                comboBoxAuthentication.SelectedIndex = 1;
                 if (xmlDetails.DestWndUserName.ToLower() == string.Concat(Environment.UserDomainName, "\\", Environment.UserName).ToLower())
                 {
                     iQYILZ.Text = xmlDetails.DestWndUserName;
@@ -398,7 +398,7 @@ namespace ExternalConnector
             }
             else if (xmlDetails.DestSPAuthenticationType.ToLower() == "cloudauthentication")
             {
-                ccv.SelectedIndex = 2;
+                comboBoxAuthentication.SelectedIndex = 2;
                 if (xmlDetails.DestWndUserName.ToLower() == string.Concat(Environment.UserDomainName, "\\", Environment.UserName).ToLower())
                 {
                     iQYILZ.Text = xmlDetails.DestWndUserName;
@@ -413,39 +413,39 @@ namespace ExternalConnector
             }
             else if (xmlDetails.DestSPAuthenticationType.ToLower() == "federatedauthentication")
             {
-                ccv.SelectedIndex = 3;
+                comboBoxAuthentication.SelectedIndex = 3;
             }
-            LdOQr.SelectedIndex = xmlDetails.DataSourceProvider;
-            if (LdOQr.SelectedIndex == 4)
+            comboBoxDatabaseType.SelectedIndex = xmlDetails.DataSourceProvider;
+            if (comboBoxDatabaseType.SelectedIndex == 4)
             {
                 int j = cch.Items.IndexOf(xmlDetails.OdbcDriver);
                 cch.SelectedIndex = j;
             }
-            ccp.Text = xmlDetails.DataSource;
+            comboBoxServer.Text = xmlDetails.DataSource;
             if (!(providerIndex > 1))
             {
                 aan4YZ.Text = displayConnString;
                 if (xmlDetails.DbAuthType.ToLower() == "windowsauthentication")
                 {
-                    cco.Checked = true;
+                    radioButtonWindowsAuthentication.Checked = true;
                 }
                 else
                 {
                     credential = (NetworkCredential)mgr.GetNetworkCredential(xmlDetails.DbUserName);
                     su3w1.Text = credential.UserName;
-                    ccl.Text = credential.Password;
+                    textBoxSourcePassword.Text = credential.Password;
                 }
 
-                cdi.Text = LdOQr.SelectedItem.ToString();
-                W90IGZ.Text = xmlDetails.DataBaseName;
+                cdi.Text = comboBoxDatabaseType.SelectedItem.ToString();
+                comboBoxDatabase.Text = xmlDetails.DataBaseName;
 
                 if (xmlDetails.DbAuthType.ToLower() == "windowsauthentication")
                 {
-                    connString = string.Format("Data Source={0}; Initial Catalog={1}; Integrated Security=True;", ccp.Text, W90IGZ.Text.Trim());
+                    connString = string.Format("Data Source={0}; Initial Catalog={1}; Integrated Security=True;", comboBoxServer.Text, comboBoxDatabase.Text.Trim());
                     if (providerIndex == 1)
                     {
                         System.Data.OracleClient.OracleConnectionStringBuilder orclbuilder = new System.Data.OracleClient.OracleConnectionStringBuilder();
-                        orclbuilder.DataSource = ccp.Text.Trim();
+                        orclbuilder.DataSource = comboBoxServer.Text.Trim();
                         orclbuilder.IntegratedSecurity = true;
                         connString = orclbuilder.ConnectionString;
                     }
@@ -454,30 +454,30 @@ namespace ExternalConnector
                 else
                 {
                     SqlConnectionStringBuilder sqlBuilder = new SqlConnectionStringBuilder();
-                    sqlBuilder.DataSource = ccp.Text.Trim();
-                    sqlBuilder.InitialCatalog = W90IGZ.Text.Trim();
+                    sqlBuilder.DataSource = comboBoxServer.Text.Trim();
+                    sqlBuilder.InitialCatalog = comboBoxDatabase.Text.Trim();
                     sqlBuilder.UserID = su3w1.Text;
-                    sqlBuilder.Password = ccl.Text;
+                    sqlBuilder.Password = textBoxSourcePassword.Text;
                     connString = sqlBuilder.ConnectionString;
-                    displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", ccp.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text);
+                    displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", comboBoxServer.Text.Trim(), comboBoxDatabase.Text.Trim(), su3w1.Text);
                     if (providerIndex == 1)
                     {
                         System.Data.OracleClient.OracleConnectionStringBuilder orclbuilder = new System.Data.OracleClient.OracleConnectionStringBuilder();
-                        orclbuilder.DataSource = ccp.Text.Trim();
+                        orclbuilder.DataSource = comboBoxServer.Text.Trim();
                         orclbuilder.IntegratedSecurity = false;
                         orclbuilder.UserID = su3w1.Text.Trim();
-                        orclbuilder.Password = ccl.Text.Trim();
+                        orclbuilder.Password = textBoxSourcePassword.Text.Trim();
                         connString = orclbuilder.ConnectionString;
-                        displayConnString = string.Format("Data Source={0}; User ID={1}; ", ccp.Text.Trim(), su3w1.Text);
+                        displayConnString = string.Format("Data Source={0}; User ID={1}; ", comboBoxServer.Text.Trim(), su3w1.Text);
                     }
                 }
                 aan4YZ.Text = displayConnString;
 
-                if (ccp.Text == "")
+                if (comboBoxServer.Text == "")
                 {
                     System.Windows.Forms.MessageBox.Show("Database server name cannot be null", "Connection Wizard", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
                 }
-                else if (SGg0YZ.Checked && su3w1.Text == "")
+                else if (radioButtonSqlAuthentication.Checked && su3w1.Text == "")
                 {
                     System.Windows.Forms.MessageBox.Show("User name cannot be null", "Connection Wizard", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
                 }
@@ -487,20 +487,20 @@ namespace ExternalConnector
                     {
                         List<string> dbName = new List<string>();
                         string path = string.Empty;
-                        if (cco.Checked)
+                        if (radioButtonWindowsAuthentication.Checked)
                         {
-                            path = "Data Source=" + ccp.Text.Trim() + "; Initial Catalog=" + W90IGZ.Text.Trim() + "; Integrated Security=True;";
+                            path = "Data Source=" + comboBoxServer.Text.Trim() + "; Initial Catalog=" + comboBoxDatabase.Text.Trim() + "; Integrated Security=True;";
                         }
-                        else if (SGg0YZ.Checked)
+                        else if (radioButtonSqlAuthentication.Checked)
                         {
-                            path = "Data Source=" + ccp.Text.Trim() + "; Initial Catalog=" + W90IGZ.Text.Trim() + "; User ID=" + su3w1.Text.Trim() + "; Password=" + ccl.Text.Trim() + ";";
+                            path = "Data Source=" + comboBoxServer.Text.Trim() + "; Initial Catalog=" + comboBoxDatabase.Text.Trim() + "; User ID=" + su3w1.Text.Trim() + "; Password=" + textBoxSourcePassword.Text.Trim() + ";";
                             mgr = new ProfileManager();
                             userProfiles = mgr.GetProfiles();
                             if (!mgr.IsProfileExists(su3w1.Text.Trim()))
                             {
                                 try
                                 {
-                                    mgr.AddProfile(su3w1.Text.Trim(), ccl.Text.Trim());
+                                    mgr.AddProfile(su3w1.Text.Trim(), textBoxSourcePassword.Text.Trim());
                                     Logger.eWkNW().WriteToLog("AddProfile", "combobox2_Dropdown", su3w1.Text.Trim() + " added to credential manager");
                                 }
                                 catch (Exception ex)
@@ -539,9 +539,9 @@ namespace ExternalConnector
                                     }
                                 }
                             }
-                            W90IGZ.DataSource = dbName;
-                            int j = W90IGZ.Items.IndexOf(xmlDetails.DataBaseName);
-                            W90IGZ.SelectedIndex = j;
+                            comboBoxDatabase.DataSource = dbName;
+                            int j = comboBoxDatabase.Items.IndexOf(xmlDetails.DataBaseName);
+                            comboBoxDatabase.SelectedIndex = j;
                             Logger.eWkNW().WriteToLog("DbNamesAdd", "drpDatabaseName_Add", "Database names added");
                         }
                         catch (Exception ex)
@@ -560,25 +560,25 @@ namespace ExternalConnector
                 aan4YZ.Text = displayConnString;
                 if (xmlDetails.DbAuthType.ToLower() == "windowsauthentication")
                 {
-                    cco.Checked = true;
+                    radioButtonWindowsAuthentication.Checked = true;
                 }
                 else
                 {
                     credential = (NetworkCredential)mgr.GetNetworkCredential(xmlDetails.DbUserName);
                     su3w1.Text = credential.UserName;
-                    ccl.Text = credential.Password;
+                    textBoxSourcePassword.Text = credential.Password;
                 }
 
-                cdi.Text = LdOQr.SelectedItem.ToString();
-                W90IGZ.Text = xmlDetails.DataBaseName;                
+                cdi.Text = comboBoxDatabaseType.SelectedItem.ToString();
+                comboBoxDatabase.Text = xmlDetails.DataBaseName;                
                 string driverName = string.Empty;
                 driverName = cgh(cch.Text);
                 aan4YZ.Text = displayConnString;
-                if (ccp.Text == "")
+                if (comboBoxServer.Text == "")
                 {
                     System.Windows.Forms.MessageBox.Show("Database server name cannot be null", "Connection Wizard", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
                 }
-                else if (SGg0YZ.Checked && su3w1.Text == "")
+                else if (radioButtonSqlAuthentication.Checked && su3w1.Text == "")
                 {
                     System.Windows.Forms.MessageBox.Show("User name cannot be null", "Connection Wizard", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
                 }
@@ -588,11 +588,11 @@ namespace ExternalConnector
                     {
                         List<string> dbName = new List<string>();
                         string path = string.Empty;
-                        if (cco.Checked)
+                        if (radioButtonWindowsAuthentication.Checked)
                         {
                             path = cgh(xmlDetails.OdbcDriver);
                         }
-                        else if (SGg0YZ.Checked)
+                        else if (radioButtonSqlAuthentication.Checked)
                         {
                             path = cgh(xmlDetails.OdbcDriver);
                             mgr = new ProfileManager();
@@ -601,7 +601,7 @@ namespace ExternalConnector
                             {
                                 try
                                 {
-                                    mgr.AddProfile(su3w1.Text.Trim(), ccl.Text.Trim());
+                                    mgr.AddProfile(su3w1.Text.Trim(), textBoxSourcePassword.Text.Trim());
                                     Logger.eWkNW().WriteToLog("AddProfile", "combobox2_Dropdown", su3w1.Text.Trim() + " added to credential manager");
                                 }
                                 catch (Exception ex)
@@ -625,9 +625,9 @@ namespace ExternalConnector
                                     }
                                 }
                             }
-                            W90IGZ.DataSource = dbName;
-                            int j = W90IGZ.Items.IndexOf(xmlDetails.DataBaseName);
-                            W90IGZ.SelectedIndex = j;
+                            comboBoxDatabase.DataSource = dbName;
+                            int j = comboBoxDatabase.Items.IndexOf(xmlDetails.DataBaseName);
+                            comboBoxDatabase.SelectedIndex = j;
                             Logger.eWkNW().WriteToLog("DbNamesAdd", "drpDatabaseName_Add", "Database names added");
                         }
                         catch (Exception ex)
@@ -644,7 +644,7 @@ namespace ExternalConnector
             else if(providerIndex==2 || providerIndex==3)
             {
                 ButtonDBtoSP.Visible = false;
-                ButtonReportsToSP.Visible = false;
+                panelQuery.Visible = false;
             }
             if (nodeIndex == 0)
             {
@@ -652,7 +652,7 @@ namespace ExternalConnector
             }
             else
             {
-                RMRdsPEPRZ.Checked = true;
+                radioButtonRunNow.Checked = true;
             }
             bcl();
             return xmlDetails;

@@ -37,58 +37,6 @@ namespace ExternalConnector
         private GroupBox AiZokZ;
         private NumericUpDown Bki0lZ;
 
-        private WizardTabControl JbBUqZ { get { return tabControlWizard; } }
-        private Button AbDta { get { return buttonBack; } }
-        private Button cca { get { return buttonNext; } }
-        private Button kGm06 { get { return buttonFinish; } }
-        private Label ccf { get { return labelHeaderTitle; } }
-        private Label cce { get { return labelHeaderDescription; } }
-        private ComboBox LdOQr { get { return comboBoxDatabaseType; } }
-        private Panel HUnUU { get { return panelSource; } }
-        private Label ccq { get { return labelServer; } }
-        private ComboBox ccp { get { return comboBoxServer; } }
-        private Button bV2XuZ { get { return buttonBrowseFile; } }
-        private GroupBox HUnUx { get { return groupBoxServer; } }
-        private RadioButton cco { get { return radioButtonWindowsAuthentication; } }
-        private RadioButton SGg0YZ { get { return radioButtonSqlAuthentication; } }
-        private TextBox ccl { get { return textBoxSourcePassword; } }
-        private GroupBox HUnUX { get { return groupBoxDatabase; } }
-        private ComboBox W90IGZ { get { return comboBoxDatabase; } }
-        private TextBox hFj3oZ { get { return textBoxQuery; } }
-        private Panel ButtonReportsToSP { get { return panelQuery; } }
-        private TextBox tltru { get { return textBoxSiteUrl; } }
-        private ComboBox ccv { get { return comboBoxAuthentication; } }
-        private OneClickDataGrid ti0Mn { get { return gridColumnMapping; } }
-        private CheckBox cfe { get { return checkBoxCreateColumns; } }
-        private OneClickDataGrid cfc { get { return gridMetadata; } }
-        private TextBox cew { get { return textBoxTaskName; } }
-        private RadioButton NkoNRZ { get { return radioButtonRunNow; } }
-        private RadioButton RMRdsPEPRZ { get { return radioButtonRunNow; } }
-        private RadioButton cdw { get { return radioButtonRunLater; } }
-        private GroupBox aRtfPZ { get { return groupBoxScheduleSettings; } }
-        private Panel cdx { get { return panelScheduleSettings; } }
-        private ComboBox ces { get { return comboBoxScheduleType; } }
-        private DateTimePicker T0rKR { get { return dateTimePickerStartTime; } }
-        private GroupBox ceo { get { return groupBoxDaily; } }
-        private NumericUpDown cep { get { return numericUpDownDailyInterval; } }
-        private GroupBox ced { get { return groupBoxWeekly; } }
-        private NumericUpDown cee { get { return numericUpDownWeeklyInterval; } }
-        private CheckBox UlUCKZ { get { return checkBoxSunday; } }
-        private CheckBox ceh { get { return checkBoxMonday; } }
-        private CheckBox ArHZx { get { return checkBoxTuesday; } }
-        private CheckBox cef { get { return checkBoxWednesday; } }
-        private CheckBox yXepuZ { get { return checkBoxThursday; } }
-        private CheckBox ceg { get { return checkBoxFriday; } }
-        private CheckBox vWG0nZ { get { return checkBoxSaturday; } }
-        private GroupBox cei { get { return groupBoxMonthly; } }
-        private RadioButton cej { get { return radioButtonMonthlyDay; } }
-        private NumericUpDown cem { get { return numericUpDownMonthlyDay; } }
-        private RadioButton cek { get { return radioButtonMonthlyWeekday; } }
-        private ComboBox cel { get { return comboBoxMonthlyWeek; } }
-        private ComboBox cen { get { return comboBoxMonthlyWeekday; } }
-        private GroupBox ceb { get { return groupBoxOnce; } }
-        private DateTimePicker flb9MZ { get { return dateTimePickerOnce; } }
-
         /// <summary>The connections and readers loadMappings opens, under the names it uses.</summary>
         private SqlConnection r6RAKZ { get { return conn; } set { conn = value; } }
         private OracleConnection cfk { get { return ora; } set { ora = value; } }

@@ -21,12 +21,12 @@ namespace ExternalConnector
             string s = string.Empty;
             List<string> list = new List<string>();
             List<string> list2 = new List<string>();
-            for (int i = 0; i <= (ti0Mn.Rows.Count - 1); i++)
+            for (int i = 0; i <= (gridColumnMapping.Rows.Count - 1); i++)
             {
                 try
                 {
-                    DataGridViewComboBoxCell value = ti0Mn.Rows[i].Cells[0] as DataGridViewComboBoxCell;
-                    DataGridViewComboBoxCell cell2 = ti0Mn.Rows[i].Cells[1] as DataGridViewComboBoxCell;
+                    DataGridViewComboBoxCell value = gridColumnMapping.Rows[i].Cells[0] as DataGridViewComboBoxCell;
+                    DataGridViewComboBoxCell cell2 = gridColumnMapping.Rows[i].Cells[1] as DataGridViewComboBoxCell;
                     if ((cell2.Value != null) && (value.Value != null))
                     {
                         if (cell2.Value.ToString() != string.Empty)
@@ -128,34 +128,34 @@ namespace ExternalConnector
             {
                 if (isEditMode)
                 {
-                    cew.Text = treeSelectedNode;
-                    cew.Enabled = false;
+                    textBoxTaskName.Text = treeSelectedNode;
+                    textBoxTaskName.Enabled = false;
                 }
                 else
                 {
-                    cew.Text = "";
+                    textBoxTaskName.Text = "";
                 }
-                if (ccv.SelectedIndex == 0)
+                if (comboBoxAuthentication.SelectedIndex == 0)
                 {
                     ceu.Text = iQYILZ.Text.Trim();
                 }
-                if (ccv.SelectedIndex == 1)
+                if (comboBoxAuthentication.SelectedIndex == 1)
                 {
                     ceu.Text = iQYILZ.Text.Trim();
                 }
-                if (ccv.SelectedIndex == 2)
+                if (comboBoxAuthentication.SelectedIndex == 2)
                 {
                     ceu.Text = iQYILZ.Text.Trim();
                 }
-                if (ccv.SelectedIndex == 3)
+                if (comboBoxAuthentication.SelectedIndex == 3)
                 {
                     ceu.Text = "Use Federated Authentication";
                 }
-                if (cco.Checked)
+                if (radioButtonWindowsAuthentication.Checked)
                 {
                     cev.Text = iQYILZ.Text.Trim();
                 }
-                if (SGg0YZ.Checked)
+                if (radioButtonSqlAuthentication.Checked)
                 {
                     cev.Text = su3w1.Text.Trim();
                 }
@@ -173,36 +173,36 @@ namespace ExternalConnector
             try
             {
                 yW8wx.Checked = false;
-                ti0Mn.Columns.Clear();
-                cfc.Columns.Clear();
+                gridColumnMapping.Columns.Clear();
+                gridMetadata.Columns.Clear();
                 string connectionString = string.Empty;
                 string selectStatement = string.Empty;
-                if (LdOQr.SelectedIndex <= 1)
+                if (comboBoxDatabaseType.SelectedIndex <= 1)
                 {
                     try
                     {
-                        if (cco.Checked)
+                        if (radioButtonWindowsAuthentication.Checked)
                         {
-                            connectionString = string.Format("Data Source={0}; Initial Catalog={1}; Integrated Security=True;", ccp.Text, W90IGZ.Text.Trim());
-                            if (LdOQr.SelectedIndex == 1)
+                            connectionString = string.Format("Data Source={0}; Initial Catalog={1}; Integrated Security=True;", comboBoxServer.Text, comboBoxDatabase.Text.Trim());
+                            if (comboBoxDatabaseType.SelectedIndex == 1)
                             {
-                                connectionString = string.Format("Data Source={0}; Integrated Security=yes;", ccp.Text);
+                                connectionString = string.Format("Data Source={0}; Integrated Security=yes;", comboBoxServer.Text);
                             }
                         }
-                        else if (SGg0YZ.Checked)
+                        else if (radioButtonSqlAuthentication.Checked)
                         {
                             SqlConnectionStringBuilder sqlBuilder = new SqlConnectionStringBuilder();
-                            sqlBuilder.DataSource = ccp.Text.Trim();
-                            sqlBuilder.InitialCatalog = W90IGZ.Text.Trim();
+                            sqlBuilder.DataSource = comboBoxServer.Text.Trim();
+                            sqlBuilder.InitialCatalog = comboBoxDatabase.Text.Trim();
                             sqlBuilder.UserID = su3w1.Text;
-                            sqlBuilder.Password = ccl.Text;
+                            sqlBuilder.Password = textBoxSourcePassword.Text;
                             connectionString = sqlBuilder.ConnectionString;
-                            if (LdOQr.SelectedIndex == 1)
+                            if (comboBoxDatabaseType.SelectedIndex == 1)
                             {
                                 OracleConnectionStringBuilder orclBuilder = new OracleConnectionStringBuilder();
-                                orclBuilder.DataSource = ccp.Text.Trim();
+                                orclBuilder.DataSource = comboBoxServer.Text.Trim();
                                 orclBuilder.UserID = su3w1.Text;
-                                orclBuilder.Password = ccl.Text;
+                                orclBuilder.Password = textBoxSourcePassword.Text;
                                 connectionString = orclBuilder.ConnectionString;
                             }
                             ProfileManager manager = new ProfileManager();
@@ -211,7 +211,7 @@ namespace ExternalConnector
                             {
                                 try
                                 {
-                                    manager.AddProfile(su3w1.Text.Trim(), ccl.Text.Trim());
+                                    manager.AddProfile(su3w1.Text.Trim(), textBoxSourcePassword.Text.Trim());
                                 }
                                 catch (Exception exception)
                                 {
@@ -221,7 +221,7 @@ namespace ExternalConnector
                         }
                         if (cde.Checked)
                         {
-                            selectStatement = hFj3oZ.Text.Trim();
+                            selectStatement = textBoxQuery.Text.Trim();
                         }
                         else
                         {
@@ -233,11 +233,11 @@ namespace ExternalConnector
                         PassportHelper.GetInstance().WriteToLog("LoadMappings", "LoadMappings_Index<=1", exception2.Message);
                     }
                 }
-                else if (LdOQr.SelectedIndex == 4)
+                else if (comboBoxDatabaseType.SelectedIndex == 4)
                 {
                     if (cde.Checked)
                     {
-                        selectStatement = hFj3oZ.Text.Trim();
+                        selectStatement = textBoxQuery.Text.Trim();
                     }
                     else
                     {
@@ -246,12 +246,12 @@ namespace ExternalConnector
                     connectionString = cgh(cch.Text);
                 }
                 DataTable dataTable = new DataTable();
-                if ((LdOQr.SelectedIndex == 2) || (LdOQr.SelectedIndex == 3))
+                if ((comboBoxDatabaseType.SelectedIndex == 2) || (comboBoxDatabaseType.SelectedIndex == 3))
                 {
-                    connectionString = ccp.Text.Trim();
-                    dataTable = PullData(connectionString, selectStatement, LdOQr.SelectedIndex);
+                    connectionString = comboBoxServer.Text.Trim();
+                    dataTable = PullData(connectionString, selectStatement, comboBoxDatabaseType.SelectedIndex);
                 }
-                if (LdOQr.SelectedIndex == 0)
+                if (comboBoxDatabaseType.SelectedIndex == 0)
                 {
                     this.r6RAKZ = new SqlConnection(connectionString);
                     SqlCommand command = new SqlCommand(selectStatement, this.r6RAKZ);
@@ -259,7 +259,7 @@ namespace ExternalConnector
                     command.CommandTimeout = 0;
                     this.cfh = command.ExecuteReader();
                 }
-                if (LdOQr.SelectedIndex == 1)
+                if (comboBoxDatabaseType.SelectedIndex == 1)
                 {
                     this.cfk = new OracleConnection(connectionString);
                     OracleCommand command2 = new OracleCommand(selectStatement, this.cfk);
@@ -267,7 +267,7 @@ namespace ExternalConnector
                     command2.CommandTimeout = 0;
                     this.cfi = command2.ExecuteReader();
                 }
-                if (LdOQr.SelectedIndex == 4)
+                if (comboBoxDatabaseType.SelectedIndex == 4)
                 {
                     connectionString = cgh(cch.Text.Trim());
                     this.cfl = new OdbcConnection(connectionString);
@@ -276,8 +276,8 @@ namespace ExternalConnector
                     command3.CommandTimeout = 0;
                     this.cfj = command3.ExecuteReader();
                 }
-                _clientContext = new ClientContext(tltru.Text);
-                if (ccv.SelectedIndex == 3)
+                _clientContext = new ClientContext(textBoxSiteUrl.Text);
+                if (comboBoxAuthentication.SelectedIndex == 3)
                 {
                     _clientContext.ExecutingWebRequest += delegate(object sender, WebRequestEventArgs e) {
                         e.WebRequestExecutor.WebRequest.CookieContainer = new CookieContainer();
@@ -288,7 +288,7 @@ namespace ExternalConnector
                         }
                     };
                 }
-                else if (ccv.SelectedIndex == 2)
+                else if (comboBoxAuthentication.SelectedIndex == 2)
                 {
                     SecureString str2 = new SecureString();
                     string str3 = ccy.Text.Trim();
@@ -299,12 +299,12 @@ namespace ExternalConnector
                     }
                     _clientContext.Credentials = new SharePointOnlineCredentials(iQYILZ.Text.Trim(), str2);
                 }
-                else if (ccv.SelectedIndex == 1)
+                else if (comboBoxAuthentication.SelectedIndex == 1)
                 {
                     _clientContext.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
                     _clientContext.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(iQYILZ.Text.Trim(), ccy.Text.Trim());
                 }
-                else if (ccv.SelectedIndex == 0)
+                else if (comboBoxAuthentication.SelectedIndex == 0)
                 {
                     if (ccy.Text == "StoredCredentials")
                     {
@@ -381,7 +381,7 @@ namespace ExternalConnector
                         PassportHelper.GetInstance().WriteToLog("SPFieldsAdd", "rdbExistingList_FieldsAdd", exception7.Message + " Field: " + field.Title);
                     }
                 }
-                if ((LdOQr.SelectedIndex == 2) || (LdOQr.SelectedIndex == 3))
+                if ((comboBoxDatabaseType.SelectedIndex == 2) || (comboBoxDatabaseType.SelectedIndex == 3))
                 {
                     foreach (DataColumn column4 in dataTable.Columns)
                     {
@@ -395,21 +395,21 @@ namespace ExternalConnector
                         }
                     }
                 }
-                if (LdOQr.SelectedIndex == 0)
+                if (comboBoxDatabaseType.SelectedIndex == 0)
                 {
                     for (int i = 0; i <= (this.cfh.FieldCount - 1); i++)
                     {
                         list3.Add(string.Format("{0} ({1})", this.cfh.GetName(i), this.cfh.GetDataTypeName(i)));
                     }
                 }
-                if (LdOQr.SelectedIndex == 1)
+                if (comboBoxDatabaseType.SelectedIndex == 1)
                 {
                     for (int i = 0; i <= (this.cfi.FieldCount - 1); i++)
                     {
                         list3.Add(string.Format("{0} ({1})", this.cfi.GetName(i), this.cfi.GetDataTypeName(i)));
                     }
                 }
-                if (LdOQr.SelectedIndex == 4)
+                if (comboBoxDatabaseType.SelectedIndex == 4)
                 {
                     for (int i = 0; i <= (this.cfj.FieldCount - 1); i++)
                     {
@@ -431,9 +431,9 @@ namespace ExternalConnector
                 column.Width = 250;
                 column2.Width = 250;
                 column3.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill;
-                ti0Mn.Columns.Add(column);
-                ti0Mn.Columns.Add(column2);
-                ti0Mn.Columns.Add(column3);
+                gridColumnMapping.Columns.Add(column);
+                gridColumnMapping.Columns.Add(column2);
+                gridColumnMapping.Columns.Add(column3);
                 if (isEditMode)
                 {
                     DO8RC(treeSelectedNode);
@@ -451,7 +451,7 @@ namespace ExternalConnector
                 List<string> list5 = new List<string>();
                 string[] strArray5 = new string[] { "Single line of text", "Multiple line of text", "Number", "Date and Time", "Yes/No", "Person Or Group" };
                 list5.AddRange(strArray5);
-                if ((LdOQr.SelectedIndex == 2) || (LdOQr.SelectedIndex == 3))
+                if ((comboBoxDatabaseType.SelectedIndex == 2) || (comboBoxDatabaseType.SelectedIndex == 3))
                 {
                     foreach (DataColumn column8 in dataTable.Columns)
                     {
@@ -465,21 +465,21 @@ namespace ExternalConnector
                         }
                     }
                 }
-                if (LdOQr.SelectedIndex == 0)
+                if (comboBoxDatabaseType.SelectedIndex == 0)
                 {
                     for (int i = 0; i <= (this.cfh.FieldCount - 1); i++)
                     {
                         list4.Add(string.Format("{0} ({1})", this.cfh.GetName(i), this.cfh.GetDataTypeName(i)));
                     }
                 }
-                if (LdOQr.SelectedIndex == 1)
+                if (comboBoxDatabaseType.SelectedIndex == 1)
                 {
                     for (int i = 0; i <= (this.cfi.FieldCount - 1); i++)
                     {
                         list4.Add(string.Format("{0} ({1})", this.cfi.GetName(i), this.cfi.GetDataTypeName(i)));
                     }
                 }
-                if (LdOQr.SelectedIndex == 4)
+                if (comboBoxDatabaseType.SelectedIndex == 4)
                 {
                     for (int i = 0; i <= (this.cfj.FieldCount - 1); i++)
                     {
@@ -508,9 +508,9 @@ namespace ExternalConnector
                     {
                     }
                 }
-                cfc.Columns.Add(column5);
-                cfc.Columns.Add(column6);
-                cfc.Columns.Add(column7);
+                gridMetadata.Columns.Add(column5);
+                gridMetadata.Columns.Add(column6);
+                gridMetadata.Columns.Add(column7);
                 column5.Width = 250;
                 column6.Width = 150;
                 column7.Width = 250;

@@ -62,52 +62,52 @@ namespace ExternalConnector
             {
                 if (tab == 0)
                 {
-                    if (LdOQr.SelectedIndex == 2 || LdOQr.SelectedIndex == 3)
+                    if (comboBoxDatabaseType.SelectedIndex == 2 || comboBoxDatabaseType.SelectedIndex == 3)
                     {
-                        string extension = LdOQr.SelectedIndex == 2 ? ".csv" : ".xlsx";
-                        if (ccp.Text.Trim() == "")
+                        string extension = comboBoxDatabaseType.SelectedIndex == 2 ? ".csv" : ".xlsx";
+                        if (comboBoxServer.Text.Trim() == "")
                         {
                             MessageBox.Show("Select a file to import list items", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                             result = false;
                         }
-                        else if (Path.GetExtension(ccp.Text.Trim()).ToLower() != extension || !System.IO.File.Exists(ccp.Text.Trim()))
+                        else if (Path.GetExtension(comboBoxServer.Text.Trim()).ToLower() != extension || !System.IO.File.Exists(comboBoxServer.Text.Trim()))
                         {
                             MessageBox.Show("Select a valid " + extension + " file", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                             result = false;
                         }
                         else
                         {
-                            dataGridViewPreview.DataSource = PullData(ccp.Text.Trim(), string.Empty, LdOQr.SelectedIndex);
+                            dataGridViewPreview.DataSource = PullData(comboBoxServer.Text.Trim(), string.Empty, comboBoxDatabaseType.SelectedIndex);
                         }
                     }
-                    else if (ccp.Text.Trim() == "")
+                    else if (comboBoxServer.Text.Trim() == "")
                     {
                         MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                         result = false;
                     }
-                    else if (SGg0YZ.Checked && su3w1.Text.Trim() == "")
+                    else if (radioButtonSqlAuthentication.Checked && su3w1.Text.Trim() == "")
                     {
                         MessageBox.Show("User name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                         result = false;
                     }
-                    else if ((cde.Checked ? hFj3oZ.Text : Bz5b4Z.Text).Trim() == "")
+                    else if ((cde.Checked ? textBoxQuery.Text : Bz5b4Z.Text).Trim() == "")
                     {
                         MessageBox.Show("Query cannot be empty", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                         result = false;
                     }
-                    if (result && SGg0YZ.Checked)
+                    if (result && radioButtonSqlAuthentication.Checked)
                     {
                         ProfileManager profiles = new ProfileManager();
                         if (!profiles.IsProfileExists(su3w1.Text.Trim()))
                         {
-                            profiles.AddProfile(su3w1.Text.Trim(), ccl.Text.Trim());
+                            profiles.AddProfile(su3w1.Text.Trim(), textBoxSourcePassword.Text.Trim());
                         }
                     }
                     if (result)
                     {
                         SourceConnectionString();
-                        aan4YZ.Text = LdOQr.SelectedIndex == 2 || LdOQr.SelectedIndex == 3 ? ccp.Text.Trim() : displayConnString;
-                        cdi.Text = LdOQr.SelectedItem.ToString();
+                        aan4YZ.Text = comboBoxDatabaseType.SelectedIndex == 2 || comboBoxDatabaseType.SelectedIndex == 3 ? comboBoxServer.Text.Trim() : displayConnString;
+                        cdi.Text = comboBoxDatabaseType.SelectedItem.ToString();
                     }
                 }
                 else if (tab == 1)
@@ -130,7 +130,7 @@ namespace ExternalConnector
                 else if (tab == 4)
                 {
                     int referenceColumns = 0;
-                    foreach (DataGridViewRow row in ti0Mn.Rows)
+                    foreach (DataGridViewRow row in gridColumnMapping.Rows)
                     {
                         if (row.Cells.Count > 2 && row.Cells[2].Value != null && row.Cells[2].Value.ToString().ToLower() == "true")
                         {
@@ -166,31 +166,31 @@ namespace ExternalConnector
         /// <summary>Connection string of the chosen SQL Server, Oracle or ODBC source (connString and displayConnString).</summary>
         private string SourceConnectionString()
         {
-            if (LdOQr.SelectedIndex == 4)
+            if (comboBoxDatabaseType.SelectedIndex == 4)
             {
                 return cgh(cch.Text);
             }
-            if (LdOQr.SelectedIndex == 1)
+            if (comboBoxDatabaseType.SelectedIndex == 1)
             {
                 OracleConnectionStringBuilder builder = new OracleConnectionStringBuilder();
-                builder.DataSource = ccp.Text.Trim();
-                builder.IntegratedSecurity = cco.Checked;
-                if (SGg0YZ.Checked)
+                builder.DataSource = comboBoxServer.Text.Trim();
+                builder.IntegratedSecurity = radioButtonWindowsAuthentication.Checked;
+                if (radioButtonSqlAuthentication.Checked)
                 {
                     builder.UserID = su3w1.Text.Trim();
-                    builder.Password = ccl.Text.Trim();
+                    builder.Password = textBoxSourcePassword.Text.Trim();
                 }
                 connString = builder.ConnectionString;
-                displayConnString = string.Format("Data Source={0}; User ID={1};", ccp.Text.Trim(), su3w1.Text.Trim());
+                displayConnString = string.Format("Data Source={0}; User ID={1};", comboBoxServer.Text.Trim(), su3w1.Text.Trim());
             }
-            else if (cco.Checked)
+            else if (radioButtonWindowsAuthentication.Checked)
             {
-                connString = displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; Integrated Security=True;", ccp.Text.Trim(), W90IGZ.Text.Trim());
+                connString = displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; Integrated Security=True;", comboBoxServer.Text.Trim(), comboBoxDatabase.Text.Trim());
             }
             else
             {
-                connString = new SqlConnectionStringBuilder { DataSource = ccp.Text.Trim(), InitialCatalog = W90IGZ.Text.Trim(), UserID = su3w1.Text.Trim(), Password = ccl.Text.Trim() }.ConnectionString;
-                displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", ccp.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text.Trim());
+                connString = new SqlConnectionStringBuilder { DataSource = comboBoxServer.Text.Trim(), InitialCatalog = comboBoxDatabase.Text.Trim(), UserID = su3w1.Text.Trim(), Password = textBoxSourcePassword.Text.Trim() }.ConnectionString;
+                displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", comboBoxServer.Text.Trim(), comboBoxDatabase.Text.Trim(), su3w1.Text.Trim());
             }
             return connString;
         }
@@ -216,10 +216,10 @@ namespace ExternalConnector
 
         private void DataSourceType_SelectedIndexChanged(object sender, EventArgs e)
         {
-            bool fileSource = LdOQr.SelectedIndex == 2 || LdOQr.SelectedIndex == 3;
+            bool fileSource = comboBoxDatabaseType.SelectedIndex == 2 || comboBoxDatabaseType.SelectedIndex == 3;
             cch.Items.Clear();
-            cch.Visible = labelOdbcDriver.Visible = LdOQr.SelectedIndex == 4;
-            if (LdOQr.SelectedIndex == 4)
+            cch.Visible = labelOdbcDriver.Visible = comboBoxDatabaseType.SelectedIndex == 4;
+            if (comboBoxDatabaseType.SelectedIndex == 4)
             {
                 cch.Items.AddRange(GetOdbcDriverNames());
                 if (cch.Items.Count > 0)
@@ -230,13 +230,13 @@ namespace ExternalConnector
             clickActions();
             if (fileSource)
             {
-                HUnUx.Visible = false;
-                HUnUX.Visible = false;
-                bV2XuZ.Visible = true;
-                ccq.Text = "Browse:";
+                groupBoxServer.Visible = false;
+                groupBoxDatabase.Visible = false;
+                buttonBrowseFile.Visible = true;
+                labelServer.Text = "Browse:";
             }
             ButtonDBtoSP.Visible = !fileSource;
-            ButtonReportsToSP.Visible = !fileSource;
+            panelQuery.Visible = !fileSource;
         }
 
         private void OdbcDriver_SelectedIndexChanged(object sender, EventArgs e)
@@ -247,11 +247,11 @@ namespace ExternalConnector
         private void BrowseFile_Click(object sender, EventArgs e)
         {
             openFileDialog.FileName = "";
-            if (LdOQr.SelectedIndex == 2 || cch.Text.ToLower().Contains("*.csv"))
+            if (comboBoxDatabaseType.SelectedIndex == 2 || cch.Text.ToLower().Contains("*.csv"))
             {
                 openFileDialog.Filter = ".csv files |*.csv";
             }
-            else if (LdOQr.SelectedIndex == 3 || cch.Text.ToLower().Contains("*.xls"))
+            else if (comboBoxDatabaseType.SelectedIndex == 3 || cch.Text.ToLower().Contains("*.xls"))
             {
                 openFileDialog.Filter = ".xlsx files |*.xlsx";
             }
@@ -261,24 +261,24 @@ namespace ExternalConnector
             }
             if (openFileDialog.ShowDialog() == DialogResult.OK)
             {
-                ccp.Text = openFileDialog.FileName;
+                comboBoxServer.Text = openFileDialog.FileName;
             }
         }
 
         private void DatabaseAuthentication_CheckedChanged(object sender, EventArgs e)
         {
-            su3w1.Enabled = SGg0YZ.Checked;
-            ccl.Enabled = SGg0YZ.Checked;
+            su3w1.Enabled = radioButtonSqlAuthentication.Checked;
+            textBoxSourcePassword.Enabled = radioButtonSqlAuthentication.Checked;
         }
 
         private void DatabaseNames_DropDown(object sender, EventArgs e)
         {
-            if (ccp.Text.Trim() == "")
+            if (comboBoxServer.Text.Trim() == "")
             {
                 MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                 return;
             }
-            if (SGg0YZ.Checked && su3w1.Text.Trim() == "")
+            if (radioButtonSqlAuthentication.Checked && su3w1.Text.Trim() == "")
             {
                 MessageBox.Show("User name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                 return;
@@ -288,7 +288,7 @@ namespace ExternalConnector
             {
                 string query = "SELECT name FROM sys.sysdatabases";
                 DbConnection connection;
-                if (LdOQr.SelectedIndex == 4)
+                if (comboBoxDatabaseType.SelectedIndex == 4)
                 {
                     connection = new OdbcConnection(SourceConnectionString());
                     if (cch.Text.ToLower().Contains("mysql odbc"))
@@ -300,7 +300,7 @@ namespace ExternalConnector
                         query = "select distinct owner from all_tables order by owner";
                     }
                 }
-                else if (LdOQr.SelectedIndex == 1)
+                else if (comboBoxDatabaseType.SelectedIndex == 1)
                 {
                     connection = new OracleConnection(SourceConnectionString());
                     query = "select distinct owner from all_tables order by owner";
@@ -323,7 +323,7 @@ namespace ExternalConnector
                         }
                     }
                 }
-                W90IGZ.DataSource = names;
+                comboBoxDatabase.DataSource = names;
                 LogHelper.log.WriteToLog("DbNamesAdd", "drpDatabaseName_Add", "Database names added");
             }
             catch (Exception ex)
@@ -336,13 +336,13 @@ namespace ExternalConnector
 
         private void QueryType_CheckedChanged(object sender, EventArgs e)
         {
-            hFj3oZ.Enabled = cde.Checked;
+            textBoxQuery.Enabled = cde.Checked;
             ButtonDBtoSP.Enabled = cdf.Checked;
         }
 
         private void QueryBuilder_Click(object sender, EventArgs e)
         {
-            using (MainForm builder = new MainForm(SourceConnectionString(), LdOQr.SelectedIndex, W90IGZ.Text.Trim(), "dbtosplibrary"))
+            using (MainForm builder = new MainForm(SourceConnectionString(), comboBoxDatabaseType.SelectedIndex, comboBoxDatabase.Text.Trim(), "dbtosplibrary"))
             {
                 builder.StartPosition = FormStartPosition.CenterScreen;
                 builder.ShowDialog(this);
@@ -362,8 +362,8 @@ namespace ExternalConnector
         private void SiteAuthentication_SelectedIndexChanged(object sender, EventArgs e)
         {
             isSiteValid = false;
-            iQYILZ.Enabled = ccv.SelectedIndex != 3;
-            ccy.Enabled = ccv.SelectedIndex != 3;
+            iQYILZ.Enabled = comboBoxAuthentication.SelectedIndex != 3;
+            ccy.Enabled = comboBoxAuthentication.SelectedIndex != 3;
         }
 
         private void SiteUserName_SelectedIndexChanged(object sender, EventArgs e)
@@ -378,7 +378,7 @@ namespace ExternalConnector
         {
             if (su3w1.Text != "")
             {
-                ccl.Text = ((NetworkCredential)new ProfileManager().GetNetworkCredential(su3w1.Text)).Password;
+                textBoxSourcePassword.Text = ((NetworkCredential)new ProfileManager().GetNetworkCredential(su3w1.Text)).Password;
             }
         }
 
@@ -397,16 +397,16 @@ namespace ExternalConnector
 
         private void RunMode_CheckedChanged(object sender, EventArgs e)
         {
-            aRtfPZ.Enabled = cdw.Checked;
+            groupBoxScheduleSettings.Enabled = radioButtonRunLater.Checked;
         }
 
         private void ScheduleType_SelectedIndexChanged(object sender, EventArgs e)
         {
-            ceo.Visible = ces.SelectedIndex == 0;
-            ced.Visible = ces.SelectedIndex == 1;
-            cei.Visible = ces.SelectedIndex == 2;
-            ceb.Visible = ces.SelectedIndex == 3;
-            AiZokZ.Visible = ces.SelectedIndex == 6;
+            groupBoxDaily.Visible = comboBoxScheduleType.SelectedIndex == 0;
+            groupBoxWeekly.Visible = comboBoxScheduleType.SelectedIndex == 1;
+            groupBoxMonthly.Visible = comboBoxScheduleType.SelectedIndex == 2;
+            groupBoxOnce.Visible = comboBoxScheduleType.SelectedIndex == 3;
+            AiZokZ.Visible = comboBoxScheduleType.SelectedIndex == 6;
         }
 
         private void SelectMonths_Click(object sender, EventArgs e)

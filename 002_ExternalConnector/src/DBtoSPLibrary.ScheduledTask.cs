@@ -69,13 +69,13 @@ namespace ExternalConnector
                         System.IO.Directory.CreateDirectory(taskfilepath);
                     }
 
-                    if (cew.Text.Trim() == string.Empty)
+                    if (textBoxTaskName.Text.Trim() == string.Empty)
                     {
                         MessageBox.Show("Connection name cannot be empty", "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                     }
                     else
                     {
-                        if (taskExists(string.Format(@"{0}\{1}", taskfilepath, cew.Text.Trim())) && !isEditMode)
+                        if (taskExists(string.Format(@"{0}\{1}", taskfilepath, textBoxTaskName.Text.Trim())) && !isEditMode)
                         {
                             MessageBox.Show("Connection with the same name already exists. Create a connection with an unique name", "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                             return;
@@ -190,8 +190,8 @@ namespace ExternalConnector
 
                             //Destination Storage
 
-                            scheduleRow["DestinationUrl"] = tltru.Text.Trim();
-                            if (ccv.SelectedIndex == 0)
+                            scheduleRow["DestinationUrl"] = textBoxSiteUrl.Text.Trim();
+                            if (comboBoxAuthentication.SelectedIndex == 0)
                             {
                                 scheduleRow["DestSpAuthenticationType"] = "WindowsAuthentication";
                                 scheduleRow["DestWndUserName"] = iQYILZ.Text.Trim();
@@ -208,7 +208,7 @@ namespace ExternalConnector
                                 scheduleRow["FedAuthUrl"] = string.Empty;
                                 ceu.Text = iQYILZ.Text.Trim();
                             }
-                            if (ccv.SelectedIndex == 1)
+                            if (comboBoxAuthentication.SelectedIndex == 1)
                             {
                                 scheduleRow["DestSpAuthenticationType"] = "FormsAuthentication";
                                 scheduleRow["DestWndUserName"] = iQYILZ.Text.Trim();
@@ -225,7 +225,7 @@ namespace ExternalConnector
                                 scheduleRow["FedAuthUrl"] = string.Empty;
                                 ceu.Text = iQYILZ.Text.Trim();
                             }
-                            if (ccv.SelectedIndex == 2)
+                            if (comboBoxAuthentication.SelectedIndex == 2)
                             {
 
 
@@ -244,19 +244,19 @@ namespace ExternalConnector
                                 scheduleRow["FedAuthUrl"] = string.Empty;
                                 ceu.Text = iQYILZ.Text.Trim();
                             }
-                            if (ccv.SelectedIndex == 3)
+                            if (comboBoxAuthentication.SelectedIndex == 3)
                             {
                                 scheduleRow["DestSpAuthenticationType"] = "FederatedAuthentication";
                                 scheduleRow["DestWndUserName"] = string.Empty;
-                                scheduleRow["FedAuthUrl"] = tltru.Text.Trim();
+                                scheduleRow["FedAuthUrl"] = textBoxSiteUrl.Text.Trim();
                                 ceu.Text = "Use Federated Authentication";
                                 scheduleRow["WndCredType"] = string.Empty;
                             }
 
                             //DataBaseProperties
-                            scheduleRow["DataSourceProvider"] = LdOQr.SelectedIndex;
-                            scheduleRow["DataSource"] = ccp.Text.Trim();
-                            if (LdOQr.SelectedIndex == 4)
+                            scheduleRow["DataSourceProvider"] = comboBoxDatabaseType.SelectedIndex;
+                            scheduleRow["DataSource"] = comboBoxServer.Text.Trim();
+                            if (comboBoxDatabaseType.SelectedIndex == 4)
                             {
                                  scheduleRow["OdbcDriver"] = cch.SelectedItem;
                             }
@@ -267,7 +267,7 @@ namespace ExternalConnector
                             
 
                             //DatabaseUsername Used for Windows Authentication
-                            if (cco.Checked)
+                            if (radioButtonWindowsAuthentication.Checked)
                             {
                                 scheduleRow["DbAuthType"] = "WindowsAuthentication";
                                 scheduleRow["DbUserName"] = System.Environment.UserDomainName + "\\" + System.Environment.UserName;
@@ -275,7 +275,7 @@ namespace ExternalConnector
                             }
                             else
                             {
-                                if (SGg0YZ.Checked)
+                                if (radioButtonSqlAuthentication.Checked)
                                 {
                                     //DatabaseUserName Used for Sql Authentication
                                     scheduleRow["DbAuthType"] = "SqlAuthentication";
@@ -285,12 +285,12 @@ namespace ExternalConnector
                             }
                            
 
-                            scheduleRow["DataBaseName"] = W90IGZ.Text.Trim();
-                            if (LdOQr.SelectedIndex == 2 || LdOQr.SelectedIndex == 3)
+                            scheduleRow["DataBaseName"] = comboBoxDatabase.Text.Trim();
+                            if (comboBoxDatabaseType.SelectedIndex == 2 || comboBoxDatabaseType.SelectedIndex == 3)
                             {
                                 scheduleRow["DataBaseName"] = string.Empty;
                             }
-                            if (W90IGZ.Text.Trim() == "")
+                            if (comboBoxDatabase.Text.Trim() == "")
                             {
                                 scheduleRow["DataBaseName"] = string.Empty;
                             }
@@ -306,7 +306,7 @@ namespace ExternalConnector
                             if (cde.Checked == true)
                             {
                                 scheduleRow["QueryType"] = "Manual";
-                                scheduleRow["SelectStatement"] = hFj3oZ.Text.Trim();
+                                scheduleRow["SelectStatement"] = textBoxQuery.Text.Trim();
                             }
                             if (cdf.Checked == true)
                             {
@@ -317,7 +317,7 @@ namespace ExternalConnector
                             scheduleRow["OverWriteConditions"] = "Update the existing list item";
 
                             ColumnMappingList recordMapping = new ColumnMappingList();
-                            for (int i = 0; i <= ti0Mn.Rows.Count - 1; i++)
+                            for (int i = 0; i <= gridColumnMapping.Rows.Count - 1; i++)
                             {
                                 ColumnMapping mappingRow = new ColumnMapping();
                                 try
@@ -326,9 +326,9 @@ namespace ExternalConnector
                                     string spSecondcolumn = string.Empty;
                                     string refcolumn = string.Empty;
 
-                                    DataGridViewComboBoxCell sourceColdbFirstcolumnComboBox = ti0Mn.Rows[i].Cells[0] as DataGridViewComboBoxCell;
-                                    DataGridViewComboBoxCell destColumnspSecondcolumnComboBox = ti0Mn.Rows[i].Cells[1] as DataGridViewComboBoxCell;
-                                    DataGridViewCheckBoxCell refColumnrefcolumnComboBox = ti0Mn.Rows[i].Cells[2] as DataGridViewCheckBoxCell;
+                                    DataGridViewComboBoxCell sourceColdbFirstcolumnComboBox = gridColumnMapping.Rows[i].Cells[0] as DataGridViewComboBoxCell;
+                                    DataGridViewComboBoxCell destColumnspSecondcolumnComboBox = gridColumnMapping.Rows[i].Cells[1] as DataGridViewComboBoxCell;
+                                    DataGridViewCheckBoxCell refColumnrefcolumnComboBox = gridColumnMapping.Rows[i].Cells[2] as DataGridViewCheckBoxCell;
 
 
                                     if (sourceColdbFirstcolumnComboBox.Value != null && destColumnspSecondcolumnComboBox.Value != null)
@@ -366,13 +366,13 @@ namespace ExternalConnector
                                 }
                             }
 
-                            for (int i = 0; i <= cfc.Rows.Count - 1; i++)
+                            for (int i = 0; i <= gridMetadata.Rows.Count - 1; i++)
                             {
                                 try
                                 {
-                                    DataGridViewTextBoxCell newColumnCell = cfc.Rows[i].Cells[0] as DataGridViewTextBoxCell;
-                                    DataGridViewComboBoxCell newColumnTypeCell = cfc.Rows[i].Cells[1] as DataGridViewComboBoxCell;
-                                    DataGridViewComboBoxCell newColumnSourceCell = cfc.Rows[i].Cells[2] as DataGridViewComboBoxCell;
+                                    DataGridViewTextBoxCell newColumnCell = gridMetadata.Rows[i].Cells[0] as DataGridViewTextBoxCell;
+                                    DataGridViewComboBoxCell newColumnTypeCell = gridMetadata.Rows[i].Cells[1] as DataGridViewComboBoxCell;
+                                    DataGridViewComboBoxCell newColumnSourceCell = gridMetadata.Rows[i].Cells[2] as DataGridViewComboBoxCell;
                                     if (newColumnCell.Value != null && newColumnSourceCell.Value != null)
                                     {
                                         ColumnMapping mappingRow = new ColumnMapping();
@@ -389,9 +389,9 @@ namespace ExternalConnector
                                 }
                             }
 
-                            System.IO.Directory.CreateDirectory(string.Format(@"{0}\{1}", taskfilepath, cew.Text.Trim()));
+                            System.IO.Directory.CreateDirectory(string.Format(@"{0}\{1}", taskfilepath, textBoxTaskName.Text.Trim()));
                             XmlSerializer xmlSerializer = new XmlSerializer(typeof(ColumnMappingList));
-                            System.IO.StreamWriter mappingsWriter = new System.IO.StreamWriter(taskfilepath + "\\" + cew.Text.Trim() + "\\Mappings.xml");
+                            System.IO.StreamWriter mappingsWriter = new System.IO.StreamWriter(taskfilepath + "\\" + textBoxTaskName.Text.Trim() + "\\Mappings.xml");
                             xmlSerializer.Serialize(mappingsWriter, recordMapping);
                             mappingsWriter.Close();
 
@@ -399,10 +399,10 @@ namespace ExternalConnector
                             {
                                 try
                                 {
-                                    System.IO.Directory.CreateDirectory(string.Format(@"{0}\{1}", taskfilepath, cew.Text.Trim()));
+                                    System.IO.Directory.CreateDirectory(string.Format(@"{0}\{1}", taskfilepath, textBoxTaskName.Text.Trim()));
 
                                     XmlSerializer xmlSerializer1 = new XmlSerializer(typeof(JoinMappingList));
-                                    System.IO.StreamWriter mappingJoinsWriter = new System.IO.StreamWriter(taskfilepath + "\\" + cew.Text.Trim() + "\\JoinMappings.xml");
+                                    System.IO.StreamWriter mappingJoinsWriter = new System.IO.StreamWriter(taskfilepath + "\\" + textBoxTaskName.Text.Trim() + "\\JoinMappings.xml");
 
                                     JoinMappingList joinMapping = new JoinMappingList();
                                     foreach (JoinMapping joinDetails in joinPreviewDetails)
@@ -487,7 +487,7 @@ namespace ExternalConnector
 
                                     joinRow["FinalQuery"] = FinalQuery;
                                     joinPropertyTable.Rows.Add(joinRow);
-                                    joinPropertyTable.WriteXml(taskfilepath + "\\" + cew.Text.Trim() + "\\JoinProperties.xml");
+                                    joinPropertyTable.WriteXml(taskfilepath + "\\" + textBoxTaskName.Text.Trim() + "\\JoinProperties.xml");
 
                                 }
                                 catch(Exception ex)
@@ -496,20 +496,20 @@ namespace ExternalConnector
                                 }
                             }
 
-                            ScheduleTaskSettings scheduleSettings = CreateScheduleSettings(cew.Text.Trim(), scheduleTaskCredentials.taskUser, scheduleTaskCredentials.taskPass);
+                            ScheduleTaskSettings scheduleSettings = CreateScheduleSettings(textBoxTaskName.Text.Trim(), scheduleTaskCredentials.taskUser, scheduleTaskCredentials.taskPass);
 
                             scheduleTable.Rows.Add(scheduleRow);
 
-                            if (!System.IO.Directory.Exists(string.Format(@"{0}\{1}", taskfilepath, cew.Text.Trim())))
+                            if (!System.IO.Directory.Exists(string.Format(@"{0}\{1}", taskfilepath, textBoxTaskName.Text.Trim())))
                             {
-                                System.IO.Directory.CreateDirectory(string.Format(@"{0}\{1}", taskfilepath, cew.Text.Trim()));
+                                System.IO.Directory.CreateDirectory(string.Format(@"{0}\{1}", taskfilepath, textBoxTaskName.Text.Trim()));
                             }
 
-                            scheduleTable.WriteXml(taskfilepath + "\\" + cew.Text.Trim() + "\\" + cew.Text.Trim() + ".xml");
+                            scheduleTable.WriteXml(taskfilepath + "\\" + textBoxTaskName.Text.Trim() + "\\" + textBoxTaskName.Text.Trim() + ".xml");
 
                             SaveScheduleXml(scheduleSettings);
 
-                            LogHelper.log.WriteToLog("TaskSchedule", "TaskScheduler()", "Task " + cew.Text + " is scheduled");
+                            LogHelper.log.WriteToLog("TaskSchedule", "TaskScheduler()", "Task " + textBoxTaskName.Text + " is scheduled");
                             DialogResult = System.Windows.Forms.DialogResult.OK;
                             Close();
                         }
@@ -626,12 +626,12 @@ namespace ExternalConnector
                 scheduleRow["WeekDays"] = objSettings.WeekDays;
                 scheduleRow["WeekPart"] = objSettings.WeekPart;
                 scheduleRow["SelectedMonths"] = objSettings.SelectedMonths;
-                scheduleRow["OptDayChecked"] = cej.Checked;
-                scheduleRow["ScheduleType"] = ces.Text;
+                scheduleRow["OptDayChecked"] = radioButtonMonthlyDay.Checked;
+                scheduleRow["ScheduleType"] = comboBoxScheduleType.Text;
 
                 scheduleTable.Rows.Add(scheduleRow);
 
-                scheduleTable.WriteXml(taskfilepath + "\\" + cew.Text.Trim() + "\\ScheduleDetails.xml");
+                scheduleTable.WriteXml(taskfilepath + "\\" + textBoxTaskName.Text.Trim() + "\\ScheduleDetails.xml");
 
             }
             catch (Exception ex)
@@ -703,43 +703,43 @@ namespace ExternalConnector
                 ScheduleSettings.Password = spassword;
 
                 ScheduleSettings.EnableSchedule = true;
-                switch (ces.Text)
+                switch (comboBoxScheduleType.Text)
                 {
 
                     case "Daily":
                         ScheduleSettings.ScheduleRunType = ScheduleTaskRunType.Daily;
-                        ScheduleSettings.DaysInterval = int.Parse(cep.Value.ToString());
+                        ScheduleSettings.DaysInterval = int.Parse(numericUpDownDailyInterval.Value.ToString());
 
                         break;
 
                     case "Weekly":
                         ScheduleSettings.ScheduleRunType = ScheduleTaskRunType.Weekly;
-                        ScheduleSettings.WeeksInterval = int.Parse(cee.Value.ToString());
+                        ScheduleSettings.WeeksInterval = int.Parse(numericUpDownWeeklyInterval.Value.ToString());
                         wdays = string.Empty;
 
-                        wdays = UlUCKZ.Checked ? "Sunday" : "";
-                        wdays += ceh.Checked ? (wdays != string.Empty ? " | " : "") + "Monday" : "";
-                        wdays += ArHZx.Checked ? (wdays != string.Empty ? " | " : "") + "Tuesday" : "";
-                        wdays += cef.Checked ? (wdays != string.Empty ? " | " : "") + "Wednesday" : "";
-                        wdays += yXepuZ.Checked ? (wdays != string.Empty ? " | " : "") + "Thursday" : "";
-                        wdays += ceg.Checked ? (wdays != string.Empty ? " | " : "") + "Friday" : "";
-                        wdays += vWG0nZ.Checked ? (wdays != string.Empty ? " | " : "") + "Saturday" : "";
+                        wdays = checkBoxSunday.Checked ? "Sunday" : "";
+                        wdays += checkBoxMonday.Checked ? (wdays != string.Empty ? " | " : "") + "Monday" : "";
+                        wdays += checkBoxTuesday.Checked ? (wdays != string.Empty ? " | " : "") + "Tuesday" : "";
+                        wdays += checkBoxWednesday.Checked ? (wdays != string.Empty ? " | " : "") + "Wednesday" : "";
+                        wdays += checkBoxThursday.Checked ? (wdays != string.Empty ? " | " : "") + "Thursday" : "";
+                        wdays += checkBoxFriday.Checked ? (wdays != string.Empty ? " | " : "") + "Friday" : "";
+                        wdays += checkBoxSaturday.Checked ? (wdays != string.Empty ? " | " : "") + "Saturday" : "";
                         ScheduleSettings.SelectedWeekDays = wdays.ToUpper();
 
                         break;
 
                     case "Monthly":
-                        if (cej.Checked)
+                        if (radioButtonMonthlyDay.Checked)
                         {
                             ScheduleSettings.ScheduleRunType = ScheduleTaskRunType.Monthly;
-                            ScheduleSettings.DayOfMonth = int.Parse(cem.Value.ToString());
+                            ScheduleSettings.DayOfMonth = int.Parse(numericUpDownMonthlyDay.Value.ToString());
                         }
                         else
                         {
                             ScheduleSettings.ScheduleRunType = ScheduleTaskRunType.MonthlyDayOfWeek;
-                            ScheduleSettings.WeekPart = (ScheduleTaskWeekPart)cel.SelectedIndex;
+                            ScheduleSettings.WeekPart = (ScheduleTaskWeekPart)comboBoxMonthlyWeek.SelectedIndex;
 
-                            ScheduleSettings.WeekDays = (ScheduleTaskWeekDays)cen.SelectedIndex;
+                            ScheduleSettings.WeekDays = (ScheduleTaskWeekDays)comboBoxMonthlyWeekday.SelectedIndex;
                         }
                         ScheduleSettings.SelectedMonths = selectedMonths;
 
@@ -747,8 +747,8 @@ namespace ExternalConnector
 
                     case "Once":
                         ScheduleSettings.ScheduleRunType = ScheduleTaskRunType.Once;
-                        ScheduleSettings.StartDate = flb9MZ.Value.ToString();
-                        ScheduleSettings.StartTime = T0rKR.Value.ToString("HH:mm");
+                        ScheduleSettings.StartDate = dateTimePickerOnce.Value.ToString();
+                        ScheduleSettings.StartTime = dateTimePickerStartTime.Value.ToString("HH:mm");
 
                         break;
 
@@ -766,16 +766,16 @@ namespace ExternalConnector
 
                         break;
                 }
-                switch (ces.SelectedIndex)
+                switch (comboBoxScheduleType.SelectedIndex)
                 {
                     case 0:
                     case 1:
                     case 2:
-                        ScheduleSettings.StartTime = T0rKR.Value.ToString("HH:mm");
+                        ScheduleSettings.StartTime = dateTimePickerStartTime.Value.ToString("HH:mm");
                         break;
 
                     case 3:
-                        ScheduleSettings.StartTime = T0rKR.Value.ToString("HH:mm");
+                        ScheduleSettings.StartTime = dateTimePickerStartTime.Value.ToString("HH:mm");
                         break;
                 }
                 if (isEditMode)

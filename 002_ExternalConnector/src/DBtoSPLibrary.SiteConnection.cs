@@ -23,14 +23,14 @@ namespace ExternalConnector
         private void validateSite()
         {
             isSiteValid = false;
-            if (tltru.Text != "")
+            if (textBoxSiteUrl.Text != "")
             {
                 try
                 {
-                    using (ClientContext clt = new ClientContext(tltru.Text.Trim()))
+                    using (ClientContext clt = new ClientContext(textBoxSiteUrl.Text.Trim()))
                     {
 
-                    if (ccv.SelectedIndex == 0)
+                    if (comboBoxAuthentication.SelectedIndex == 0)
                     {
                         try
                         {
@@ -124,7 +124,7 @@ namespace ExternalConnector
                             isSiteValid = false;
                         }
                     }
-                    else if (ccv.SelectedIndex == 1)
+                    else if (comboBoxAuthentication.SelectedIndex == 1)
                     {
                         try
                         {
@@ -197,7 +197,7 @@ namespace ExternalConnector
                             isSiteValid = false;
                         }
                     }
-                    else if (ccv.SelectedIndex == 2)
+                    else if (comboBoxAuthentication.SelectedIndex == 2)
                     {
                         try
                         {
@@ -274,11 +274,11 @@ namespace ExternalConnector
                             isSiteValid = false;
                         }
                     }
-                    else if (ccv.SelectedIndex == 3)
+                    else if (comboBoxAuthentication.SelectedIndex == 3)
                     {
                         try
                         {
-                            string targetSite = tltru.Text.Trim();
+                            string targetSite = textBoxSiteUrl.Text.Trim();
                             coll = GetAuthenticatedCookies(targetSite);
                             if (coll == null) coll = GetAuthenticatedCookies(targetSite, targetSite, this,false);
                             clt.ExecutingWebRequest += delegate(object srcsender, WebRequestEventArgs reqe)
@@ -349,7 +349,7 @@ namespace ExternalConnector
                                 {
                                     try
                                     {
-                                        if (MessageBox.Show("You have selected " + tltru.Text.Trim() + " for evaluation. Evaluation license allows only a single site Collection for integration between data source and SharePoint, you cannot change this site during the 30-day trial period. Do you wish to continue?", "Evaluation", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == System.Windows.Forms.DialogResult.Yes)
+                                        if (MessageBox.Show("You have selected " + textBoxSiteUrl.Text.Trim() + " for evaluation. Evaluation license allows only a single site Collection for integration between data source and SharePoint, you cannot change this site during the 30-day trial period. Do you wish to continue?", "Evaluation", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == System.Windows.Forms.DialogResult.Yes)
                                         {
                                             DataTable evaldetails = new DataTable("EvalDetail");
                                             // Create new DataColumn, set DataType,ColumnName

@@ -24,9 +24,9 @@ namespace ExternalConnector
         {
             if (accessType.ToLower().Contains("sql server"))
             {
-                if (cco.Checked)
+                if (radioButtonWindowsAuthentication.Checked)
                 {
-                    this.connString = string.Format("Driver={0};Server={1};Database={2};Trusted_Connection=yes;", accessType, this.ccp.Text.Trim(), this.W90IGZ.Text.Trim());
+                    this.connString = string.Format("Driver={0};Server={1};Database={2};Trusted_Connection=yes;", accessType, this.comboBoxServer.Text.Trim(), this.comboBoxDatabase.Text.Trim());
                     this.displayConnString = this.connString;
                 }
                 else
@@ -34,16 +34,16 @@ namespace ExternalConnector
                     this.connString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", new object[]
 						{
 							accessType,
-							this.ccp.Text.Trim(),
-							this.W90IGZ.Text.Trim(),
+							this.comboBoxServer.Text.Trim(),
+							this.comboBoxDatabase.Text.Trim(),
 							OdbcValue(this.su3w1.Text),
-							OdbcValue(this.ccl.Text.Trim())
+							OdbcValue(this.textBoxSourcePassword.Text.Trim())
 						});
                     this.displayConnString = string.Format("Driver={0};Server={1};Database={2};UID={3};", new object[]
 						{
 							accessType,
-							this.ccp.Text.Trim(),
-							this.W90IGZ.Text.Trim(),
+							this.comboBoxServer.Text.Trim(),
+							this.comboBoxDatabase.Text.Trim(),
 							this.su3w1.Text
 						});
                 }
@@ -53,24 +53,24 @@ namespace ExternalConnector
                 this.connString = string.Format("Driver={0}; Server={1}; Database={2}; User={3}; PWD={4}; Option=3", new object[]
 				{
 					accessType,
-					this.ccp.Text.Trim(),
-					this.W90IGZ.Text.Trim(),
+					this.comboBoxServer.Text.Trim(),
+					this.comboBoxDatabase.Text.Trim(),
 					OdbcValue(this.su3w1.Text.Trim()),
-					OdbcValue(this.ccl.Text.Trim())
+					OdbcValue(this.textBoxSourcePassword.Text.Trim())
 				});
                 this.displayConnString = string.Format("Driver={0}; Server={1}; Database={2}; User={3}; Option=3", new object[]
 				{
 					accessType,
-					this.ccp.Text.Trim(),
-					this.W90IGZ.Text.Trim(),
+					this.comboBoxServer.Text.Trim(),
+					this.comboBoxDatabase.Text.Trim(),
 					this.su3w1.Text.Trim()
 				});
             }
             else if (accessType.ToLower().Contains("oracle"))
             {
-                if (cco.Checked)
+                if (radioButtonWindowsAuthentication.Checked)
                 {
-                    this.connString = string.Format("Driver={0};Server={1};Trusted_Connection=yes;", accessType, this.ccp.Text.Trim());
+                    this.connString = string.Format("Driver={0};Server={1};Trusted_Connection=yes;", accessType, this.comboBoxServer.Text.Trim());
                     this.displayConnString = this.connString;
                 }
                 else
@@ -78,34 +78,34 @@ namespace ExternalConnector
                     this.connString = string.Format("Driver={0};Server={1};UID={2};PWD={3};", new object[]
 						{
 							accessType,
-							this.ccp.Text.Trim(),
+							this.comboBoxServer.Text.Trim(),
 							OdbcValue(this.su3w1.Text),
-							OdbcValue(ccl.Text.Trim())
+							OdbcValue(textBoxSourcePassword.Text.Trim())
 						});
 
-                    this.displayConnString = string.Format("Driver={0};Server={1};UID={2};", accessType, this.ccp.Text.Trim(), this.su3w1.Text);
+                    this.displayConnString = string.Format("Driver={0};Server={1};UID={2};", accessType, this.comboBoxServer.Text.Trim(), this.su3w1.Text);
                 }
             }
             else if (accessType.ToLower().Contains("*.mdb") || accessType.ToLower().Contains("*.accdb") || accessType.ToLower().Contains("*.db") || accessType.ToLower().Contains("*.dbf"))
             {
-                this.connString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", accessType, this.ccp.Text.Trim());
+                this.connString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", accessType, this.comboBoxServer.Text.Trim());
                 this.displayConnString = this.connString;
             }
             else if (accessType.ToLower().Contains("*.xls") || accessType.ToLower().Contains("*.xlsx") || accessType.ToLower().Contains("*.xlsm"))
             {
-                this.connString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", accessType, this.ccp.Text.Trim());
+                this.connString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", accessType, this.comboBoxServer.Text.Trim());
                 this.displayConnString = this.connString;
             }
             else if (accessType.ToLower().Contains("*.csv"))
             {
-                this.connString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", "{" + accessType + "}", Path.GetDirectoryName(this.ccp.Text.Trim()));
+                this.connString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", "{" + accessType + "}", Path.GetDirectoryName(this.comboBoxServer.Text.Trim()));
                 this.displayConnString = this.connString;
             }
             else
             {
-                if (cco.Checked)
+                if (radioButtonWindowsAuthentication.Checked)
                 {
-                    this.connString = string.Format("Driver={0};Server={1};Database={2};Trusted_Connection=yes;", accessType, this.ccp.Text.Trim(), this.W90IGZ.Text.Trim());
+                    this.connString = string.Format("Driver={0};Server={1};Database={2};Trusted_Connection=yes;", accessType, this.comboBoxServer.Text.Trim(), this.comboBoxDatabase.Text.Trim());
                     this.displayConnString = this.connString;
                 }
                 else
@@ -113,17 +113,17 @@ namespace ExternalConnector
                     this.connString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", new object[]
 						{
 							accessType,
-							this.ccp.Text.Trim(),
-							this.W90IGZ.Text.Trim(),
+							this.comboBoxServer.Text.Trim(),
+							this.comboBoxDatabase.Text.Trim(),
 							OdbcValue(this.su3w1.Text),
-							OdbcValue(ccl.Text.Trim())
+							OdbcValue(textBoxSourcePassword.Text.Trim())
 						});
 
                     this.displayConnString = string.Format("Driver={0};Server={1};Database={2};UID={3};", new object[]
 						{
 							accessType,
-							this.ccp.Text.Trim(),
-							this.W90IGZ.Text.Trim(),
+							this.comboBoxServer.Text.Trim(),
+							this.comboBoxDatabase.Text.Trim(),
 							this.su3w1.Text
 						});
                 }
@@ -143,58 +143,58 @@ namespace ExternalConnector
         /// <param name="schedule">Schedule Details of the selected task.</param>
         private void LoadScheduleDetails(GetScheduleDetails schedule)
         {
-            int scheduleType = this.ces.Items.IndexOf(schedule.ScheduleType);
-            this.ces.SelectedIndex = scheduleType;
-            this.ceo.Visible = false;
-            this.ced.Visible = false;
-            this.cei.Visible = false;
-            this.ceb.Visible = false;
+            int scheduleType = this.comboBoxScheduleType.Items.IndexOf(schedule.ScheduleType);
+            this.comboBoxScheduleType.SelectedIndex = scheduleType;
+            this.groupBoxDaily.Visible = false;
+            this.groupBoxWeekly.Visible = false;
+            this.groupBoxMonthly.Visible = false;
+            this.groupBoxOnce.Visible = false;
             this.AiZokZ.Visible = false;
-            this.cew.Text = schedule.TaskName;
-            this.cdw.Checked = true;
-            this.aRtfPZ.Enabled = true;
-            this.cdx.Enabled = true;
-            this.T0rKR.Value = DateTime.Parse(schedule.StartTime);
+            this.textBoxTaskName.Text = schedule.TaskName;
+            this.radioButtonRunLater.Checked = true;
+            this.groupBoxScheduleSettings.Enabled = true;
+            this.panelScheduleSettings.Enabled = true;
+            this.dateTimePickerStartTime.Value = DateTime.Parse(schedule.StartTime);
 
             if (schedule.ScheduleType == "Daily")
             {
 
-                this.ceo.Visible = true;
-                this.ceo.Dock = DockStyle.Fill;
-                this.ceo.BringToFront();
-                this.cep.Value = decimal.Parse(schedule.DaysInterval);
+                this.groupBoxDaily.Visible = true;
+                this.groupBoxDaily.Dock = DockStyle.Fill;
+                this.groupBoxDaily.BringToFront();
+                this.numericUpDownDailyInterval.Value = decimal.Parse(schedule.DaysInterval);
             }
 
             else if (schedule.ScheduleType == "Monthly")
             {
-                this.cei.Visible = true;
-                this.cei.Dock = DockStyle.Fill;
-                this.cei.BringToFront();
+                this.groupBoxMonthly.Visible = true;
+                this.groupBoxMonthly.Dock = DockStyle.Fill;
+                this.groupBoxMonthly.BringToFront();
 
                 this.selectedMonths = schedule.SelectedMonths;
                 if (schedule.OptDayChecked.ToLower() == "false")
                 {
-                    this.cek.Checked = true;
-                    this.cel.Text = schedule.WeekPart;
-                    this.cen.Text = schedule.WeekDays;
+                    this.radioButtonMonthlyWeekday.Checked = true;
+                    this.comboBoxMonthlyWeek.Text = schedule.WeekPart;
+                    this.comboBoxMonthlyWeekday.Text = schedule.WeekDays;
                     SelectMonths selMonths = new SelectMonths(schedule.SelectedMonths);
                 }
                 else
                 {
-                    this.cem.Value = decimal.Parse(schedule.DayOfMonth);
+                    this.numericUpDownMonthlyDay.Value = decimal.Parse(schedule.DayOfMonth);
                 }
             }
             else
             {
                 if (schedule.ScheduleType == "Weekly")
                 {
-                    this.ceh.Checked = false;
-                    this.ArHZx.Checked = false;
-                    this.cef.Checked = false;
-                    this.yXepuZ.Checked = false;
-                    this.ceg.Checked = false;
-                    this.vWG0nZ.Checked = false;
-                    this.UlUCKZ.Checked = false;
+                    this.checkBoxMonday.Checked = false;
+                    this.checkBoxTuesday.Checked = false;
+                    this.checkBoxWednesday.Checked = false;
+                    this.checkBoxThursday.Checked = false;
+                    this.checkBoxFriday.Checked = false;
+                    this.checkBoxSaturday.Checked = false;
+                    this.checkBoxSunday.Checked = false;
                     string[] selWeekDays = null;
 
                     selWeekDays = Microsoft.VisualBasic.Strings.Split(schedule.SelectedWeekDays, " | ", -1, Microsoft.VisualBasic.CompareMethod.Binary);
@@ -203,43 +203,43 @@ namespace ExternalConnector
                         switch (selWeekDays[i].ToString())
                         {
                             case "MONDAY":
-                                this.ceh.Checked = true;
+                                this.checkBoxMonday.Checked = true;
                                 break;
                             case "TUESDAY":
-                                this.ArHZx.Checked = true;
+                                this.checkBoxTuesday.Checked = true;
                                 break;
                             case "WEDNESDAY":
-                                this.cef.Checked = true;
+                                this.checkBoxWednesday.Checked = true;
                                 break;
                             case "THURSDAY":
-                                this.yXepuZ.Checked = true;
+                                this.checkBoxThursday.Checked = true;
                                 break;
                             case "FRIDAY":
-                                this.ceg.Checked = true;
+                                this.checkBoxFriday.Checked = true;
                                 break;
                             case "SATURDAY":
-                                this.vWG0nZ.Checked = true;
+                                this.checkBoxSaturday.Checked = true;
                                 break;
                             case "SUNDAY":
-                                this.UlUCKZ.Checked = true;
+                                this.checkBoxSunday.Checked = true;
                                 break;
                             default:
                                 break;
                         }
                     }
-                    this.ced.Visible = true;
-                    this.ced.Dock = DockStyle.Fill;
-                    this.ced.BringToFront();
-                    this.cee.Value = decimal.Parse(schedule.WeeksInterval);
+                    this.groupBoxWeekly.Visible = true;
+                    this.groupBoxWeekly.Dock = DockStyle.Fill;
+                    this.groupBoxWeekly.BringToFront();
+                    this.numericUpDownWeeklyInterval.Value = decimal.Parse(schedule.WeeksInterval);
                 }
                 else
                 {
                     if (schedule.ScheduleType == "Once")
                     {
-                        this.ceb.Visible = true;
-                        this.ceb.Dock = DockStyle.Fill;
-                        this.ceb.BringToFront();
-                        this.flb9MZ.Value = DateTime.Parse(schedule.StartDate);
+                        this.groupBoxOnce.Visible = true;
+                        this.groupBoxOnce.Dock = DockStyle.Fill;
+                        this.groupBoxOnce.BringToFront();
+                        this.dateTimePickerOnce.Value = DateTime.Parse(schedule.StartDate);
                     }
                     else
                     {
@@ -261,10 +261,10 @@ namespace ExternalConnector
                                 }
                                 else
                                 {
-                                    this.ceo.Visible = true;
-                                    this.ceo.Dock = DockStyle.Fill;
-                                    this.ceo.BringToFront();
-                                    this.cep.Value = decimal.Parse(schedule.DaysInterval);
+                                    this.groupBoxDaily.Visible = true;
+                                    this.groupBoxDaily.Dock = DockStyle.Fill;
+                                    this.groupBoxDaily.BringToFront();
+                                    this.numericUpDownDailyInterval.Value = decimal.Parse(schedule.DaysInterval);
                                 }
                             }
                         }
@@ -277,40 +277,40 @@ namespace ExternalConnector
         {
             try
             {
-                if (this.JbBUqZ.SelectedIndex == 5 && (this.LdOQr.SelectedIndex <= 1 && this.LdOQr.SelectedIndex > 3))
+                if (this.tabControlWizard.SelectedIndex == 5 && (this.comboBoxDatabaseType.SelectedIndex <= 1 && this.comboBoxDatabaseType.SelectedIndex > 3))
                 {
-                    this.JbBUqZ.SelectedIndex = 4;
+                    this.tabControlWizard.SelectedIndex = 4;
                 }
-                if (this.JbBUqZ.SelectedIndex == 3 && (this.LdOQr.SelectedIndex > 1 && this.LdOQr.SelectedIndex <= 3))
+                if (this.tabControlWizard.SelectedIndex == 3 && (this.comboBoxDatabaseType.SelectedIndex > 1 && this.comboBoxDatabaseType.SelectedIndex <= 3))
                 {
-                    this.JbBUqZ.SelectedIndex = 2;
+                    this.tabControlWizard.SelectedIndex = 2;
                 }
-                if (this.JbBUqZ.SelectedIndex == 4 && (this.LdOQr.SelectedIndex <= 1 || this.LdOQr.SelectedIndex > 3))
+                if (this.tabControlWizard.SelectedIndex == 4 && (this.comboBoxDatabaseType.SelectedIndex <= 1 || this.comboBoxDatabaseType.SelectedIndex > 3))
                 {
-                    this.JbBUqZ.SelectedIndex = 3;
+                    this.tabControlWizard.SelectedIndex = 3;
                 }
-                this.JbBUqZ.SelectedIndex -= 1;
-                   this.bannerText(this.JbBUqZ.SelectedIndex);
+                this.tabControlWizard.SelectedIndex -= 1;
+                   this.bannerText(this.tabControlWizard.SelectedIndex);
 
                 
-                if (this.JbBUqZ.SelectedIndex == this.JbBUqZ.TabCount - 1)
+                if (this.tabControlWizard.SelectedIndex == this.tabControlWizard.TabCount - 1)
                 {
-                    this.cca.Enabled = false;
-                    this.kGm06.Enabled = true;
-                    this.AbDta.Enabled = true;
+                    this.buttonNext.Enabled = false;
+                    this.buttonFinish.Enabled = true;
+                    this.buttonBack.Enabled = true;
                 }
                 else
                 {
-                    if (this.JbBUqZ.SelectedIndex == 0)
+                    if (this.tabControlWizard.SelectedIndex == 0)
                     {
-                        this.kGm06.Enabled = false;
-                        this.AbDta.Enabled = false;
+                        this.buttonFinish.Enabled = false;
+                        this.buttonBack.Enabled = false;
                     }
                     else
                     {
-                        this.kGm06.Enabled = false;
-                        this.AbDta.Enabled = true;
-                        this.cca.Enabled = true;
+                        this.buttonFinish.Enabled = false;
+                        this.buttonBack.Enabled = true;
+                        this.buttonNext.Enabled = true;
                     }
                 }
 
@@ -326,46 +326,46 @@ namespace ExternalConnector
             try
             {
                 this.Cursor = Cursors.WaitCursor;
-                bool flag = this.OdWeaZ(this.JbBUqZ.SelectedIndex);
+                bool flag = this.OdWeaZ(this.tabControlWizard.SelectedIndex);
                 if (flag)
                 {
-                    if (this.JbBUqZ.SelectedIndex == 3 && this.LdOQr.SelectedIndex <= 1)
+                    if (this.tabControlWizard.SelectedIndex == 3 && this.comboBoxDatabaseType.SelectedIndex <= 1)
                     {
-                        this.JbBUqZ.SelectedIndex = 4;
+                        this.tabControlWizard.SelectedIndex = 4;
                     }
-                    if (this.JbBUqZ.SelectedIndex == 2 && (this.LdOQr.SelectedIndex <= 1 || this.LdOQr.SelectedIndex > 3))
+                    if (this.tabControlWizard.SelectedIndex == 2 && (this.comboBoxDatabaseType.SelectedIndex <= 1 || this.comboBoxDatabaseType.SelectedIndex > 3))
                     {
-                        this.JbBUqZ.SelectedIndex = 3;
+                        this.tabControlWizard.SelectedIndex = 3;
                     }
-                    if (this.JbBUqZ.SelectedIndex == 1 && this.LdOQr.SelectedIndex > 1 && this.LdOQr.SelectedIndex <= 3)
+                    if (this.tabControlWizard.SelectedIndex == 1 && this.comboBoxDatabaseType.SelectedIndex > 1 && this.comboBoxDatabaseType.SelectedIndex <= 3)
                     {
-                        this.JbBUqZ.SelectedIndex = 2;
+                        this.tabControlWizard.SelectedIndex = 2;
                     }
-                    if (this.JbBUqZ.SelectedIndex == 3)
+                    if (this.tabControlWizard.SelectedIndex == 3)
                     {
-                        this.cfe.Checked = false;
+                        this.checkBoxCreateColumns.Checked = false;
                         this.VBQ57Z();
                     }
-                    this.JbBUqZ.SelectedIndex = this.JbBUqZ.SelectedIndex + 1;
-                    this.bannerText(this.JbBUqZ.SelectedIndex);
+                    this.tabControlWizard.SelectedIndex = this.tabControlWizard.SelectedIndex + 1;
+                    this.bannerText(this.tabControlWizard.SelectedIndex);
                 }
-                if (this.JbBUqZ.SelectedIndex == this.JbBUqZ.TabCount - 1)
+                if (this.tabControlWizard.SelectedIndex == this.tabControlWizard.TabCount - 1)
                 {
-                    this.cca.Enabled = false;
-                    this.kGm06.Enabled = true;
-                    this.AbDta.Enabled = true;
+                    this.buttonNext.Enabled = false;
+                    this.buttonFinish.Enabled = true;
+                    this.buttonBack.Enabled = true;
                 }
                 else
                 {
-                    if (this.JbBUqZ.SelectedIndex == 0)
+                    if (this.tabControlWizard.SelectedIndex == 0)
                     {
-                        this.kGm06.Enabled = false;
-                        this.AbDta.Enabled = false;
+                        this.buttonFinish.Enabled = false;
+                        this.buttonBack.Enabled = false;
                     }
                     else
                     {
-                        this.kGm06.Enabled = false;
-                        this.AbDta.Enabled = true;
+                        this.buttonFinish.Enabled = false;
+                        this.buttonBack.Enabled = true;
                     }
                 }
                 this.Cursor = Cursors.Default;
@@ -384,19 +384,19 @@ namespace ExternalConnector
             try
             {
                 bool validName = true;
-                if (this.cew.Text.Trim().IndexOfAny(Path.GetInvalidFileNameChars()) != -1)
+                if (this.textBoxTaskName.Text.Trim().IndexOfAny(Path.GetInvalidFileNameChars()) != -1)
                 {
                     validName = false;
                 }
                 if (validName)
                 {
-                    if (this.NkoNRZ.Checked)
+                    if (this.radioButtonRunNow.Checked)
                     {
                         this.TempTaskCreation();
                     }
                     else
                     {
-                        if (this.cdw.Checked)
+                        if (this.radioButtonRunLater.Checked)
                         {
                             this.ScheduleTaskCreation();
                         }

@@ -106,9 +106,9 @@ namespace ExternalConnector
                 {
                     columns = new List<string>();
                     columnsdb = new List<string>();
-                    ti0Mn.Rows.Add();
+                    gridColumnMapping.Rows.Add();
                     ColumnMapping map = mapList[i];
-                    DataGridViewComboBoxCell dl = (DataGridViewComboBoxCell)ti0Mn.Rows[i].Cells[0];
+                    DataGridViewComboBoxCell dl = (DataGridViewComboBoxCell)gridColumnMapping.Rows[i].Cells[0];
                     foreach (var item in dl.Items)
                     {
                         columns.Add(item.ToString());
@@ -117,7 +117,7 @@ namespace ExternalConnector
                     {
                         dl.Value = map.listColumn;
                     }
-                    DataGridViewComboBoxCell db = (DataGridViewComboBoxCell)ti0Mn.Rows[i].Cells[1];
+                    DataGridViewComboBoxCell db = (DataGridViewComboBoxCell)gridColumnMapping.Rows[i].Cells[1];
                     foreach (var item1 in db.Items)
                     {
                         columnsdb.Add(item1.ToString());
@@ -126,7 +126,7 @@ namespace ExternalConnector
                     {
                         db.Value = map.dbColumn;
                     }
-                    DataGridViewCheckBoxCell cb = (DataGridViewCheckBoxCell)ti0Mn.Rows[i].Cells[2];
+                    DataGridViewCheckBoxCell cb = (DataGridViewCheckBoxCell)gridColumnMapping.Rows[i].Cells[2];
                     cb.Value = bool.Parse(map.refColumn);
                 }
             }
@@ -175,14 +175,14 @@ namespace ExternalConnector
 
 
 
-                if (cew.Text.Trim() == string.Empty)
+                if (textBoxTaskName.Text.Trim() == string.Empty)
                 {
                     MessageBox.Show("Connection name cannot be empty", "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                     return;
                 }
                 else
                 {
-                    if (taskExists(mainpath + @"\" + cew.Text.Trim()) == true && isEditMode == false)
+                    if (taskExists(mainpath + @"\" + textBoxTaskName.Text.Trim()) == true && isEditMode == false)
                     {
                         MessageBox.Show("Connection with the same name already exists. Create a connection with an unique name", "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                         return;
@@ -193,7 +193,7 @@ namespace ExternalConnector
 
 
                 String mainFolderPath = mainpath;
-                string name = cew.Text.Trim();
+                string name = textBoxTaskName.Text.Trim();
                 if (!Directory.Exists(mainFolderPath))
                 {
                     Directory.CreateDirectory(mainFolderPath);
@@ -295,8 +295,8 @@ namespace ExternalConnector
                 dr["PublishAuthType"] = string.Empty;
                 dr["PublishUsername"] = string.Empty;
                 dr["PublishWndCredType"] = string.Empty;
-                dr["DestinationUrl"] = tltru.Text.Trim();
-                if (ccv.SelectedIndex == 0)
+                dr["DestinationUrl"] = textBoxSiteUrl.Text.Trim();
+                if (comboBoxAuthentication.SelectedIndex == 0)
                 {
                     dr["DestSpAuthenticationType"] = "WindowsAuthentication";
                     dr["DestWndUserName"] = iQYILZ.Text.Trim();
@@ -313,7 +313,7 @@ namespace ExternalConnector
                     dr["FedAuthUrl"] = string.Empty;
                     ceu.Text = iQYILZ.Text.Trim();
                 }
-                if (ccv.SelectedIndex == 1)
+                if (comboBoxAuthentication.SelectedIndex == 1)
                 {
                     dr["DestSpAuthenticationType"] = "FormsAuthentication";
                     dr["DestWndUserName"] = iQYILZ.Text.Trim();
@@ -330,7 +330,7 @@ namespace ExternalConnector
                     dr["FedAuthUrl"] = string.Empty;
                     ceu.Text = iQYILZ.Text.Trim();
                 }
-                if (ccv.SelectedIndex == 2)
+                if (comboBoxAuthentication.SelectedIndex == 2)
                 {
                     dr["DestSpAuthenticationType"] = "CloudAuthentication";
                     dr["DestWndUserName"] = iQYILZ.Text.Trim();
@@ -348,18 +348,18 @@ namespace ExternalConnector
                     ceu.Text = iQYILZ.Text.Trim();
 
                 }
-                if (ccv.SelectedIndex == 3)
+                if (comboBoxAuthentication.SelectedIndex == 3)
                 {
                     dr["DestSpAuthenticationType"] = "FederatedAuthentication";
                     dr["DestWndUserName"] = string.Empty;
-                    dr["FedAuthUrl"] = tltru.Text.Trim();
+                    dr["FedAuthUrl"] = textBoxSiteUrl.Text.Trim();
                     ceu.Text = "Use Federated Authentication";
                     dr["WndCredType"] = string.Empty;
                 }
 
-                dr["DataSourceProvider"] = LdOQr.SelectedIndex;
-                dr["DataSource"] = ccp.Text.Trim();
-                if (LdOQr.SelectedIndex == 4)
+                dr["DataSourceProvider"] = comboBoxDatabaseType.SelectedIndex;
+                dr["DataSource"] = comboBoxServer.Text.Trim();
+                if (comboBoxDatabaseType.SelectedIndex == 4)
                 {
                     dr["OdbcDriver"] = cch.SelectedItem;
                 }
@@ -368,13 +368,13 @@ namespace ExternalConnector
                     dr["OdbcDriver"] = string.Empty;
                 }
 
-                if (cco.Checked)
+                if (radioButtonWindowsAuthentication.Checked)
                 {
                     dr["DbAuthType"] = "WindowsAuthentication";
                     dr["DbUserName"] = System.Environment.UserDomainName + "\\" + System.Environment.UserName;
                     cev.Text = System.Environment.UserDomainName + "\\" + System.Environment.UserName;
                 }
-                else if (SGg0YZ.Checked)
+                else if (radioButtonSqlAuthentication.Checked)
                 {
                     dr["DbAuthType"] = "SqlAuthentication";
                     dr["DbUserName"] = su3w1.Text.Trim();
@@ -385,12 +385,12 @@ namespace ExternalConnector
                     dr["DbAuthType"] = string.Empty;
                     dr["DbUserName"] = string.Empty;
                 }
-                dr["DataBaseName"] = W90IGZ.Text.Trim();
-                if (LdOQr.SelectedIndex == 2 || LdOQr.SelectedIndex == 3)
+                dr["DataBaseName"] = comboBoxDatabase.Text.Trim();
+                if (comboBoxDatabaseType.SelectedIndex == 2 || comboBoxDatabaseType.SelectedIndex == 3)
                 {
                     dr["DataBaseName"] = string.Empty;
                 }
-                if (W90IGZ.Text.Trim() == "")
+                if (comboBoxDatabase.Text.Trim() == "")
                 {
                     dr["DataBaseName"] = string.Empty;
                 }
@@ -405,7 +405,7 @@ namespace ExternalConnector
                 if (cde.Checked)
                 {
                     dr["QueryType"] = "Manual";
-                    dr["SelectStatement"] = hFj3oZ.Text.Trim();
+                    dr["SelectStatement"] = textBoxQuery.Text.Trim();
                 }
                 if (cdf.Checked)
                 {
@@ -418,14 +418,14 @@ namespace ExternalConnector
                 string ListCol;
                 string DbCol;
                 string isiKey;
-                for (int i = 0; i <= ti0Mn.Rows.Count - 1; i++)
+                for (int i = 0; i <= gridColumnMapping.Rows.Count - 1; i++)
                 {
                     ColumnMapping map = new ColumnMapping();
                     try
                     {
-                        DataGridViewComboBoxCell cell = ti0Mn.Rows[i].Cells[0] as DataGridViewComboBoxCell;
-                        DataGridViewComboBoxCell cellValue = ti0Mn.Rows[i].Cells[1] as DataGridViewComboBoxCell;
-                        DataGridViewCheckBoxCell cb = ti0Mn.Rows[i].Cells[2] as DataGridViewCheckBoxCell;
+                        DataGridViewComboBoxCell cell = gridColumnMapping.Rows[i].Cells[0] as DataGridViewComboBoxCell;
+                        DataGridViewComboBoxCell cellValue = gridColumnMapping.Rows[i].Cells[1] as DataGridViewComboBoxCell;
+                        DataGridViewCheckBoxCell cb = gridColumnMapping.Rows[i].Cells[2] as DataGridViewCheckBoxCell;
                         if (cell.Value != null && cellValue.Value != null)
                         {
                             ListCol = cell.Value.ToString();
@@ -462,14 +462,14 @@ namespace ExternalConnector
                 }
                 try
                 {
-                    for (int i = 0; i <= cfc.Rows.Count - 1; i++)
+                    for (int i = 0; i <= gridMetadata.Rows.Count - 1; i++)
                     {
                         try
                         {
                             ColumnMapping map = new ColumnMapping();
-                            DataGridViewTextBoxCell cell = cfc.Rows[i].Cells[0] as DataGridViewTextBoxCell;
-                            DataGridViewComboBoxCell fieldtype = cfc.Rows[i].Cells[1] as DataGridViewComboBoxCell;
-                            DataGridViewComboBoxCell columnvalue = cfc.Rows[i].Cells[2] as DataGridViewComboBoxCell;
+                            DataGridViewTextBoxCell cell = gridMetadata.Rows[i].Cells[0] as DataGridViewTextBoxCell;
+                            DataGridViewComboBoxCell fieldtype = gridMetadata.Rows[i].Cells[1] as DataGridViewComboBoxCell;
+                            DataGridViewComboBoxCell columnvalue = gridMetadata.Rows[i].Cells[2] as DataGridViewComboBoxCell;
                             if (cell.Value != null && columnvalue.Value != null)
                             {
                                 ListCol = string.Format(@"{0 } ({1})", cell.Value.ToString(), GetColumnType(fieldtype.Value.ToString()));
@@ -630,7 +630,7 @@ namespace ExternalConnector
                 dt.WriteXml(mainFolderPath + "\\" + name + "\\" + name + ".xml");
                 Logger.WriteToLog("DbToSPLibrary", "TempTaskCreation()", "Task " + name + " is scheduled");
 
-                TempTaskRunner run = new TempTaskRunner(cew.Text.Trim());
+                TempTaskRunner run = new TempTaskRunner(textBoxTaskName.Text.Trim());
                 run.Show();
                 DialogResult = DialogResult.OK;
                 Close();

@@ -60,10 +60,10 @@ namespace ExternalConnector
                 InitializeComponent();
 
                 nodeIndex = treeIndex;
-                ccv.SelectedIndex = 0;
+                comboBoxAuthentication.SelectedIndex = 0;
                 treeSelectedNode = taskText;
                 isEditMode = EditMode;
-                HUnUU.Enabled = true;
+                panelSource.Enabled = true;
                 string folderPath = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera",
                                                          "ExternalDataConnector", "2x", "Config");
                 if (!Directory.Exists(folderPath)) {
@@ -118,51 +118,51 @@ namespace ExternalConnector
                 {
                     if (isEditMode)
                     {
-                        AbDta.Enabled = false;
-                        kGm06.Enabled = false;
-                        ces.SelectedIndex = 0;
-                        flb9MZ.Value = DateTime.Now;
-                        T0rKR.Value = DateTime.Now.AddMinutes(5);
+                        buttonBack.Enabled = false;
+                        buttonFinish.Enabled = false;
+                        comboBoxScheduleType.SelectedIndex = 0;
+                        dateTimePickerOnce.Value = DateTime.Now;
+                        dateTimePickerStartTime.Value = DateTime.Now.AddMinutes(5);
                         Gateway.Instance.WriteToLog("NewTaskInitialize", "DbToSPLibrary()", "Edit task Initialized");
                         taskDetails = GetDetailsFromStorage(treeSelectedNode);
                     }
                     else
                     {
-                        LdOQr.SelectedIndex = 0;
-                        ces.SelectedIndex = 0;
+                        comboBoxDatabaseType.SelectedIndex = 0;
+                        comboBoxScheduleType.SelectedIndex = 0;
 
-                        ceo.Dock = DockStyle.Fill;
+                        groupBoxDaily.Dock = DockStyle.Fill;
                         ProfileManager profile = new ProfileManager();
                         string[] proflist = profile.GetProfiles();
 
                         iQYILZ.Items.AddRange(proflist);
                         su3w1.Items.AddRange(proflist);
-                        flb9MZ.Value = DateTime.Now;
-                        T0rKR.Value = DateTime.Now.AddMinutes(5);
+                        dateTimePickerOnce.Value = DateTime.Now;
+                        dateTimePickerStartTime.Value = DateTime.Now.AddMinutes(5);
 
 
                         clickActions();
-                        bannerText(JbBUqZ.SelectedIndex);
+                        bannerText(tabControlWizard.SelectedIndex);
                         iQYILZ.Text = System.Environment.UserDomainName + "\\" + System.Environment.UserName;
 
-                        if (JbBUqZ.SelectedIndex == (JbBUqZ.TabCount - 1))
+                        if (tabControlWizard.SelectedIndex == (tabControlWizard.TabCount - 1))
                         {
-                            cca.Enabled = false;
-                            kGm06.Enabled = true;
-                            AbDta.Enabled = true;
+                            buttonNext.Enabled = false;
+                            buttonFinish.Enabled = true;
+                            buttonBack.Enabled = true;
                         }
-                        else if (JbBUqZ.SelectedIndex == 0)
+                        else if (tabControlWizard.SelectedIndex == 0)
                         {
-                            kGm06.Enabled = false;
-                            AbDta.Enabled = false;
+                            buttonFinish.Enabled = false;
+                            buttonBack.Enabled = false;
                         }
                         else
                         {
-                            kGm06.Enabled = false;
-                            AbDta.Enabled = true;
+                            buttonFinish.Enabled = false;
+                            buttonBack.Enabled = true;
                         }
 
-                        LdOQr.SelectedIndex = 0;
+                        comboBoxDatabaseType.SelectedIndex = 0;
 
                         Gateway.Instance.WriteToLog("NewTaskInitialize", "DbToSPLibrary()", "Initialized");
                     }
@@ -184,51 +184,51 @@ namespace ExternalConnector
         }
         private void clickActions()
         {
-            HUnUx.Visible = false;
-            HUnUX.Visible = false;
+            groupBoxServer.Visible = false;
+            groupBoxDatabase.Visible = false;
 
             if (cch.Text.ToLower().Contains("*.xls") || cch.Text.ToLower().Contains("*.xlsx"))
             {
-                HUnUx.Visible = false;
-                HUnUX.Visible = false;
-                bV2XuZ.Visible = true;
-                ccq.Text = "Browse:";
-                ccq.Visible = true;
-                ccp.Visible = true;
+                groupBoxServer.Visible = false;
+                groupBoxDatabase.Visible = false;
+                buttonBrowseFile.Visible = true;
+                labelServer.Text = "Browse:";
+                labelServer.Visible = true;
+                comboBoxServer.Visible = true;
             }
             else if (cch.Text.ToLower().Contains("*.csv"))
             {
-                HUnUx.Visible = false;
-                HUnUX.Visible = false;
-                bV2XuZ.Visible = true;
-                ccq.Text = "Browse:";
-                ccq.Visible = true;
-                ccp.Visible = true;
+                groupBoxServer.Visible = false;
+                groupBoxDatabase.Visible = false;
+                buttonBrowseFile.Visible = true;
+                labelServer.Text = "Browse:";
+                labelServer.Visible = true;
+                comboBoxServer.Visible = true;
             }
             else if (cch.Text.ToLower().Contains("*.mdb") || cch.Text.ToLower().Contains("*.accdb") || cch.Text.ToLower().Contains("*.dbf") || cch.Text.ToLower().Contains("*.db"))
             {
-                HUnUx.Visible = false;
-                HUnUX.Visible = false;
-                bV2XuZ.Visible = true;
-                ccq.Text = "Browse:";
-                ccq.Visible = true;
-                ccp.Visible = true;
+                groupBoxServer.Visible = false;
+                groupBoxDatabase.Visible = false;
+                buttonBrowseFile.Visible = true;
+                labelServer.Text = "Browse:";
+                labelServer.Visible = true;
+                comboBoxServer.Visible = true;
             }
             else if (cch.Text.ToLower().Contains("oracle"))
             {
-                HUnUx.Visible = true;
-                HUnUX.Visible = true;
-                bV2XuZ.Visible = false;
-                ccq.Text = "Server name:";
-                HUnUX.Visible = false;
+                groupBoxServer.Visible = true;
+                groupBoxDatabase.Visible = true;
+                buttonBrowseFile.Visible = false;
+                labelServer.Text = "Server name:";
+                groupBoxDatabase.Visible = false;
             }
             else
             {
-                HUnUx.Visible = true;
-                HUnUX.Visible = true;
+                groupBoxServer.Visible = true;
+                groupBoxDatabase.Visible = true;
 
-                bV2XuZ.Visible = false;
-                ccq.Text = "Server name:";
+                buttonBrowseFile.Visible = false;
+                labelServer.Text = "Server name:";
             }
         }
         public void bannerText(int tabindex)
@@ -237,38 +237,38 @@ namespace ExternalConnector
             {
                 if (tabindex == 1)
                 {
-                    ccf.Text = "Select destination SharePoint location";
-                    cce.Text = "Specify the URL of a SharePoint site to update the list item metadata";
+                    labelHeaderTitle.Text = "Select destination SharePoint location";
+                    labelHeaderDescription.Text = "Specify the URL of a SharePoint site to update the list item metadata";
                 }
                 else if (tabindex == 0)
                 {
-                    ccf.Text = "Select the external data source";
-                    cce.Text = "Specify the data source details which contains the metadata to update list items";
+                    labelHeaderTitle.Text = "Select the external data source";
+                    labelHeaderDescription.Text = "Specify the data source details which contains the metadata to update list items";
                 }
                 else if (tabindex == 2)
                 {
-                    ccf.Text = "External Data Source summary";
-                    cce.Text = "Shows the summary of external data source to be imported";
+                    labelHeaderTitle.Text = "External Data Source summary";
+                    labelHeaderDescription.Text = "Shows the summary of external data source to be imported";
                 }
                 else if (tabindex == 3)
                 {
-                    ccf.Text = "File Contents";
-                    cce.Text = "Shows the content of the file which is to be used to update list item metadata";
+                    labelHeaderTitle.Text = "File Contents";
+                    labelHeaderDescription.Text = "Shows the content of the file which is to be used to update list item metadata";
                 }
                 else if (tabindex == 4)
                 {
-                    ccf.Text = "Column mapping";
-                    cce.Text = "Select column from SharePoint library to match with a column in external data source";
+                    labelHeaderTitle.Text = "Column mapping";
+                    labelHeaderDescription.Text = "Select column from SharePoint library to match with a column in external data source";
                 }
                 else if (tabindex == 5)
                 {
-                    ccf.Text = "Create new columns (Optional)";
-                    cce.Text = "Specify column details if you want to map the data source columns with new columns in SharePoint library";
+                    labelHeaderTitle.Text = "Create new columns (Optional)";
+                    labelHeaderDescription.Text = "Specify column details if you want to map the data source columns with new columns in SharePoint library";
                 }
                 else if (tabindex == 6)
                 {
-                    ccf.Text = "Configure Connection startup";
-                    cce.Text = "Enter an unique name for the connection and specify trigger settings.";
+                    labelHeaderTitle.Text = "Configure Connection startup";
+                    labelHeaderDescription.Text = "Enter an unique name for the connection and specify trigger settings.";
                 }
             }
             catch (Exception evex)

@@ -105,15 +105,15 @@ namespace ExternalConnector.Tests
             Ui.Run(() =>
             {
                 DBtoSPLibrary wizard = Open("LibraryDaily");
-                Get<RadioButton>(wizard, "cdw").Checked = true;
-                Get<ComboBox>(wizard, "ces").SelectedItem = "Daily";
-                Get<NumericUpDown>(wizard, "cep").Value = 2;
+                Get<RadioButton>(wizard, "radioButtonRunLater").Checked = true;
+                Get<ComboBox>(wizard, "comboBoxScheduleType").SelectedItem = "Daily";
+                Get<NumericUpDown>(wizard, "numericUpDownDailyInterval").Value = 2;
                 Ui.WhenShown(f => f is ScheduleTaskCredentials, f =>
                 {
                     f.Controls.OfType<TextBox>().First().Text = @"EXAMPLE\runner";
                     ((Button)f.AcceptButton).PerformClick();
                 });
-                Get<Button>(wizard, "kGm06").PerformClick();
+                Get<Button>(wizard, "buttonFinish").PerformClick();
                 Assert.Equal(DialogResult.OK, wizard.DialogResult);
             });
 
@@ -132,22 +132,22 @@ namespace ExternalConnector.Tests
             {
                 DBtoSPLibrary wizard = new DBtoSPLibrary("LibraryDaily", true, 0);
                 wizard.Show();
-                Assert.Equal(SiteUrl, Get<TextBox>(wizard, "tltru").Text);
-                Assert.Equal(4, Get<ComboBox>(wizard, "LdOQr").SelectedIndex);
+                Assert.Equal(SiteUrl, Get<TextBox>(wizard, "textBoxSiteUrl").Text);
+                Assert.Equal(4, Get<ComboBox>(wizard, "comboBoxDatabaseType").SelectedIndex);
                 Assert.Equal("MySQL ODBC MariaDB Driver", Get<ComboBox>(wizard, "cch").Text);
-                Assert.Equal("edcsample", Get<ComboBox>(wizard, "W90IGZ").Text);
-                Assert.Equal("edcpass", Get<TextBox>(wizard, "ccl").Text);
+                Assert.Equal("edcsample", Get<ComboBox>(wizard, "comboBoxDatabase").Text);
+                Assert.Equal("edcpass", Get<TextBox>(wizard, "textBoxSourcePassword").Text);
                 // the connection summary shows the saved connection, not what the page held before
                 Assert.Equal("Driver=MySQL ODBC MariaDB Driver; Server=localhost; Database=edcsample; User=edcuser; Option=3", Get<TextBox>(wizard, "aan4YZ").Text);
-                Assert.Equal(Query, Get<TextBox>(wizard, "hFj3oZ").Text);
-                Assert.True(Get<RadioButton>(wizard, "cdw").Checked);
-                Assert.Equal(2, Get<NumericUpDown>(wizard, "cep").Value);
-                Assert.Equal("LibraryDaily", Get<TextBox>(wizard, "cew").Text);
+                Assert.Equal(Query, Get<TextBox>(wizard, "textBoxQuery").Text);
+                Assert.True(Get<RadioButton>(wizard, "radioButtonRunLater").Checked);
+                Assert.Equal(2, Get<NumericUpDown>(wizard, "numericUpDownDailyInterval").Value);
+                Assert.Equal("LibraryDaily", Get<TextBox>(wizard, "textBoxTaskName").Text);
                 Next(wizard, 1);
                 Next(wizard, 2);
                 Assert.Equal("Contracts", Get<ComboBox>(wizard, "cez").Text);
                 Next(wizard, 4);
-                DataGridView grid = Get<DataGridView>(wizard, "ti0Mn");
+                DataGridView grid = Get<DataGridView>(wizard, "gridColumnMapping");
                 grid.CurrentCell = grid[2, 1];
                 Assert.Equal("Title (Text)", grid.Rows[0].Cells[0].Value);
                 Assert.Equal("CustomerId (Number)", grid.Rows[1].Cells[0].Value);
@@ -170,7 +170,7 @@ namespace ExternalConnector.Tests
             {
                 DBtoSPLibrary wizard = new DBtoSPLibrary("LibraryGone", true, 1);
                 wizard.Show();
-                Assert.True(Get<RadioButton>(wizard, "NkoNRZ").Checked);
+                Assert.True(Get<RadioButton>(wizard, "radioButtonRunNow").Checked);
                 Next(wizard, 1);
                 using (MessageBoxes boxes = new MessageBoxes())
                 {
@@ -227,18 +227,18 @@ namespace ExternalConnector.Tests
             {
                 DBtoSPLibrary wizard = new DBtoSPLibrary("", false, 0);
                 wizard.Show();
-                Get<ComboBox>(wizard, "LdOQr").SelectedIndex = 2;
-                Get<ComboBox>(wizard, "ccp").Text = csv;
+                Get<ComboBox>(wizard, "comboBoxDatabaseType").SelectedIndex = 2;
+                Get<ComboBox>(wizard, "comboBoxServer").Text = csv;
                 Next(wizard, 1);
-                Get<TextBox>(wizard, "tltru").Text = SiteUrl;
+                Get<TextBox>(wizard, "textBoxSiteUrl").Text = SiteUrl;
                 Ui.AnswerMessageBox("Yes");
                 Next(wizard, 3);
                 Assert.Equal(2, Get<DataGridView>(wizard, "dataGridViewPreview").Rows.Count);
                 Next(wizard, 4);
-                Assert.Equal(new object[] { "CustomerId (System.String)", "Region (System.String)" }, ((DataGridViewComboBoxColumn)Get<DataGridView>(wizard, "ti0Mn").Columns[1]).Items.Cast<object>());
-                Get<Button>(wizard, "AbDta").PerformClick();
-                Get<Button>(wizard, "AbDta").PerformClick();
-                Assert.Equal(1, Get<TabControl>(wizard, "JbBUqZ").SelectedIndex);
+                Assert.Equal(new object[] { "CustomerId (System.String)", "Region (System.String)" }, ((DataGridViewComboBoxColumn)Get<DataGridView>(wizard, "gridColumnMapping").Columns[1]).Items.Cast<object>());
+                Get<Button>(wizard, "buttonBack").PerformClick();
+                Get<Button>(wizard, "buttonBack").PerformClick();
+                Assert.Equal(1, Get<TabControl>(wizard, "tabControlWizard").SelectedIndex);
                 wizard.Close();
             });
         }
@@ -288,7 +288,7 @@ namespace ExternalConnector.Tests
             FillSource(wizard);
             if (query != null) query(wizard);
             Next(wizard, 1);
-            Get<TextBox>(wizard, "tltru").Text = SiteUrl;
+            Get<TextBox>(wizard, "textBoxSiteUrl").Text = SiteUrl;
             using (MessageBoxes boxes = new MessageBoxes())
             {
                 Get<Button>(wizard, "buttonConnect").PerformClick();
@@ -297,15 +297,15 @@ namespace ExternalConnector.Tests
             Get<ComboBox>(wizard, "cez").SelectedItem = "Contracts";
             Next(wizard, 2);
             Next(wizard, 4);
-            DataGridView grid = Get<DataGridView>(wizard, "ti0Mn");
+            DataGridView grid = Get<DataGridView>(wizard, "gridColumnMapping");
             Assert.Equal(3, grid.Columns.Count);
             grid.Rows.Add(Item(grid, 0, "Title ("), Item(grid, 1, "name ("), false);
             grid.Rows.Add(Item(grid, 0, "CustomerId ("), Item(grid, 1, "customer_id ("), true);
             Next(wizard, 5);
-            DataGridView newColumns = Get<DataGridView>(wizard, "cfc");
+            DataGridView newColumns = Get<DataGridView>(wizard, "gridMetadata");
             newColumns.Rows.Add("Region", "Single line of text", Item(newColumns, 2, "city ("));
             Next(wizard, 6);
-            Get<TextBox>(wizard, "cew").Text = taskName;
+            Get<TextBox>(wizard, "textBoxTaskName").Text = taskName;
             return wizard;
         }
 
@@ -313,7 +313,7 @@ namespace ExternalConnector.Tests
         private static void FinishAndRun(DBtoSPLibrary wizard)
         {
             Ui.PostToThisThread();
-            Get<Button>(wizard, "kGm06").PerformClick();
+            Get<Button>(wizard, "buttonFinish").PerformClick();
             DateTime end = DateTime.Now.AddSeconds(60);
             while (Application.OpenForms.Cast<Form>().Any(f => f.GetType().Name == "TempTaskRunner") && DateTime.Now < end)
             {
@@ -326,14 +326,14 @@ namespace ExternalConnector.Tests
 
         private static void FillSource(DBtoSPLibrary wizard)
         {
-            Get<ComboBox>(wizard, "LdOQr").SelectedIndex = 4;
+            Get<ComboBox>(wizard, "comboBoxDatabaseType").SelectedIndex = 4;
             Get<ComboBox>(wizard, "cch").SelectedItem = "MySQL ODBC MariaDB Driver";
-            Get<ComboBox>(wizard, "ccp").Text = "localhost";
-            Get<RadioButton>(wizard, "SGg0YZ").Checked = true;
+            Get<ComboBox>(wizard, "comboBoxServer").Text = "localhost";
+            Get<RadioButton>(wizard, "radioButtonSqlAuthentication").Checked = true;
             Get<ComboBox>(wizard, "su3w1").Text = "edcuser";
-            Get<TextBox>(wizard, "ccl").Text = "edcpass";
-            Get<ComboBox>(wizard, "W90IGZ").Text = "edcsample";
-            Get<TextBox>(wizard, "hFj3oZ").Text = Query;
+            Get<TextBox>(wizard, "textBoxSourcePassword").Text = "edcpass";
+            Get<ComboBox>(wizard, "comboBoxDatabase").Text = "edcsample";
+            Get<TextBox>(wizard, "textBoxQuery").Text = Query;
         }
 
         private static void AssertMappings(string file)
@@ -345,8 +345,8 @@ namespace ExternalConnector.Tests
 
         private static void Next(DBtoSPLibrary wizard, int expectedPage)
         {
-            Get<Button>(wizard, "cca").PerformClick();
-            Assert.Equal(expectedPage, Get<TabControl>(wizard, "JbBUqZ").SelectedIndex);
+            Get<Button>(wizard, "buttonNext").PerformClick();
+            Assert.Equal(expectedPage, Get<TabControl>(wizard, "tabControlWizard").SelectedIndex);
         }
 
         private static object Item(DataGridView grid, int column, string prefix)
