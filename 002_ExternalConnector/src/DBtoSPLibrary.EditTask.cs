@@ -106,12 +106,12 @@ namespace ExternalConnector
             }
             ProfileManager mgr = new ProfileManager();
             string[] userProfiles = mgr.GetProfiles();
-            iQYILZ.Items.Clear();
-            su3w1.Items.Clear();
+            cmbSharePointUserName.Items.Clear();
+            cmbDatabaseUserName.Items.Clear();
             foreach (string item in userProfiles)
             {
-                iQYILZ.Items.Add(item);
-                su3w1.Items.Add(item);
+                cmbSharePointUserName.Items.Add(item);
+                cmbDatabaseUserName.Items.Add(item);
             }
 
             XDocument XDOC1 = XDocument.Load(taskSettingsSrcPath);
@@ -279,11 +279,11 @@ namespace ExternalConnector
                 }
             }
 
-            cfa.Checked = xmlDetails.AutoSync;
-            cff.Text = xmlDetails.TaskDescription;
+            checkBoxAutoSync.Checked = xmlDetails.AutoSync;
+            textBoxDescription.Text = xmlDetails.TaskDescription;
             if (xmlDetails.CompleteAction != string.Empty)
             {
-                cdv.Text = xmlDetails.CompleteAction;
+                textBoxCompleteAction.Text = xmlDetails.CompleteAction;
             }
             if (xmlDetails.RdbDestination.ToLower() == "true")
             {
@@ -345,23 +345,23 @@ namespace ExternalConnector
             if (xmlDetails.QueryType.ToLower() == "manual")
             {
                 textBoxQuery.Text = xmlDetails.SelectStatement;
-                cde.Checked = true;
+                radioButtonManualQuery.Checked = true;
             }
             else
             {
-                cdf.Checked = true;
-                Bz5b4Z.Text = xmlDetails.SelectStatement;
+                radioButtonQueryBuilder.Checked = true;
+                txtBuiltQuery.Text = xmlDetails.SelectStatement;
             }
             if (xmlDetails.DbAuthType.ToLower() == "sqlauthentication")
             {
                 radioButtonSqlAuthentication.Checked = true;
-                su3w1.Enabled = true;
+                cmbDatabaseUserName.Enabled = true;
                 textBoxSourcePassword.Enabled = true;
             }
             else
             {
                 radioButtonWindowsAuthentication.Checked = true;
-                su3w1.Enabled = false;
+                cmbDatabaseUserName.Enabled = false;
                 textBoxSourcePassword.Enabled = false;
             }
 
@@ -371,14 +371,14 @@ namespace ExternalConnector
                 comboBoxAuthentication.SelectedIndex = 0;
                 if (xmlDetails.DestWndUserName.ToLower() == string.Concat(Environment.UserDomainName, "\\", Environment.UserName).ToLower())
                 {
-                    iQYILZ.Text = xmlDetails.DestWndUserName;
-                    ccy.Text = "StoredCredentials";
+                    cmbSharePointUserName.Text = xmlDetails.DestWndUserName;
+                    textBoxSitePassword.Text = "StoredCredentials";
                 }
                 else
                 {
                     credential = (NetworkCredential)mgr.GetNetworkCredential(xmlDetails.DestWndUserName);
-                    iQYILZ.Text = credential.UserName;
-                    ccy.Text = credential.Password;
+                    cmbSharePointUserName.Text = credential.UserName;
+                    textBoxSitePassword.Text = credential.Password;
                 }
             }
             else if (xmlDetails.DestSPAuthenticationType.ToLower() == "formsauthentication")
@@ -386,14 +386,14 @@ namespace ExternalConnector
                 comboBoxAuthentication.SelectedIndex = 1;
                 if (xmlDetails.DestWndUserName.ToLower() == string.Concat(Environment.UserDomainName, "\\", Environment.UserName).ToLower())
                 {
-                    iQYILZ.Text = xmlDetails.DestWndUserName;
-                    ccy.Text = "StoredCredentials";
+                    cmbSharePointUserName.Text = xmlDetails.DestWndUserName;
+                    textBoxSitePassword.Text = "StoredCredentials";
                 }
                 else
                 {
                     credential = (NetworkCredential)mgr.GetNetworkCredential(xmlDetails.DestWndUserName);
-                    iQYILZ.Text = credential.UserName;
-                    ccy.Text = credential.Password;
+                    cmbSharePointUserName.Text = credential.UserName;
+                    textBoxSitePassword.Text = credential.Password;
                 }
             }
             else if (xmlDetails.DestSPAuthenticationType.ToLower() == "cloudauthentication")
@@ -401,14 +401,14 @@ namespace ExternalConnector
                 comboBoxAuthentication.SelectedIndex = 2;
                 if (xmlDetails.DestWndUserName.ToLower() == string.Concat(Environment.UserDomainName, "\\", Environment.UserName).ToLower())
                 {
-                    iQYILZ.Text = xmlDetails.DestWndUserName;
-                    ccy.Text = "StoredCredentials";
+                    cmbSharePointUserName.Text = xmlDetails.DestWndUserName;
+                    textBoxSitePassword.Text = "StoredCredentials";
                 }
                 else
                 {
                     credential = (NetworkCredential)mgr.GetNetworkCredential(xmlDetails.DestWndUserName);
-                    iQYILZ.Text = credential.UserName;
-                    ccy.Text = credential.Password;
+                    cmbSharePointUserName.Text = credential.UserName;
+                    textBoxSitePassword.Text = credential.Password;
                 }
             }
             else if (xmlDetails.DestSPAuthenticationType.ToLower() == "federatedauthentication")
@@ -418,13 +418,13 @@ namespace ExternalConnector
             comboBoxDatabaseType.SelectedIndex = xmlDetails.DataSourceProvider;
             if (comboBoxDatabaseType.SelectedIndex == 4)
             {
-                int j = cch.Items.IndexOf(xmlDetails.OdbcDriver);
-                cch.SelectedIndex = j;
+                int j = comboBoxOdbcDriver.Items.IndexOf(xmlDetails.OdbcDriver);
+                comboBoxOdbcDriver.SelectedIndex = j;
             }
             comboBoxServer.Text = xmlDetails.DataSource;
             if (!(providerIndex > 1))
             {
-                aan4YZ.Text = displayConnString;
+                txtConnectionString.Text = displayConnString;
                 if (xmlDetails.DbAuthType.ToLower() == "windowsauthentication")
                 {
                     radioButtonWindowsAuthentication.Checked = true;
@@ -432,11 +432,11 @@ namespace ExternalConnector
                 else
                 {
                     credential = (NetworkCredential)mgr.GetNetworkCredential(xmlDetails.DbUserName);
-                    su3w1.Text = credential.UserName;
+                    cmbDatabaseUserName.Text = credential.UserName;
                     textBoxSourcePassword.Text = credential.Password;
                 }
 
-                cdi.Text = comboBoxDatabaseType.SelectedItem.ToString();
+                labelSummaryDataSource.Text = comboBoxDatabaseType.SelectedItem.ToString();
                 comboBoxDatabase.Text = xmlDetails.DataBaseName;
 
                 if (xmlDetails.DbAuthType.ToLower() == "windowsauthentication")
@@ -456,28 +456,28 @@ namespace ExternalConnector
                     SqlConnectionStringBuilder sqlBuilder = new SqlConnectionStringBuilder();
                     sqlBuilder.DataSource = comboBoxServer.Text.Trim();
                     sqlBuilder.InitialCatalog = comboBoxDatabase.Text.Trim();
-                    sqlBuilder.UserID = su3w1.Text;
+                    sqlBuilder.UserID = cmbDatabaseUserName.Text;
                     sqlBuilder.Password = textBoxSourcePassword.Text;
                     connString = sqlBuilder.ConnectionString;
-                    displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", comboBoxServer.Text.Trim(), comboBoxDatabase.Text.Trim(), su3w1.Text);
+                    displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", comboBoxServer.Text.Trim(), comboBoxDatabase.Text.Trim(), cmbDatabaseUserName.Text);
                     if (providerIndex == 1)
                     {
                         System.Data.OracleClient.OracleConnectionStringBuilder orclbuilder = new System.Data.OracleClient.OracleConnectionStringBuilder();
                         orclbuilder.DataSource = comboBoxServer.Text.Trim();
                         orclbuilder.IntegratedSecurity = false;
-                        orclbuilder.UserID = su3w1.Text.Trim();
+                        orclbuilder.UserID = cmbDatabaseUserName.Text.Trim();
                         orclbuilder.Password = textBoxSourcePassword.Text.Trim();
                         connString = orclbuilder.ConnectionString;
-                        displayConnString = string.Format("Data Source={0}; User ID={1}; ", comboBoxServer.Text.Trim(), su3w1.Text);
+                        displayConnString = string.Format("Data Source={0}; User ID={1}; ", comboBoxServer.Text.Trim(), cmbDatabaseUserName.Text);
                     }
                 }
-                aan4YZ.Text = displayConnString;
+                txtConnectionString.Text = displayConnString;
 
                 if (comboBoxServer.Text == "")
                 {
                     System.Windows.Forms.MessageBox.Show("Database server name cannot be null", "Connection Wizard", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
                 }
-                else if (radioButtonSqlAuthentication.Checked && su3w1.Text == "")
+                else if (radioButtonSqlAuthentication.Checked && cmbDatabaseUserName.Text == "")
                 {
                     System.Windows.Forms.MessageBox.Show("User name cannot be null", "Connection Wizard", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
                 }
@@ -493,15 +493,15 @@ namespace ExternalConnector
                         }
                         else if (radioButtonSqlAuthentication.Checked)
                         {
-                            path = "Data Source=" + comboBoxServer.Text.Trim() + "; Initial Catalog=" + comboBoxDatabase.Text.Trim() + "; User ID=" + su3w1.Text.Trim() + "; Password=" + textBoxSourcePassword.Text.Trim() + ";";
+                            path = "Data Source=" + comboBoxServer.Text.Trim() + "; Initial Catalog=" + comboBoxDatabase.Text.Trim() + "; User ID=" + cmbDatabaseUserName.Text.Trim() + "; Password=" + textBoxSourcePassword.Text.Trim() + ";";
                             mgr = new ProfileManager();
                             userProfiles = mgr.GetProfiles();
-                            if (!mgr.IsProfileExists(su3w1.Text.Trim()))
+                            if (!mgr.IsProfileExists(cmbDatabaseUserName.Text.Trim()))
                             {
                                 try
                                 {
-                                    mgr.AddProfile(su3w1.Text.Trim(), textBoxSourcePassword.Text.Trim());
-                                    Logger.eWkNW().WriteToLog("AddProfile", "combobox2_Dropdown", su3w1.Text.Trim() + " added to credential manager");
+                                    mgr.AddProfile(cmbDatabaseUserName.Text.Trim(), textBoxSourcePassword.Text.Trim());
+                                    Logger.eWkNW().WriteToLog("AddProfile", "combobox2_Dropdown", cmbDatabaseUserName.Text.Trim() + " added to credential manager");
                                 }
                                 catch (Exception ex)
                                 {
@@ -557,7 +557,7 @@ namespace ExternalConnector
             }
             else if (providerIndex == 4)
             {
-                aan4YZ.Text = displayConnString;
+                txtConnectionString.Text = displayConnString;
                 if (xmlDetails.DbAuthType.ToLower() == "windowsauthentication")
                 {
                     radioButtonWindowsAuthentication.Checked = true;
@@ -565,20 +565,20 @@ namespace ExternalConnector
                 else
                 {
                     credential = (NetworkCredential)mgr.GetNetworkCredential(xmlDetails.DbUserName);
-                    su3w1.Text = credential.UserName;
+                    cmbDatabaseUserName.Text = credential.UserName;
                     textBoxSourcePassword.Text = credential.Password;
                 }
 
-                cdi.Text = comboBoxDatabaseType.SelectedItem.ToString();
+                labelSummaryDataSource.Text = comboBoxDatabaseType.SelectedItem.ToString();
                 comboBoxDatabase.Text = xmlDetails.DataBaseName;                
                 string driverName = string.Empty;
-                driverName = cgh(cch.Text);
-                aan4YZ.Text = displayConnString;
+                driverName = cgh(comboBoxOdbcDriver.Text);
+                txtConnectionString.Text = displayConnString;
                 if (comboBoxServer.Text == "")
                 {
                     System.Windows.Forms.MessageBox.Show("Database server name cannot be null", "Connection Wizard", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
                 }
-                else if (radioButtonSqlAuthentication.Checked && su3w1.Text == "")
+                else if (radioButtonSqlAuthentication.Checked && cmbDatabaseUserName.Text == "")
                 {
                     System.Windows.Forms.MessageBox.Show("User name cannot be null", "Connection Wizard", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
                 }
@@ -597,12 +597,12 @@ namespace ExternalConnector
                             path = cgh(xmlDetails.OdbcDriver);
                             mgr = new ProfileManager();
                             userProfiles = mgr.GetProfiles();
-                            if (!mgr.IsProfileExists(su3w1.Text.Trim()))
+                            if (!mgr.IsProfileExists(cmbDatabaseUserName.Text.Trim()))
                             {
                                 try
                                 {
-                                    mgr.AddProfile(su3w1.Text.Trim(), textBoxSourcePassword.Text.Trim());
-                                    Logger.eWkNW().WriteToLog("AddProfile", "combobox2_Dropdown", su3w1.Text.Trim() + " added to credential manager");
+                                    mgr.AddProfile(cmbDatabaseUserName.Text.Trim(), textBoxSourcePassword.Text.Trim());
+                                    Logger.eWkNW().WriteToLog("AddProfile", "combobox2_Dropdown", cmbDatabaseUserName.Text.Trim() + " added to credential manager");
                                 }
                                 catch (Exception ex)
                                 {
@@ -643,7 +643,7 @@ namespace ExternalConnector
             }
             else if(providerIndex==2 || providerIndex==3)
             {
-                ButtonDBtoSP.Visible = false;
+                buttonQueryBuilder.Visible = false;
                 panelQuery.Visible = false;
             }
             if (nodeIndex == 0)

@@ -17,25 +17,25 @@ namespace ExternalConnector
     public partial class DBtoSPLibrary : System.Windows.Forms.Form
     {
         private Label labelOdbcDriver;
-        private ComboBox cch;
-        private ComboBox su3w1;
-        private RadioButton cde;
-        private RadioButton cdf;
-        private TextBox Bz5b4Z;
-        private Button ButtonDBtoSP;
-        private ComboBox iQYILZ;
-        private TextBox ccy;
-        private ComboBox cez;
-        private Label cdi;
-        private TextBox aan4YZ;
-        private CheckBox yW8wx;
-        private TextBox cff;
-        private TextBox cdv;
-        private CheckBox cfa;
-        private TextBox ceu;
-        private TextBox cev;
-        private GroupBox AiZokZ;
-        private NumericUpDown Bki0lZ;
+        private ComboBox comboBoxOdbcDriver;
+        private ComboBox cmbDatabaseUserName;
+        private RadioButton radioButtonManualQuery;
+        private RadioButton radioButtonQueryBuilder;
+        private TextBox txtBuiltQuery;
+        private Button buttonQueryBuilder;
+        private ComboBox cmbSharePointUserName;
+        private TextBox textBoxSitePassword;
+        private ComboBox comboBoxLibrary;
+        private Label labelSummaryDataSource;
+        private TextBox txtConnectionString;
+        private CheckBox chkMapSameNameColumns;
+        private TextBox textBoxDescription;
+        private TextBox textBoxCompleteAction;
+        private CheckBox checkBoxAutoSync;
+        private TextBox textBoxSummarySiteUser;
+        private TextBox textBoxSummarySourceUser;
+        private GroupBox idleSettings;
+        private NumericUpDown numIdleMinutes;
 
         /// <summary>The connections and readers loadMappings opens, under the names it uses.</summary>
         private SqlConnection r6RAKZ { get { return conn; } set { conn = value; } }
@@ -100,8 +100,8 @@ namespace ExternalConnector
             comboBoxDatabaseType.SelectedIndexChanged += DataSourceType_SelectedIndexChanged;
             panelSource = Place(page, new Panel(), 0, 40, 712, 395);
             Caption(panelSource, labelOdbcDriver = new Label(), "ODBC driver:", 15, 0);
-            cch = Place(panelSource, new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 130, 0, 420, 21);
-            cch.SelectedIndexChanged += OdbcDriver_SelectedIndexChanged;
+            comboBoxOdbcDriver = Place(panelSource, new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 130, 0, 420, 21);
+            comboBoxOdbcDriver.SelectedIndexChanged += OdbcDriver_SelectedIndexChanged;
             Caption(panelSource, labelServer = new Label(), "Server name:", 15, 30);
             comboBoxServer = Place(panelSource, new ComboBox(), 130, 30, 420, 21);
             buttonBrowseFile = Place(panelSource, new Button { Text = "Browse..." }, 560, 29, 80, 23);
@@ -112,8 +112,8 @@ namespace ExternalConnector
             radioButtonWindowsAuthentication.CheckedChanged += DatabaseAuthentication_CheckedChanged;
             radioButtonSqlAuthentication.CheckedChanged += DatabaseAuthentication_CheckedChanged;
             Caption(groupBoxServer, labelSourceUserName = new Label(), "User name:", 10, 64);
-            su3w1 = Place(groupBoxServer, new ComboBox { Enabled = false }, 100, 64, 190, 21);
-            su3w1.SelectedIndexChanged += DatabaseUserName_SelectedIndexChanged;
+            cmbDatabaseUserName = Place(groupBoxServer, new ComboBox { Enabled = false }, 100, 64, 190, 21);
+            cmbDatabaseUserName.SelectedIndexChanged += DatabaseUserName_SelectedIndexChanged;
             Place(groupBoxServer, new Button { Text = "Profiles..." }, 295, 63, 75, 23).Click += ManageProfiles_Click;
             Caption(groupBoxServer, labelSourcePassword = new Label(), "Password:", 10, 92);
             textBoxSourcePassword = Place(groupBoxServer, new TextBox { PasswordChar = '*', Enabled = false }, 100, 92, 190, 20);
@@ -122,14 +122,14 @@ namespace ExternalConnector
             comboBoxDatabase = Place(groupBoxDatabase, new ComboBox(), 80, 25, 200, 21);
             comboBoxDatabase.DropDown += DatabaseNames_DropDown;
             panelQuery = Place(panelSource, new Panel(), 0, 190, 712, 205);
-            cde = Place(panelQuery, new RadioButton { Text = "Enter the query", Checked = true }, 15, 0, 250, 20);
+            radioButtonManualQuery = Place(panelQuery, new RadioButton { Text = "Enter the query", Checked = true }, 15, 0, 250, 20);
             textBoxQuery = Place(panelQuery, new TextBox { Multiline = true, ScrollBars = ScrollBars.Vertical }, 35, 22, 660, 70);
-            cdf = Place(panelQuery, new RadioButton { Text = "Build the query with the query builder" }, 15, 100, 300, 20);
-            ButtonDBtoSP = Place(panelQuery, new Button { Text = "Query builder...", Enabled = false }, 580, 98, 115, 23);
-            Bz5b4Z = Place(panelQuery, new TextBox { Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Vertical }, 35, 125, 660, 70);
-            cde.CheckedChanged += QueryType_CheckedChanged;
-            cdf.CheckedChanged += QueryType_CheckedChanged;
-            ButtonDBtoSP.Click += QueryBuilder_Click;
+            radioButtonQueryBuilder = Place(panelQuery, new RadioButton { Text = "Build the query with the query builder" }, 15, 100, 300, 20);
+            buttonQueryBuilder = Place(panelQuery, new Button { Text = "Query builder...", Enabled = false }, 580, 98, 115, 23);
+            txtBuiltQuery = Place(panelQuery, new TextBox { Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Vertical }, 35, 125, 660, 70);
+            radioButtonManualQuery.CheckedChanged += QueryType_CheckedChanged;
+            radioButtonQueryBuilder.CheckedChanged += QueryType_CheckedChanged;
+            buttonQueryBuilder.Click += QueryBuilder_Click;
 
             // 1: SharePoint site and document library
             page = Page(tabControlWizard, tabPageDestination = new TabPage(), "SharePoint");
@@ -141,22 +141,22 @@ namespace ExternalConnector
             comboBoxAuthentication.Items.AddRange(new object[] { "Windows Authentication", "Forms Authentication", "Office 365 Cloud based identity", "Federated Authentication" });
             comboBoxAuthentication.SelectedIndexChanged += SiteAuthentication_SelectedIndexChanged;
             Caption(page, new Label(), "User name:", 15, 75);
-            iQYILZ = Place(page, new ComboBox(), 130, 75, 300, 21);
-            iQYILZ.SelectedIndexChanged += SiteUserName_SelectedIndexChanged;
+            cmbSharePointUserName = Place(page, new ComboBox(), 130, 75, 300, 21);
+            cmbSharePointUserName.SelectedIndexChanged += SiteUserName_SelectedIndexChanged;
             Place(page, new Button { Text = "Profiles..." }, 440, 74, 75, 23).Click += ManageProfiles_Click;
             Caption(page, new Label(), "Password:", 15, 105);
-            ccy = Place(page, new TextBox { PasswordChar = '*' }, 130, 105, 300, 20);
+            textBoxSitePassword = Place(page, new TextBox { PasswordChar = '*' }, 130, 105, 300, 20);
             buttonConnect = Place(page, new Button { Text = "Connect" }, 130, 135, 90, 25);
             buttonConnect.Click += LoadButton_Click;
             Caption(page, labelLibraryName = new Label(), "Document library:", 15, 175);
-            cez = Place(page, new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 130, 175, 300, 21);
+            comboBoxLibrary = Place(page, new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 130, 175, 300, 21);
 
             // 2: source summary
             page = Page(tabControlWizard, tabPageQuery = new TabPage(), "Summary");
             Caption(page, new Label(), "Data source:", 15, 15);
-            cdi = Place(page, new Label(), 130, 18, 560, 20);
+            labelSummaryDataSource = Place(page, new Label(), 130, 18, 560, 20);
             Caption(page, new Label(), "Connection:", 15, 45);
-            aan4YZ = Place(page, new TextBox { Multiline = true, ReadOnly = true }, 130, 45, 560, 80);
+            txtConnectionString = Place(page, new TextBox { Multiline = true, ReadOnly = true }, 130, 45, 560, 80);
 
             // 3: file contents
             page = Page(tabControlWizard, tabPagePreview = new TabPage(), "File contents");
@@ -165,7 +165,7 @@ namespace ExternalConnector
             // 4: column mapping
             page = Page(tabControlWizard, tabPageMapping = new TabPage(), "Column mapping");
             gridColumnMapping = Place(page, new OneClickDataGrid(), 10, 10, 690, 410);
-            yW8wx = new CheckBox();
+            chkMapSameNameColumns = new CheckBox();
 
             // 5: new library columns
             page = Page(tabControlWizard, tabPageMetadata = new TabPage(), "New columns");
@@ -177,14 +177,14 @@ namespace ExternalConnector
             Caption(page, labelTaskName = new Label(), "Connection name:", 15, 10);
             textBoxTaskName = Place(page, new TextBox(), 160, 10, 300, 20);
             Caption(page, new Label(), "Description:", 15, 36);
-            cff = Place(page, new TextBox(), 160, 36, 530, 20);
+            textBoxDescription = Place(page, new TextBox(), 160, 36, 530, 20);
             Caption(page, new Label(), "SharePoint user:", 15, 62);
-            ceu = Place(page, new TextBox { ReadOnly = true }, 160, 62, 200, 20);
+            textBoxSummarySiteUser = Place(page, new TextBox { ReadOnly = true }, 160, 62, 200, 20);
             Caption(page, new Label(), "Data source user:", 375, 62);
-            cev = Place(page, new TextBox { ReadOnly = true }, 490, 62, 200, 20);
+            textBoxSummarySourceUser = Place(page, new TextBox { ReadOnly = true }, 490, 62, 200, 20);
             Caption(page, new Label(), "Program to run after:", 15, 88);
-            cdv = Place(page, new TextBox(), 160, 88, 530, 20);
-            cfa = Place(page, new CheckBox { Text = "Synchronize automatically (AutoSync)" }, 160, 112, 300, 20);
+            textBoxCompleteAction = Place(page, new TextBox(), 160, 88, 530, 20);
+            checkBoxAutoSync = Place(page, new CheckBox { Text = "Synchronize automatically (AutoSync)" }, 160, 112, 300, 20);
             groupBoxRunMode = Place(page, new GroupBox { Text = "Trigger" }, 15, 135, 675, 45);
             radioButtonRunNow = Place(groupBoxRunMode, new RadioButton { Text = "Run now", Checked = true }, 10, 17, 150, 20);
             radioButtonRunLater = Place(groupBoxRunMode, new RadioButton { Text = "Schedule" }, 170, 17, 150, 20);
@@ -235,10 +235,10 @@ namespace ExternalConnector
             Caption(groupBoxOnce, labelOnceDate = new Label(), "On:", 10, 25);
             dateTimePickerOnce = Place(groupBoxOnce, new DateTimePicker { Format = DateTimePickerFormat.Short }, 60, 25, 120, 20);
 
-            AiZokZ = Place(panelScheduleSettings, new GroupBox { Text = "When idle", Dock = DockStyle.Fill, Visible = false }, 0, 0, 655, 180);
-            Caption(AiZokZ, new Label(), "When the computer has been idle for", 10, 25);
-            Bki0lZ = Place(AiZokZ, new NumericUpDown { Minimum = 1, Maximum = 999, Value = 10 }, 230, 25, 60, 20);
-            Caption(AiZokZ, new Label(), "minute(s)", 295, 25);
+            idleSettings = Place(panelScheduleSettings, new GroupBox { Text = "When idle", Dock = DockStyle.Fill, Visible = false }, 0, 0, 655, 180);
+            Caption(idleSettings, new Label(), "When the computer has been idle for", 10, 25);
+            numIdleMinutes = Place(idleSettings, new NumericUpDown { Minimum = 1, Maximum = 999, Value = 10 }, 230, 25, 60, 20);
+            Caption(idleSettings, new Label(), "minute(s)", 295, 25);
 
             Controls.Add(tabControlWizard);
             Controls.Add(panelButtons);

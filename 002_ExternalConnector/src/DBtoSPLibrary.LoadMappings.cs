@@ -137,27 +137,27 @@ namespace ExternalConnector
                 }
                 if (comboBoxAuthentication.SelectedIndex == 0)
                 {
-                    ceu.Text = iQYILZ.Text.Trim();
+                    textBoxSummarySiteUser.Text = cmbSharePointUserName.Text.Trim();
                 }
                 if (comboBoxAuthentication.SelectedIndex == 1)
                 {
-                    ceu.Text = iQYILZ.Text.Trim();
+                    textBoxSummarySiteUser.Text = cmbSharePointUserName.Text.Trim();
                 }
                 if (comboBoxAuthentication.SelectedIndex == 2)
                 {
-                    ceu.Text = iQYILZ.Text.Trim();
+                    textBoxSummarySiteUser.Text = cmbSharePointUserName.Text.Trim();
                 }
                 if (comboBoxAuthentication.SelectedIndex == 3)
                 {
-                    ceu.Text = "Use Federated Authentication";
+                    textBoxSummarySiteUser.Text = "Use Federated Authentication";
                 }
                 if (radioButtonWindowsAuthentication.Checked)
                 {
-                    cev.Text = iQYILZ.Text.Trim();
+                    textBoxSummarySourceUser.Text = cmbSharePointUserName.Text.Trim();
                 }
                 if (radioButtonSqlAuthentication.Checked)
                 {
-                    cev.Text = su3w1.Text.Trim();
+                    textBoxSummarySourceUser.Text = cmbDatabaseUserName.Text.Trim();
                 }
             }
             catch (Exception exception)
@@ -172,7 +172,7 @@ namespace ExternalConnector
             ClientContext _clientContext = null;
             try
             {
-                yW8wx.Checked = false;
+                chkMapSameNameColumns.Checked = false;
                 gridColumnMapping.Columns.Clear();
                 gridMetadata.Columns.Clear();
                 string connectionString = string.Empty;
@@ -194,38 +194,38 @@ namespace ExternalConnector
                             SqlConnectionStringBuilder sqlBuilder = new SqlConnectionStringBuilder();
                             sqlBuilder.DataSource = comboBoxServer.Text.Trim();
                             sqlBuilder.InitialCatalog = comboBoxDatabase.Text.Trim();
-                            sqlBuilder.UserID = su3w1.Text;
+                            sqlBuilder.UserID = cmbDatabaseUserName.Text;
                             sqlBuilder.Password = textBoxSourcePassword.Text;
                             connectionString = sqlBuilder.ConnectionString;
                             if (comboBoxDatabaseType.SelectedIndex == 1)
                             {
                                 OracleConnectionStringBuilder orclBuilder = new OracleConnectionStringBuilder();
                                 orclBuilder.DataSource = comboBoxServer.Text.Trim();
-                                orclBuilder.UserID = su3w1.Text;
+                                orclBuilder.UserID = cmbDatabaseUserName.Text;
                                 orclBuilder.Password = textBoxSourcePassword.Text;
                                 connectionString = orclBuilder.ConnectionString;
                             }
                             ProfileManager manager = new ProfileManager();
                             string[] profiles = manager.GetProfiles();
-                            if (!manager.IsProfileExists(su3w1.Text.Trim()))
+                            if (!manager.IsProfileExists(cmbDatabaseUserName.Text.Trim()))
                             {
                                 try
                                 {
-                                    manager.AddProfile(su3w1.Text.Trim(), textBoxSourcePassword.Text.Trim());
+                                    manager.AddProfile(cmbDatabaseUserName.Text.Trim(), textBoxSourcePassword.Text.Trim());
                                 }
                                 catch (Exception exception)
                                 {
-                                    PassportHelper.GetInstance().WriteToLog("LoadMappings", "LoadMappings_AddProfile", exception.Message + " User: " + su3w1.Text);
+                                    PassportHelper.GetInstance().WriteToLog("LoadMappings", "LoadMappings_AddProfile", exception.Message + " User: " + cmbDatabaseUserName.Text);
                                 }
                             }
                         }
-                        if (cde.Checked)
+                        if (radioButtonManualQuery.Checked)
                         {
                             selectStatement = textBoxQuery.Text.Trim();
                         }
                         else
                         {
-                            selectStatement = Bz5b4Z.Text.Trim();
+                            selectStatement = txtBuiltQuery.Text.Trim();
                         }
                     }
                     catch (Exception exception2)
@@ -235,15 +235,15 @@ namespace ExternalConnector
                 }
                 else if (comboBoxDatabaseType.SelectedIndex == 4)
                 {
-                    if (cde.Checked)
+                    if (radioButtonManualQuery.Checked)
                     {
                         selectStatement = textBoxQuery.Text.Trim();
                     }
                     else
                     {
-                        selectStatement = Bz5b4Z.Text.Trim();
+                        selectStatement = txtBuiltQuery.Text.Trim();
                     }
-                    connectionString = cgh(cch.Text);
+                    connectionString = cgh(comboBoxOdbcDriver.Text);
                 }
                 DataTable dataTable = new DataTable();
                 if ((comboBoxDatabaseType.SelectedIndex == 2) || (comboBoxDatabaseType.SelectedIndex == 3))
@@ -269,7 +269,7 @@ namespace ExternalConnector
                 }
                 if (comboBoxDatabaseType.SelectedIndex == 4)
                 {
-                    connectionString = cgh(cch.Text.Trim());
+                    connectionString = cgh(comboBoxOdbcDriver.Text.Trim());
                     this.cfl = new OdbcConnection(connectionString);
                     OdbcCommand command3 = new OdbcCommand(selectStatement, this.cfl);
                     this.cfl.Open();
@@ -291,35 +291,35 @@ namespace ExternalConnector
                 else if (comboBoxAuthentication.SelectedIndex == 2)
                 {
                     SecureString str2 = new SecureString();
-                    string str3 = ccy.Text.Trim();
+                    string str3 = textBoxSitePassword.Text.Trim();
                     for (int i = 0; i < str3.Length; i++)
                     {
                         char ch = str3[i];
                         str2.AppendChar(ch);
                     }
-                    _clientContext.Credentials = new SharePointOnlineCredentials(iQYILZ.Text.Trim(), str2);
+                    _clientContext.Credentials = new SharePointOnlineCredentials(cmbSharePointUserName.Text.Trim(), str2);
                 }
                 else if (comboBoxAuthentication.SelectedIndex == 1)
                 {
                     _clientContext.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
-                    _clientContext.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(iQYILZ.Text.Trim(), ccy.Text.Trim());
+                    _clientContext.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(cmbSharePointUserName.Text.Trim(), textBoxSitePassword.Text.Trim());
                 }
                 else if (comboBoxAuthentication.SelectedIndex == 0)
                 {
-                    if (ccy.Text == "StoredCredentials")
+                    if (textBoxSitePassword.Text == "StoredCredentials")
                     {
                         _clientContext.Credentials = CredentialCache.DefaultCredentials;
                     }
                     else
                     {
-                        if (iQYILZ.Text.Trim().Contains(@"\"))
+                        if (cmbSharePointUserName.Text.Trim().Contains(@"\"))
                         {
-                            string[] strArray3 = iQYILZ.Text.Trim().Split(new char[] { '\\' });
-                            _clientContext.Credentials = new NetworkCredential(strArray3[1], ccy.Text.Trim(), strArray3[0]);
+                            string[] strArray3 = cmbSharePointUserName.Text.Trim().Split(new char[] { '\\' });
+                            _clientContext.Credentials = new NetworkCredential(strArray3[1], textBoxSitePassword.Text.Trim(), strArray3[0]);
                         }
                         else
                         {
-                            _clientContext.Credentials = new NetworkCredential(iQYILZ.Text.Trim(), ccy.Text.Trim());
+                            _clientContext.Credentials = new NetworkCredential(cmbSharePointUserName.Text.Trim(), textBoxSitePassword.Text.Trim());
                         }
                         ServicePointManager.ServerCertificateValidationCallback = new RemoteCertificateValidationCallback(this.cgm);
                         try
@@ -334,15 +334,15 @@ namespace ExternalConnector
                         }
                         ProfileManager manager3 = new ProfileManager();
                         string[] strArray4 = manager3.GetProfiles();
-                        if (!manager3.IsProfileExists(iQYILZ.Text.Trim()))
+                        if (!manager3.IsProfileExists(cmbSharePointUserName.Text.Trim()))
                         {
                             try
                             {
-                                manager3.AddProfile(iQYILZ.Text.Trim(), ccy.Text.Trim());
+                                manager3.AddProfile(cmbSharePointUserName.Text.Trim(), textBoxSitePassword.Text.Trim());
                             }
                             catch (Exception exception6)
                             {
-                                PassportHelper.GetInstance().WriteToLog("LoadMappings", "LoadMappings_AddProfile", exception6.Message + " User: " + iQYILZ.Text);
+                                PassportHelper.GetInstance().WriteToLog("LoadMappings", "LoadMappings_AddProfile", exception6.Message + " User: " + cmbSharePointUserName.Text);
                             }
                         }
                     }
@@ -351,7 +351,7 @@ namespace ExternalConnector
                 _clientContext.Load<ListCollection>(lists, new Expression<Func<ListCollection, object>>[0]);
                 _clientContext.ExecuteQuery();
                 List list2 = null;
-                list2 = lists.GetByTitle(cez.Text.Trim());
+                list2 = lists.GetByTitle(comboBoxLibrary.Text.Trim());
                 _clientContext.Load<List>(list2, new Expression<Func<List, object>>[0]);
                 _clientContext.ExecuteQuery();
                 DataGridViewComboBoxColumn column = new DataGridViewComboBoxColumn();

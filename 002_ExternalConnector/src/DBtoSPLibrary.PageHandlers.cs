@@ -36,7 +36,7 @@ namespace ExternalConnector
         private GetXmlDetails GetDetailsFromStorage(string taskName)
         {
             GetXmlDetails details = cgg(taskName);
-            if (cdf.Checked)
+            if (radioButtonQueryBuilder.Checked)
             {
                 TakeQueryBuilderSelections();
             }
@@ -85,12 +85,12 @@ namespace ExternalConnector
                         MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                         result = false;
                     }
-                    else if (radioButtonSqlAuthentication.Checked && su3w1.Text.Trim() == "")
+                    else if (radioButtonSqlAuthentication.Checked && cmbDatabaseUserName.Text.Trim() == "")
                     {
                         MessageBox.Show("User name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                         result = false;
                     }
-                    else if ((cde.Checked ? textBoxQuery.Text : Bz5b4Z.Text).Trim() == "")
+                    else if ((radioButtonManualQuery.Checked ? textBoxQuery.Text : txtBuiltQuery.Text).Trim() == "")
                     {
                         MessageBox.Show("Query cannot be empty", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                         result = false;
@@ -98,16 +98,16 @@ namespace ExternalConnector
                     if (result && radioButtonSqlAuthentication.Checked)
                     {
                         ProfileManager profiles = new ProfileManager();
-                        if (!profiles.IsProfileExists(su3w1.Text.Trim()))
+                        if (!profiles.IsProfileExists(cmbDatabaseUserName.Text.Trim()))
                         {
-                            profiles.AddProfile(su3w1.Text.Trim(), textBoxSourcePassword.Text.Trim());
+                            profiles.AddProfile(cmbDatabaseUserName.Text.Trim(), textBoxSourcePassword.Text.Trim());
                         }
                     }
                     if (result)
                     {
                         SourceConnectionString();
-                        aan4YZ.Text = comboBoxDatabaseType.SelectedIndex == 2 || comboBoxDatabaseType.SelectedIndex == 3 ? comboBoxServer.Text.Trim() : displayConnString;
-                        cdi.Text = comboBoxDatabaseType.SelectedItem.ToString();
+                        txtConnectionString.Text = comboBoxDatabaseType.SelectedIndex == 2 || comboBoxDatabaseType.SelectedIndex == 3 ? comboBoxServer.Text.Trim() : displayConnString;
+                        labelSummaryDataSource.Text = comboBoxDatabaseType.SelectedItem.ToString();
                     }
                 }
                 else if (tab == 1)
@@ -117,11 +117,11 @@ namespace ExternalConnector
                         cgl();
                     }
                     result = isSiteValid;
-                    if (result && isEditMode && cez.SelectedIndex < 0 && taskDetails != null)
+                    if (result && isEditMode && comboBoxLibrary.SelectedIndex < 0 && taskDetails != null)
                     {
-                        cez.SelectedItem = taskDetails.DestList;
+                        comboBoxLibrary.SelectedItem = taskDetails.DestList;
                     }
-                    if (result && cez.Text.Trim() == string.Empty)
+                    if (result && comboBoxLibrary.Text.Trim() == string.Empty)
                     {
                         MessageBox.Show("Select a valid list", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                         result = false;
@@ -168,7 +168,7 @@ namespace ExternalConnector
         {
             if (comboBoxDatabaseType.SelectedIndex == 4)
             {
-                return cgh(cch.Text);
+                return cgh(comboBoxOdbcDriver.Text);
             }
             if (comboBoxDatabaseType.SelectedIndex == 1)
             {
@@ -177,11 +177,11 @@ namespace ExternalConnector
                 builder.IntegratedSecurity = radioButtonWindowsAuthentication.Checked;
                 if (radioButtonSqlAuthentication.Checked)
                 {
-                    builder.UserID = su3w1.Text.Trim();
+                    builder.UserID = cmbDatabaseUserName.Text.Trim();
                     builder.Password = textBoxSourcePassword.Text.Trim();
                 }
                 connString = builder.ConnectionString;
-                displayConnString = string.Format("Data Source={0}; User ID={1};", comboBoxServer.Text.Trim(), su3w1.Text.Trim());
+                displayConnString = string.Format("Data Source={0}; User ID={1};", comboBoxServer.Text.Trim(), cmbDatabaseUserName.Text.Trim());
             }
             else if (radioButtonWindowsAuthentication.Checked)
             {
@@ -189,8 +189,8 @@ namespace ExternalConnector
             }
             else
             {
-                connString = new SqlConnectionStringBuilder { DataSource = comboBoxServer.Text.Trim(), InitialCatalog = comboBoxDatabase.Text.Trim(), UserID = su3w1.Text.Trim(), Password = textBoxSourcePassword.Text.Trim() }.ConnectionString;
-                displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", comboBoxServer.Text.Trim(), comboBoxDatabase.Text.Trim(), su3w1.Text.Trim());
+                connString = new SqlConnectionStringBuilder { DataSource = comboBoxServer.Text.Trim(), InitialCatalog = comboBoxDatabase.Text.Trim(), UserID = cmbDatabaseUserName.Text.Trim(), Password = textBoxSourcePassword.Text.Trim() }.ConnectionString;
+                displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", comboBoxServer.Text.Trim(), comboBoxDatabase.Text.Trim(), cmbDatabaseUserName.Text.Trim());
             }
             return connString;
         }
@@ -217,14 +217,14 @@ namespace ExternalConnector
         private void DataSourceType_SelectedIndexChanged(object sender, EventArgs e)
         {
             bool fileSource = comboBoxDatabaseType.SelectedIndex == 2 || comboBoxDatabaseType.SelectedIndex == 3;
-            cch.Items.Clear();
-            cch.Visible = labelOdbcDriver.Visible = comboBoxDatabaseType.SelectedIndex == 4;
+            comboBoxOdbcDriver.Items.Clear();
+            comboBoxOdbcDriver.Visible = labelOdbcDriver.Visible = comboBoxDatabaseType.SelectedIndex == 4;
             if (comboBoxDatabaseType.SelectedIndex == 4)
             {
-                cch.Items.AddRange(GetOdbcDriverNames());
-                if (cch.Items.Count > 0)
+                comboBoxOdbcDriver.Items.AddRange(GetOdbcDriverNames());
+                if (comboBoxOdbcDriver.Items.Count > 0)
                 {
-                    cch.SelectedIndex = 0;
+                    comboBoxOdbcDriver.SelectedIndex = 0;
                 }
             }
             clickActions();
@@ -235,7 +235,7 @@ namespace ExternalConnector
                 buttonBrowseFile.Visible = true;
                 labelServer.Text = "Browse:";
             }
-            ButtonDBtoSP.Visible = !fileSource;
+            buttonQueryBuilder.Visible = !fileSource;
             panelQuery.Visible = !fileSource;
         }
 
@@ -247,11 +247,11 @@ namespace ExternalConnector
         private void BrowseFile_Click(object sender, EventArgs e)
         {
             openFileDialog.FileName = "";
-            if (comboBoxDatabaseType.SelectedIndex == 2 || cch.Text.ToLower().Contains("*.csv"))
+            if (comboBoxDatabaseType.SelectedIndex == 2 || comboBoxOdbcDriver.Text.ToLower().Contains("*.csv"))
             {
                 openFileDialog.Filter = ".csv files |*.csv";
             }
-            else if (comboBoxDatabaseType.SelectedIndex == 3 || cch.Text.ToLower().Contains("*.xls"))
+            else if (comboBoxDatabaseType.SelectedIndex == 3 || comboBoxOdbcDriver.Text.ToLower().Contains("*.xls"))
             {
                 openFileDialog.Filter = ".xlsx files |*.xlsx";
             }
@@ -267,7 +267,7 @@ namespace ExternalConnector
 
         private void DatabaseAuthentication_CheckedChanged(object sender, EventArgs e)
         {
-            su3w1.Enabled = radioButtonSqlAuthentication.Checked;
+            cmbDatabaseUserName.Enabled = radioButtonSqlAuthentication.Checked;
             textBoxSourcePassword.Enabled = radioButtonSqlAuthentication.Checked;
         }
 
@@ -278,7 +278,7 @@ namespace ExternalConnector
                 MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                 return;
             }
-            if (radioButtonSqlAuthentication.Checked && su3w1.Text.Trim() == "")
+            if (radioButtonSqlAuthentication.Checked && cmbDatabaseUserName.Text.Trim() == "")
             {
                 MessageBox.Show("User name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                 return;
@@ -291,11 +291,11 @@ namespace ExternalConnector
                 if (comboBoxDatabaseType.SelectedIndex == 4)
                 {
                     connection = new OdbcConnection(SourceConnectionString());
-                    if (cch.Text.ToLower().Contains("mysql odbc"))
+                    if (comboBoxOdbcDriver.Text.ToLower().Contains("mysql odbc"))
                     {
                         query = "SELECT SCHEMA_NAME FROM information_schema.SCHEMATA";
                     }
-                    else if (cch.Text.ToLower().Contains("oracle"))
+                    else if (comboBoxOdbcDriver.Text.ToLower().Contains("oracle"))
                     {
                         query = "select distinct owner from all_tables order by owner";
                     }
@@ -336,8 +336,8 @@ namespace ExternalConnector
 
         private void QueryType_CheckedChanged(object sender, EventArgs e)
         {
-            textBoxQuery.Enabled = cde.Checked;
-            ButtonDBtoSP.Enabled = cdf.Checked;
+            textBoxQuery.Enabled = radioButtonManualQuery.Checked;
+            buttonQueryBuilder.Enabled = radioButtonQueryBuilder.Checked;
         }
 
         private void QueryBuilder_Click(object sender, EventArgs e)
@@ -349,7 +349,7 @@ namespace ExternalConnector
             }
             if (!string.IsNullOrEmpty(MainForm.FinalQuery))
             {
-                Bz5b4Z.Text = MainForm.FinalQuery;
+                txtBuiltQuery.Text = MainForm.FinalQuery;
                 TakeQueryBuilderSelections();
             }
         }
@@ -362,23 +362,23 @@ namespace ExternalConnector
         private void SiteAuthentication_SelectedIndexChanged(object sender, EventArgs e)
         {
             isSiteValid = false;
-            iQYILZ.Enabled = comboBoxAuthentication.SelectedIndex != 3;
-            ccy.Enabled = comboBoxAuthentication.SelectedIndex != 3;
+            cmbSharePointUserName.Enabled = comboBoxAuthentication.SelectedIndex != 3;
+            textBoxSitePassword.Enabled = comboBoxAuthentication.SelectedIndex != 3;
         }
 
         private void SiteUserName_SelectedIndexChanged(object sender, EventArgs e)
         {
-            if (iQYILZ.Text != "")
+            if (cmbSharePointUserName.Text != "")
             {
-                ccy.Text = ((NetworkCredential)new ProfileManager().GetNetworkCredential(iQYILZ.Text)).Password;
+                textBoxSitePassword.Text = ((NetworkCredential)new ProfileManager().GetNetworkCredential(cmbSharePointUserName.Text)).Password;
             }
         }
 
         private void DatabaseUserName_SelectedIndexChanged(object sender, EventArgs e)
         {
-            if (su3w1.Text != "")
+            if (cmbDatabaseUserName.Text != "")
             {
-                textBoxSourcePassword.Text = ((NetworkCredential)new ProfileManager().GetNetworkCredential(su3w1.Text)).Password;
+                textBoxSourcePassword.Text = ((NetworkCredential)new ProfileManager().GetNetworkCredential(cmbDatabaseUserName.Text)).Password;
             }
         }
 
@@ -389,10 +389,10 @@ namespace ExternalConnector
                 profilesDialog.ShowDialog(this);
             }
             string[] profiles = new ProfileManager().GetProfiles();
-            iQYILZ.Items.Clear();
-            su3w1.Items.Clear();
-            iQYILZ.Items.AddRange(profiles);
-            su3w1.Items.AddRange(profiles);
+            cmbSharePointUserName.Items.Clear();
+            cmbDatabaseUserName.Items.Clear();
+            cmbSharePointUserName.Items.AddRange(profiles);
+            cmbDatabaseUserName.Items.AddRange(profiles);
         }
 
         private void RunMode_CheckedChanged(object sender, EventArgs e)
@@ -406,7 +406,7 @@ namespace ExternalConnector
             groupBoxWeekly.Visible = comboBoxScheduleType.SelectedIndex == 1;
             groupBoxMonthly.Visible = comboBoxScheduleType.SelectedIndex == 2;
             groupBoxOnce.Visible = comboBoxScheduleType.SelectedIndex == 3;
-            AiZokZ.Visible = comboBoxScheduleType.SelectedIndex == 6;
+            idleSettings.Visible = comboBoxScheduleType.SelectedIndex == 6;
         }
 
         private void SelectMonths_Click(object sender, EventArgs e)

@@ -142,7 +142,7 @@ namespace ExternalConnector
                             scheduleRow["AdUserName"] = string.Empty;
                             scheduleRow["RdbDestination"] = true;
                             scheduleRow["RdbPublish"] = false;
-                            scheduleRow["AutoSync"] = cfa.Checked;
+                            scheduleRow["AutoSync"] = checkBoxAutoSync.Checked;
                             scheduleRow["TableName"] = string.Empty;
                             scheduleRow["ExportChecked"] = false;
                             scheduleRow["ItemFilterSettings"] = string.Empty;
@@ -151,18 +151,18 @@ namespace ExternalConnector
                             scheduleRow["MailItemSettings"] = string.Empty;
                             scheduleRow["MultipleList"] = false;
                             scheduleRow["TemplateName"] = string.Empty;
-                            scheduleRow["Description"] = cff.Text.Trim();
+                            scheduleRow["Description"] = textBoxDescription.Text.Trim();
 
-                            if (cdv.Text.Trim() == string.Empty)
+                            if (textBoxCompleteAction.Text.Trim() == string.Empty)
                             {
                                 scheduleRow["CompleteAction"] = string.Empty;
                             }
 
                             try
                             {
-                                if (System.IO.File.Exists(cdv.Text.Trim()))
+                                if (System.IO.File.Exists(textBoxCompleteAction.Text.Trim()))
                                 {
-                                    scheduleRow["CompleteAction"] = cdv.Text.Trim();
+                                    scheduleRow["CompleteAction"] = textBoxCompleteAction.Text.Trim();
 
                                 }
                                 else
@@ -194,8 +194,8 @@ namespace ExternalConnector
                             if (comboBoxAuthentication.SelectedIndex == 0)
                             {
                                 scheduleRow["DestSpAuthenticationType"] = "WindowsAuthentication";
-                                scheduleRow["DestWndUserName"] = iQYILZ.Text.Trim();
-                                if (ccy.Text.ToLower() == "storedcredentials")
+                                scheduleRow["DestWndUserName"] = cmbSharePointUserName.Text.Trim();
+                                if (textBoxSitePassword.Text.ToLower() == "storedcredentials")
                                 {
                                     scheduleRow["WndCredType"] = "Default";
                                 }
@@ -206,13 +206,13 @@ namespace ExternalConnector
                                     String[] profileList = profileManager.GetProfiles();
                                 }
                                 scheduleRow["FedAuthUrl"] = string.Empty;
-                                ceu.Text = iQYILZ.Text.Trim();
+                                textBoxSummarySiteUser.Text = cmbSharePointUserName.Text.Trim();
                             }
                             if (comboBoxAuthentication.SelectedIndex == 1)
                             {
                                 scheduleRow["DestSpAuthenticationType"] = "FormsAuthentication";
-                                scheduleRow["DestWndUserName"] = iQYILZ.Text.Trim();
-                                if (ccy.Text.ToLower() == "storedcredentials")
+                                scheduleRow["DestWndUserName"] = cmbSharePointUserName.Text.Trim();
+                                if (textBoxSitePassword.Text.ToLower() == "storedcredentials")
                                 {
                                     scheduleRow["WndCredType"] = "Default";
                                 }
@@ -223,15 +223,15 @@ namespace ExternalConnector
                                     String[] profileList = profileManager.GetProfiles();
                                 }
                                 scheduleRow["FedAuthUrl"] = string.Empty;
-                                ceu.Text = iQYILZ.Text.Trim();
+                                textBoxSummarySiteUser.Text = cmbSharePointUserName.Text.Trim();
                             }
                             if (comboBoxAuthentication.SelectedIndex == 2)
                             {
 
 
                                 scheduleRow["DestSpAuthenticationType"] = "CloudAuthentication";
-                                scheduleRow["DestWndUserName"] = iQYILZ.Text.Trim();
-                                if (ccy.Text.ToLower() == "storedcredentials")
+                                scheduleRow["DestWndUserName"] = cmbSharePointUserName.Text.Trim();
+                                if (textBoxSitePassword.Text.ToLower() == "storedcredentials")
                                 {
                                     scheduleRow["WndCredType"] = "Default";
                                 }
@@ -242,14 +242,14 @@ namespace ExternalConnector
                                     String[] profileList = profileManager.GetProfiles();
                                 }
                                 scheduleRow["FedAuthUrl"] = string.Empty;
-                                ceu.Text = iQYILZ.Text.Trim();
+                                textBoxSummarySiteUser.Text = cmbSharePointUserName.Text.Trim();
                             }
                             if (comboBoxAuthentication.SelectedIndex == 3)
                             {
                                 scheduleRow["DestSpAuthenticationType"] = "FederatedAuthentication";
                                 scheduleRow["DestWndUserName"] = string.Empty;
                                 scheduleRow["FedAuthUrl"] = textBoxSiteUrl.Text.Trim();
-                                ceu.Text = "Use Federated Authentication";
+                                textBoxSummarySiteUser.Text = "Use Federated Authentication";
                                 scheduleRow["WndCredType"] = string.Empty;
                             }
 
@@ -258,7 +258,7 @@ namespace ExternalConnector
                             scheduleRow["DataSource"] = comboBoxServer.Text.Trim();
                             if (comboBoxDatabaseType.SelectedIndex == 4)
                             {
-                                 scheduleRow["OdbcDriver"] = cch.SelectedItem;
+                                 scheduleRow["OdbcDriver"] = comboBoxOdbcDriver.SelectedItem;
                             }
                             else
                             {
@@ -271,7 +271,7 @@ namespace ExternalConnector
                             {
                                 scheduleRow["DbAuthType"] = "WindowsAuthentication";
                                 scheduleRow["DbUserName"] = System.Environment.UserDomainName + "\\" + System.Environment.UserName;
-                                cev.Text = System.Environment.UserDomainName + "\\" + System.Environment.UserName;
+                                textBoxSummarySourceUser.Text = System.Environment.UserDomainName + "\\" + System.Environment.UserName;
                             }
                             else
                             {
@@ -279,8 +279,8 @@ namespace ExternalConnector
                                 {
                                     //DatabaseUserName Used for Sql Authentication
                                     scheduleRow["DbAuthType"] = "SqlAuthentication";
-                                    scheduleRow["DbUserName"] = su3w1.Text.Trim();
-                                    cev.Text = su3w1.Text.Trim();
+                                    scheduleRow["DbUserName"] = cmbDatabaseUserName.Text.Trim();
+                                    textBoxSummarySourceUser.Text = cmbDatabaseUserName.Text.Trim();
                                 }
                             }
                            
@@ -300,18 +300,18 @@ namespace ExternalConnector
                             scheduleRow["SrcWndUserName"] = string.Empty;
                             scheduleRow["SrcList"] = string.Empty;
                             scheduleRow["SrcWndCredType"] = string.Empty;
-                            scheduleRow["DestList"] = cez.Text.Trim();
+                            scheduleRow["DestList"] = comboBoxLibrary.Text.Trim();
                             scheduleRow["ListCreated"] = "false";
                             scheduleRow["ListTemplateType"] = string.Empty;
-                            if (cde.Checked == true)
+                            if (radioButtonManualQuery.Checked == true)
                             {
                                 scheduleRow["QueryType"] = "Manual";
                                 scheduleRow["SelectStatement"] = textBoxQuery.Text.Trim();
                             }
-                            if (cdf.Checked == true)
+                            if (radioButtonQueryBuilder.Checked == true)
                             {
                                 scheduleRow["QueryType"] = "QueryBuilder";
-                                scheduleRow["SelectStatement"] = Bz5b4Z.Text.Trim();
+                                scheduleRow["SelectStatement"] = txtBuiltQuery.Text.Trim();
                             }
 
                             scheduleRow["OverWriteConditions"] = "Update the existing list item";
@@ -762,7 +762,7 @@ namespace ExternalConnector
 
                     case "When idle":
                         ScheduleSettings.ScheduleRunType = ScheduleTaskRunType.WhenIdle;
-                        ScheduleSettings.IdleInterval = int.Parse(Bki0lZ.Value.ToString());
+                        ScheduleSettings.IdleInterval = int.Parse(numIdleMinutes.Value.ToString());
 
                         break;
                 }

@@ -34,26 +34,26 @@ namespace ExternalConnector
                     {
                         try
                         {
-                            if (iQYILZ.Text == "")
+                            if (cmbSharePointUserName.Text == "")
                             {
                                 MessageBox.Show("Enter a valid user name", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                             }
                             else
                             {
-                                if (ccy.Text == "StoredCredentials")
+                                if (textBoxSitePassword.Text == "StoredCredentials")
                                 {
                                     clt.Credentials = CredentialCache.DefaultCredentials;
                                 }
                                 else
                                 {
-                                    if (iQYILZ.Text.Trim().Contains("\\"))
+                                    if (cmbSharePointUserName.Text.Trim().Contains("\\"))
                                     {
-                                        string[] userID = (iQYILZ.Text.Trim()).Split('\\');
-                                        clt.Credentials = new NetworkCredential(userID[1], ccy.Text.Trim(), userID[0]);
+                                        string[] userID = (cmbSharePointUserName.Text.Trim()).Split('\\');
+                                        clt.Credentials = new NetworkCredential(userID[1], textBoxSitePassword.Text.Trim(), userID[0]);
                                     }
                                     else
                                     {
-                                        clt.Credentials = new NetworkCredential(iQYILZ.Text.Trim(), ccy.Text.Trim());
+                                        clt.Credentials = new NetworkCredential(cmbSharePointUserName.Text.Trim(), textBoxSitePassword.Text.Trim());
                                     }
                                     // SSL Certificate Error Check code
                                     ServicePointManager.ServerCertificateValidationCallback = new System.Net.Security.RemoteCertificateValidationCallback(OnRemoteCertificateValidationCallback);
@@ -73,11 +73,11 @@ namespace ExternalConnector
                                     ProfileManager obj = new ProfileManager();
                                     string[] profiles = obj.GetProfiles();
 
-                                    if (!obj.IsProfileExists(iQYILZ.Text.Trim()))
+                                    if (!obj.IsProfileExists(cmbSharePointUserName.Text.Trim()))
                                     {
                                         try
                                         {
-                                            obj.AddProfile(iQYILZ.Text.Trim(), ccy.Text.Trim());
+                                            obj.AddProfile(cmbSharePointUserName.Text.Trim(), textBoxSitePassword.Text.Trim());
                                         }
                                         catch (Exception err)
                                         {
@@ -89,14 +89,14 @@ namespace ExternalConnector
                                 ListCollection lstColl = web.Lists;
                                 clt.Load(lstColl);
                                 clt.ExecuteQuery();
-                                cez.Items.Clear();
+                                comboBoxLibrary.Items.Clear();
                                 foreach (List lst in lstColl)
                                 {
                                     try
                                     {
                                         if (lst.BaseType == BaseType.DocumentLibrary && !lst.IsApplicationList && lst.BaseTemplate != 600 && !lst.Hidden)
                                         {
-                                            cez.Items.Add(lst.Title);
+                                            comboBoxLibrary.Items.Add(lst.Title);
                                         }
                                     }
                                     catch (Exception err)
@@ -104,9 +104,9 @@ namespace ExternalConnector
                                         ErrMsg.CreateErrorLog().WriteToLog("fldValidation_drpSrcListColl_Add", "TabIndex2", err.Message);
                                     }
                                 }
-                                if (isEditMode == false && cez.Items.Count > 0)
+                                if (isEditMode == false && comboBoxLibrary.Items.Count > 0)
                                 {
-                                    cez.SelectedIndex = 0;
+                                    comboBoxLibrary.SelectedIndex = 0;
                                 }
                                 isSiteValid = true;
                             }
@@ -128,29 +128,29 @@ namespace ExternalConnector
                     {
                         try
                         {
-                            if (iQYILZ.Text == "")
+                            if (cmbSharePointUserName.Text == "")
                             {
                                 MessageBox.Show("Enter a valid user name", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                             }
                             else
                             {
-                                if (ccy.Text == "StoredCredentials")
+                                if (textBoxSitePassword.Text == "StoredCredentials")
                                 {
                                     clt.Credentials = CredentialCache.DefaultCredentials;
                                 }
                                 else
                                 {
                                     clt.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
-                                    clt.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(iQYILZ.Text.Trim(), ccy.Text.Trim());
+                                    clt.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(cmbSharePointUserName.Text.Trim(), textBoxSitePassword.Text.Trim());
 
                                     ProfileManager obj = new ProfileManager();
                                     string[] profiles = obj.GetProfiles();
 
-                                    if (!obj.IsProfileExists(iQYILZ.Text.Trim()))
+                                    if (!obj.IsProfileExists(cmbSharePointUserName.Text.Trim()))
                                     {
                                         try
                                         {
-                                            obj.AddProfile(iQYILZ.Text.Trim(), ccy.Text.Trim());
+                                            obj.AddProfile(cmbSharePointUserName.Text.Trim(), textBoxSitePassword.Text.Trim());
                                         }
                                         catch (Exception err)
                                         {
@@ -162,14 +162,14 @@ namespace ExternalConnector
                                 ListCollection lstColl = web.Lists;
                                 clt.Load(lstColl);
                                 clt.ExecuteQuery();
-                                cez.Items.Clear();
+                                comboBoxLibrary.Items.Clear();
                                 foreach (List lst in lstColl)
                                 {
                                     try
                                     {
                                         if (lst.BaseType == BaseType.DocumentLibrary && !lst.IsApplicationList && lst.BaseTemplate != 600 && !lst.Hidden)
                                         {
-                                            cez.Items.Add(lst.Title);
+                                            comboBoxLibrary.Items.Add(lst.Title);
                                         }
                                     }
                                     catch (Exception err)
@@ -177,9 +177,9 @@ namespace ExternalConnector
                                         ErrMsg.CreateErrorLog().WriteToLog("fldValidation_drpSrcListColl_Add", "TabIndex2", err.Message);
                                     }
                                 }
-                                if (isEditMode == false && cez.Items.Count > 0)
+                                if (isEditMode == false && comboBoxLibrary.Items.Count > 0)
                                 {
-                                    cez.SelectedIndex = 0;
+                                    comboBoxLibrary.SelectedIndex = 0;
                                 }
                                 isSiteValid = true;
                             }
@@ -201,33 +201,33 @@ namespace ExternalConnector
                     {
                         try
                         {
-                            if (iQYILZ.Text == "")
+                            if (cmbSharePointUserName.Text == "")
                             {
                                 MessageBox.Show("Enter a valid user name", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                             }
                             else
                             {
-                                if (ccy.Text == "StoredCredentials")
+                                if (textBoxSitePassword.Text == "StoredCredentials")
                                 {
                                     clt.Credentials = CredentialCache.DefaultCredentials;
                                 }
                                 else
                                 {
                                     SecureString secPassword = new SecureString();
-                                    string originalPassword = ccy.Text.Trim();
+                                    string originalPassword = textBoxSitePassword.Text.Trim();
                                     
                                     foreach (Char c in originalPassword)
                                         secPassword.AppendChar(c);
                                    
-                                    clt.Credentials = new SharePointOnlineCredentials(iQYILZ.Text.Trim(), secPassword);
+                                    clt.Credentials = new SharePointOnlineCredentials(cmbSharePointUserName.Text.Trim(), secPassword);
                                     ProfileManager obj = new ProfileManager();
                                     string[] profiles = obj.GetProfiles();
 
-                                    if (!obj.IsProfileExists(iQYILZ.Text.Trim()))
+                                    if (!obj.IsProfileExists(cmbSharePointUserName.Text.Trim()))
                                     {
                                         try
                                         {
-                                            obj.AddProfile(iQYILZ.Text.Trim(), ccy.Text.Trim());
+                                            obj.AddProfile(cmbSharePointUserName.Text.Trim(), textBoxSitePassword.Text.Trim());
                                         }
                                         catch (Exception err)
                                         {
@@ -240,14 +240,14 @@ namespace ExternalConnector
                                 clt.Load(lstColl);
                                 clt.ExecuteQuery();
                                 
-                                cez.Items.Clear();
+                                comboBoxLibrary.Items.Clear();
                                 foreach (List lst in lstColl)
                                 {
                                     try
                                     {
                                         if (lst.BaseType == BaseType.DocumentLibrary && !lst.IsApplicationList && lst.BaseTemplate != 600 && !lst.Hidden)
                                         {
-                                            cez.Items.Add(lst.Title);
+                                            comboBoxLibrary.Items.Add(lst.Title);
                                         }
                                     }
                                     catch (Exception err)
@@ -255,9 +255,9 @@ namespace ExternalConnector
                                         ErrMsg.CreateErrorLog().WriteToLog("fldValidation_drpSrcListColl_Add", "TabIndex2", err.Message);
                                     }
                                 }
-                                if (isEditMode == false && cez.Items.Count > 0)
+                                if (isEditMode == false && comboBoxLibrary.Items.Count > 0)
                                 {
-                                    cez.SelectedIndex = 0;
+                                    comboBoxLibrary.SelectedIndex = 0;
                                 }
                                 isSiteValid = true;
                             }
@@ -297,14 +297,14 @@ namespace ExternalConnector
                             clt.Load(lstColl);
                             clt.ExecuteQuery();
 
-                            cez.Items.Clear();
+                            comboBoxLibrary.Items.Clear();
                             foreach (List lst in lstColl)
                             {
                                 try
                                 {
                                     if (lst.BaseType == BaseType.DocumentLibrary && !lst.IsApplicationList && lst.BaseTemplate != 600 && !lst.Hidden)
                                     {
-                                        cez.Items.Add(lst.Title);
+                                        comboBoxLibrary.Items.Add(lst.Title);
                                     }
                                 }
                                 catch (Exception err)
@@ -313,9 +313,9 @@ namespace ExternalConnector
                                 }
                             }
 
-                            if (isEditMode == false && cez.Items.Count > 0)
+                            if (isEditMode == false && comboBoxLibrary.Items.Count > 0)
                             {
-                                cez.SelectedIndex = 0;
+                                comboBoxLibrary.SelectedIndex = 0;
                             }
                             isSiteValid = true;
                         }

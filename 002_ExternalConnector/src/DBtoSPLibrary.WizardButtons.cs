@@ -36,7 +36,7 @@ namespace ExternalConnector
 							accessType,
 							this.comboBoxServer.Text.Trim(),
 							this.comboBoxDatabase.Text.Trim(),
-							OdbcValue(this.su3w1.Text),
+							OdbcValue(this.cmbDatabaseUserName.Text),
 							OdbcValue(this.textBoxSourcePassword.Text.Trim())
 						});
                     this.displayConnString = string.Format("Driver={0};Server={1};Database={2};UID={3};", new object[]
@@ -44,7 +44,7 @@ namespace ExternalConnector
 							accessType,
 							this.comboBoxServer.Text.Trim(),
 							this.comboBoxDatabase.Text.Trim(),
-							this.su3w1.Text
+							this.cmbDatabaseUserName.Text
 						});
                 }
             }
@@ -55,7 +55,7 @@ namespace ExternalConnector
 					accessType,
 					this.comboBoxServer.Text.Trim(),
 					this.comboBoxDatabase.Text.Trim(),
-					OdbcValue(this.su3w1.Text.Trim()),
+					OdbcValue(this.cmbDatabaseUserName.Text.Trim()),
 					OdbcValue(this.textBoxSourcePassword.Text.Trim())
 				});
                 this.displayConnString = string.Format("Driver={0}; Server={1}; Database={2}; User={3}; Option=3", new object[]
@@ -63,7 +63,7 @@ namespace ExternalConnector
 					accessType,
 					this.comboBoxServer.Text.Trim(),
 					this.comboBoxDatabase.Text.Trim(),
-					this.su3w1.Text.Trim()
+					this.cmbDatabaseUserName.Text.Trim()
 				});
             }
             else if (accessType.ToLower().Contains("oracle"))
@@ -79,11 +79,11 @@ namespace ExternalConnector
 						{
 							accessType,
 							this.comboBoxServer.Text.Trim(),
-							OdbcValue(this.su3w1.Text),
+							OdbcValue(this.cmbDatabaseUserName.Text),
 							OdbcValue(textBoxSourcePassword.Text.Trim())
 						});
 
-                    this.displayConnString = string.Format("Driver={0};Server={1};UID={2};", accessType, this.comboBoxServer.Text.Trim(), this.su3w1.Text);
+                    this.displayConnString = string.Format("Driver={0};Server={1};UID={2};", accessType, this.comboBoxServer.Text.Trim(), this.cmbDatabaseUserName.Text);
                 }
             }
             else if (accessType.ToLower().Contains("*.mdb") || accessType.ToLower().Contains("*.accdb") || accessType.ToLower().Contains("*.db") || accessType.ToLower().Contains("*.dbf"))
@@ -115,7 +115,7 @@ namespace ExternalConnector
 							accessType,
 							this.comboBoxServer.Text.Trim(),
 							this.comboBoxDatabase.Text.Trim(),
-							OdbcValue(this.su3w1.Text),
+							OdbcValue(this.cmbDatabaseUserName.Text),
 							OdbcValue(textBoxSourcePassword.Text.Trim())
 						});
 
@@ -124,7 +124,7 @@ namespace ExternalConnector
 							accessType,
 							this.comboBoxServer.Text.Trim(),
 							this.comboBoxDatabase.Text.Trim(),
-							this.su3w1.Text
+							this.cmbDatabaseUserName.Text
 						});
                 }
             }
@@ -149,7 +149,7 @@ namespace ExternalConnector
             this.groupBoxWeekly.Visible = false;
             this.groupBoxMonthly.Visible = false;
             this.groupBoxOnce.Visible = false;
-            this.AiZokZ.Visible = false;
+            this.idleSettings.Visible = false;
             this.textBoxTaskName.Text = schedule.TaskName;
             this.radioButtonRunLater.Checked = true;
             this.groupBoxScheduleSettings.Enabled = true;
@@ -245,9 +245,9 @@ namespace ExternalConnector
                     {
                         if (schedule.ScheduleType == "When idle")
                         {
-                            this.AiZokZ.Visible = true;
-                            this.AiZokZ.Dock = DockStyle.Fill;
-                            this.AiZokZ.BringToFront();
+                            this.idleSettings.Visible = true;
+                            this.idleSettings.Dock = DockStyle.Fill;
+                            this.idleSettings.BringToFront();
                         }
                         else
                         {

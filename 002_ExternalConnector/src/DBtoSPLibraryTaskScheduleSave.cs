@@ -256,7 +256,7 @@ namespace ExternalConnector
                 dr["AdUserName"] = string.Empty;
                 dr["RdbDestination"] = true;
                 dr["RdbPublish"] = false;
-                dr["AutoSync"] = cfa.Checked;
+                dr["AutoSync"] = checkBoxAutoSync.Checked;
                 dr["TableName"] = string.Empty;
                 dr["ExportChecked"] = false;
                 dr["ItemFilterSettings"] = string.Empty;
@@ -265,17 +265,17 @@ namespace ExternalConnector
                 dr["MailItemSettings"] = string.Empty;
                 dr["MultipleList"] = false;
                 dr["TemplateName"] = string.Empty;
-                dr["Description"] = cff.Text.Trim();
+                dr["Description"] = textBoxDescription.Text.Trim();
 
-                if (cdv.Text.Trim() == string.Empty)
+                if (textBoxCompleteAction.Text.Trim() == string.Empty)
                 {
                     dr["CompleteAction"] = string.Empty;
                 }
                 try
                 {
-                    if (File.Exists(cdv.Text.Trim()))
+                    if (File.Exists(textBoxCompleteAction.Text.Trim()))
                     {
-                        dr["CompleteAction"] = cdv.Text.Trim();
+                        dr["CompleteAction"] = textBoxCompleteAction.Text.Trim();
                     }
                     else
                     {
@@ -299,8 +299,8 @@ namespace ExternalConnector
                 if (comboBoxAuthentication.SelectedIndex == 0)
                 {
                     dr["DestSpAuthenticationType"] = "WindowsAuthentication";
-                    dr["DestWndUserName"] = iQYILZ.Text.Trim();
-                    if (ccy.Text.ToLower() == "storedcredentials")
+                    dr["DestWndUserName"] = cmbSharePointUserName.Text.Trim();
+                    if (textBoxSitePassword.Text.ToLower() == "storedcredentials")
                     {
                         dr["WndCredType"] = "Default";
                     }
@@ -311,13 +311,13 @@ namespace ExternalConnector
                         string[] profiles = _propManager.GetProfiles();
                     }
                     dr["FedAuthUrl"] = string.Empty;
-                    ceu.Text = iQYILZ.Text.Trim();
+                    textBoxSummarySiteUser.Text = cmbSharePointUserName.Text.Trim();
                 }
                 if (comboBoxAuthentication.SelectedIndex == 1)
                 {
                     dr["DestSpAuthenticationType"] = "FormsAuthentication";
-                    dr["DestWndUserName"] = iQYILZ.Text.Trim();
-                    if (ccy.Text.ToLower() == "storedcredentials")
+                    dr["DestWndUserName"] = cmbSharePointUserName.Text.Trim();
+                    if (textBoxSitePassword.Text.ToLower() == "storedcredentials")
                     {
                         dr["WndCredType"] = "Default";
                     }
@@ -328,13 +328,13 @@ namespace ExternalConnector
                         string[] profiles = _propManager.GetProfiles();
                     }
                     dr["FedAuthUrl"] = string.Empty;
-                    ceu.Text = iQYILZ.Text.Trim();
+                    textBoxSummarySiteUser.Text = cmbSharePointUserName.Text.Trim();
                 }
                 if (comboBoxAuthentication.SelectedIndex == 2)
                 {
                     dr["DestSpAuthenticationType"] = "CloudAuthentication";
-                    dr["DestWndUserName"] = iQYILZ.Text.Trim();
-                    if (ccy.Text.ToLower() == "storedcredentials")
+                    dr["DestWndUserName"] = cmbSharePointUserName.Text.Trim();
+                    if (textBoxSitePassword.Text.ToLower() == "storedcredentials")
                     {
                         dr["WndCredType"] = "Default";
                     }
@@ -345,7 +345,7 @@ namespace ExternalConnector
                         string[] profiles = _propManager.GetProfiles();
                     }
                     dr["FedAuthUrl"] = string.Empty;
-                    ceu.Text = iQYILZ.Text.Trim();
+                    textBoxSummarySiteUser.Text = cmbSharePointUserName.Text.Trim();
 
                 }
                 if (comboBoxAuthentication.SelectedIndex == 3)
@@ -353,7 +353,7 @@ namespace ExternalConnector
                     dr["DestSpAuthenticationType"] = "FederatedAuthentication";
                     dr["DestWndUserName"] = string.Empty;
                     dr["FedAuthUrl"] = textBoxSiteUrl.Text.Trim();
-                    ceu.Text = "Use Federated Authentication";
+                    textBoxSummarySiteUser.Text = "Use Federated Authentication";
                     dr["WndCredType"] = string.Empty;
                 }
 
@@ -361,7 +361,7 @@ namespace ExternalConnector
                 dr["DataSource"] = comboBoxServer.Text.Trim();
                 if (comboBoxDatabaseType.SelectedIndex == 4)
                 {
-                    dr["OdbcDriver"] = cch.SelectedItem;
+                    dr["OdbcDriver"] = comboBoxOdbcDriver.SelectedItem;
                 }
                 else
                 {
@@ -372,13 +372,13 @@ namespace ExternalConnector
                 {
                     dr["DbAuthType"] = "WindowsAuthentication";
                     dr["DbUserName"] = System.Environment.UserDomainName + "\\" + System.Environment.UserName;
-                    cev.Text = System.Environment.UserDomainName + "\\" + System.Environment.UserName;
+                    textBoxSummarySourceUser.Text = System.Environment.UserDomainName + "\\" + System.Environment.UserName;
                 }
                 else if (radioButtonSqlAuthentication.Checked)
                 {
                     dr["DbAuthType"] = "SqlAuthentication";
-                    dr["DbUserName"] = su3w1.Text.Trim();
-                    cev.Text = su3w1.Text.Trim();
+                    dr["DbUserName"] = cmbDatabaseUserName.Text.Trim();
+                    textBoxSummarySourceUser.Text = cmbDatabaseUserName.Text.Trim();
                 }
                 else
                 {
@@ -399,18 +399,18 @@ namespace ExternalConnector
                 dr["SrcWndUserName"] = string.Empty;
                 dr["SrcList"] = string.Empty;
                 dr["SrcWndCredType"] = string.Empty;
-                dr["DestList"] = cez.Text.Trim();
+                dr["DestList"] = comboBoxLibrary.Text.Trim();
                 dr["ListCreated"] = "false";
                 dr["ListTemplateType"] = string.Empty;
-                if (cde.Checked)
+                if (radioButtonManualQuery.Checked)
                 {
                     dr["QueryType"] = "Manual";
                     dr["SelectStatement"] = textBoxQuery.Text.Trim();
                 }
-                if (cdf.Checked)
+                if (radioButtonQueryBuilder.Checked)
                 {
                     dr["QueryType"] = "QueryBuilder";
-                    dr["SelectStatement"] = Bz5b4Z.Text.Trim();
+                    dr["SelectStatement"] = txtBuiltQuery.Text.Trim();
                 }
                 dr["OverWriteConditions"] = "Update the existing list item";
 

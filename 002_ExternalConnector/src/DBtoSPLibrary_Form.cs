@@ -135,15 +135,15 @@ namespace ExternalConnector
                         ProfileManager profile = new ProfileManager();
                         string[] proflist = profile.GetProfiles();
 
-                        iQYILZ.Items.AddRange(proflist);
-                        su3w1.Items.AddRange(proflist);
+                        cmbSharePointUserName.Items.AddRange(proflist);
+                        cmbDatabaseUserName.Items.AddRange(proflist);
                         dateTimePickerOnce.Value = DateTime.Now;
                         dateTimePickerStartTime.Value = DateTime.Now.AddMinutes(5);
 
 
                         clickActions();
                         bannerText(tabControlWizard.SelectedIndex);
-                        iQYILZ.Text = System.Environment.UserDomainName + "\\" + System.Environment.UserName;
+                        cmbSharePointUserName.Text = System.Environment.UserDomainName + "\\" + System.Environment.UserName;
 
                         if (tabControlWizard.SelectedIndex == (tabControlWizard.TabCount - 1))
                         {
@@ -187,7 +187,7 @@ namespace ExternalConnector
             groupBoxServer.Visible = false;
             groupBoxDatabase.Visible = false;
 
-            if (cch.Text.ToLower().Contains("*.xls") || cch.Text.ToLower().Contains("*.xlsx"))
+            if (comboBoxOdbcDriver.Text.ToLower().Contains("*.xls") || comboBoxOdbcDriver.Text.ToLower().Contains("*.xlsx"))
             {
                 groupBoxServer.Visible = false;
                 groupBoxDatabase.Visible = false;
@@ -196,7 +196,7 @@ namespace ExternalConnector
                 labelServer.Visible = true;
                 comboBoxServer.Visible = true;
             }
-            else if (cch.Text.ToLower().Contains("*.csv"))
+            else if (comboBoxOdbcDriver.Text.ToLower().Contains("*.csv"))
             {
                 groupBoxServer.Visible = false;
                 groupBoxDatabase.Visible = false;
@@ -205,7 +205,7 @@ namespace ExternalConnector
                 labelServer.Visible = true;
                 comboBoxServer.Visible = true;
             }
-            else if (cch.Text.ToLower().Contains("*.mdb") || cch.Text.ToLower().Contains("*.accdb") || cch.Text.ToLower().Contains("*.dbf") || cch.Text.ToLower().Contains("*.db"))
+            else if (comboBoxOdbcDriver.Text.ToLower().Contains("*.mdb") || comboBoxOdbcDriver.Text.ToLower().Contains("*.accdb") || comboBoxOdbcDriver.Text.ToLower().Contains("*.dbf") || comboBoxOdbcDriver.Text.ToLower().Contains("*.db"))
             {
                 groupBoxServer.Visible = false;
                 groupBoxDatabase.Visible = false;
@@ -214,7 +214,7 @@ namespace ExternalConnector
                 labelServer.Visible = true;
                 comboBoxServer.Visible = true;
             }
-            else if (cch.Text.ToLower().Contains("oracle"))
+            else if (comboBoxOdbcDriver.Text.ToLower().Contains("oracle"))
             {
                 groupBoxServer.Visible = true;
                 groupBoxDatabase.Visible = true;

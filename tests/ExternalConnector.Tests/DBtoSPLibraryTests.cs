@@ -78,7 +78,7 @@ namespace ExternalConnector.Tests
             Ui.Run(() =>
             {
                 DBtoSPLibrary wizard = Open("LibraryNow");
-                Assert.Equal("Driver=MySQL ODBC MariaDB Driver; Server=localhost; Database=edcsample; User=edcuser; Option=3", Get<TextBox>(wizard, "aan4YZ").Text);
+                Assert.Equal("Driver=MySQL ODBC MariaDB Driver; Server=localhost; Database=edcsample; User=edcuser; Option=3", Get<TextBox>(wizard, "txtConnectionString").Text);
                 FinishAndRun(wizard);
                 Assert.Equal(DialogResult.OK, wizard.DialogResult);
                 Assert.True(wizard.IsDisposed);
@@ -134,18 +134,18 @@ namespace ExternalConnector.Tests
                 wizard.Show();
                 Assert.Equal(SiteUrl, Get<TextBox>(wizard, "textBoxSiteUrl").Text);
                 Assert.Equal(4, Get<ComboBox>(wizard, "comboBoxDatabaseType").SelectedIndex);
-                Assert.Equal("MySQL ODBC MariaDB Driver", Get<ComboBox>(wizard, "cch").Text);
+                Assert.Equal("MySQL ODBC MariaDB Driver", Get<ComboBox>(wizard, "comboBoxOdbcDriver").Text);
                 Assert.Equal("edcsample", Get<ComboBox>(wizard, "comboBoxDatabase").Text);
                 Assert.Equal("edcpass", Get<TextBox>(wizard, "textBoxSourcePassword").Text);
                 // the connection summary shows the saved connection, not what the page held before
-                Assert.Equal("Driver=MySQL ODBC MariaDB Driver; Server=localhost; Database=edcsample; User=edcuser; Option=3", Get<TextBox>(wizard, "aan4YZ").Text);
+                Assert.Equal("Driver=MySQL ODBC MariaDB Driver; Server=localhost; Database=edcsample; User=edcuser; Option=3", Get<TextBox>(wizard, "txtConnectionString").Text);
                 Assert.Equal(Query, Get<TextBox>(wizard, "textBoxQuery").Text);
                 Assert.True(Get<RadioButton>(wizard, "radioButtonRunLater").Checked);
                 Assert.Equal(2, Get<NumericUpDown>(wizard, "numericUpDownDailyInterval").Value);
                 Assert.Equal("LibraryDaily", Get<TextBox>(wizard, "textBoxTaskName").Text);
                 Next(wizard, 1);
                 Next(wizard, 2);
-                Assert.Equal("Contracts", Get<ComboBox>(wizard, "cez").Text);
+                Assert.Equal("Contracts", Get<ComboBox>(wizard, "comboBoxLibrary").Text);
                 Next(wizard, 4);
                 DataGridView grid = Get<DataGridView>(wizard, "gridColumnMapping");
                 grid.CurrentCell = grid[2, 1];
@@ -177,7 +177,7 @@ namespace ExternalConnector.Tests
                     Next(wizard, 1);
                     Assert.Equal(new[] { "Select a valid list" }, boxes.Texts);
                 }
-                Assert.Equal(new object[] { "Archive" }, Get<ComboBox>(wizard, "cez").Items.Cast<object>());
+                Assert.Equal(new object[] { "Archive" }, Get<ComboBox>(wizard, "comboBoxLibrary").Items.Cast<object>());
                 wizard.Close();
             });
         }
@@ -199,10 +199,10 @@ namespace ExternalConnector.Tests
             {
                 DBtoSPLibrary wizard = Open("LibraryJoined", w =>
                 {
-                    Get<RadioButton>(w, "cdf").Checked = true;
+                    Get<RadioButton>(w, "radioButtonQueryBuilder").Checked = true;
                     Ui.WhenShown(f => f is MainForm, f => f.Close());
-                    Get<Button>(w, "ButtonDBtoSP").PerformClick();
-                    Assert.Equal(joined, Get<TextBox>(w, "Bz5b4Z").Text);
+                    Get<Button>(w, "buttonQueryBuilder").PerformClick();
+                    Assert.Equal(joined, Get<TextBox>(w, "txtBuiltQuery").Text);
                 });
                 FinishAndRun(wizard);
             });
@@ -294,7 +294,7 @@ namespace ExternalConnector.Tests
                 Get<Button>(wizard, "buttonConnect").PerformClick();
                 Assert.StartsWith("You have selected " + SiteUrl + " for evaluation.", boxes.Texts.Single());
             }
-            Get<ComboBox>(wizard, "cez").SelectedItem = "Contracts";
+            Get<ComboBox>(wizard, "comboBoxLibrary").SelectedItem = "Contracts";
             Next(wizard, 2);
             Next(wizard, 4);
             DataGridView grid = Get<DataGridView>(wizard, "gridColumnMapping");
@@ -327,10 +327,10 @@ namespace ExternalConnector.Tests
         private static void FillSource(DBtoSPLibrary wizard)
         {
             Get<ComboBox>(wizard, "comboBoxDatabaseType").SelectedIndex = 4;
-            Get<ComboBox>(wizard, "cch").SelectedItem = "MySQL ODBC MariaDB Driver";
+            Get<ComboBox>(wizard, "comboBoxOdbcDriver").SelectedItem = "MySQL ODBC MariaDB Driver";
             Get<ComboBox>(wizard, "comboBoxServer").Text = "localhost";
             Get<RadioButton>(wizard, "radioButtonSqlAuthentication").Checked = true;
-            Get<ComboBox>(wizard, "su3w1").Text = "edcuser";
+            Get<ComboBox>(wizard, "cmbDatabaseUserName").Text = "edcuser";
             Get<TextBox>(wizard, "textBoxSourcePassword").Text = "edcpass";
             Get<ComboBox>(wizard, "comboBoxDatabase").Text = "edcsample";
             Get<TextBox>(wizard, "textBoxQuery").Text = Query;
