@@ -3,12 +3,9 @@
  * in a header-less WizardTabControl, 0 data source and query, 1 SharePoint site and library,
  * 2 source summary, 3 file contents, 4 column mapping, 5 new library columns, 6 name and trigger.
  * The controls are the readable fields DBtoSPLibrary.cs declares where one fits the role, else
- * fields declared here; the names the code uses for them are one-line properties below.
+ * fields declared here.
  */
 using System;
-using System.Data.Odbc;
-using System.Data.OracleClient;
-using System.Data.SqlClient;
 using System.Drawing;
 using System.Windows.Forms;
 
@@ -36,14 +33,6 @@ namespace ExternalConnector
         private TextBox textBoxSummarySourceUser;
         private GroupBox idleSettings;
         private NumericUpDown numIdleMinutes;
-
-        /// <summary>The connections and readers loadMappings opens, under the names it uses.</summary>
-        private SqlConnection r6RAKZ { get { return conn; } set { conn = value; } }
-        private OracleConnection cfk { get { return ora; } set { ora = value; } }
-        private OdbcConnection cfl { get { return con; } set { con = value; } }
-        private SqlDataReader cfh { get { return dr1; } set { dr1 = value; } }
-        private OracleDataReader cfi { get { return dr2; } set { dr2 = value; } }
-        private OdbcDataReader cfj { get { return dr3; } set { dr3 = value; } }
 
         private static T Place<T>(Control parent, T control, int x, int y, int width, int height) where T : Control
         {

@@ -253,28 +253,28 @@ namespace ExternalConnector
                 }
                 if (comboBoxDatabaseType.SelectedIndex == 0)
                 {
-                    this.r6RAKZ = new SqlConnection(connectionString);
-                    SqlCommand command = new SqlCommand(selectStatement, this.r6RAKZ);
-                    this.r6RAKZ.Open();
+                    this.conn = new SqlConnection(connectionString);
+                    SqlCommand command = new SqlCommand(selectStatement, this.conn);
+                    this.conn.Open();
                     command.CommandTimeout = 0;
-                    this.cfh = command.ExecuteReader();
+                    this.dr1 = command.ExecuteReader();
                 }
                 if (comboBoxDatabaseType.SelectedIndex == 1)
                 {
-                    this.cfk = new OracleConnection(connectionString);
-                    OracleCommand command2 = new OracleCommand(selectStatement, this.cfk);
-                    this.cfk.Open();
+                    this.ora = new OracleConnection(connectionString);
+                    OracleCommand command2 = new OracleCommand(selectStatement, this.ora);
+                    this.ora.Open();
                     command2.CommandTimeout = 0;
-                    this.cfi = command2.ExecuteReader();
+                    this.dr2 = command2.ExecuteReader();
                 }
                 if (comboBoxDatabaseType.SelectedIndex == 4)
                 {
                     connectionString = cgh(comboBoxOdbcDriver.Text.Trim());
-                    this.cfl = new OdbcConnection(connectionString);
-                    OdbcCommand command3 = new OdbcCommand(selectStatement, this.cfl);
-                    this.cfl.Open();
+                    this.con = new OdbcConnection(connectionString);
+                    OdbcCommand command3 = new OdbcCommand(selectStatement, this.con);
+                    this.con.Open();
                     command3.CommandTimeout = 0;
-                    this.cfj = command3.ExecuteReader();
+                    this.dr3 = command3.ExecuteReader();
                 }
                 _clientContext = new ClientContext(textBoxSiteUrl.Text);
                 if (comboBoxAuthentication.SelectedIndex == 3)
@@ -397,23 +397,23 @@ namespace ExternalConnector
                 }
                 if (comboBoxDatabaseType.SelectedIndex == 0)
                 {
-                    for (int i = 0; i <= (this.cfh.FieldCount - 1); i++)
+                    for (int i = 0; i <= (this.dr1.FieldCount - 1); i++)
                     {
-                        list3.Add(string.Format("{0} ({1})", this.cfh.GetName(i), this.cfh.GetDataTypeName(i)));
+                        list3.Add(string.Format("{0} ({1})", this.dr1.GetName(i), this.dr1.GetDataTypeName(i)));
                     }
                 }
                 if (comboBoxDatabaseType.SelectedIndex == 1)
                 {
-                    for (int i = 0; i <= (this.cfi.FieldCount - 1); i++)
+                    for (int i = 0; i <= (this.dr2.FieldCount - 1); i++)
                     {
-                        list3.Add(string.Format("{0} ({1})", this.cfi.GetName(i), this.cfi.GetDataTypeName(i)));
+                        list3.Add(string.Format("{0} ({1})", this.dr2.GetName(i), this.dr2.GetDataTypeName(i)));
                     }
                 }
                 if (comboBoxDatabaseType.SelectedIndex == 4)
                 {
-                    for (int i = 0; i <= (this.cfj.FieldCount - 1); i++)
+                    for (int i = 0; i <= (this.dr3.FieldCount - 1); i++)
                     {
-                        list3.Add(string.Format("{0} ({1})", this.cfj.GetName(i), this.cfj.GetDataTypeName(i)));
+                        list3.Add(string.Format("{0} ({1})", this.dr3.GetName(i), this.dr3.GetDataTypeName(i)));
                     }
                 }
                 foreach (string str4 in list)
@@ -467,23 +467,23 @@ namespace ExternalConnector
                 }
                 if (comboBoxDatabaseType.SelectedIndex == 0)
                 {
-                    for (int i = 0; i <= (this.cfh.FieldCount - 1); i++)
+                    for (int i = 0; i <= (this.dr1.FieldCount - 1); i++)
                     {
-                        list4.Add(string.Format("{0} ({1})", this.cfh.GetName(i), this.cfh.GetDataTypeName(i)));
+                        list4.Add(string.Format("{0} ({1})", this.dr1.GetName(i), this.dr1.GetDataTypeName(i)));
                     }
                 }
                 if (comboBoxDatabaseType.SelectedIndex == 1)
                 {
-                    for (int i = 0; i <= (this.cfi.FieldCount - 1); i++)
+                    for (int i = 0; i <= (this.dr2.FieldCount - 1); i++)
                     {
-                        list4.Add(string.Format("{0} ({1})", this.cfi.GetName(i), this.cfi.GetDataTypeName(i)));
+                        list4.Add(string.Format("{0} ({1})", this.dr2.GetName(i), this.dr2.GetDataTypeName(i)));
                     }
                 }
                 if (comboBoxDatabaseType.SelectedIndex == 4)
                 {
-                    for (int i = 0; i <= (this.cfj.FieldCount - 1); i++)
+                    for (int i = 0; i <= (this.dr3.FieldCount - 1); i++)
                     {
-                        list4.Add(string.Format("{0} ({1})", this.cfj.GetName(i), this.cfj.GetDataTypeName(i)));
+                        list4.Add(string.Format("{0} ({1})", this.dr3.GetName(i), this.dr3.GetDataTypeName(i)));
                     }
                 }
                 foreach (string str7 in list4)
