@@ -26,7 +26,7 @@ namespace ExternalConnector
     public partial class DBtoSPLibrary : System.Windows.Forms.Form
     {
 
-        private GetXmlDetails cgg(string taskName)
+        private GetXmlDetails ReadTaskDetails(string taskName)
         {
             GetXmlDetails xmlDetails = new GetXmlDetails();
 
@@ -572,7 +572,7 @@ namespace ExternalConnector
                 labelSummaryDataSource.Text = comboBoxDatabaseType.SelectedItem.ToString();
                 comboBoxDatabase.Text = xmlDetails.DataBaseName;                
                 string driverName = string.Empty;
-                driverName = cgh(comboBoxOdbcDriver.Text);
+                driverName = BuildConnectionString(comboBoxOdbcDriver.Text);
                 txtConnectionString.Text = displayConnString;
                 if (comboBoxServer.Text == "")
                 {
@@ -590,11 +590,11 @@ namespace ExternalConnector
                         string path = string.Empty;
                         if (radioButtonWindowsAuthentication.Checked)
                         {
-                            path = cgh(xmlDetails.OdbcDriver);
+                            path = BuildConnectionString(xmlDetails.OdbcDriver);
                         }
                         else if (radioButtonSqlAuthentication.Checked)
                         {
-                            path = cgh(xmlDetails.OdbcDriver);
+                            path = BuildConnectionString(xmlDetails.OdbcDriver);
                             mgr = new ProfileManager();
                             userProfiles = mgr.GetProfiles();
                             if (!mgr.IsProfileExists(cmbDatabaseUserName.Text.Trim()))
@@ -648,13 +648,13 @@ namespace ExternalConnector
             }
             if (nodeIndex == 0)
             {
-                testHandler(scheduleDetails);
+                LoadScheduleDetails(scheduleDetails);
             }
             else
             {
                 radioButtonRunNow.Checked = true;
             }
-            bcl();
+            LoadTaskSettings();
             return xmlDetails;
         }
     }

@@ -243,7 +243,7 @@ namespace ExternalConnector
                     {
                         selectStatement = txtBuiltQuery.Text.Trim();
                     }
-                    connectionString = cgh(comboBoxOdbcDriver.Text);
+                    connectionString = BuildConnectionString(comboBoxOdbcDriver.Text);
                 }
                 DataTable dataTable = new DataTable();
                 if ((comboBoxDatabaseType.SelectedIndex == 2) || (comboBoxDatabaseType.SelectedIndex == 3))
@@ -269,7 +269,7 @@ namespace ExternalConnector
                 }
                 if (comboBoxDatabaseType.SelectedIndex == 4)
                 {
-                    connectionString = cgh(comboBoxOdbcDriver.Text.Trim());
+                    connectionString = BuildConnectionString(comboBoxOdbcDriver.Text.Trim());
                     this.con = new OdbcConnection(connectionString);
                     OdbcCommand command3 = new OdbcCommand(selectStatement, this.con);
                     this.con.Open();
@@ -321,7 +321,7 @@ namespace ExternalConnector
                         {
                             _clientContext.Credentials = new NetworkCredential(cmbSharePointUserName.Text.Trim(), textBoxSitePassword.Text.Trim());
                         }
-                        ServicePointManager.ServerCertificateValidationCallback = new RemoteCertificateValidationCallback(this.cgm);
+                        ServicePointManager.ServerCertificateValidationCallback = new RemoteCertificateValidationCallback(this.OnRemoteCertificateValidationCallback);
                         try
                         {
                             _clientContext.ExecutingWebRequest += new EventHandler<WebRequestEventArgs>((objsender, obje) => {
@@ -436,7 +436,7 @@ namespace ExternalConnector
                 gridColumnMapping.Columns.Add(column3);
                 if (isEditMode)
                 {
-                    DO8RC(treeSelectedNode);
+                    mappingDetails(treeSelectedNode);
                 }
                 DataGridViewTextBoxColumn column5 = new DataGridViewTextBoxColumn();
                 DataGridViewComboBoxColumn column6 = new DataGridViewComboBoxColumn();

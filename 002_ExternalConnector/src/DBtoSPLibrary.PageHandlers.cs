@@ -6,15 +6,12 @@ using System.Data.OracleClient;
 using System.Data.SqlClient;
 using System.IO;
 using System.Net;
-using System.Net.Security;
-using System.Security.Cryptography.X509Certificates;
 using System.Windows.Forms;
 
 namespace ExternalConnector
 {
     /// <summary>
-    /// The wizard's methods under the names its other pieces call them, the per-page validation and
-    /// the handlers of the data source, SharePoint and trigger pages.
+    /// The per-page validation and the handlers of the data source, SharePoint and trigger pages.
     /// </summary>
     public partial class DBtoSPLibrary : System.Windows.Forms.Form
     {
@@ -24,18 +21,11 @@ namespace ExternalConnector
         private string selectedMonths { get { return newline; } set { newline = value; } }
         private string WhereQuery { get { return where; } }
 
-        private void cgl() { validateSite(); }
-        private string cgh(string accessType) { return BuildConnectionString(accessType); }
-        private bool cgm(object sender, X509Certificate cert, X509Chain chain, SslPolicyErrors errors) { return OnRemoteCertificateValidationCallback(sender, cert, chain, errors); }
-        private void VBQ57Z() { loadMappings(); }
-        private List<ColumnMapping> DO8RC(string fileName) { return mappingDetails(fileName); }
-        private void testHandler(GetScheduleDetails schedule) { LoadScheduleDetails(schedule); }
         private string GetColumnType(string columnFromList) { return GetSharePointColumnObj(columnFromList); }
-        private void bcl() { LoadTaskSettings(); }
 
         private GetXmlDetails GetDetailsFromStorage(string taskName)
         {
-            GetXmlDetails details = cgg(taskName);
+            GetXmlDetails details = ReadTaskDetails(taskName);
             if (radioButtonQueryBuilder.Checked)
             {
                 TakeQueryBuilderSelections();
@@ -55,7 +45,7 @@ namespace ExternalConnector
         }
 
         /// <summary>Checks the page being left; fills the summary and the file contents on the way.</summary>
-        private bool OdWeaZ(int tab)
+        private bool ValidateTab(int tab)
         {
             bool result = true;
             try
@@ -114,7 +104,7 @@ namespace ExternalConnector
                 {
                     if (!isSiteValid)
                     {
-                        cgl();
+                        validateSite();
                     }
                     result = isSiteValid;
                     if (result && isEditMode && comboBoxLibrary.SelectedIndex < 0 && taskDetails != null)
@@ -151,12 +141,12 @@ namespace ExternalConnector
                 }
                 else if (tab == 5)
                 {
-                    bcl();
+                    LoadTaskSettings();
                 }
             }
             catch (Exception ex)
             {
-                LogHelper.log.WriteToLog("WizardNextButton", "OdWeaZ()", ex.Message);
+                LogHelper.log.WriteToLog("WizardNextButton", "ValidateTab()", ex.Message);
                 MessageBox.Show(ex.Message, "Validation", MessageBoxButtons.OK, MessageBoxIcon.Hand);
                 result = false;
             }
@@ -168,7 +158,7 @@ namespace ExternalConnector
         {
             if (comboBoxDatabaseType.SelectedIndex == 4)
             {
-                return cgh(comboBoxOdbcDriver.Text);
+                return BuildConnectionString(comboBoxOdbcDriver.Text);
             }
             if (comboBoxDatabaseType.SelectedIndex == 1)
             {

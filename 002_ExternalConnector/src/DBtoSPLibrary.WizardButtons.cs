@@ -326,7 +326,7 @@ namespace ExternalConnector
             try
             {
                 this.Cursor = Cursors.WaitCursor;
-                bool flag = this.OdWeaZ(this.tabControlWizard.SelectedIndex);
+                bool flag = this.ValidateTab(this.tabControlWizard.SelectedIndex);
                 if (flag)
                 {
                     if (this.tabControlWizard.SelectedIndex == 3 && this.comboBoxDatabaseType.SelectedIndex <= 1)
@@ -344,7 +344,7 @@ namespace ExternalConnector
                     if (this.tabControlWizard.SelectedIndex == 3)
                     {
                         this.checkBoxCreateColumns.Checked = false;
-                        this.VBQ57Z();
+                        this.loadMappings();
                     }
                     this.tabControlWizard.SelectedIndex = this.tabControlWizard.SelectedIndex + 1;
                     this.bannerText(this.tabControlWizard.SelectedIndex);
@@ -425,7 +425,7 @@ namespace ExternalConnector
         private void LoadButton_Click(object sender, EventArgs e)
         {
             this.Cursor = Cursors.WaitCursor;
-            this.cgl();
+            this.validateSite();
             this.Cursor = Cursors.Default;
         }
 
