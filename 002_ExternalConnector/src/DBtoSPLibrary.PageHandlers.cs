@@ -15,10 +15,9 @@ namespace ExternalConnector
     /// </summary>
     public partial class DBtoSPLibrary : System.Windows.Forms.Form
     {
-        private static CookieCollection cfm;
-        private static string oUKutZ;
+        private static CookieCollection claimsCookies;
+        private static string cookieString;
 
-        private string selectedMonths { get { return newline; } set { newline = value; } }
         private string WhereQuery { get { return where; } }
 
         private string GetColumnType(string columnFromList) { return GetSharePointColumnObj(columnFromList); }

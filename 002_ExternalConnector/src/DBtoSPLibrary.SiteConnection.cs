@@ -27,7 +27,7 @@ namespace ExternalConnector
             {
                 try
                 {
-                    using (ClientContext clt = new ClientContext(textBoxSiteUrl.Text.Trim()))
+                    using (ClientContext clientContext = new ClientContext(textBoxSiteUrl.Text.Trim()))
                     {
 
                     if (comboBoxAuthentication.SelectedIndex == 0)
@@ -42,25 +42,25 @@ namespace ExternalConnector
                             {
                                 if (textBoxSitePassword.Text == "StoredCredentials")
                                 {
-                                    clt.Credentials = CredentialCache.DefaultCredentials;
+                                    clientContext.Credentials = CredentialCache.DefaultCredentials;
                                 }
                                 else
                                 {
                                     if (cmbSharePointUserName.Text.Trim().Contains("\\"))
                                     {
                                         string[] userID = (cmbSharePointUserName.Text.Trim()).Split('\\');
-                                        clt.Credentials = new NetworkCredential(userID[1], textBoxSitePassword.Text.Trim(), userID[0]);
+                                        clientContext.Credentials = new NetworkCredential(userID[1], textBoxSitePassword.Text.Trim(), userID[0]);
                                     }
                                     else
                                     {
-                                        clt.Credentials = new NetworkCredential(cmbSharePointUserName.Text.Trim(), textBoxSitePassword.Text.Trim());
+                                        clientContext.Credentials = new NetworkCredential(cmbSharePointUserName.Text.Trim(), textBoxSitePassword.Text.Trim());
                                     }
                                     // SSL Certificate Error Check code
                                     ServicePointManager.ServerCertificateValidationCallback = new System.Net.Security.RemoteCertificateValidationCallback(OnRemoteCertificateValidationCallback);
                                     //End SSL Certificate Error Check code
                                     try
                                     {
-                                        clt.ExecutingWebRequest += (objsender, obje) =>
+                                        clientContext.ExecutingWebRequest += (objsender, obje) =>
                                         {
                                             obje.WebRequestExecutor.WebRequest.Headers.Add("X-FORMS_BASED_AUTH_ACCEPTED", "f");
                                         };
@@ -85,10 +85,10 @@ namespace ExternalConnector
                                         }
                                     }
                                 }
-                                Web web = clt.Web;
+                                Web web = clientContext.Web;
                                 ListCollection lstColl = web.Lists;
-                                clt.Load(lstColl);
-                                clt.ExecuteQuery();
+                                clientContext.Load(lstColl);
+                                clientContext.ExecuteQuery();
                                 comboBoxLibrary.Items.Clear();
                                 foreach (List lst in lstColl)
                                 {
@@ -136,12 +136,12 @@ namespace ExternalConnector
                             {
                                 if (textBoxSitePassword.Text == "StoredCredentials")
                                 {
-                                    clt.Credentials = CredentialCache.DefaultCredentials;
+                                    clientContext.Credentials = CredentialCache.DefaultCredentials;
                                 }
                                 else
                                 {
-                                    clt.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
-                                    clt.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(cmbSharePointUserName.Text.Trim(), textBoxSitePassword.Text.Trim());
+                                    clientContext.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
+                                    clientContext.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(cmbSharePointUserName.Text.Trim(), textBoxSitePassword.Text.Trim());
 
                                     ProfileManager obj = new ProfileManager();
                                     string[] profiles = obj.GetProfiles();
@@ -158,10 +158,10 @@ namespace ExternalConnector
                                         }
                                     }
                                 }
-                                Web web = clt.Web;
+                                Web web = clientContext.Web;
                                 ListCollection lstColl = web.Lists;
-                                clt.Load(lstColl);
-                                clt.ExecuteQuery();
+                                clientContext.Load(lstColl);
+                                clientContext.ExecuteQuery();
                                 comboBoxLibrary.Items.Clear();
                                 foreach (List lst in lstColl)
                                 {
@@ -209,7 +209,7 @@ namespace ExternalConnector
                             {
                                 if (textBoxSitePassword.Text == "StoredCredentials")
                                 {
-                                    clt.Credentials = CredentialCache.DefaultCredentials;
+                                    clientContext.Credentials = CredentialCache.DefaultCredentials;
                                 }
                                 else
                                 {
@@ -219,7 +219,7 @@ namespace ExternalConnector
                                     foreach (Char c in originalPassword)
                                         secPassword.AppendChar(c);
                                    
-                                    clt.Credentials = new SharePointOnlineCredentials(cmbSharePointUserName.Text.Trim(), secPassword);
+                                    clientContext.Credentials = new SharePointOnlineCredentials(cmbSharePointUserName.Text.Trim(), secPassword);
                                     ProfileManager obj = new ProfileManager();
                                     string[] profiles = obj.GetProfiles();
 
@@ -235,10 +235,10 @@ namespace ExternalConnector
                                         }
                                     }
                                 }
-                                Web web = clt.Web;
+                                Web web = clientContext.Web;
                                 ListCollection lstColl = web.Lists;
-                                clt.Load(lstColl);
-                                clt.ExecuteQuery();
+                                clientContext.Load(lstColl);
+                                clientContext.ExecuteQuery();
                                 
                                 comboBoxLibrary.Items.Clear();
                                 foreach (List lst in lstColl)
@@ -281,7 +281,7 @@ namespace ExternalConnector
                             string targetSite = textBoxSiteUrl.Text.Trim();
                             coll = GetAuthenticatedCookies(targetSite);
                             if (coll == null) coll = GetAuthenticatedCookies(targetSite, targetSite, this,false);
-                            clt.ExecutingWebRequest += delegate(object srcsender, WebRequestEventArgs reqe)
+                            clientContext.ExecutingWebRequest += delegate(object srcsender, WebRequestEventArgs reqe)
                             {
                                 reqe.WebRequestExecutor.WebRequest.CookieContainer = new CookieContainer();
                                 reqe.WebRequestExecutor.WebRequest.Proxy.Credentials = CredentialCache.DefaultNetworkCredentials;
@@ -292,10 +292,10 @@ namespace ExternalConnector
                                 }
                             };
 
-                            Web web = clt.Web;
+                            Web web = clientContext.Web;
                             ListCollection lstColl = web.Lists;
-                            clt.Load(lstColl);
-                            clt.ExecuteQuery();
+                            clientContext.Load(lstColl);
+                            clientContext.ExecuteQuery();
 
                             comboBoxLibrary.Items.Clear();
                             foreach (List lst in lstColl)
@@ -357,9 +357,9 @@ namespace ExternalConnector
                                             evaldetails.Columns.Add("Site");
                                             // Create new DataRow objects and add to DataTable.
                                             DataRow row = evaldetails.NewRow();
-                                            clt.Load(clt.Site, s => s.Url);
-                                            clt.ExecuteQuery();
-                                            row["Site"] = Utility.Encrypt(clt.Site.Url);
+                                            clientContext.Load(clientContext.Site, s => s.Url);
+                                            clientContext.ExecuteQuery();
+                                            row["Site"] = Utility.Encrypt(clientContext.Site.Url);
                                             evaldetails.Rows.Add(row);
                                             evaldetails.WriteXml(evalfile);
                                         }
@@ -386,9 +386,9 @@ namespace ExternalConnector
                                                 string evalsiteURL = eval.Element("Site").Value;
                                                 string str = Utility.Decrypt(evalsiteURL);
                                                 string siteURL = str.TrimEnd('/');
-                                                clt.Load(clt.Site, s => s.Url);
-                                                clt.ExecuteQuery();
-                                                if (string.Equals((clt.Site.Url).TrimEnd('/'), siteURL, StringComparison.InvariantCultureIgnoreCase))
+                                                clientContext.Load(clientContext.Site, s => s.Url);
+                                                clientContext.ExecuteQuery();
+                                                if (string.Equals((clientContext.Site.Url).TrimEnd('/'), siteURL, StringComparison.InvariantCultureIgnoreCase))
                                                 {
                                                     isSiteValid = true;
                                                 }
@@ -414,8 +414,8 @@ namespace ExternalConnector
                         }
                         if (isSiteValid)
                         {
-                            clt.Load(clt.Web, s => s.Title);
-                            clt.ExecuteQuery();
+                            clientContext.Load(clientContext.Web, s => s.Title);
+                            clientContext.ExecuteQuery();
                         }
                     }
                     catch (Exception err)
@@ -443,20 +443,20 @@ namespace ExternalConnector
             {
                 if (parentWindow == null)
                 {
-                    cfm = w.Show(isSecondAttempt);
+                    claimsCookies = w.Show(isSecondAttempt);
                 }
                 else
                 {
-                    cfm = w.Show(parentWindow, isSecondAttempt);
+                    claimsCookies = w.Show(parentWindow, isSecondAttempt);
                 }
-                oUKutZ = w.CookieString;
+                cookieString = w.CookieString;
             }
-            return cfm;
+            return claimsCookies;
         }
 
         public static ClientContext GetAuthenticatedContext(string targetSiteUrl)
         {
-            if (cfm == null)
+            if (claimsCookies == null)
             {
                 return null;
             }
@@ -470,7 +470,7 @@ namespace ExternalConnector
                         System.Net.CookieContainer cc = new System.Net.CookieContainer();
                         e.WebRequestExecutor.WebRequest.CookieContainer = cc;
                         e.WebRequestExecutor.WebRequest.Proxy.Credentials = CredentialCache.DefaultNetworkCredentials;
-                        foreach (Cookie c in cfm)
+                        foreach (Cookie c in claimsCookies)
                         {
                             cc.Add(c);
                         }
@@ -490,10 +490,10 @@ namespace ExternalConnector
         {
             using (ClaimsWebAuth w = new ClaimsWebAuth())
             {
-                cfm = w.ExtractAuthCookiesFromUrl(url);
-                oUKutZ = w.CookieString;
+                claimsCookies = w.ExtractAuthCookiesFromUrl(url);
+                cookieString = w.CookieString;
             }
-            return cfm;
+            return claimsCookies;
         }
 
         private bool OnRemoteCertificateValidationCallback(object sender, System.Security.Cryptography.X509Certificates.X509Certificate cert, System.Security.Cryptography.X509Certificates.X509Chain chain, System.Net.Security.SslPolicyErrors sslPolicyErrors)

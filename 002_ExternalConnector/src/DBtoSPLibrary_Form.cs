@@ -40,7 +40,7 @@ namespace ExternalConnector
         public string FinalQuery { get; set; }
         #region "Global Declaration"
         private System.ComponentModel.IContainer components = null;
-        private string newline = "JANUARY | FEBRUARY | MARCH | APRIL | MAY | JUNE | JULY | AUGUST | SEPTEMBER | OCTOBER | NOVEMBER | DECEMBER";
+        private string selectedMonths = "JANUARY | FEBRUARY | MARCH | APRIL | MAY | JUNE | JULY | AUGUST | SEPTEMBER | OCTOBER | NOVEMBER | DECEMBER";
         public CookieCollection coll = null;
         public CookieCollection srcCollection = null;
         public List<string> tables = new List<string>();
