@@ -100,7 +100,7 @@ namespace ExternalConnector
                     }
                     catch (Exception ex)
                     {
-                        Logger.eWkNW().WriteToLog("DbToSPLibrary", "AppDataFolderRead", ex.Message);
+                        Logger.GetInstance().WriteToLog("DbToSPLibrary", "AppDataFolderRead", ex.Message);
                     }
                 }
             }
@@ -248,7 +248,7 @@ namespace ExternalConnector
                 }
                 catch (Exception ex)
                 {
-                    Logger.eWkNW().WriteToLog("DbToSPLibrary", "EditTaskLOadProperties_JoinProperties", ex.Message);
+                    Logger.GetInstance().WriteToLog("DbToSPLibrary", "EditTaskLOadProperties_JoinProperties", ex.Message);
                 }
             }
             if (System.IO.File.Exists(joinMappingSrcPath))
@@ -275,7 +275,7 @@ namespace ExternalConnector
                 }
                 catch (Exception ex)
                 {
-                    Logger.eWkNW().WriteToLog("DbToSPLibrary", "EditTaskLOadProperties_joinMappings", ex.Message);
+                    Logger.GetInstance().WriteToLog("DbToSPLibrary", "EditTaskLOadProperties_joinMappings", ex.Message);
                 }
             }
 
@@ -336,7 +336,7 @@ namespace ExternalConnector
                     }
                     catch (Exception ex)
                     {
-                        Logger.eWkNW().WriteToLog("CopyTask", "CreateSchedule()", ex.Message);
+                        Logger.GetInstance().WriteToLog("CopyTask", "CreateSchedule()", ex.Message);
                     }
                 }
             }
@@ -501,11 +501,11 @@ namespace ExternalConnector
                                 try
                                 {
                                     mgr.AddProfile(cmbDatabaseUserName.Text.Trim(), textBoxSourcePassword.Text.Trim());
-                                    Logger.eWkNW().WriteToLog("AddProfile", "combobox2_Dropdown", cmbDatabaseUserName.Text.Trim() + " added to credential manager");
+                                    Logger.GetInstance().WriteToLog("AddProfile", "combobox2_Dropdown", cmbDatabaseUserName.Text.Trim() + " added to credential manager");
                                 }
                                 catch (Exception ex)
                                 {
-                                    Logger.eWkNW().WriteToLog("AddProfile", "combobox2_Dropdown", ex.Message);
+                                    Logger.GetInstance().WriteToLog("AddProfile", "combobox2_Dropdown", ex.Message);
                                 }
                             }
                         }
@@ -542,11 +542,11 @@ namespace ExternalConnector
                             comboBoxDatabase.DataSource = dbName;
                             int j = comboBoxDatabase.Items.IndexOf(xmlDetails.DataBaseName);
                             comboBoxDatabase.SelectedIndex = j;
-                            Logger.eWkNW().WriteToLog("DbNamesAdd", "drpDatabaseName_Add", "Database names added");
+                            Logger.GetInstance().WriteToLog("DbNamesAdd", "drpDatabaseName_Add", "Database names added");
                         }
                         catch (Exception ex)
                         {
-                            Logger.eWkNW().WriteToLog("DbNamesAdd", "drpDatabaseName_Add", ex.Message);
+                            Logger.GetInstance().WriteToLog("DbNamesAdd", "drpDatabaseName_Add", ex.Message);
                         }
                     }
                     catch (Exception ex)
@@ -602,11 +602,11 @@ namespace ExternalConnector
                                 try
                                 {
                                     mgr.AddProfile(cmbDatabaseUserName.Text.Trim(), textBoxSourcePassword.Text.Trim());
-                                    Logger.eWkNW().WriteToLog("AddProfile", "combobox2_Dropdown", cmbDatabaseUserName.Text.Trim() + " added to credential manager");
+                                    Logger.GetInstance().WriteToLog("AddProfile", "combobox2_Dropdown", cmbDatabaseUserName.Text.Trim() + " added to credential manager");
                                 }
                                 catch (Exception ex)
                                 {
-                                    Logger.eWkNW().WriteToLog("AddProfile", "combobox2_Dropdown", ex.Message);
+                                    Logger.GetInstance().WriteToLog("AddProfile", "combobox2_Dropdown", ex.Message);
                                 }
                             }
                         }
@@ -628,11 +628,11 @@ namespace ExternalConnector
                             comboBoxDatabase.DataSource = dbName;
                             int j = comboBoxDatabase.Items.IndexOf(xmlDetails.DataBaseName);
                             comboBoxDatabase.SelectedIndex = j;
-                            Logger.eWkNW().WriteToLog("DbNamesAdd", "drpDatabaseName_Add", "Database names added");
+                            Logger.GetInstance().WriteToLog("DbNamesAdd", "drpDatabaseName_Add", "Database names added");
                         }
                         catch (Exception ex)
                         {
-                            Logger.eWkNW().WriteToLog("DbNamesAdd", "drpDatabaseName_Add", ex.Message);
+                            Logger.GetInstance().WriteToLog("DbNamesAdd", "drpDatabaseName_Add", ex.Message);
                         }
                     }
                     catch (Exception ex)

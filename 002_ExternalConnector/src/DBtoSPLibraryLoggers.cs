@@ -23,9 +23,4 @@ namespace ExternalConnector
     {
         public void WriteToLog(string module, string method, string message) { LogManager.GetInstance().WriteToLog(module, method, message); }
     }
-
-    public static partial class Logger
-    {
-        public static LogManager eWkNW() { return LogManager.GetInstance(); }
-    }
 }
