@@ -19,23 +19,23 @@ namespace ExternalConnector
         private string ValidateColumnMappings()
         {
             string s = string.Empty;
-            List<string> list = new List<string>();
-            List<string> list2 = new List<string>();
+            List<string> sourceColumns = new List<string>();
+            List<string> libraryColumns = new List<string>();
             for (int i = 0; i <= (gridColumnMapping.Rows.Count - 1); i++)
             {
                 try
                 {
-                    DataGridViewComboBoxCell value = gridColumnMapping.Rows[i].Cells[0] as DataGridViewComboBoxCell;
-                    DataGridViewComboBoxCell cell2 = gridColumnMapping.Rows[i].Cells[1] as DataGridViewComboBoxCell;
-                    if ((cell2.Value != null) && (value.Value != null))
+                    DataGridViewComboBoxCell libraryCell = gridColumnMapping.Rows[i].Cells[0] as DataGridViewComboBoxCell;
+                    DataGridViewComboBoxCell sourceCell = gridColumnMapping.Rows[i].Cells[1] as DataGridViewComboBoxCell;
+                    if ((sourceCell.Value != null) && (libraryCell.Value != null))
                     {
-                        if (cell2.Value.ToString() != string.Empty)
+                        if (sourceCell.Value.ToString() != string.Empty)
                         {
-                            list.Add(cell2.Value.ToString());
+                            sourceColumns.Add(sourceCell.Value.ToString());
                         }
-                        if (value.Value.ToString() != string.Empty)
+                        if (libraryCell.Value.ToString() != string.Empty)
                         {
-                            list2.Add(value.Value.ToString());
+                            libraryColumns.Add(libraryCell.Value.ToString());
                         }
                     }
                 }
@@ -44,19 +44,19 @@ namespace ExternalConnector
                     PassportHelper.GetInstance().WriteToLog("MappingColumns", "Tab7_ColumnMappings", ex.Message + " i=" + i);
                 }
             }
-            if ((list.Count == 0) && (list2.Count == 0))
+            if ((sourceColumns.Count == 0) && (libraryColumns.Count == 0))
             {
                 s = "Select at least one column for mapping";
             }
-            if (list.Count != list2.Count)
+            if (sourceColumns.Count != libraryColumns.Count)
             {
                 s = "Specified mappings not valid";
             }
-            if (list.Distinct<string>().Count<string>() != list.Count<string>())
+            if (sourceColumns.Distinct<string>().Count<string>() != sourceColumns.Count<string>())
             {
                 s = "Specified mappings contains duplicate values";
             }
-            if (list2.Distinct<string>().Count<string>() != list2.Count<string>())
+            if (libraryColumns.Distinct<string>().Count<string>() != libraryColumns.Count<string>())
             {
                 s = "Specified mappings contains duplicate values";
             }
@@ -290,14 +290,14 @@ namespace ExternalConnector
                 }
                 else if (comboBoxAuthentication.SelectedIndex == 2)
                 {
-                    SecureString str2 = new SecureString();
-                    string str3 = textBoxSitePassword.Text.Trim();
-                    for (int i = 0; i < str3.Length; i++)
+                    SecureString securePassword = new SecureString();
+                    string sitePassword = textBoxSitePassword.Text.Trim();
+                    for (int i = 0; i < sitePassword.Length; i++)
                     {
-                        char ch = str3[i];
-                        str2.AppendChar(ch);
+                        char ch = sitePassword[i];
+                        securePassword.AppendChar(ch);
                     }
-                    _clientContext.Credentials = new SharePointOnlineCredentials(cmbSharePointUserName.Text.Trim(), str2);
+                    _clientContext.Credentials = new SharePointOnlineCredentials(cmbSharePointUserName.Text.Trim(), securePassword);
                 }
                 else if (comboBoxAuthentication.SelectedIndex == 1)
                 {
@@ -314,8 +314,8 @@ namespace ExternalConnector
                     {
                         if (cmbSharePointUserName.Text.Trim().Contains(@"\"))
                         {
-                            string[] strArray3 = cmbSharePointUserName.Text.Trim().Split(new char[] { '\\' });
-                            _clientContext.Credentials = new NetworkCredential(strArray3[1], textBoxSitePassword.Text.Trim(), strArray3[0]);
+                            string[] userParts = cmbSharePointUserName.Text.Trim().Split(new char[] { '\\' });
+                            _clientContext.Credentials = new NetworkCredential(userParts[1], textBoxSitePassword.Text.Trim(), userParts[0]);
                         }
                         else
                         {
@@ -332,13 +332,13 @@ namespace ExternalConnector
                         {
                             PassportHelper.GetInstance().WriteToLog("DbToSPLibrary", "loadMappings()", exception5.Message);
                         }
-                        ProfileManager manager3 = new ProfileManager();
-                        string[] strArray4 = manager3.GetProfiles();
-                        if (!manager3.IsProfileExists(cmbSharePointUserName.Text.Trim()))
+                        ProfileManager siteProfileManager = new ProfileManager();
+                        string[] siteProfiles = siteProfileManager.GetProfiles();
+                        if (!siteProfileManager.IsProfileExists(cmbSharePointUserName.Text.Trim()))
                         {
                             try
                             {
-                                manager3.AddProfile(cmbSharePointUserName.Text.Trim(), textBoxSitePassword.Text.Trim());
+                                siteProfileManager.AddProfile(cmbSharePointUserName.Text.Trim(), textBoxSitePassword.Text.Trim());
                             }
                             catch (Exception exception6)
                             {
@@ -350,30 +350,30 @@ namespace ExternalConnector
                 ListCollection lists = _clientContext.Web.Lists;
                 _clientContext.Load<ListCollection>(lists, new Expression<Func<ListCollection, object>>[0]);
                 _clientContext.ExecuteQuery();
-                List list2 = null;
-                list2 = lists.GetByTitle(comboBoxLibrary.Text.Trim());
-                _clientContext.Load<List>(list2, new Expression<Func<List, object>>[0]);
+                List library = null;
+                library = lists.GetByTitle(comboBoxLibrary.Text.Trim());
+                _clientContext.Load<List>(library, new Expression<Func<List, object>>[0]);
                 _clientContext.ExecuteQuery();
-                DataGridViewComboBoxColumn column = new DataGridViewComboBoxColumn();
-                DataGridViewComboBoxColumn column2 = new DataGridViewComboBoxColumn();
-                DataGridViewCheckBoxColumn column3 = new DataGridViewCheckBoxColumn();
-                column.HeaderText = "SharePoint Library Columns";
-                column2.HeaderText = "Data Source Columns";
-                column3.HeaderText = "Reference column";
-                column.Name = "SPColumn";
-                column2.Name = "DBColumn";
-                List<string> list = new List<string>();
-                List<string> list3 = new List<string>();
-                _clientContext.Load<FieldCollection>(list2.Fields, new Expression<Func<FieldCollection, object>>[0]);
+                DataGridViewComboBoxColumn columnLibrary = new DataGridViewComboBoxColumn();
+                DataGridViewComboBoxColumn columnSource = new DataGridViewComboBoxColumn();
+                DataGridViewCheckBoxColumn columnReference = new DataGridViewCheckBoxColumn();
+                columnLibrary.HeaderText = "SharePoint Library Columns";
+                columnSource.HeaderText = "Data Source Columns";
+                columnReference.HeaderText = "Reference column";
+                columnLibrary.Name = "SPColumn";
+                columnSource.Name = "DBColumn";
+                List<string> libraryColumns = new List<string>();
+                List<string> sourceColumns = new List<string>();
+                _clientContext.Load<FieldCollection>(library.Fields, new Expression<Func<FieldCollection, object>>[0]);
                 _clientContext.ExecuteQuery();
-                foreach (Microsoft.SharePoint.Client.Field field in list2.Fields)
+                foreach (Microsoft.SharePoint.Client.Field field in library.Fields)
                 {
                     try
                     {
                         if (((!field.Hidden && (field.InternalName != "ID")) && (field.InternalName.ToLower() != "attachments")) && ((!field.ReadOnlyField && (field.TypeAsString != "BusinessData")) && (field.FieldTypeKind != FieldType.Computed) && (field.FieldTypeKind != FieldType.ModStat)))
                         {
-                            list.Add(string.Format("{0} ({1})", field.Title, field.TypeAsString));
-                            column.ValueMember = field.Title;
+                            libraryColumns.Add(string.Format("{0} ({1})", field.Title, field.TypeAsString));
+                            columnLibrary.ValueMember = field.Title;
                         }
                     }
                     catch (Exception exception7)
@@ -383,15 +383,15 @@ namespace ExternalConnector
                 }
                 if ((comboBoxDatabaseType.SelectedIndex == 2) || (comboBoxDatabaseType.SelectedIndex == 3))
                 {
-                    foreach (DataColumn column4 in dataTable.Columns)
+                    foreach (DataColumn dataColumn in dataTable.Columns)
                     {
                         try
                         {
-                            list3.Add(string.Format("{0} ({1})", column4.ColumnName, column4.DataType.FullName));
+                            sourceColumns.Add(string.Format("{0} ({1})", dataColumn.ColumnName, dataColumn.DataType.FullName));
                         }
                         catch (Exception exception8)
                         {
-                            PassportHelper.GetInstance().WriteToLog("DbColumnsAdd", "DbColumnsAdd_drpDatabases!=4", exception8.Message + " Name: " + column4);
+                            PassportHelper.GetInstance().WriteToLog("DbColumnsAdd", "DbColumnsAdd_drpDatabases!=4", exception8.Message + " Name: " + dataColumn);
                         }
                     }
                 }
@@ -399,69 +399,68 @@ namespace ExternalConnector
                 {
                     for (int i = 0; i <= (this.dr1.FieldCount - 1); i++)
                     {
-                        list3.Add(string.Format("{0} ({1})", this.dr1.GetName(i), this.dr1.GetDataTypeName(i)));
+                        sourceColumns.Add(string.Format("{0} ({1})", this.dr1.GetName(i), this.dr1.GetDataTypeName(i)));
                     }
                 }
                 if (comboBoxDatabaseType.SelectedIndex == 1)
                 {
                     for (int i = 0; i <= (this.dr2.FieldCount - 1); i++)
                     {
-                        list3.Add(string.Format("{0} ({1})", this.dr2.GetName(i), this.dr2.GetDataTypeName(i)));
+                        sourceColumns.Add(string.Format("{0} ({1})", this.dr2.GetName(i), this.dr2.GetDataTypeName(i)));
                     }
                 }
                 if (comboBoxDatabaseType.SelectedIndex == 4)
                 {
                     for (int i = 0; i <= (this.dr3.FieldCount - 1); i++)
                     {
-                        list3.Add(string.Format("{0} ({1})", this.dr3.GetName(i), this.dr3.GetDataTypeName(i)));
+                        sourceColumns.Add(string.Format("{0} ({1})", this.dr3.GetName(i), this.dr3.GetDataTypeName(i)));
                     }
                 }
-                foreach (string str4 in list)
+                foreach (string libraryColumn in libraryColumns)
                 {
-                    column.Items.Add(str4);
+                    columnLibrary.Items.Add(libraryColumn);
                 }
-                foreach (string str5 in list3)
+                foreach (string sourceColumn in sourceColumns)
                 {
-                    string str6 = str5;
-                    column2.Items.Add(str6);
+                    columnSource.Items.Add(sourceColumn);
                 }
-                column.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter;
-                column2.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter;
-                column3.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter;
-                column.Width = 250;
-                column2.Width = 250;
-                column3.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill;
-                gridColumnMapping.Columns.Add(column);
-                gridColumnMapping.Columns.Add(column2);
-                gridColumnMapping.Columns.Add(column3);
+                columnLibrary.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter;
+                columnSource.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter;
+                columnReference.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter;
+                columnLibrary.Width = 250;
+                columnSource.Width = 250;
+                columnReference.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill;
+                gridColumnMapping.Columns.Add(columnLibrary);
+                gridColumnMapping.Columns.Add(columnSource);
+                gridColumnMapping.Columns.Add(columnReference);
                 if (isEditMode)
                 {
                     mappingDetails(treeSelectedNode);
                 }
-                DataGridViewTextBoxColumn column5 = new DataGridViewTextBoxColumn();
-                DataGridViewComboBoxColumn column6 = new DataGridViewComboBoxColumn();
-                DataGridViewComboBoxColumn column7 = new DataGridViewComboBoxColumn();
-                column5.HeaderText = "SharePoint Library Columns";
-                column6.HeaderText = "Field Type";
-                column7.HeaderText = "Data Source Columns";
-                column5.Name = "SPColumn";
-                column6.Name = "SPColumnType";
-                column7.Name = "DBColumn";
-                List<string> list4 = new List<string>();
-                List<string> list5 = new List<string>();
-                string[] strArray5 = new string[] { "Single line of text", "Multiple line of text", "Number", "Date and Time", "Yes/No", "Person Or Group" };
-                list5.AddRange(strArray5);
+                DataGridViewTextBoxColumn columnNewName = new DataGridViewTextBoxColumn();
+                DataGridViewComboBoxColumn columnFieldType = new DataGridViewComboBoxColumn();
+                DataGridViewComboBoxColumn columnNewSource = new DataGridViewComboBoxColumn();
+                columnNewName.HeaderText = "SharePoint Library Columns";
+                columnFieldType.HeaderText = "Field Type";
+                columnNewSource.HeaderText = "Data Source Columns";
+                columnNewName.Name = "SPColumn";
+                columnFieldType.Name = "SPColumnType";
+                columnNewSource.Name = "DBColumn";
+                List<string> newColumnSources = new List<string>();
+                List<string> fieldTypes = new List<string>();
+                string[] fieldTypeNames = new string[] { "Single line of text", "Multiple line of text", "Number", "Date and Time", "Yes/No", "Person Or Group" };
+                fieldTypes.AddRange(fieldTypeNames);
                 if ((comboBoxDatabaseType.SelectedIndex == 2) || (comboBoxDatabaseType.SelectedIndex == 3))
                 {
-                    foreach (DataColumn column8 in dataTable.Columns)
+                    foreach (DataColumn dataColumn in dataTable.Columns)
                     {
                         try
                         {
-                            list4.Add(string.Format("{0} ({1})", column8.ColumnName, column8.DataType.FullName));
+                            newColumnSources.Add(string.Format("{0} ({1})", dataColumn.ColumnName, dataColumn.DataType.FullName));
                         }
                         catch (Exception exception9)
                         {
-                            PassportHelper.GetInstance().WriteToLog("DbColumnsAdd", "DbColumnsAdd_drpDatabases!=4", exception9.Message + " Name: " + column8);
+                            PassportHelper.GetInstance().WriteToLog("DbColumnsAdd", "DbColumnsAdd_drpDatabases!=4", exception9.Message + " Name: " + dataColumn);
                         }
                     }
                 }
@@ -469,52 +468,52 @@ namespace ExternalConnector
                 {
                     for (int i = 0; i <= (this.dr1.FieldCount - 1); i++)
                     {
-                        list4.Add(string.Format("{0} ({1})", this.dr1.GetName(i), this.dr1.GetDataTypeName(i)));
+                        newColumnSources.Add(string.Format("{0} ({1})", this.dr1.GetName(i), this.dr1.GetDataTypeName(i)));
                     }
                 }
                 if (comboBoxDatabaseType.SelectedIndex == 1)
                 {
                     for (int i = 0; i <= (this.dr2.FieldCount - 1); i++)
                     {
-                        list4.Add(string.Format("{0} ({1})", this.dr2.GetName(i), this.dr2.GetDataTypeName(i)));
+                        newColumnSources.Add(string.Format("{0} ({1})", this.dr2.GetName(i), this.dr2.GetDataTypeName(i)));
                     }
                 }
                 if (comboBoxDatabaseType.SelectedIndex == 4)
                 {
                     for (int i = 0; i <= (this.dr3.FieldCount - 1); i++)
                     {
-                        list4.Add(string.Format("{0} ({1})", this.dr3.GetName(i), this.dr3.GetDataTypeName(i)));
+                        newColumnSources.Add(string.Format("{0} ({1})", this.dr3.GetName(i), this.dr3.GetDataTypeName(i)));
                     }
                 }
-                foreach (string str7 in list4)
+                foreach (string newSourceColumn in newColumnSources)
                 {
-                    string str8 = str7;
+                    string newSourceColumnName = newSourceColumn;
                     try
                     {
-                        column7.Items.Add(str8);
+                        columnNewSource.Items.Add(newSourceColumnName);
                     }
                     catch (Exception exception10)
                     {
-                        PassportHelper.GetInstance().WriteToLog("NewList_DbColumns", "NewList_DbCOlumnsAdd", exception10.Message + " Column: " + str8);
+                        PassportHelper.GetInstance().WriteToLog("NewList_DbColumns", "NewList_DbCOlumnsAdd", exception10.Message + " Column: " + newSourceColumnName);
                     }
                 }
-                foreach (string str9 in list5)
+                foreach (string fieldType in fieldTypes)
                 {
                     try
                     {
-                        column6.Items.Add(str9);
+                        columnFieldType.Items.Add(fieldType);
                     }
                     catch
                     {
                     }
                 }
-                gridMetadata.Columns.Add(column5);
-                gridMetadata.Columns.Add(column6);
-                gridMetadata.Columns.Add(column7);
-                column5.Width = 250;
-                column6.Width = 150;
-                column7.Width = 250;
-                column7.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill;
+                gridMetadata.Columns.Add(columnNewName);
+                gridMetadata.Columns.Add(columnFieldType);
+                gridMetadata.Columns.Add(columnNewSource);
+                columnNewName.Width = 250;
+                columnFieldType.Width = 150;
+                columnNewSource.Width = 250;
+                columnNewSource.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill;
             }
             catch (Exception exception11)
             {
