@@ -82,14 +82,14 @@ namespace ExternalConnector
                 }
                 else if (sourceIndex == 1)
                 {
-                    using (OracleConnection connection2 = new OracleConnection(connString))
-                    using (OracleCommand command2 = new OracleCommand(selectStatement, connection2))
-                    using (OracleDataAdapter adapter2 = new OracleDataAdapter(command2))
+                    using (OracleConnection oracleConnection = new OracleConnection(connString))
+                    using (OracleCommand oracleCommand = new OracleCommand(selectStatement, oracleConnection))
+                    using (OracleDataAdapter oracleAdapter = new OracleDataAdapter(oracleCommand))
                     {
-                        connection2.Open();
-                        adapter2.Fill(dt);
-                        connection2.Close();
-                        adapter2.Dispose();
+                        oracleConnection.Open();
+                        oracleAdapter.Fill(dt);
+                        oracleConnection.Close();
+                        oracleAdapter.Dispose();
                     }
                 }
                 else if (sourceIndex == 2)
@@ -104,14 +104,14 @@ namespace ExternalConnector
                 }
                 else if (sourceIndex == 4)
                 {
-                    using (OdbcConnection connection3 = new OdbcConnection(connString))
-                    using (OdbcCommand command3 = new OdbcCommand(selectStatement, connection3))
-                    using (OdbcDataAdapter adapter3 = new OdbcDataAdapter(command3))
+                    using (OdbcConnection odbcConnection = new OdbcConnection(connString))
+                    using (OdbcCommand odbcCommand = new OdbcCommand(selectStatement, odbcConnection))
+                    using (OdbcDataAdapter odbcAdapter = new OdbcDataAdapter(odbcCommand))
                     {
-                        connection3.Open();
-                        adapter3.Fill(dt);
-                        connection3.Close();
-                        adapter3.Dispose();
+                        odbcConnection.Open();
+                        odbcAdapter.Fill(dt);
+                        odbcConnection.Close();
+                        odbcAdapter.Dispose();
                     }
                 }
             }
@@ -262,19 +262,19 @@ namespace ExternalConnector
                 if (comboBoxDatabaseType.SelectedIndex == 1)
                 {
                     this.ora = new OracleConnection(connectionString);
-                    OracleCommand command2 = new OracleCommand(selectStatement, this.ora);
+                    OracleCommand oracleCommand = new OracleCommand(selectStatement, this.ora);
                     this.ora.Open();
-                    command2.CommandTimeout = 0;
-                    this.dr2 = command2.ExecuteReader();
+                    oracleCommand.CommandTimeout = 0;
+                    this.dr2 = oracleCommand.ExecuteReader();
                 }
                 if (comboBoxDatabaseType.SelectedIndex == 4)
                 {
                     connectionString = BuildConnectionString(comboBoxOdbcDriver.Text.Trim());
                     this.con = new OdbcConnection(connectionString);
-                    OdbcCommand command3 = new OdbcCommand(selectStatement, this.con);
+                    OdbcCommand odbcCommand = new OdbcCommand(selectStatement, this.con);
                     this.con.Open();
-                    command3.CommandTimeout = 0;
-                    this.dr3 = command3.ExecuteReader();
+                    odbcCommand.CommandTimeout = 0;
+                    this.dr3 = odbcCommand.ExecuteReader();
                 }
                 _clientContext = new ClientContext(textBoxSiteUrl.Text);
                 if (comboBoxAuthentication.SelectedIndex == 3)
