@@ -1,7 +1,7 @@
 Imports DocumentFormat.OpenXml
 Imports DocumentFormat.OpenXml.Packaging
 
-' The Append* pieces of CustomExcelExport (.2 to .9) each name the writer state of the base file
+' The Append* pieces of CustomExcelExport (CompareAclSql ... UserReport) each name the writer state of the base file
 ' (CustomExcelExport.vb) in their own way. These properties join every such name onto the one
 ' member the base file declares, so all pieces write through the writer and the sheet list that
 ' StartReportProcessing opens.

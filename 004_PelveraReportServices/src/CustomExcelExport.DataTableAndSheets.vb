@@ -315,7 +315,7 @@ Partial Public Class CustomExcelExport
         End Try
     End Sub
 
-#If False Then ' A repeat of InsertWorksheet (CustomExcelExport.6.vb), which is built instead.
+#If False Then ' A repeat of InsertWorksheet (CustomExcelExport.WorkbookAndGridView.vb), which is built instead.
     Public Sub InsertNewWorksheets(ByVal docName As String)
         Try
 
