@@ -22,7 +22,7 @@ namespace ExchangeMailExtractor
             var folderView = new FolderView(Int32.MaxValue);
             Byte[] bytes = null;
             if (currentFolder == null)
-                currentFolder = MRVF7;
+                currentFolder = mailboxRootFolder;
             try
             {
 
@@ -105,8 +105,8 @@ namespace ExchangeMailExtractor
 
         private string GetAttachmentFilePath(string name)
         {
-            string filePath = Path.GetFullPath(UWwQVZ + name);
-            string baseDirectory = Path.GetDirectoryName(Path.GetFullPath(UWwQVZ + "_"));
+            string filePath = Path.GetFullPath(downloadFolder + name);
+            string baseDirectory = Path.GetDirectoryName(Path.GetFullPath(downloadFolder + "_"));
             if (!String.Equals(Path.GetDirectoryName(filePath), baseDirectory, StringComparison.OrdinalIgnoreCase))
                 throw new IOException("Invalid attachment name: " + name);
             return filePath;
@@ -215,22 +215,22 @@ namespace ExchangeMailExtractor
             an = new Collection<Dictionary<string, string>>();
 
             //service initialization
-            GetCredentials(ref eOsuOZ, ref xp2jQZ, ref c0Gz9, ref NDLFB);
-            logFile(ref bK3b8Z, ref k, ref XszCaZ, ref j, ref l);
+            GetCredentials(ref signInUser, ref signInPassword, ref signInDomain, ref signInServer);
+            GetFolderCriteria(ref queryFolderName, ref queryFolderOperator, ref queryFolderSize, ref querySubFolders, ref queryFolderPath);
             //validations
             ServicePointManager.ServerCertificateValidationCallback = WinHttpServerCertificateValidationDisable;
 
             var service = new ExchangeService(GetVersion(Exchangeversion));
 
-            service.Credentials = new WebCredentials(eOsuOZ, xp2jQZ, c0Gz9);
-            service.Url = new Uri("HTTPS://" + NDLFB + "/EWS/Exchange.asmx");
+            service.Credentials = new WebCredentials(signInUser, signInPassword, signInDomain);
+            service.Url = new Uri("HTTPS://" + signInServer + "/EWS/Exchange.asmx");
 
             //Get Folder Path 
-            string[] folderPath = l.Split(new char[] { '\\' });
+            string[] folderPath = queryFolderPath.Split(new char[] { '\\' });
             Folder searchFolders = null;
             Folder rootFolder = null;
             t = new List<string>();
-            PTHn7Z = new List<string>();
+            folderPermissionList = new List<string>();
             for (int m = 0; m < folderPath.Length; m++)
             {
                 //Get the top level public folder
@@ -275,7 +275,7 @@ namespace ExchangeMailExtractor
                         }
                     }
                 }
-                PTHn7Z.Clear();
+                folderPermissionList.Clear();
             }
             catch (Exception ex)
             {
@@ -284,14 +284,14 @@ namespace ExchangeMailExtractor
 
 
             this.RootFolderName = rootFolder.DisplayName;
-            RootFolderUserPermission = EUnexZ;
-            RootFolderUserPermissionLevel = p;
+            RootFolderUserPermission = permissionUserName;
+            RootFolderUserPermissionLevel = permissionLevel;
 
-            this.SilwSZ = dictionaryPermission;
+            this.rootFolderPermissions = dictionaryPermission;
 
             GetFolders(rootFolder, service);
-            p = null;
-            EUnexZ = null;
+            permissionLevel = null;
+            permissionUserName = null;
             #region Get SubFolder
             if (rootFolder.ChildFolderCount > 0)
             {
@@ -328,7 +328,7 @@ namespace ExchangeMailExtractor
                                     }
                                 }
                             }
-                            PTHn7Z.Clear();
+                            folderPermissionList.Clear();
                         }
                         catch (Exception ex)
                         {
@@ -340,13 +340,13 @@ namespace ExchangeMailExtractor
                         fc.FName = childFolders.DisplayName;
                         fc.Id = childFolders.Id.ToString();
                         fc.FolderPath = fhPath;
-                        fc.PermissionUserName = EUnexZ;
-                        fc.PermissionLevel = p;
+                        fc.PermissionUserName = permissionUserName;
+                        fc.PermissionLevel = permissionLevel;
                         fc.FolderPermissions = dictionaryFolder;
                         fCollection.Add(fc);
                         fc = null;
-                        EUnexZ = null;
-                        p = null;
+                        permissionUserName = null;
+                        permissionLevel = null;
                     }
                 }
                 catch (Exception)

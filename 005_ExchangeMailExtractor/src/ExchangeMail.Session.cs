@@ -120,14 +120,14 @@ namespace ExchangeMailExtractor
         // <Downloads DType="Items|Attachments" FilePath="folder ending in a separator"/>
         public XElement Downloads { get; set; }
         // <iQs><Query LOperator Field AOperator Value/>...</iQs>
-        public XElement iQs { get; set; }
+        public XElement Queries { get; set; }
         // <ItemIds><Item Id AttachmentName/>...</ItemIds>
         public XElement ItemIds { get; set; }
 
-        public string XmlFileSave { get { return ak; } set { ak = value; } }
-        public Collection<qCollection> QueryCollection { get { return ac; } set { ac = value; } }
-        public Collection<idCollection> IdCollection { get { return ae; } set { ae = value; } }
-        public Collection<idCollection> IdCollection1 { get { return af; } }
+        public string XmlFileSave { get { return queryFilePath; } set { queryFilePath = value; } }
+        public Collection<qCollection> QueryCollection { get { return currentQueries; } set { currentQueries = value; } }
+        public Collection<idCollection> IdCollection { get { return currentIds; } set { currentIds = value; } }
+        public Collection<idCollection> IdCollection1 { get { return lastSavedIds; } }
         #endregion
 
         #region Results
@@ -150,37 +150,37 @@ namespace ExchangeMailExtractor
         #endregion
 
         #region Working state
-        private XElement y, Kvmqi, w, d0eq9, z, aYrBaZ, rJWF0, s, q, r, xwR2XZ;
-        private Collection<qCollection> ac = new Collection<qCollection>();
-        private Collection<qCollection> ad = new Collection<qCollection>();
-        private Collection<idCollection> ae = new Collection<idCollection>();
-        private Collection<idCollection> af = new Collection<idCollection>();
-        private string ak;
+        private XElement queryDocument, savedCredentials, savedFolders, savedDownloads, savedQueries, savedItemIds, credentialsElement, foldersElement, downloadsElement, queriesElement, itemIdsElement;
+        private Collection<qCollection> currentQueries = new Collection<qCollection>();
+        private Collection<qCollection> earlierQueries = new Collection<qCollection>();
+        private Collection<idCollection> currentIds = new Collection<idCollection>();
+        private Collection<idCollection> lastSavedIds = new Collection<idCollection>();
+        private string queryFilePath;
         // user, password, domain, server
-        private string eOsuOZ, xp2jQZ, c0Gz9, NDLFB;
+        private string signInUser, signInPassword, signInDomain, signInServer;
         // folder name, operator, size, sub folders, path
-        private string bK3b8Z, k, XszCaZ, l = string.Empty;
-        private bool j;
-        // download type and folder; v: what a file name may not hold
-        private string h, UWwQVZ = string.Empty;
-        private string v = "[\\\\/:*?\"<>|]";
-        private string EUnexZ, p;
-        private Folder MRVF7;
+        private string queryFolderName, queryFolderOperator, queryFolderSize, queryFolderPath = string.Empty;
+        private bool querySubFolders;
+        // download type and folder; what a file name may not hold
+        private string downloadMode, downloadFolder = string.Empty;
+        private string invalidFileNamePattern = "[\\\\/:*?\"<>|]";
+        private string permissionUserName, permissionLevel;
+        private Folder mailboxRootFolder;
         private List<folderCollection> fCollection;
-        private Dictionary<string, string> SilwSZ;
+        private Dictionary<string, string> rootFolderPermissions;
         private Collection<Dictionary<string, string>> an;
         private Dictionary<object, ExtendedProperties> itemCollection;
-        private List<string> t, PTHn7Z;
+        private List<string> t, folderPermissionList;
         #endregion
 
         /// <summary>
         /// Turns the input into the parts of the query: Credentials from the sign-in properties,
-        /// iQs from QueryCollection and ItemIds from IdCollection (each only when given), and reads
+        /// Queries from QueryCollection and ItemIds from IdCollection (each only when given), and reads
         /// them back into the working fields.
         /// </summary>
         public void GetInput()
         {
-            y = new XElement("ExchangeMail");
+            queryDocument = new XElement("ExchangeMail");
             if (Username != null)
             {
                 credentials = new XElement("Credentials",
@@ -189,9 +189,9 @@ namespace ExchangeMailExtractor
                     new XAttribute("DomainName", Domainname ?? string.Empty),
                     new XAttribute("ServerName", Servername ?? string.Empty));
             }
-            if (ac != null && ac.Count > 0)
+            if (currentQueries != null && currentQueries.Count > 0)
             {
-                iQs = new XElement("iQs", ac.Select(c => new XElement("Query",
+                Queries = new XElement("iQs", currentQueries.Select(c => new XElement("Query",
                     new XAttribute("LOperator", c.LOperator ?? string.Empty),
                     new XAttribute("Field", c.Field ?? string.Empty),
                     new XAttribute("AOperator", c.AOperator ?? string.Empty),
@@ -203,15 +203,15 @@ namespace ExchangeMailExtractor
                     new XAttribute("Id", i.Id ?? string.Empty),
                     new XAttribute("AttachmentName", i.AttachmentName ?? string.Empty))));
             }
-            Kvmqi = credentials = credentials ?? new XElement("Credentials");
-            w = Folders = Folders ?? new XElement("Folders");
-            d0eq9 = Downloads = Downloads ?? new XElement("Downloads");
-            z = iQs = iQs ?? new XElement("iQs");
-            aYrBaZ = ItemIds = ItemIds ?? new XElement("ItemIds");
+            savedCredentials = credentials = credentials ?? new XElement("Credentials");
+            savedFolders = Folders = Folders ?? new XElement("Folders");
+            savedDownloads = Downloads = Downloads ?? new XElement("Downloads");
+            savedQueries = Queries = Queries ?? new XElement("iQs");
+            savedItemIds = ItemIds = ItemIds ?? new XElement("ItemIds");
 
-            GetCredentials(ref eOsuOZ, ref xp2jQZ, ref c0Gz9, ref NDLFB);
-            logFile(ref bK3b8Z, ref k, ref XszCaZ, ref j, ref l);
-            dnlds(ref h, ref UWwQVZ);
+            GetCredentials(ref signInUser, ref signInPassword, ref signInDomain, ref signInServer);
+            GetFolderCriteria(ref queryFolderName, ref queryFolderOperator, ref queryFolderSize, ref querySubFolders, ref queryFolderPath);
+            GetDownloadSettings(ref downloadMode, ref downloadFolder);
         }
 
         /// <summary>
@@ -222,7 +222,7 @@ namespace ExchangeMailExtractor
         {
             try
             {
-                MRVF7 = Folder.Bind(service, WellKnownFolderName.MsgFolderRoot);
+                mailboxRootFolder = Folder.Bind(service, WellKnownFolderName.MsgFolderRoot);
             }
             catch (Exception ex)
             {
@@ -271,14 +271,14 @@ namespace ExchangeMailExtractor
 
         /// <summary>
         /// Runs the query on a folder (the top folder when null): finds the items that match the
-        /// conditions in iQs, and saves those listed in ItemIds as Downloads says.
+        /// conditions in Queries, and saves those listed in ItemIds as Downloads says.
         /// </summary>
         public Collection<Item> GetItems(Folder currentFolder)
         {
             Collection<Item> items = new Collection<Item>();
             SearchFilter.SearchFilterCollection searchfilter = null;
             if (currentFolder == null)
-                currentFolder = MRVF7;
+                currentFolder = mailboxRootFolder;
             try
             {
                 AddSearchFilters(ref searchfilter);
@@ -316,11 +316,6 @@ namespace ExchangeMailExtractor
                 else
                     EmailMessageItems.Add(new EmailMessageItems { Id = id, Subject = item.Subject });
             }
-        }
-
-        private void GetCredentials(ref string strUserName, ref string strPwd, ref string strDomain, ref string strServerName)
-        {
-            cred(ref strUserName, ref strPwd, ref strDomain, ref strServerName);
         }
 
         private ExchangeVersion GetVersion(string serverVersion)

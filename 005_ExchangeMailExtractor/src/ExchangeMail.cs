@@ -20,12 +20,12 @@ namespace ExchangeMailExtractor
         {
             // Only messages whose Id matches an entry in this XML list are saved. An entry's
             // AttachmentName narrows the attachment download to one attachment.
-            xwR2XZ = ItemIds;
+            itemIdsElement = ItemIds;
             try
             {
                 String compare = itemToDownload.Id.ToString();
 
-                foreach (XElement xElement in xwR2XZ.Elements())
+                foreach (XElement xElement in itemIdsElement.Elements())
                 {
                     String itemId = null;
                     String itemAttachmentName = null;
@@ -47,10 +47,10 @@ namespace ExchangeMailExtractor
                     // Item.Id.ToString() exactly.
                     if (itemId == compare)
                     {
-                        // The value of h selects the mode. "Items" saves the whole message as
+                        // The value of downloadMode selects the mode. "Items" saves the whole message as
                         // MIME, and "Attachments" saves only matching attachments. Any other value
                         // saves nothing.
-                        if (h == "Items")
+                        if (downloadMode == "Items")
                         {
                             //Bind the item
                             itemToDownload.Load(new PropertySet(ItemSchema.MimeContent));
@@ -62,16 +62,16 @@ namespace ExchangeMailExtractor
                             if (itemToDownload.Subject != null)
                             {
                                 var strsubject1 = itemToDownload.Subject;
-                                // Every match of pattern v is removed from the subject before it
+                                // Every match of invalidFileNamePattern is removed from the subject before it
                                 // becomes a file name. A null subject stays null, and
                                 // concatenation treats it as empty, so the file is named just
                                 // ".eml".
-                                strsubject = Regex.Replace(strsubject1, v, string.Empty);
+                                strsubject = Regex.Replace(strsubject1, invalidFileNamePattern, string.Empty);
                             }
 
-                            // UWwQVZ is joined with no separator, so it has to end in a directory
+                            // downloadFolder is joined with no separator, so it has to end in a directory
                             // separator for the file to land inside that folder.
-                            var filename1 = UWwQVZ + strsubject + ".eml";
+                            var filename1 = downloadFolder + strsubject + ".eml";
                            
                             if (File.Exists(filename1))
                             {
@@ -91,7 +91,7 @@ namespace ExchangeMailExtractor
                             }
                         }
 
-                        if (h == "Attachments")
+                        if (downloadMode == "Attachments")
                         {
                             itemToDownload.Load();
                             foreach (Attachment attachment in itemToDownload.Attachments)
@@ -107,10 +107,10 @@ namespace ExchangeMailExtractor
                                             FileAttachment fileAttachment = attachment as FileAttachment;
                                             // Path.GetFileName drops any directory part of the
                                             // attachment name, so the file is written directly
-                                            // under UWwQVZ. No counter is applied here, so an
+                                            // under downloadFolder. No counter is applied here, so an
                                             // existing file of that name is opened and written
                                             // over from the start.
-                                            FileStream ns = new FileStream(UWwQVZ + Path.GetFileName(attachment.Name), FileMode.OpenOrCreate, FileAccess.ReadWrite);
+                                            FileStream ns = new FileStream(downloadFolder + Path.GetFileName(attachment.Name), FileMode.OpenOrCreate, FileAccess.ReadWrite);
                                             fileAttachment.Load(ns);
                                             ns.Close();
                                         }
@@ -131,9 +131,9 @@ namespace ExchangeMailExtractor
                                             if (itemToDownload.Subject != null)
                                             {
                                                 var strsubject1 = itemToDownload.Subject;
-                                                strsubject = Regex.Replace(strsubject1, v, string.Empty);
+                                                strsubject = Regex.Replace(strsubject1, invalidFileNamePattern, string.Empty);
                                             }
-                                            var filename1 = UWwQVZ + strsubject + ".eml";
+                                            var filename1 = downloadFolder + strsubject + ".eml";
 
                                             if (File.Exists(filename1))
                                             {
@@ -200,18 +200,18 @@ namespace ExchangeMailExtractor
         }
 
         /// <summary>
-        /// This writes the current query into the y document and saves it to XmlFileSave. It then
+        /// This writes the current query into queryDocument and saves it to XmlFileSave. It then
         /// resets the working collections for the next query.
         /// </summary>
         public void SaveQuery()
         {
-            if (ac == null || ac.Count == 0)
+            if (currentQueries == null || currentQueries.Count == 0)
             {
-                // An empty ac falls back to the ad collection, so a query with no current entries
+                // An empty currentQueries falls back to the earlierQueries collection, so a query with no current entries
                 // still saves the earlier ones.
-                if (ac == null || ac.Count == 0)
+                if (currentQueries == null || currentQueries.Count == 0)
                 {
-                    ac = ad;
+                    currentQueries = earlierQueries;
                 }
             }
 
@@ -224,22 +224,22 @@ namespace ExchangeMailExtractor
             // GetInput runs before the elements are added, so the saved elements reflect the
             // latest input.
             GetInput();
-            y.Add(Kvmqi);
-            y.Add(w);
-            y.Add(d0eq9);
-            y.Add(z);
-            y.Add(aYrBaZ);
-            EnsureFileDoesNotExist(ref ak);
-            y.Save(XmlFileSave);
-            // The saved id collection is kept in af. ae, ac and ad are then replaced with new
+            queryDocument.Add(savedCredentials);
+            queryDocument.Add(savedFolders);
+            queryDocument.Add(savedDownloads);
+            queryDocument.Add(savedQueries);
+            queryDocument.Add(savedItemIds);
+            EnsureFileDoesNotExist(ref queryFilePath);
+            queryDocument.Save(XmlFileSave);
+            // The saved id collection is kept in lastSavedIds. currentIds, currentQueries and earlierQueries are then replaced with new
             // empty collections, so the next SaveQuery starts with nothing.
-            af = ae;
-            ae = null;
-            ae = new Collection<idCollection>();
-            ad = null;
-            ac = null;
-            ac = new Collection<qCollection>();
-            ad = new Collection<qCollection>();
+            lastSavedIds = currentIds;
+            currentIds = null;
+            currentIds = new Collection<idCollection>();
+            earlierQueries = null;
+            currentQueries = null;
+            currentQueries = new Collection<qCollection>();
+            earlierQueries = new Collection<qCollection>();
         }
 
         /// <summary>
@@ -247,114 +247,114 @@ namespace ExchangeMailExtractor
         /// Otherwise the caller's value stays as the default. A null credentials element leaves all
         /// four unchanged.
         /// </summary>
-        private void cred(ref string strUserName, ref string strPwd, ref string strDomain, ref string strServerName)
+        private void GetCredentials(ref string strUserName, ref string strPwd, ref string strDomain, ref string strServerName)
         {
             if (credentials != null)
             {
-                rJWF0 = credentials;
-                if (rJWF0.Attribute("UserName") != null)
+                credentialsElement = credentials;
+                if (credentialsElement.Attribute("UserName") != null)
                 {
-                    if (!string.IsNullOrEmpty(rJWF0.Attribute("UserName").Value))
+                    if (!string.IsNullOrEmpty(credentialsElement.Attribute("UserName").Value))
                     {
-                        strUserName = rJWF0.Attribute("UserName").Value;
+                        strUserName = credentialsElement.Attribute("UserName").Value;
                     }
                 }
-                if (rJWF0.Attribute("Password") != null)
+                if (credentialsElement.Attribute("Password") != null)
                 {
-                    if (!string.IsNullOrEmpty(rJWF0.Attribute("Password").Value))
+                    if (!string.IsNullOrEmpty(credentialsElement.Attribute("Password").Value))
                     {
-                        strPwd = rJWF0.Attribute("Password").Value;
-                    }
-                }
-
-                if (rJWF0.Attribute("DomainName") != null)
-                {
-                    if (!string.IsNullOrEmpty(rJWF0.Attribute("DomainName").Value))
-                    {
-                        strDomain = rJWF0.Attribute("DomainName").Value;
+                        strPwd = credentialsElement.Attribute("Password").Value;
                     }
                 }
 
-                if (rJWF0.Attribute("ServerName") != null)
+                if (credentialsElement.Attribute("DomainName") != null)
                 {
-                    if (!string.IsNullOrEmpty(rJWF0.Attribute("ServerName").Value))
+                    if (!string.IsNullOrEmpty(credentialsElement.Attribute("DomainName").Value))
                     {
-                        strServerName = rJWF0.Attribute("ServerName").Value;
+                        strDomain = credentialsElement.Attribute("DomainName").Value;
+                    }
+                }
+
+                if (credentialsElement.Attribute("ServerName") != null)
+                {
+                    if (!string.IsNullOrEmpty(credentialsElement.Attribute("ServerName").Value))
+                    {
+                        strServerName = credentialsElement.Attribute("ServerName").Value;
                     }
                 }
             }
         }
 
         /// <summary>
-        /// Unlike cred, an empty attribute here still overwrites the caller's value with "".
+        /// Unlike GetCredentials, an empty attribute here still overwrites the caller's value with "".
         /// SubFolder is the one exception and is skipped when empty.
         /// </summary>
-        private void logFile(ref string folderName, ref string fOperator, ref string folderSize, ref bool subFolder, ref string folderPath)
+        private void GetFolderCriteria(ref string folderName, ref string fOperator, ref string folderSize, ref bool subFolder, ref string folderPath)
         {
-            s = Folders;
-            if (s != null)
+            foldersElement = Folders;
+            if (foldersElement != null)
             {
-                if (s.Attribute("FolderName") != null)
+                if (foldersElement.Attribute("FolderName") != null)
                 {
-                    folderName = s.Attribute("FolderName").Value;
+                    folderName = foldersElement.Attribute("FolderName").Value;
                 }
-                if (s.Attribute("AOperator") != null)
+                if (foldersElement.Attribute("AOperator") != null)
                 {
-                    fOperator = s.Attribute("AOperator").Value;
+                    fOperator = foldersElement.Attribute("AOperator").Value;
                 }
-                if (s.Attribute("FolderSize") != null)
+                if (foldersElement.Attribute("FolderSize") != null)
                 {
-                    folderSize = s.Attribute("FolderSize").Value;
+                    folderSize = foldersElement.Attribute("FolderSize").Value;
                 }
-                if (s.Attribute("SubFolder") != null)
+                if (foldersElement.Attribute("SubFolder") != null)
                 {
-                    if (!string.IsNullOrEmpty(s.Attribute("SubFolder").Value))
+                    if (!string.IsNullOrEmpty(foldersElement.Attribute("SubFolder").Value))
                     {
                         // Convert.ToBoolean accepts only "True" or "False", ignoring case and
                         // surrounding space. Any other text throws FormatException.
-                        subFolder = Convert.ToBoolean(s.Attribute("SubFolder").Value);
+                        subFolder = Convert.ToBoolean(foldersElement.Attribute("SubFolder").Value);
                     }
                 }
-                if (s.Attribute("FolderPath") != null)
+                if (foldersElement.Attribute("FolderPath") != null)
                 {
-                    folderPath = s.Attribute("FolderPath").Value;
+                    folderPath = foldersElement.Attribute("FolderPath").Value;
                 }
             }            
         }
 
         /// <summary>
-        /// As in cred, DType and FilePath replace the caller's values only when present and
+        /// As in GetCredentials, DType and FilePath replace the caller's values only when present and
         /// non-empty.
         /// </summary>
-        private void dnlds(ref string downType, ref string dnPath)
+        private void GetDownloadSettings(ref string downType, ref string dnPath)
         {
-            q = Downloads;
-            if (q != null)
+            downloadsElement = Downloads;
+            if (downloadsElement != null)
             {
-                if (q.Attribute("DType") != null)
+                if (downloadsElement.Attribute("DType") != null)
                 {
-                    if (!string.IsNullOrEmpty(q.Attribute("DType").Value))
+                    if (!string.IsNullOrEmpty(downloadsElement.Attribute("DType").Value))
                     {
-                        downType = q.Attribute("DType").Value;
+                        downType = downloadsElement.Attribute("DType").Value;
                     }
                 }
-                if (q.Attribute("FilePath") != null)
+                if (downloadsElement.Attribute("FilePath") != null)
                 {
-                    if (!string.IsNullOrEmpty(q.Attribute("FilePath").Value))
+                    if (!string.IsNullOrEmpty(downloadsElement.Attribute("FilePath").Value))
                     {
-                        dnPath = q.Attribute("FilePath").Value;
+                        dnPath = downloadsElement.Attribute("FilePath").Value;
                     }
                 }
             }
         }
 
         /// <summary>
-        /// This builds one filter collection from the child elements of iQs. With no element, or no
+        /// This builds one filter collection from the child elements of Queries. With no element, or no
         /// children, searchfilter is set to null, meaning no filter.
         /// </summary>
         private void AddSearchFilters(ref SearchFilter.SearchFilterCollection searchfilter)
         {
-            r = iQs;
+            queriesElement = Queries;
             SearchFilter searchfilter1;
             string lOperator = null;
             string field = null;
@@ -369,14 +369,14 @@ namespace ExchangeMailExtractor
                                                     MapiPropertyType.String);
 
             List<SearchFilter> searchfilters = new List<SearchFilter>();
-            if (iQs != null)
+            if (Queries != null)
             {
-                if (r.HasElements)
+                if (queriesElement.HasElements)
                 {
                     // lOperator, field, aOperator and value are declared outside the loop. An
                     // element with an empty attribute inherits the value from the previous
                     // element.
-                    foreach (XElement xElement in r.Elements())
+                    foreach (XElement xElement in queriesElement.Elements())
                     {
                         if (xElement.Attribute("LOperator") != null)
                         {
@@ -539,8 +539,8 @@ namespace ExchangeMailExtractor
                 }
                 else
                 {
-                    // Having an iQs element with no children also means no filtering, the same as
-                    // a null iQs.
+                    // Having a Queries element with no children also means no filtering, the same as
+                    // a null Queries.
                     searchfilter = null;
                 }
             }

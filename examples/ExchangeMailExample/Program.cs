@@ -43,7 +43,7 @@ namespace ExchangeMailExample
             mail.FolderCollection.ForEach(f => Console.WriteLine("Public folder  " + f.FolderPath));
             string publicPath = mail.FolderCollection.Select(f => f.FolderPath.TrimStart('\\')).LastOrDefault();
 
-            // 3. Keep the query (SaveQuery writes it to query.xml and keeps it in iQs), then list
+            // 3. Keep the query (SaveQuery writes it to query.xml and keeps it in Queries), then list
             //    the Inbox items it matches; a second run with their Ids saves each as .eml.
             mail.QueryCollection.Add(new qCollection { LOperator = "AND", Field = "Subject", AOperator = "Contains", Value = word });
             mail.Downloads = new XElement("Downloads", new XAttribute("DType", "Items"), new XAttribute("FilePath", outDir));

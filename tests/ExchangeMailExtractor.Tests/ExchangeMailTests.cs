@@ -145,7 +145,7 @@ namespace ExchangeMailExtractor.Tests
             Assert.Empty(first.QueryCollection);
             ExchangeMail second = new ExchangeMail();
             second.credentials = saved.Element("Credentials");
-            second.iQs = saved.Element("iQs");
+            second.Queries = saved.Element("iQs");
             second.GetInput();
             ExchangeService service = new ExchangeService(ExchangeVersion.Exchange2010);
             service.Credentials = new WebCredentials("alice", "Secret1", "CONTOSO");
@@ -155,7 +155,7 @@ namespace ExchangeMailExtractor.Tests
             Assert.Equal(new[] { "Invoice 42" }, second.GetItems(inbox).Select(i => i.Subject));
 
             // OR: either condition is enough; sizes compare as numbers.
-            second.iQs = new XElement("iQs",
+            second.Queries = new XElement("iQs",
                 new XElement("Query", new XAttribute("LOperator", "OR"), new XAttribute("Field", "Subject"), new XAttribute("AOperator", "Contains"), new XAttribute("Value", "lunch")),
                 new XElement("Query", new XAttribute("LOperator", "OR"), new XAttribute("Field", "Size"), new XAttribute("AOperator", ">"), new XAttribute("Value", "400")));
             second.GetInput();
