@@ -45,7 +45,7 @@ Partial Public Class CustomExcelExport
                 Dim cellValue As CellValue
 
                 row = New Row()
-                oxw.WriteStartElement(row)
+                ExcelReportwriter.WriteStartElement(row)
 
                 cell = New Cell()
                 cell.DataType = CellValues.String
@@ -58,14 +58,14 @@ Partial Public Class CustomExcelExport
                 cell.Append(cellValue)
 
                 ' Append the cell to the cell tree
-                oxw.WriteElement(cell)
+                ExcelReportwriter.WriteElement(cell)
 
-                oxw.WriteEndElement()
+                ExcelReportwriter.WriteEndElement()
 
                 ' An empty row separates the title from the report details.
                 row = New Row()
-                oxw.WriteStartElement(row)
-                oxw.WriteEndElement()
+                ExcelReportwriter.WriteStartElement(row)
+                ExcelReportwriter.WriteEndElement()
                 rowCount = rowCount + 2
                 row = Nothing
                 cell = Nothing
@@ -88,7 +88,7 @@ Partial Public Class CustomExcelExport
                     Dim TheValue As New CellValue()
                     cell.StyleIndex = 14
                     row = New Row()
-                    oxw.WriteStartElement(row)
+                    ExcelReportwriter.WriteStartElement(row)
                     ' The key comes from the same dictionary, so the lookup always finds its
                     ' value.
                     ReportHeaders.TryGetValue(key, headerKey)
@@ -97,9 +97,9 @@ Partial Public Class CustomExcelExport
 
                     cell.Append(TheValue)
 
-                    oxw.WriteElement(cell)
+                    ExcelReportwriter.WriteElement(cell)
 
-                    oxw.WriteEndElement()
+                    ExcelReportwriter.WriteEndElement()
                     rowCount = rowCount + 1
                     TheValue = Nothing
                     row = Nothing
@@ -107,8 +107,8 @@ Partial Public Class CustomExcelExport
                     cell = Nothing
                 Next
                 ' A blank row separates the report details from the column headings.
-                oxw.WriteStartElement(emptyRow)
-                oxw.WriteEndElement()
+                ExcelReportwriter.WriteStartElement(emptyRow)
+                ExcelReportwriter.WriteEndElement()
                 rowCount = rowCount + 1
                 emptyRow = Nothing
 
@@ -122,7 +122,7 @@ Partial Public Class CustomExcelExport
                 Dim cellvalue1 As CellValue
 
                 row1 = New Row()
-                oxw.WriteStartElement(row1)
+                ExcelReportwriter.WriteStartElement(row1)
 
                 For Each header As String In Headers
 
@@ -140,7 +140,7 @@ Partial Public Class CustomExcelExport
 
                     cell1.Append(cellvalue1)
 
-                    oxw.WriteElement(cell1)
+                    ExcelReportwriter.WriteElement(cell1)
                     cell1 = Nothing
                     cellvalue1 = Nothing
 
@@ -157,13 +157,13 @@ Partial Public Class CustomExcelExport
 
                     cell11.Append(Cellvaluehighlightcolor)
 
-                    oxw.WriteElement(cell11)
+                    ExcelReportwriter.WriteElement(cell11)
 
                 End If
 
                 row1 = Nothing
 
-                oxw.WriteEndElement()
+                ExcelReportwriter.WriteEndElement()
                 rowCount = rowCount + 1
 
             End If
@@ -204,7 +204,7 @@ Partial Public Class CustomExcelExport
                         ' records 1, 3 and 5. Any other value never produces a separator.
                         If (String.Equals(dataReader(headeritem).ToString, HeaderProjectname)) Then
                             row = New Row()
-                            oxw.WriteStartElement(row)
+                            ExcelReportwriter.WriteStartElement(row)
                             For Each header As String In Headers
 
                                 cell = New Cell()
@@ -217,7 +217,7 @@ Partial Public Class CustomExcelExport
                                     cellValue.Text = ""
                                     cell.Append(cellValue)
 
-                                    oxw.WriteElement(cell)
+                                    ExcelReportwriter.WriteElement(cell)
                                     cell = Nothing
                                     cellValue = Nothing
                                 End If
@@ -225,7 +225,7 @@ Partial Public Class CustomExcelExport
                             Next
                             row = Nothing
 
-                            oxw.WriteEndElement()
+                            ExcelReportwriter.WriteEndElement()
                             rowCount = rowCount + 1
 
                             If (HeaderProjectname = "No") Then
@@ -245,7 +245,7 @@ Partial Public Class CustomExcelExport
                 ' PreviousaccountName is reset here, so shading applies only when this record
                 ' matches a back-colour key.
                 row = New Row()
-                oxw.WriteStartElement(row)
+                ExcelReportwriter.WriteStartElement(row)
                 backcolor_int = ""
                 PreviousaccountName = False
 
@@ -366,7 +366,7 @@ Partial Public Class CustomExcelExport
 
                                 cell.Append(cellValue)
 
-                                oxw.WriteElement(cell)
+                                ExcelReportwriter.WriteElement(cell)
                                 ' Once a folder cell in this row is blanked, later folder cells in
                                 ' the same row are blanked too, even if their values differ.
                                 backcolor_int = "Yes"
@@ -375,7 +375,7 @@ Partial Public Class CustomExcelExport
 
                                 cell.Append(cellValue)
 
-                                oxw.WriteElement(cell)
+                                ExcelReportwriter.WriteElement(cell)
 
                             Else
 
@@ -383,7 +383,7 @@ Partial Public Class CustomExcelExport
 
                                 cell.Append(cellValue)
 
-                                oxw.WriteElement(cell)
+                                ExcelReportwriter.WriteElement(cell)
                             End If
                         Else
 
@@ -391,7 +391,7 @@ Partial Public Class CustomExcelExport
 
                             cell.Append(cellValue)
 
-                            oxw.WriteElement(cell)
+                            ExcelReportwriter.WriteElement(cell)
                         End If
                         ' Cleared so that each cell holds only its own value.
                         sb.Length = 0
@@ -413,28 +413,28 @@ Partial Public Class CustomExcelExport
                 ' a new Row is opened below so that the WriteEndElement after this block still has
                 ' an element to close.
                 If rowCount >= MAX_ROW_COUNT Then
-                    Dim previousPartId As String = oxpt.GetIdOfPart(worksheetPart)
+                    Dim previousPartId As String = workbookPart.GetIdOfPart(worksheetPart)
 
                     sheetIndex += 1
                     rowCount = 0
 
-                    ' Sheets come only from the prepared oxfiles list. Once it runs out, the
+                    ' Sheets come only from the prepared Items list. Once it runs out, the
                     ' method returns and the remaining records are not written.
-                    If (sheetIndex > 0 AndAlso oxfiles.Count > sheetIndex) Then
+                    If (sheetIndex > 0 AndAlso Items.Count > sheetIndex) Then
                         rowCount = 0
                         ' Cleared so the column headings are written again at the top of the new
                         ' sheet.
                         IsReportInitialized = False
 
                         ' Get the writer to close the SheetData element before adding additional elements
-                        oxw.WriteEndElement()   ' SheetData
-                        oxw.WriteEndElement()   ' Worksheet
-                        oxw.Close()
-                        Me.GarbageCollection()
-                        worksheetPart = oxfiles(sheetIndex)
-                        oxw = DocumentFormat.OpenXml.OpenXmlWriter.Create(worksheetPart)
-                        oxw.WriteStartElement(New Worksheet)
-                        oxw.WriteStartElement(New SheetData)
+                        ExcelReportwriter.WriteEndElement()   ' SheetData
+                        ExcelReportwriter.WriteEndElement()   ' Worksheet
+                        ExcelReportwriter.Close()
+                        Me.ClearResource()
+                        worksheetPart = Items(sheetIndex)
+                        ExcelReportwriter = DocumentFormat.OpenXml.OpenXmlWriter.Create(worksheetPart)
+                        ExcelReportwriter.WriteStartElement(New Worksheet)
+                        ExcelReportwriter.WriteStartElement(New SheetData)
                         If Not IsReportInitialized Then
                             IsReportInitialized = True
 
@@ -443,7 +443,7 @@ Partial Public Class CustomExcelExport
                             Dim cellvalue1 As CellValue
 
                             row1 = New Row()
-                            oxw.WriteStartElement(row1)
+                            ExcelReportwriter.WriteStartElement(row1)
                             For Each header As String In Headers
 
                                 If (String.Equals(header, ColumnName, StringComparison.InvariantCultureIgnoreCase)) Then
@@ -458,28 +458,28 @@ Partial Public Class CustomExcelExport
 
                                 cell1.Append(cellvalue1)
 
-                                oxw.WriteElement(cell1)
+                                ExcelReportwriter.WriteElement(cell1)
                                 cell1 = Nothing
                                 cellvalue1 = Nothing
                             Next
-                            oxw.WriteEndElement()
+                            ExcelReportwriter.WriteEndElement()
                             rowCount = rowCount + 1
 
                             row1 = Nothing
                         End If
-                        oxw.WriteStartElement(New Row)
+                        ExcelReportwriter.WriteStartElement(New Row)
                         rowCount = rowCount + 1
 
                     Else
                         WriteToLog(Err.Number, "Exiting since there are no more sheets to fill data", MODULE_NAME, "AppendDatareaderforMDB")
-                        oxw.WriteEndElement()
+                        ExcelReportwriter.WriteEndElement()
                         Return
                     End If
 
                 End If
 
                 ' Write the end for row element
-                oxw.WriteEndElement()
+                ExcelReportwriter.WriteEndElement()
 
                 ' The record cap counts across calls because EvalCounter is not local. Reaching
                 ' EVAL_RECORD_COUNT stops reading and sets EvaluationLimitExceeded.

@@ -14,18 +14,18 @@ Partial Public Class CustomExcelExport
             If (IsProductInfoWritten = False) Then
                 IsProductInfoWritten = True
                 Dim row_prodinfo As New Row()
-                oxw.WriteStartElement(row_prodinfo)
+                ExcelReportwriter.WriteStartElement(row_prodinfo)
                 dataCell = New Cell()
                 dataCell.DataType = CellValues.String
                 Dim cellVal As New CellValue()
                 cellVal.Text = Productname & " v" & productVersion & " , " & DateTime.Now
                 dataCell.Append(cellVal)
-                oxw.WriteElement(dataCell)
-                oxw.WriteEndElement()
+                ExcelReportwriter.WriteElement(dataCell)
+                ExcelReportwriter.WriteEndElement()
                 'Add space
                 Dim row_space_above As New Row()
-                oxw.WriteStartElement(row_space_above)
-                oxw.WriteEndElement()
+                ExcelReportwriter.WriteStartElement(row_space_above)
+                ExcelReportwriter.WriteEndElement()
                 dr_counter = dr_counter + 2
             End If
 
@@ -36,7 +36,7 @@ Partial Public Class CustomExcelExport
                 ' Each header becomes its own row, written as "Key: value".
                 For Each FieldH As String In ReportHeaders.Keys
                     rowHdr = New Row()
-                    oxw.WriteStartElement(rowHdr)
+                    ExcelReportwriter.WriteStartElement(rowHdr)
                     Dim _value As String = String.Empty
                     ' The key comes from Keys, so the lookup always finds a value.
                     ReportHeaders.TryGetValue(FieldH, _value)
@@ -45,14 +45,14 @@ Partial Public Class CustomExcelExport
                     Dim cellValue1 As New CellValue()
                     cellValue1.Text = String.Concat(FieldH, ": ", _value)
                     dataCell.Append(cellValue1)
-                    oxw.WriteElement(dataCell)
-                    oxw.WriteEndElement()
+                    ExcelReportwriter.WriteElement(dataCell)
+                    ExcelReportwriter.WriteEndElement()
                     dr_counter = dr_counter + 1
                 Next
                 'add a space here
                 Dim row_space_above_cols As Row = New Row()
-                oxw.WriteStartElement(row_space_above_cols)
-                oxw.WriteEndElement()
+                ExcelReportwriter.WriteStartElement(row_space_above_cols)
+                ExcelReportwriter.WriteEndElement()
                 dr_counter = dr_counter + 1
 
             End If
@@ -60,22 +60,22 @@ Partial Public Class CustomExcelExport
             If IsReportInitialized = False Then
                 IsReportInitialized = True
                 Dim newRow As Row = New Row()
-                oxw.WriteStartElement(newRow)
+                ExcelReportwriter.WriteStartElement(newRow)
                 For Each dc As DataColumn In grd.Columns
                     dataCell = New Cell()
                     dataCell.DataType = CellValues.String
                     Dim cellVal As CellValue = New CellValue()
                     cellVal.Text = dc.ColumnName.ToString()
                     dataCell.Append(cellVal)
-                    oxw.WriteElement(dataCell)
+                    ExcelReportwriter.WriteElement(dataCell)
                 Next
-                oxw.WriteEndElement()
+                ExcelReportwriter.WriteEndElement()
                 dr_counter = dr_counter + 1
             End If
             For Each dr As DataRow In grd.Rows
                 If (dataviewDisposed = False) Then
                     Dim newRow As Row = New Row()
-                    oxw.WriteStartElement(newRow)
+                    ExcelReportwriter.WriteStartElement(newRow)
                     For colIndex As Integer = 0 To grd.Columns.Count - 1
                         ' This is set only when the table has at least one row and one column.
                         If (DataAvailable = False) Then
@@ -92,7 +92,7 @@ Partial Public Class CustomExcelExport
                         End If
                         cellVal.Text = sb.ToString()
                         dataCell.Append(cellVal)
-                        oxw.WriteElement(dataCell)
+                        ExcelReportwriter.WriteElement(dataCell)
                         sb.Length = 0
                     Next
                     dr_counter = dr_counter + 1
@@ -101,14 +101,14 @@ Partial Public Class CustomExcelExport
                     If dr_counter >= ROWS_PER_WORKSHEET Then
                         ' Crossing the limit ends this worksheet. The row just written stays on
                         ' the old sheet, and the later rows go to the sheet at position
-                        ' sheet_counter in listofDatas.
-                        Dim id As String = tmpWorkbookpart1.GetIdOfPart(tmpWorksheetpart1_)
+                        ' sheet_counter in Items.
+                        Dim id As String = workbookPart.GetIdOfPart(worksheetPartItem)
                         sheet_counter += 1
                         dr_counter = 0
-                        ' A new sheet is used only while listofDatas has an entry at index
+                        ' A new sheet is used only while Items has an entry at index
                         ' sheet_counter. For example, with three entries and sheet_counter now 3,
                         ' the method logs and returns.
-                        If sheet_counter > 0 AndAlso listofDatas.Count > sheet_counter Then
+                        If sheet_counter > 0 AndAlso Items.Count > sheet_counter Then
                             dr_counter = 0
                             ' Cleared so the column titles repeat at the top of the new sheet. The
                             ' product line and report headers are not repeated because their flags
@@ -116,39 +116,39 @@ Partial Public Class CustomExcelExport
                             IsReportInitialized = False
                             ' The two end calls close the current row and the SheetData before the
                             ' writer is closed.
-                            oxw.WriteEndElement()
-                            oxw.WriteEndElement()
-                            oxw.Close()
+                            ExcelReportwriter.WriteEndElement()
+                            ExcelReportwriter.WriteEndElement()
+                            ExcelReportwriter.Close()
                             InsertNewSheetAndUpdateSheetsIndex()
-                            tmpWorksheetpart1_ = listofDatas(CInt(sheet_counter))
+                            worksheetPartItem = Items(CInt(sheet_counter))
 
                             If (IsReportInitialized = False) Then
                                 IsReportInitialized = True
                                 Dim rowHeader As Row = New Row()
-                                oxw.WriteStartElement(rowHeader)
+                                ExcelReportwriter.WriteStartElement(rowHeader)
                                 For Each dc As DataColumn In grd.Columns
                                     dataCell = New Cell()
                                     dataCell.DataType = CellValues.String
                                     Dim cellVal As CellValue = New CellValue()
                                     cellVal.Text = dc.ColumnName.ToString()
                                     dataCell.Append(cellVal)
-                                    oxw.WriteElement(dataCell)
+                                    ExcelReportwriter.WriteElement(dataCell)
                                 Next
-                                oxw.WriteEndElement()
+                                ExcelReportwriter.WriteEndElement()
                                 dr_counter = dr_counter + 1
                             End If
                             ' This empty row gives the WriteEndElement below a start to match, so
                             ' every new sheet gets one blank row after its titles.
-                            oxw.WriteStartElement(New Row())
+                            ExcelReportwriter.WriteStartElement(New Row())
                             dr_counter = dr_counter + 1
                         Else
                             WriteToLog(Err.Number, "Exiting since there are no more sheets to fill data", MODULE_NAME, "AppendDatafromDataTable")
                             ' The row started above is closed before returning.
-                            oxw.WriteEndElement()
+                            ExcelReportwriter.WriteEndElement()
                             Return
                         End If
                     End If
-                    oxw.WriteEndElement()
+                    ExcelReportwriter.WriteEndElement()
                     If (IsEval) Then
                         EvalCounter = EvalCounter + 1
                         ' The check runs after the row is written, so exactly EVAL_RECORD_COUNT
@@ -189,7 +189,7 @@ Partial Public Class CustomExcelExport
         Dim sheetName As String = ""
 
         ' Get the workbook part of the document.
-        Dim wbPart As WorkbookPart = tmpWorkbookpart2.WorkbookPart
+        Dim wbPart As WorkbookPart = myDoc.WorkbookPart
 
         ' Get the sheet to be deleted.
         Dim targetSheet As Sheet = wbPart.Workbook.Descendants(Of Sheet)().Where(Function(s) s.Name = sheetNameToDelete).FirstOrDefault()
@@ -246,7 +246,7 @@ Partial Public Class CustomExcelExport
         Try
 
             Dim sheetName As String = ""
-            Dim wbPart As WorkbookPart = tmpWorkbookpart2.WorkbookPart
+            Dim wbPart As WorkbookPart = myDoc.WorkbookPart
             ' Get the sheet to be deleted.
             Dim targetSheet As Sheet = wbPart.Workbook.Descendants(Of Sheet)().Where(Function(s) s.Name = sheetNameToDelete).FirstOrDefault()
 
@@ -277,38 +277,38 @@ Partial Public Class CustomExcelExport
 
             ' The document is closed first so InsertNewWorksheets can open the same file again for
             ' editing.
-            tmpWorkbookpart2.Close()
+            myDoc.Close()
             Dim sheetcounter As Integer
             For sheetcounter = 1 To 1
                 InsertWorksheet(InputFileName)
             Next
             ' Reopening makes the earlier part references stale, so the workbook part and the
             ' worksheet list are loaded again.
-            tmpWorkbookpart2 = SpreadsheetDocument.Open(InputFileName, True)
-            tmpWorkbookpart1 = tmpWorkbookpart2.WorkbookPart
-            listofDatas = tmpWorkbookpart1.WorksheetParts.Select(Function(k) k).ToList()
-            If (listofDatas.Count > 0) Then
-                tmpWorksheetpart1_ = listofDatas(CInt(sheet_counter))
+            myDoc = SpreadsheetDocument.Open(InputFileName, True)
+            workbookPart = myDoc.WorkbookPart
+            Items = workbookPart.WorksheetParts.Select(Function(k) k).ToList()
+            If (Items.Count > 0) Then
+                worksheetPartItem = Items(CInt(sheet_counter))
             End If
             'load the respective sheets
-            oxw = OpenXmlWriter.Create(tmpWorksheetpart1_)
-            oxw.WriteStartElement(New Worksheet())
+            ExcelReportwriter = OpenXmlWriter.Create(worksheetPartItem)
+            ExcelReportwriter.WriteStartElement(New Worksheet())
 
             ' Columns must come before SheetData in a worksheet. One Column element sets width 25
             ' for columns 1 through ExcelColumnCount.
             If ExcelColumnCount <> 0 Then
-                oxw.WriteStartElement(New Columns)
+                ExcelReportwriter.WriteStartElement(New Columns)
                 Dim attrs As New List(Of OpenXmlAttribute)()
                 attrs.Add(New OpenXmlAttribute("min", Nothing, "1"))
                 attrs.Add(New OpenXmlAttribute("max", Nothing, CStr(ExcelColumnCount)))
                 attrs.Add(New OpenXmlAttribute("width", Nothing, "25"))
                 attrs.Add(New OpenXmlAttribute("bestFit", Nothing, "1"))
-                oxw.WriteStartElement(New Column, attrs)
-                oxw.WriteEndElement()
-                oxw.WriteEndElement()
+                ExcelReportwriter.WriteStartElement(New Column, attrs)
+                ExcelReportwriter.WriteEndElement()
+                ExcelReportwriter.WriteEndElement()
             End If
 
-            oxw.WriteStartElement(New SheetData())
+            ExcelReportwriter.WriteStartElement(New SheetData())
         Catch e As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "InsertNewSheetAndUpdateSheetsIndex")
             Throw

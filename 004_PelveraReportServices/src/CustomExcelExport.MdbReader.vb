@@ -260,7 +260,7 @@ Partial Public Class CustomExcelExport
                 ' When the sheet reaches rowsPerTab rows, output moves to the next prepared
                 ' worksheet part. The row count restarts at zero.
                 If rowcount >= rowsPerTab Then
-                    Dim ssr As String = dSheet.GetIdOfPart(ws)
+                    Dim ssr As String = workbookPart.GetIdOfPart(worksheetPartItem)
                     sheetCount += 1
                     rowcount = 0
                     ' Another part exists only while worksheetParts.Count is greater than the new
@@ -271,9 +271,9 @@ Partial Public Class CustomExcelExport
                         myWriter.WriteEndElement()
                         myWriter.WriteEndElement()
                         myWriter.Close()
-                        ReplaceInSheet()
-                        ws = worksheetParts(CType(sheetCount, Integer))
-                        myWriter = OpenXmlWriter.Create(ws)
+                        ClearResource()
+                        worksheetPartItem = worksheetParts(CType(sheetCount, Integer))
+                        myWriter = OpenXmlWriter.Create(worksheetPartItem)
                         myWriter.WriteStartElement(New Worksheet())
                         myWriter.WriteStartElement(New SheetData())
                         ' Later sheets repeat only the column headers, with no style and no

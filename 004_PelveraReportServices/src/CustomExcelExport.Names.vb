@@ -16,14 +16,6 @@ Partial Public Class CustomExcelExport
             ExcelReportwriter = Value
         End Set
     End Property
-    Private Property oxw() As OpenXmlWriter
-        Get
-            Return ExcelReportwriter
-        End Get
-        Set(ByVal Value As OpenXmlWriter)
-            ExcelReportwriter = Value
-        End Set
-    End Property
     Private Property myWriter() As OpenXmlWriter
         Get
             Return ExcelReportwriter
@@ -67,14 +59,6 @@ Partial Public Class CustomExcelExport
             Items = Value
         End Set
     End Property
-    Private Property oxfiles() As List(Of WorksheetPart)
-        Get
-            Return Items
-        End Get
-        Set(ByVal Value As List(Of WorksheetPart))
-            Items = Value
-        End Set
-    End Property
     Private Property worksheetParts() As List(Of WorksheetPart)
         Get
             Return Items
@@ -84,14 +68,6 @@ Partial Public Class CustomExcelExport
         End Set
     End Property
     Private Property sheetParts() As List(Of WorksheetPart)
-        Get
-            Return Items
-        End Get
-        Set(ByVal Value As List(Of WorksheetPart))
-            Items = Value
-        End Set
-    End Property
-    Private Property listofDatas() As List(Of WorksheetPart)
         Get
             Return Items
         End Get
@@ -126,14 +102,6 @@ Partial Public Class CustomExcelExport
             worksheetPartItem = Value
         End Set
     End Property
-    Private Property ws() As WorksheetPart
-        Get
-            Return worksheetPartItem
-        End Get
-        Set(ByVal Value As WorksheetPart)
-            worksheetPartItem = Value
-        End Set
-    End Property
     Private Property currentSheetPart() As WorksheetPart
         Get
             Return worksheetPartItem
@@ -143,14 +111,6 @@ Partial Public Class CustomExcelExport
         End Set
     End Property
     Private Property SheetPart() As WorksheetPart
-        Get
-            Return worksheetPartItem
-        End Get
-        Set(ByVal Value As WorksheetPart)
-            worksheetPartItem = Value
-        End Set
-    End Property
-    Private Property tmpWorksheetpart1_() As WorksheetPart
         Get
             Return worksheetPartItem
         End Get
@@ -177,31 +137,7 @@ Partial Public Class CustomExcelExport
             workbookPart = Value
         End Set
     End Property
-    Private Property oxpt() As WorkbookPart
-        Get
-            Return workbookPart
-        End Get
-        Set(ByVal Value As WorkbookPart)
-            workbookPart = Value
-        End Set
-    End Property
-    Private Property dSheet() As WorkbookPart
-        Get
-            Return workbookPart
-        End Get
-        Set(ByVal Value As WorkbookPart)
-            workbookPart = Value
-        End Set
-    End Property
     Private Property currentWorkbookPart() As WorkbookPart
-        Get
-            Return workbookPart
-        End Get
-        Set(ByVal Value As WorkbookPart)
-            workbookPart = Value
-        End Set
-    End Property
-    Private Property tmpWorkbookpart1() As WorkbookPart
         Get
             Return workbookPart
         End Get
@@ -221,14 +157,6 @@ Partial Public Class CustomExcelExport
 
 #Region "myDoc: the open spreadsheet document"
     Private Property spreadsheetDoc() As SpreadsheetDocument
-        Get
-            Return myDoc
-        End Get
-        Set(ByVal Value As SpreadsheetDocument)
-            myDoc = Value
-        End Set
-    End Property
-    Private Property tmpWorkbookpart2() As SpreadsheetDocument
         Get
             Return myDoc
         End Get
@@ -574,25 +502,5 @@ Partial Public Class CustomExcelExport
     ''' </summary>
     Private Sub ClearResource()
         GC.Collect()
-    End Sub
-
-    Private Sub GarbageCollection()
-        ClearResource()
-    End Sub
-
-    Private Sub ReplaceInSheet()
-        ClearResource()
-    End Sub
-
-    Private Sub FillWithEmptyRows()
-        ClearResource()
-    End Sub
-
-    Private Sub CheckForNextSheetAvailability()
-        ClearResource()
-    End Sub
-
-    Private Sub PrepareOpenXml()
-        ClearResource()
     End Sub
 End Class

@@ -312,7 +312,7 @@ WriteRow:
                         sheetWriter.WriteEndElement()
                         sheetWriter.Close()
 
-                        FillWithEmptyRows()
+                        ClearResource()
 
 
                         ' The product and report header lines are not repeated because their flags

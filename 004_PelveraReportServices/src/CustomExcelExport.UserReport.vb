@@ -300,7 +300,7 @@ Partial Public Class CustomExcelExport
                             objOpenXmlWriter.WriteEndElement() ''ENDS THE WORKSHEET ELEMENT
                             objOpenXmlWriter.Close()
                             ''Call a function to prepare openxml
-                            Call PrepareOpenXml()
+                            Call ClearResource()
                             objWorkSheetPart = openxmlSheets(intSheetCount)
                             objOpenXmlWriter = DocumentFormat.OpenXml.OpenXmlWriter.Create(objWorkSheetPart)
                             objOpenXmlWriter.WriteStartElement(New DocumentFormat.OpenXml.Spreadsheet.Worksheet())

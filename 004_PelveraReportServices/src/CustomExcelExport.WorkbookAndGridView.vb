@@ -398,7 +398,7 @@ Partial Public Class CustomExcelExport
                             writer.WriteEndElement()   'This end element statement writes </SheetData>
                             writer.WriteEndElement()   'This end element statement writes </Worksheet>
                             writer.Close()
-                            CheckForNextSheetAvailability()
+                            ClearResource()
                             SheetPart = sheetParts(workbookCounter)
                             writer = OpenXmlWriter.Create(SheetPart)
                             writer.WriteStartElement(New Worksheet)
