@@ -34,7 +34,7 @@ Partial Public Class LicenseForm
     Friend WithEvents MaintenanceStatusTextBox As System.Windows.Forms.TextBox
     Friend WithEvents SingleMaintenanceStatusTextBox As System.Windows.Forms.TextBox
     Friend WithEvents SupportLabel As System.Windows.Forms.Label
-    Friend WithEvents FooterLabel As System.Windows.Forms.Label
+    Friend WithEvents WebLabel As System.Windows.Forms.Label
 
 #Region "Class level declarations"
 
@@ -57,10 +57,10 @@ Partial Public Class LicenseForm
     Private _computerNameText As String = ""
     Private _fullComputerNameText As String = ""
     Private _edition As String = ""
-    Private _agreementText As String = ""
-    Private _productCode As String = ""
+    Private _programFolder As String = ""
+    Private _licenseFolder As String = ""
     Private _dataFolderPath As String = ""
-    Private _isEvaluation As Boolean = False
+    Private _showFolderHint As Boolean = False
     Private _dataFolderName As String = ""
     Private _moduleNames As New List(Of String)
     Private _licenseMessages As New List(Of String)
@@ -74,28 +74,28 @@ Partial Public Class LicenseForm
     End Sub
 
     Public Sub New(ByVal sender As LicenseManager, ByVal isEnabled As Boolean, ByVal imageObj As Object,
-                   strIdent As String, strLicenseName As String, strReleaseNotesLink As String,
-                   strDownloadLink As String, blnShowAssemblyVersion As Boolean,
-                   strLogMessage As LicenseManager.AppDataPathChangedHandler, objActivateResults As LicenseManager.LicenseActivatedHandler, objActivateResult As LicenseManager.UpgradeAvailableHandler)
+                   programFolder As String, strLicenseName As String, appDataPath As String,
+                   dataFolderName As String, showFolderHint As Boolean,
+                   onAppDataPathChanged As LicenseManager.AppDataPathChangedHandler, onLicenseActivated As LicenseManager.LicenseActivatedHandler, onUpgradeAvailable As LicenseManager.UpgradeAvailableHandler)
 
         ' Chains to the parameterless constructor so InitializeComponent creates the controls
         ' before any of the assignments below touch them.
         Call Me.New()
 
 
-        Me._licenseKind = strLogMessage
+        Me._appDataPathChanged = onAppDataPathChanged
         ' This handler is stored on LicenseUtilities rather than on the form, so it is set through
         ' that type for every caller, not just for this dialog.
-        LicenseUtilities.LicenseStatusChanged = objActivateResults
+        LicenseUtilities.LicenseStatusChanged = onLicenseActivated
 
-        Me._licenseCallback = objActivateResult
-        Me._agreementText = strIdent
-        Me._isEvaluation = blnShowAssemblyVersion
-        Me._dataFolderPath = strReleaseNotesLink
-        Me._dataFolderName = strDownloadLink
+        Me._upgradeAvailable = onUpgradeAvailable
+        Me._programFolder = programFolder
+        Me._showFolderHint = showFolderHint
+        Me._dataFolderPath = appDataPath
+        Me._dataFolderName = dataFolderName
         Me._license = sender
 
-        Me._productCode = strLicenseName
+        Me._licenseFolder = strLicenseName
 
         ' The license path is set before PopulateAboutInfo, which reads the license through
         ' _license.
@@ -151,7 +151,7 @@ Partial Public Class LicenseForm
                 Call LicenseUtilities.GetEvaluationMessage(LicenseUtilities.ModuleName, String.Empty, String.Empty, String.Empty, String.Empty, 0, strProductName, "", "")
 
                 Me.Text = "About " & LicenseUtilities.ProductEdition
-                Me.SubtitleLabel.Text = LicenseUtilities.ProductName & Me._licensee
+                Me.ProductBannerLabel.Text = LicenseUtilities.ProductName & Me._licensee
                 Me.ProductBannerTextBox.Text = LicenseUtilities.ProductName & Me._licensee
             Else
                 Call LicenseUtilities.GetEvaluationMessage(LicenseUtilities.ProductEdition, String.Empty, String.Empty, String.Empty, String.Empty, 0, strProductName, "", "")
@@ -160,34 +160,34 @@ Partial Public Class LicenseForm
                 ' title is just "About ".
                 Me.Text = "About " & strProductName
                 ' set form headline
-                Me.SubtitleLabel.Text = LicenseUtilities.ProductName & Me._licensee & Environment.NewLine & "Version: " & LicenseUtilities.ProductVersion
+                Me.ProductBannerLabel.Text = LicenseUtilities.ProductName & Me._licensee & Environment.NewLine & "Version: " & LicenseUtilities.ProductVersion
                 Me.ProductBannerTextBox.Text = " " & LicenseUtilities.ProductName & Me._licensee & " v" & LicenseUtilities.ProductVersion
             End If
 
-            Me.TitleLabel.Text = LicenseUtilities.ReportHeader
-            Me.PathTextBox.Text = Me._agreementText
-            Me.NameTextBox.Text = Me._dataFolderPath
+            Me.CopyrightLabel.Text = LicenseUtilities.ReportHeader
+            Me.ProgramFolderTextBox.Text = Me._programFolder
+            Me.AppDataFolderTextBox.Text = Me._dataFolderPath
             str3PCode = CStr(LicenseUtilities.GetComputerName(LicenseUtilities.ComputerNameKind.NetBiosName))
             strResult = CStr(LicenseUtilities.GetComputerName(LicenseUtilities.ComputerNameKind.FullyQualifiedName))
 
             ' An empty or Nothing NetBIOS name is shown as a red placeholder instead of a blank
             ' box. A found name is lowercased.
             If Not String.IsNullOrEmpty(str3PCode) Then
-                Me.VersionTextBox.Text = str3PCode.ToLower()
-                Me.VersionTextBox.ForeColor = Color.Black
+                Me.ComputerNameTextBox.Text = str3PCode.ToLower()
+                Me.ComputerNameTextBox.ForeColor = Color.Black
             Else
-                Me.VersionTextBox.Text = "[Unable to retrieve value.]"
-                Me.VersionTextBox.ForeColor = Color.Red
+                Me.ComputerNameTextBox.Text = "[Unable to retrieve value.]"
+                Me.ComputerNameTextBox.ForeColor = Color.Red
             End If
 
             ' The fully qualified name follows the same rule: lowercased when present, red
             ' placeholder when empty.
             If Not String.IsNullOrEmpty(strResult) Then
-                Me.BuildTextBox.Text = strResult.ToLower()
-                Me.BuildTextBox.ForeColor = Color.Black
+                Me.FullComputerNameTextBox.Text = strResult.ToLower()
+                Me.FullComputerNameTextBox.ForeColor = Color.Black
             Else
-                Me.BuildTextBox.Text = "[Unable to retrieve value.]"
-                Me.BuildTextBox.ForeColor = Color.Red
+                Me.FullComputerNameTextBox.Text = "[Unable to retrieve value.]"
+                Me.FullComputerNameTextBox.ForeColor = Color.Red
             End If
 
 

@@ -147,7 +147,7 @@ Partial Class LicenseForm
 
     Private _evaluationDays As Short
     Private _license As Global.Licensing.LicenseManager
-    Private _licenseKind As Global.Licensing.LicenseManager.AppDataPathChangedHandler
-    Private _licenseCallback As Global.Licensing.LicenseManager.UpgradeAvailableHandler
+    Private _appDataPathChanged As Global.Licensing.LicenseManager.AppDataPathChangedHandler
+    Private _upgradeAvailable As Global.Licensing.LicenseManager.UpgradeAvailableHandler
 End Class
 End Namespace

@@ -25,7 +25,7 @@ Partial Public Class LicenseForm
             ListPanel.Visible = False
 
             TopPanel.BringToFront()
-            FooterLabel2.Text = "Modules:"
+            ModulesLabel.Text = "Modules:"
 
             ' In module mode each Settings key is a module name and its value is the version,
             ' giving tab titles like "Name v2.1".
@@ -50,7 +50,7 @@ Partial Public Class LicenseForm
             PopulateLicenseDetails(MainTabs, New System.EventArgs())
         Else
             ' Display either lite edition name or single module name.
-            FooterLabel2.Text = "Product:"
+            ModulesLabel.Text = "Product:"
 
             ' In this mode no tab pages exist, so PopulateLicenseDetails does nothing when its
             ' event fires (its TabPages.Count guard fails).
@@ -645,12 +645,12 @@ Partial Public Class LicenseForm
         WrapWords = as_LineQueue
     End Function
 
-    Private Sub OnRegisterLinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles AgreementLinkLabel.LinkClicked
+    Private Sub OnAgreementLinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles AgreementLinkLabel.LinkClicked
         ' Opens the license viewer modally, owned by this form, after ShowLicense has been called
         ' on it.
-        Dim as_WhatsNewForm As New LicenseViewerDialog()
-        as_WhatsNewForm.ShowLicense()
-        as_WhatsNewForm.ShowDialog(Me)
+        Dim as_LicenseViewer As New LicenseViewerDialog()
+        as_LicenseViewer.ShowLicense()
+        as_LicenseViewer.ShowDialog(Me)
     End Sub
 
 

@@ -8,23 +8,23 @@ Partial Class LicenseForm
     <System.Diagnostics.DebuggerStepThrough()> _
 	Private Sub InitializeComponent()
         Me._components = New System.ComponentModel.Container
-        Me.TitleLabel = New System.Windows.Forms.Label()
+        Me.CopyrightLabel = New System.Windows.Forms.Label()
         Me.OptionsGroup = New System.Windows.Forms.GroupBox()
-        Me.SubtitleLabel = New System.Windows.Forms.Label()
-        Me.BrowseButton = New System.Windows.Forms.Button()
+        Me.ProductBannerLabel = New System.Windows.Forms.Label()
+        Me.RegisterButton = New System.Windows.Forms.Button()
         Me.CancelButton = New System.Windows.Forms.Button()
         Me.PurchaseLinkLabel = New System.Windows.Forms.LinkLabel()
         Me.AgreementLinkLabel = New System.Windows.Forms.LinkLabel()
         Me.LicenseAgreementButton = New System.Windows.Forms.Button()
-        Me.SaveButton = New System.Windows.Forms.Button()
-        Me.PathLabel = New System.Windows.Forms.Label()
-        Me.StatusLabel = New System.Windows.Forms.Label()
-        Me.PathTextBox = New System.Windows.Forms.TextBox()
-        Me.NameTextBox = New System.Windows.Forms.TextBox()
-        Me.RunButton = New System.Windows.Forms.Button()
+        Me.RequestLicenseButton = New System.Windows.Forms.Button()
+        Me.ProgramFolderLabel = New System.Windows.Forms.Label()
+        Me.AppDataFolderLabel = New System.Windows.Forms.Label()
+        Me.ProgramFolderTextBox = New System.Windows.Forms.TextBox()
+        Me.AppDataFolderTextBox = New System.Windows.Forms.TextBox()
+        Me.ChangeAppDataFolderButton = New System.Windows.Forms.Button()
         Me.FolderDialog = New System.Windows.Forms.FolderBrowserDialog()
         Me.HelpToolTip = New System.Windows.Forms.ToolTip(Me._components)
-        Me.FooterLabel2 = New System.Windows.Forms.Label()
+        Me.ModulesLabel = New System.Windows.Forms.Label()
         Me.MainTabs = New System.Windows.Forms.TabControl()
         Me.FirstTabPage = New System.Windows.Forms.TabPage()
         Me.ButtonPanel = New System.Windows.Forms.Panel()
@@ -128,15 +128,15 @@ Partial Class LicenseForm
         Me.HashLabel = New System.Windows.Forms.Label()
         Me.SingleNfrcLicensedToLabel = New System.Windows.Forms.Label()
         Me.SingleNfrcLicenseTypeLabel = New System.Windows.Forms.Label()
-        Me.OutputLabel = New System.Windows.Forms.Label()
-        Me.VersionLabel = New System.Windows.Forms.Label()
-        Me.VersionTextBox = New System.Windows.Forms.TextBox()
-        Me.BuildTextBox = New System.Windows.Forms.TextBox()
+        Me.ComputerNameLabel = New System.Windows.Forms.Label()
+        Me.FullComputerNameLabel = New System.Windows.Forms.Label()
+        Me.ComputerNameTextBox = New System.Windows.Forms.TextBox()
+        Me.FullComputerNameTextBox = New System.Windows.Forms.TextBox()
         Me.ProductPictureBox = New System.Windows.Forms.PictureBox()
         Me.ProductBannerTextBox = New System.Windows.Forms.TextBox()
         Me.UpgradeButton = New System.Windows.Forms.Button()
         Me.SupportLabel = New System.Windows.Forms.Label()
-        Me.FooterLabel = New System.Windows.Forms.Label()
+        Me.WebLabel = New System.Windows.Forms.Label()
         Me.MainTabs.SuspendLayout()
         Me.FirstTabPage.SuspendLayout()
         Me.ButtonPanel.SuspendLayout()
@@ -157,12 +157,12 @@ Partial Class LicenseForm
         '
         'lblCopyRight
         '
-        Me.TitleLabel.AutoSize = True
-        Me.TitleLabel.Location = New System.Drawing.Point(7, 45)
-        Me.TitleLabel.Name = "lblCopyRight"
-        Me.TitleLabel.Size = New System.Drawing.Size(433, 13)
-        Me.TitleLabel.TabIndex = 2
-        Me.TitleLabel.Text = "Copyright © 2013-2015 Pelvera Software Systems Privated Limited. All Rights Reserve" & _
+        Me.CopyrightLabel.AutoSize = True
+        Me.CopyrightLabel.Location = New System.Drawing.Point(7, 45)
+        Me.CopyrightLabel.Name = "lblCopyRight"
+        Me.CopyrightLabel.Size = New System.Drawing.Size(433, 13)
+        Me.CopyrightLabel.TabIndex = 2
+        Me.CopyrightLabel.Text = "Copyright © 2013-2015 Pelvera Software Systems Privated Limited. All Rights Reserve" & _
     "d. " & vbCrLf
         '
         'GroupBox1
@@ -178,22 +178,22 @@ Partial Class LicenseForm
         '
         'lblProductBanner
         '
-        Me.SubtitleLabel.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.SubtitleLabel.Location = New System.Drawing.Point(1, 2)
-        Me.SubtitleLabel.Name = "lblProductBanner"
-        Me.SubtitleLabel.Size = New System.Drawing.Size(447, 47)
-        Me.SubtitleLabel.TabIndex = 0
-        Me.SubtitleLabel.Visible = False
+        Me.ProductBannerLabel.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ProductBannerLabel.Location = New System.Drawing.Point(1, 2)
+        Me.ProductBannerLabel.Name = "lblProductBanner"
+        Me.ProductBannerLabel.Size = New System.Drawing.Size(447, 47)
+        Me.ProductBannerLabel.TabIndex = 0
+        Me.ProductBannerLabel.Visible = False
         '
         'cmdRegister
         '
-        Me.BrowseButton.FlatStyle = System.Windows.Forms.FlatStyle.System
-        Me.BrowseButton.Location = New System.Drawing.Point(142, 418)
-        Me.BrowseButton.Name = "cmdRegister"
-        Me.BrowseButton.Size = New System.Drawing.Size(124, 23)
-        Me.BrowseButton.TabIndex = 16
-        Me.BrowseButton.Tag = "http://www.pelvera.com"
-        Me.BrowseButton.Text = "&Register license key..."
+        Me.RegisterButton.FlatStyle = System.Windows.Forms.FlatStyle.System
+        Me.RegisterButton.Location = New System.Drawing.Point(142, 418)
+        Me.RegisterButton.Name = "cmdRegister"
+        Me.RegisterButton.Size = New System.Drawing.Size(124, 23)
+        Me.RegisterButton.TabIndex = 16
+        Me.RegisterButton.Tag = "http://www.pelvera.com"
+        Me.RegisterButton.Text = "&Register license key..."
         '
         'cmdClose
         '
@@ -238,61 +238,61 @@ Partial Class LicenseForm
         '
         'btnGetLicense
         '
-        Me.SaveButton.FlatStyle = System.Windows.Forms.FlatStyle.System
-        Me.SaveButton.Location = New System.Drawing.Point(7, 418)
-        Me.SaveButton.Name = "btnGetLicense"
-        Me.SaveButton.Size = New System.Drawing.Size(126, 23)
-        Me.SaveButton.TabIndex = 15
-        Me.SaveButton.Text = "Re&quest license key..."
-        Me.SaveButton.UseVisualStyleBackColor = True
+        Me.RequestLicenseButton.FlatStyle = System.Windows.Forms.FlatStyle.System
+        Me.RequestLicenseButton.Location = New System.Drawing.Point(7, 418)
+        Me.RequestLicenseButton.Name = "btnGetLicense"
+        Me.RequestLicenseButton.Size = New System.Drawing.Size(126, 23)
+        Me.RequestLicenseButton.TabIndex = 15
+        Me.RequestLicenseButton.Text = "Re&quest license key..."
+        Me.RequestLicenseButton.UseVisualStyleBackColor = True
         '
         'Label1
         '
-        Me.PathLabel.AutoSize = True
-        Me.PathLabel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.PathLabel.Location = New System.Drawing.Point(7, 159)
-        Me.PathLabel.Name = "Label1"
-        Me.PathLabel.Size = New System.Drawing.Size(97, 13)
-        Me.PathLabel.TabIndex = 8
-        Me.PathLabel.Text = "Program Folder:"
+        Me.ProgramFolderLabel.AutoSize = True
+        Me.ProgramFolderLabel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ProgramFolderLabel.Location = New System.Drawing.Point(7, 159)
+        Me.ProgramFolderLabel.Name = "Label1"
+        Me.ProgramFolderLabel.Size = New System.Drawing.Size(97, 13)
+        Me.ProgramFolderLabel.TabIndex = 8
+        Me.ProgramFolderLabel.Text = "Program Folder:"
         '
         'Label2
         '
-        Me.StatusLabel.AutoSize = True
-        Me.StatusLabel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.StatusLabel.Location = New System.Drawing.Point(7, 183)
-        Me.StatusLabel.Name = "Label2"
-        Me.StatusLabel.Size = New System.Drawing.Size(141, 13)
-        Me.StatusLabel.TabIndex = 10
-        Me.StatusLabel.Text = "Application Data Folder:"
+        Me.AppDataFolderLabel.AutoSize = True
+        Me.AppDataFolderLabel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.AppDataFolderLabel.Location = New System.Drawing.Point(7, 183)
+        Me.AppDataFolderLabel.Name = "Label2"
+        Me.AppDataFolderLabel.Size = New System.Drawing.Size(141, 13)
+        Me.AppDataFolderLabel.TabIndex = 10
+        Me.AppDataFolderLabel.Text = "Application Data Folder:"
         '
         'ProgramFilesBox
         '
-        Me.PathTextBox.BackColor = System.Drawing.SystemColors.Control
-        Me.PathTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.PathTextBox.Location = New System.Drawing.Point(105, 159)
-        Me.PathTextBox.Name = "ProgramFilesBox"
-        Me.PathTextBox.ReadOnly = True
-        Me.PathTextBox.Size = New System.Drawing.Size(438, 14)
-        Me.PathTextBox.TabIndex = 9
+        Me.ProgramFolderTextBox.BackColor = System.Drawing.SystemColors.Control
+        Me.ProgramFolderTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
+        Me.ProgramFolderTextBox.Location = New System.Drawing.Point(105, 159)
+        Me.ProgramFolderTextBox.Name = "ProgramFilesBox"
+        Me.ProgramFolderTextBox.ReadOnly = True
+        Me.ProgramFolderTextBox.Size = New System.Drawing.Size(438, 14)
+        Me.ProgramFolderTextBox.TabIndex = 9
         '
         'ProgramDataTextBox
         '
-        Me.NameTextBox.BackColor = System.Drawing.SystemColors.Control
-        Me.NameTextBox.Location = New System.Drawing.Point(150, 180)
-        Me.NameTextBox.Name = "ProgramDataTextBox"
-        Me.NameTextBox.ReadOnly = True
-        Me.NameTextBox.Size = New System.Drawing.Size(345, 21)
-        Me.NameTextBox.TabIndex = 11
+        Me.AppDataFolderTextBox.BackColor = System.Drawing.SystemColors.Control
+        Me.AppDataFolderTextBox.Location = New System.Drawing.Point(150, 180)
+        Me.AppDataFolderTextBox.Name = "ProgramDataTextBox"
+        Me.AppDataFolderTextBox.ReadOnly = True
+        Me.AppDataFolderTextBox.Size = New System.Drawing.Size(345, 21)
+        Me.AppDataFolderTextBox.TabIndex = 11
         '
         'cmdChangeAppDataFolder
         '
-        Me.RunButton.Location = New System.Drawing.Point(501, 180)
-        Me.RunButton.Name = "cmdChangeAppDataFolder"
-        Me.RunButton.Size = New System.Drawing.Size(42, 23)
-        Me.RunButton.TabIndex = 12
-        Me.RunButton.Text = "..."
-        Me.RunButton.UseVisualStyleBackColor = True
+        Me.ChangeAppDataFolderButton.Location = New System.Drawing.Point(501, 180)
+        Me.ChangeAppDataFolderButton.Name = "cmdChangeAppDataFolder"
+        Me.ChangeAppDataFolderButton.Size = New System.Drawing.Size(42, 23)
+        Me.ChangeAppDataFolderButton.TabIndex = 12
+        Me.ChangeAppDataFolderButton.Text = "..."
+        Me.ChangeAppDataFolderButton.UseVisualStyleBackColor = True
         '
         'ToolTip1
         '
@@ -300,13 +300,13 @@ Partial Class LicenseForm
         '
         'lblModules
         '
-        Me.FooterLabel2.AutoSize = True
-        Me.FooterLabel2.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.FooterLabel2.Location = New System.Drawing.Point(7, 209)
-        Me.FooterLabel2.Name = "lblModules"
-        Me.FooterLabel2.Size = New System.Drawing.Size(60, 13)
-        Me.FooterLabel2.TabIndex = 18
-        Me.FooterLabel2.Text = "Modules :"
+        Me.ModulesLabel.AutoSize = True
+        Me.ModulesLabel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ModulesLabel.Location = New System.Drawing.Point(7, 209)
+        Me.ModulesLabel.Name = "lblModules"
+        Me.ModulesLabel.Size = New System.Drawing.Size(60, 13)
+        Me.ModulesLabel.TabIndex = 18
+        Me.ModulesLabel.Text = "Modules :"
         '
         'tabModules
         '
@@ -1399,43 +1399,43 @@ Partial Class LicenseForm
         '
         'lblComputerName
         '
-        Me.OutputLabel.AutoSize = True
-        Me.OutputLabel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.OutputLabel.Location = New System.Drawing.Point(7, 114)
-        Me.OutputLabel.Name = "lblComputerName"
-        Me.OutputLabel.Size = New System.Drawing.Size(101, 13)
-        Me.OutputLabel.TabIndex = 4
-        Me.OutputLabel.Text = "Computer Name:"
+        Me.ComputerNameLabel.AutoSize = True
+        Me.ComputerNameLabel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ComputerNameLabel.Location = New System.Drawing.Point(7, 114)
+        Me.ComputerNameLabel.Name = "lblComputerName"
+        Me.ComputerNameLabel.Size = New System.Drawing.Size(101, 13)
+        Me.ComputerNameLabel.TabIndex = 4
+        Me.ComputerNameLabel.Text = "Computer Name:"
         '
         'lblFullComputerName
         '
-        Me.VersionLabel.AutoSize = True
-        Me.VersionLabel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.VersionLabel.Location = New System.Drawing.Point(7, 136)
-        Me.VersionLabel.Name = "lblFullComputerName"
-        Me.VersionLabel.Size = New System.Drawing.Size(123, 13)
-        Me.VersionLabel.TabIndex = 6
-        Me.VersionLabel.Text = "Full Computer Name:"
+        Me.FullComputerNameLabel.AutoSize = True
+        Me.FullComputerNameLabel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.FullComputerNameLabel.Location = New System.Drawing.Point(7, 136)
+        Me.FullComputerNameLabel.Name = "lblFullComputerName"
+        Me.FullComputerNameLabel.Size = New System.Drawing.Size(123, 13)
+        Me.FullComputerNameLabel.TabIndex = 6
+        Me.FullComputerNameLabel.Text = "Full Computer Name:"
         '
         'txtComputerName
         '
-        Me.VersionTextBox.BackColor = System.Drawing.SystemColors.Control
-        Me.VersionTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.VersionTextBox.Location = New System.Drawing.Point(108, 114)
-        Me.VersionTextBox.Name = "txtComputerName"
-        Me.VersionTextBox.ReadOnly = True
-        Me.VersionTextBox.Size = New System.Drawing.Size(415, 14)
-        Me.VersionTextBox.TabIndex = 5
+        Me.ComputerNameTextBox.BackColor = System.Drawing.SystemColors.Control
+        Me.ComputerNameTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
+        Me.ComputerNameTextBox.Location = New System.Drawing.Point(108, 114)
+        Me.ComputerNameTextBox.Name = "txtComputerName"
+        Me.ComputerNameTextBox.ReadOnly = True
+        Me.ComputerNameTextBox.Size = New System.Drawing.Size(415, 14)
+        Me.ComputerNameTextBox.TabIndex = 5
         '
         'txtFullComputerName
         '
-        Me.BuildTextBox.BackColor = System.Drawing.SystemColors.Control
-        Me.BuildTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.BuildTextBox.Location = New System.Drawing.Point(131, 136)
-        Me.BuildTextBox.Name = "txtFullComputerName"
-        Me.BuildTextBox.ReadOnly = True
-        Me.BuildTextBox.Size = New System.Drawing.Size(396, 14)
-        Me.BuildTextBox.TabIndex = 7
+        Me.FullComputerNameTextBox.BackColor = System.Drawing.SystemColors.Control
+        Me.FullComputerNameTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
+        Me.FullComputerNameTextBox.Location = New System.Drawing.Point(131, 136)
+        Me.FullComputerNameTextBox.Name = "txtFullComputerName"
+        Me.FullComputerNameTextBox.ReadOnly = True
+        Me.FullComputerNameTextBox.Size = New System.Drawing.Size(396, 14)
+        Me.FullComputerNameTextBox.TabIndex = 7
         '
         'PictureBox1
         '
@@ -1481,12 +1481,12 @@ Partial Class LicenseForm
         '
         'Label3
         '
-        Me.FooterLabel.AutoSize = True
-        Me.FooterLabel.Location = New System.Drawing.Point(153, 66)
-        Me.FooterLabel.Name = "Label3"
-        Me.FooterLabel.Size = New System.Drawing.Size(33, 13)
-        Me.FooterLabel.TabIndex = 32
-        Me.FooterLabel.Text = "Web:"
+        Me.WebLabel.AutoSize = True
+        Me.WebLabel.Location = New System.Drawing.Point(153, 66)
+        Me.WebLabel.Name = "Label3"
+        Me.WebLabel.Size = New System.Drawing.Size(33, 13)
+        Me.WebLabel.TabIndex = 32
+        Me.WebLabel.Text = "Web:"
         '
         'AboutDialog
         '
@@ -1497,30 +1497,30 @@ Partial Class LicenseForm
         Me.ClientSize = New System.Drawing.Size(549, 447)
         Me.Controls.Add(Me.ListPanel)
         Me.Controls.Add(Me.TopPanel)
-        Me.Controls.Add(Me.FooterLabel)
+        Me.Controls.Add(Me.WebLabel)
         Me.Controls.Add(Me.SupportLabel)
         Me.Controls.Add(Me.CancelButton)
         Me.Controls.Add(Me.AgreementLinkLabel)
         Me.Controls.Add(Me.PurchaseLinkLabel)
         Me.Controls.Add(Me.UpgradeButton)
-        Me.Controls.Add(Me.TitleLabel)
+        Me.Controls.Add(Me.CopyrightLabel)
         Me.Controls.Add(Me.LicenseAgreementButton)
-        Me.Controls.Add(Me.SaveButton)
+        Me.Controls.Add(Me.RequestLicenseButton)
         Me.Controls.Add(Me.ProductBannerTextBox)
-        Me.Controls.Add(Me.BrowseButton)
+        Me.Controls.Add(Me.RegisterButton)
         Me.Controls.Add(Me.ProductPictureBox)
-        Me.Controls.Add(Me.BuildTextBox)
-        Me.Controls.Add(Me.VersionTextBox)
-        Me.Controls.Add(Me.VersionLabel)
-        Me.Controls.Add(Me.OutputLabel)
-        Me.Controls.Add(Me.RunButton)
-        Me.Controls.Add(Me.NameTextBox)
-        Me.Controls.Add(Me.PathTextBox)
-        Me.Controls.Add(Me.StatusLabel)
-        Me.Controls.Add(Me.FooterLabel2)
-        Me.Controls.Add(Me.PathLabel)
+        Me.Controls.Add(Me.FullComputerNameTextBox)
+        Me.Controls.Add(Me.ComputerNameTextBox)
+        Me.Controls.Add(Me.FullComputerNameLabel)
+        Me.Controls.Add(Me.ComputerNameLabel)
+        Me.Controls.Add(Me.ChangeAppDataFolderButton)
+        Me.Controls.Add(Me.AppDataFolderTextBox)
+        Me.Controls.Add(Me.ProgramFolderTextBox)
+        Me.Controls.Add(Me.AppDataFolderLabel)
+        Me.Controls.Add(Me.ModulesLabel)
+        Me.Controls.Add(Me.ProgramFolderLabel)
         Me.Controls.Add(Me.OptionsGroup)
-        Me.Controls.Add(Me.SubtitleLabel)
+        Me.Controls.Add(Me.ProductBannerLabel)
         Me.DoubleBuffered = True
         Me.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog

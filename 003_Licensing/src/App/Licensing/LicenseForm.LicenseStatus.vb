@@ -736,7 +736,7 @@ Partial Public Class LicenseForm
 
     End Sub
 
-    Private Sub OnSupportClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LicenseAgreementButton.Click
+    Private Sub OnLicenseAgreementClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LicenseAgreementButton.Click
 
         ' Shown modally with this form as owner, so it stays above this form until closed.
         Dim viewer As New LicenseViewerDialog()
@@ -745,7 +745,7 @@ Partial Public Class LicenseForm
 
     End Sub
 
-    Private Sub OnRegisterLicenseClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BrowseButton.Click
+    Private Sub OnRegisterLicenseClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RegisterButton.Click
 
         Dim dresult As DialogResult
         Dim frm As New ActivationForm()
@@ -776,8 +776,8 @@ Partial Public Class LicenseForm
             ' happens if no callback is attached. Otherwise the URL in UpgradeButton.Tag is opened
             ' through the shell.
             If _license.IsActivationAllowed Then
-                If Not _licenseCallback Is Nothing Then
-                    _licenseCallback.Invoke(_license.IsActivationAllowed)
+                If Not _upgradeAvailable Is Nothing Then
+                    _upgradeAvailable.Invoke(_license.IsActivationAllowed)
                 End If
             Else
                 ' Tag is an Object; Option Strict Off lets it pass as the String argument here.
@@ -787,7 +787,7 @@ Partial Public Class LicenseForm
         End If
     End Sub
 
-    Private Sub OnAboutClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
+    Private Sub OnRequestLicenseClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RequestLicenseButton.Click
 
         Dim licInfo As LicenseRequestForm = Nothing
         licInfo = New LicenseRequestForm()
@@ -797,15 +797,15 @@ Partial Public Class LicenseForm
 
 #Region "DataFolderLocationEvent"
 
-    Private Sub OnBrowseFolderClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles RunButton.Click
+    Private Sub OnBrowseFolderClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ChangeAppDataFolderButton.Click
 
         ' The dialog opens at the folder currently shown.
-        FolderDialog.SelectedPath = NameTextBox.Text
+        FolderDialog.SelectedPath = AppDataFolderTextBox.Text
 
         If FolderDialog.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             ' Picking the folder already shown, in any letter case, changes nothing and raises no
             ' handler.
-            If String.Equals(NameTextBox.Text, FolderDialog.SelectedPath, StringComparison.InvariantCultureIgnoreCase) = False Then
+            If String.Equals(AppDataFolderTextBox.Text, FolderDialog.SelectedPath, StringComparison.InvariantCultureIgnoreCase) = False Then
                 Dim appDataFolderPath As String
 
                 ' The leading backslash makes this a whole-segment match. With _dataFolderName
@@ -819,14 +819,14 @@ Partial Public Class LicenseForm
 
                 ' The text box shows the new path before the handler runs, and keeps it even if
                 ' the handler throws.
-                NameTextBox.Text = appDataFolderPath
+                AppDataFolderTextBox.Text = appDataFolderPath
 
                 ' Without a handler the text box changes but _dataFolderPath keeps its old value.
-                If (_licenseKind Is Nothing = False) Then
+                If (_appDataPathChanged Is Nothing = False) Then
                     Try
                         ' The handler receives the previous path first and the new one second; any
                         ' exception it throws is discarded.
-                        _licenseKind.Invoke(_dataFolderPath, appDataFolderPath)
+                        _appDataPathChanged.Invoke(_dataFolderPath, appDataFolderPath)
                     Catch e1 As Exception
                     Finally
                         ' Finally advances the stored path even when the handler failed, so the
@@ -843,13 +843,13 @@ Partial Public Class LicenseForm
     ''' Runs on the Shown event, which fires once on first display; only evaluation copies get the
     ''' hint.
     ''' </summary>
-    Private Sub OnFolderHelpHover(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
+    Private Sub ShowAppDataFolderHint(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
 
-        If (_isEvaluation = True) Then
-            HelpToolTip.SetToolTip(RunButton, "Change application data folder location if required.")
+        If (_showFolderHint = True) Then
+            HelpToolTip.SetToolTip(ChangeAppDataFolderButton, "Change application data folder location if required.")
             ' The balloon stays for 3000 ms, three seconds. The SetToolTip call above keeps the
             ' same text available as a hover tip afterwards.
-            HelpToolTip.Show("Change application data folder location if required.", RunButton, 3000)
+            HelpToolTip.Show("Change application data folder location if required.", ChangeAppDataFolderButton, 3000)
         End If
     End Sub
 #End Region

@@ -9,21 +9,21 @@ Partial Public Class LicenseForm
     ''' new instance to one of these fields moves those handlers onto the new object, and setting it
     ''' to Nothing detaches them.
     ''' </summary>
-    Friend WithEvents TitleLabel As System.Windows.Forms.Label
+    Friend WithEvents CopyrightLabel As System.Windows.Forms.Label
     Friend WithEvents OptionsGroup As System.Windows.Forms.GroupBox
-    Friend WithEvents SubtitleLabel As System.Windows.Forms.Label
-    Friend WithEvents BrowseButton As System.Windows.Forms.Button
+    Friend WithEvents ProductBannerLabel As System.Windows.Forms.Label
+    Friend WithEvents RegisterButton As System.Windows.Forms.Button
     ''' <summary>
     ''' This field has the same name as the inherited Form.CancelButton property and hides it within
     ''' this class. Here the name means this Button field, not the form's Esc-key setting, which
     ''' must be reached through MyBase.
     ''' </summary>
     Friend WithEvents CancelButton As System.Windows.Forms.Button
-    Friend WithEvents PathLabel As System.Windows.Forms.Label
-    Friend WithEvents StatusLabel As System.Windows.Forms.Label
-    Friend WithEvents PathTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents NameTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents RunButton As System.Windows.Forms.Button
+    Friend WithEvents ProgramFolderLabel As System.Windows.Forms.Label
+    Friend WithEvents AppDataFolderLabel As System.Windows.Forms.Label
+    Friend WithEvents ProgramFolderTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents AppDataFolderTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents ChangeAppDataFolderButton As System.Windows.Forms.Button
     ''' <summary>
     ''' FolderBrowserDialog is a component, not a control. It never goes into a Controls collection
     ''' and only shows when ShowDialog is called on it.
@@ -34,7 +34,7 @@ Partial Public Class LicenseForm
     ''' SetToolTip. Replacing it drops every hint assigned to the old instance.
     ''' </summary>
     Friend WithEvents HelpToolTip As System.Windows.Forms.ToolTip
-    Friend WithEvents FooterLabel2 As System.Windows.Forms.Label
+    Friend WithEvents ModulesLabel As System.Windows.Forms.Label
     Friend WithEvents MainTabs As System.Windows.Forms.TabControl
     Friend WithEvents FirstTabPage As System.Windows.Forms.TabPage
     Friend WithEvents SecondTabPage As System.Windows.Forms.TabPage
@@ -112,12 +112,12 @@ Partial Public Class LicenseForm
     Friend WithEvents InfoTextBox As System.Windows.Forms.TextBox
     Friend WithEvents BottomPanel As System.Windows.Forms.Panel
     Friend WithEvents OutputTextBox As System.Windows.Forms.RichTextBox
-    Friend WithEvents OutputLabel As System.Windows.Forms.Label
-    Friend WithEvents VersionLabel As System.Windows.Forms.Label
-    Friend WithEvents VersionTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents BuildTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents ComputerNameLabel As System.Windows.Forms.Label
+    Friend WithEvents FullComputerNameLabel As System.Windows.Forms.Label
+    Friend WithEvents ComputerNameTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents FullComputerNameTextBox As System.Windows.Forms.TextBox
     Friend WithEvents ActionsGroup As System.Windows.Forms.GroupBox
-    Friend WithEvents SaveButton As System.Windows.Forms.Button
+    Friend WithEvents RequestLicenseButton As System.Windows.Forms.Button
     Friend WithEvents ActionPanel As System.Windows.Forms.Panel
     Friend WithEvents LicenseTextBox As System.Windows.Forms.TextBox
     Friend WithEvents AuthorTextBox As System.Windows.Forms.TextBox
