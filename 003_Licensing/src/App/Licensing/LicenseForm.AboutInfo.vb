@@ -260,8 +260,8 @@ Partial Public Class LicenseForm
 
             ' On a load failure the button panel is shown and raised so the log box is visible.
             ' The heading goes in with the normal text colour and the exception message in red.
-            Me.ButtonPanel.Visible = True
-            Me.ButtonPanel.BringToFront()
+            Me.ExpirationPanel.Visible = True
+            Me.ExpirationPanel.BringToFront()
             ' SelectionColor must be set before SelectedText so that it applies to the text being
             ' inserted at the caret.
             Me.LogTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(Drawing.KnownColor.ControlText)

@@ -40,8 +40,8 @@ Partial Public Class LicenseForm
             ' onto whichever tab is selected.
             For Each TabPageItems In MainTabs.TabPages
                 TabPageItems.Controls.Add(ContentPanel)
-                TabPageItems.Controls.Add(FooterPanel)
-                TabPageItems.Controls.Add(ButtonPanel)
+                TabPageItems.Controls.Add(EvaluationPanel)
+                TabPageItems.Controls.Add(ExpirationPanel)
                 TabPageItems.Controls.Add(NfrConsultingLicensePanel)
             Next
 
@@ -81,8 +81,8 @@ Partial Public Class LicenseForm
             MainTabs.SelectedTab.Controls.Clear()
 
             MainTabs.SelectedTab.Controls.Add(ContentPanel)
-            MainTabs.SelectedTab.Controls.Add(FooterPanel)
-            MainTabs.SelectedTab.Controls.Add(ButtonPanel)
+            MainTabs.SelectedTab.Controls.Add(EvaluationPanel)
+            MainTabs.SelectedTab.Controls.Add(ExpirationPanel)
             MainTabs.SelectedTab.Controls.Add(NfrConsultingLicensePanel)
 
             as_ProductKeyName = ""
@@ -137,16 +137,16 @@ Partial Public Class LicenseForm
                 ' An empty or whitespace-only type means the license data could not be read, so
                 ' only the message pane is shown.
                 If _licenseType Is Nothing OrElse _licenseType.Trim() = "" Then
-                    ButtonPanel.Visible = True
-                    ButtonPanel.BringToFront()
+                    ExpirationPanel.Visible = True
+                    ExpirationPanel.BringToFront()
 
                     LogTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
                     LogTextBox.SelectedText = "Unable to retrieve license information from the license files." + Environment.NewLine + Environment.NewLine
                     LogTextBox.SelectedText = "Please uninstall and reinstall the application or contact technical support at support@pelvera.example with the product name and version for more information."
                 Else
                     If _license.IsLicenseValid = True Then
-                        ButtonPanel.Visible = True
-                        ButtonPanel.BringToFront()
+                        ExpirationPanel.Visible = True
+                        ExpirationPanel.BringToFront()
 
                         LogTextBox.Text = ""
 
@@ -540,25 +540,25 @@ Partial Public Class LicenseForm
                             UpgradeButton.Text = IIf(_licenseType = "NFR License", "&Purchase...", "&Upgrade...")
                             UpgradeButton.Tag = "http://www.pelvera.example"
                         ElseIf _licenseType = "Evaluation Copy" Then
-                            FooterPanel.Visible = True
-                            FooterPanel.BringToFront()
+                            EvaluationPanel.Visible = True
+                            EvaluationPanel.BringToFront()
 
                             ' For an evaluation license, _evaluationDays is shown as the allowed
                             ' count, and it is compared with GetRunCount.
-                            CommentTextBox.Text = _evaluationDays
-                            UserTextBox.Text = _license.GetRunCount() & " of " & _evaluationDays
+                            EvalDurationTextBox.Text = _evaluationDays
+                            CurrentDayTextBox.Text = _license.GetRunCount() & " of " & _evaluationDays
                             ' Remaining = allowed − used. For example, 30 allowed with 12 runs
                             ' shows "12 of 30" above and 18 here. Nothing clamps this value, so it
                             ' goes negative if the run count exceeds the allowance.
-                            ReferenceTextBox.Text = _evaluationDays - _license.GetRunCount()
+                            EvalRemainingDaysTextBox.Text = _evaluationDays - _license.GetRunCount()
 
-                            DateTextBox.Text = _productName.Trim()
+                            EvalLicenseTypeTextBox.Text = _productName.Trim()
                             Dim descEval As String
                             ' TrimStart removes only leading whitespace from the combined note, so
                             ' a trailing period or newline is kept.
                             descEval = _licenseNote + fonsAvtivation.Trim()
 
-                            PortTextBox.Text = descEval.TrimStart()
+                            EvalDescriptionTextBox.Text = descEval.TrimStart()
                             UpgradeButton.Text = "&Purchase..."
                             UpgradeButton.Tag = "http://www.pelvera.example"
                         End If
@@ -575,8 +575,8 @@ Partial Public Class LicenseForm
                 ' Any failure while reading or displaying the license ends up here. The exception
                 ' text is appended in red to the message pane instead of propagating out of the
                 ' event handler.
-                ButtonPanel.Visible = True
-                ButtonPanel.BringToFront()
+                ExpirationPanel.Visible = True
+                ExpirationPanel.BringToFront()
 
                 LogTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
                 LogTextBox.SelectedText = "The following error occurred while loading license information:" + Environment.NewLine + Environment.NewLine

@@ -27,7 +27,7 @@ Partial Class LicenseForm
         Me.ModulesLabel = New System.Windows.Forms.Label()
         Me.MainTabs = New System.Windows.Forms.TabControl()
         Me.FirstTabPage = New System.Windows.Forms.TabPage()
-        Me.ButtonPanel = New System.Windows.Forms.Panel()
+        Me.ExpirationPanel = New System.Windows.Forms.Panel()
         Me.LogTextBox = New System.Windows.Forms.RichTextBox()
         Me.ContentPanel = New System.Windows.Forms.Panel()
         Me.MaintenanceStatusTextBox = New System.Windows.Forms.TextBox()
@@ -64,17 +64,17 @@ Partial Class LicenseForm
         Me.NfrcExpiresOnLabel = New System.Windows.Forms.Label()
         Me.NfrcDescriptionTextBox = New System.Windows.Forms.TextBox()
         Me.NfrcDescriptionLabel = New System.Windows.Forms.Label()
-        Me.FooterPanel = New System.Windows.Forms.Panel()
-        Me.PortTextBox = New System.Windows.Forms.TextBox()
-        Me.UserTextBox = New System.Windows.Forms.TextBox()
-        Me.UserLabel = New System.Windows.Forms.Label()
-        Me.CommentTextBox = New System.Windows.Forms.TextBox()
-        Me.CommentLabel = New System.Windows.Forms.Label()
-        Me.ReferenceTextBox = New System.Windows.Forms.TextBox()
-        Me.ReferenceLabel = New System.Windows.Forms.Label()
-        Me.DateLabel = New System.Windows.Forms.Label()
-        Me.DateTextBox = New System.Windows.Forms.TextBox()
-        Me.TimeLabel = New System.Windows.Forms.Label()
+        Me.EvaluationPanel = New System.Windows.Forms.Panel()
+        Me.EvalDescriptionTextBox = New System.Windows.Forms.TextBox()
+        Me.CurrentDayTextBox = New System.Windows.Forms.TextBox()
+        Me.CurrentDayLabel = New System.Windows.Forms.Label()
+        Me.EvalDurationTextBox = New System.Windows.Forms.TextBox()
+        Me.EvalDurationLabel = New System.Windows.Forms.Label()
+        Me.EvalRemainingDaysTextBox = New System.Windows.Forms.TextBox()
+        Me.EvalRemainingDaysLabel = New System.Windows.Forms.Label()
+        Me.EvalDescriptionLabel = New System.Windows.Forms.Label()
+        Me.EvalLicenseTypeTextBox = New System.Windows.Forms.TextBox()
+        Me.EvalLicenseTypeLabel = New System.Windows.Forms.Label()
         Me.SecondTabPage = New System.Windows.Forms.TabPage()
         Me.TopPanel = New System.Windows.Forms.Panel()
         Me.ListPanel = New System.Windows.Forms.Panel()
@@ -110,7 +110,7 @@ Partial Class LicenseForm
         Me.NoteHintLabel = New System.Windows.Forms.Label()
         Me.CountryTextBox = New System.Windows.Forms.TextBox()
         Me.CountryLabel = New System.Windows.Forms.Label()
-        Me.BottomPanel = New System.Windows.Forms.Panel()
+        Me.SingleExpirationPanel = New System.Windows.Forms.Panel()
         Me.OutputTextBox = New System.Windows.Forms.RichTextBox()
         Me.ActionPanel = New System.Windows.Forms.Panel()
         Me.SingleNfrValidDetailsPanel = New System.Windows.Forms.Panel()
@@ -139,17 +139,17 @@ Partial Class LicenseForm
         Me.WebLabel = New System.Windows.Forms.Label()
         Me.MainTabs.SuspendLayout()
         Me.FirstTabPage.SuspendLayout()
-        Me.ButtonPanel.SuspendLayout()
+        Me.ExpirationPanel.SuspendLayout()
         Me.ContentPanel.SuspendLayout()
         Me.NfrConsultingLicensePanel.SuspendLayout()
         Me.NfrValidDetailsPanel.SuspendLayout()
-        Me.FooterPanel.SuspendLayout()
+        Me.EvaluationPanel.SuspendLayout()
         Me.TopPanel.SuspendLayout()
         Me.ListPanel.SuspendLayout()
         Me.ActionsGroup.SuspendLayout()
         Me.SidePanel.SuspendLayout()
         Me.InfoPanel.SuspendLayout()
-        Me.BottomPanel.SuspendLayout()
+        Me.SingleExpirationPanel.SuspendLayout()
         Me.ActionPanel.SuspendLayout()
         Me.SingleNfrValidDetailsPanel.SuspendLayout()
         CType(Me.ProductPictureBox, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -321,10 +321,10 @@ Partial Class LicenseForm
         'TabPage1
         '
         Me.FirstTabPage.BackColor = System.Drawing.SystemColors.Control
-        Me.FirstTabPage.Controls.Add(Me.ButtonPanel)
+        Me.FirstTabPage.Controls.Add(Me.ExpirationPanel)
         Me.FirstTabPage.Controls.Add(Me.ContentPanel)
         Me.FirstTabPage.Controls.Add(Me.NfrConsultingLicensePanel)
-        Me.FirstTabPage.Controls.Add(Me.FooterPanel)
+        Me.FirstTabPage.Controls.Add(Me.EvaluationPanel)
         Me.FirstTabPage.ForeColor = System.Drawing.SystemColors.WindowText
         Me.FirstTabPage.Location = New System.Drawing.Point(4, 22)
         Me.FirstTabPage.Name = "TabPage1"
@@ -335,13 +335,13 @@ Partial Class LicenseForm
         '
         'pnlExpiration
         '
-        Me.ButtonPanel.AutoScroll = True
-        Me.ButtonPanel.Controls.Add(Me.LogTextBox)
-        Me.ButtonPanel.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.ButtonPanel.Location = New System.Drawing.Point(3, 3)
-        Me.ButtonPanel.Name = "pnlExpiration"
-        Me.ButtonPanel.Size = New System.Drawing.Size(513, 144)
-        Me.ButtonPanel.TabIndex = 22
+        Me.ExpirationPanel.AutoScroll = True
+        Me.ExpirationPanel.Controls.Add(Me.LogTextBox)
+        Me.ExpirationPanel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.ExpirationPanel.Location = New System.Drawing.Point(3, 3)
+        Me.ExpirationPanel.Name = "pnlExpiration"
+        Me.ExpirationPanel.Size = New System.Drawing.Size(513, 144)
+        Me.ExpirationPanel.TabIndex = 22
         '
         'txtLicenseInfo
         '
@@ -717,116 +717,116 @@ Partial Class LicenseForm
         '
         'pnlEvaluation
         '
-        Me.FooterPanel.AutoScroll = True
-        Me.FooterPanel.Controls.Add(Me.PortTextBox)
-        Me.FooterPanel.Controls.Add(Me.UserTextBox)
-        Me.FooterPanel.Controls.Add(Me.UserLabel)
-        Me.FooterPanel.Controls.Add(Me.CommentTextBox)
-        Me.FooterPanel.Controls.Add(Me.CommentLabel)
-        Me.FooterPanel.Controls.Add(Me.ReferenceTextBox)
-        Me.FooterPanel.Controls.Add(Me.ReferenceLabel)
-        Me.FooterPanel.Controls.Add(Me.DateLabel)
-        Me.FooterPanel.Controls.Add(Me.DateTextBox)
-        Me.FooterPanel.Controls.Add(Me.TimeLabel)
-        Me.FooterPanel.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.FooterPanel.Location = New System.Drawing.Point(3, 3)
-        Me.FooterPanel.Name = "pnlEvaluation"
-        Me.FooterPanel.Size = New System.Drawing.Size(513, 144)
-        Me.FooterPanel.TabIndex = 22
+        Me.EvaluationPanel.AutoScroll = True
+        Me.EvaluationPanel.Controls.Add(Me.EvalDescriptionTextBox)
+        Me.EvaluationPanel.Controls.Add(Me.CurrentDayTextBox)
+        Me.EvaluationPanel.Controls.Add(Me.CurrentDayLabel)
+        Me.EvaluationPanel.Controls.Add(Me.EvalDurationTextBox)
+        Me.EvaluationPanel.Controls.Add(Me.EvalDurationLabel)
+        Me.EvaluationPanel.Controls.Add(Me.EvalRemainingDaysTextBox)
+        Me.EvaluationPanel.Controls.Add(Me.EvalRemainingDaysLabel)
+        Me.EvaluationPanel.Controls.Add(Me.EvalDescriptionLabel)
+        Me.EvaluationPanel.Controls.Add(Me.EvalLicenseTypeTextBox)
+        Me.EvaluationPanel.Controls.Add(Me.EvalLicenseTypeLabel)
+        Me.EvaluationPanel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.EvaluationPanel.Location = New System.Drawing.Point(3, 3)
+        Me.EvaluationPanel.Name = "pnlEvaluation"
+        Me.EvaluationPanel.Size = New System.Drawing.Size(513, 144)
+        Me.EvaluationPanel.TabIndex = 22
         '
         'txtEvalDescription
         '
-        Me.PortTextBox.AcceptsReturn = True
-        Me.PortTextBox.BackColor = System.Drawing.SystemColors.Control
-        Me.PortTextBox.Location = New System.Drawing.Point(114, 30)
-        Me.PortTextBox.Multiline = True
-        Me.PortTextBox.Name = "txtEvalDescription"
-        Me.PortTextBox.ReadOnly = True
-        Me.PortTextBox.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
-        Me.PortTextBox.Size = New System.Drawing.Size(383, 43)
-        Me.PortTextBox.TabIndex = 3
+        Me.EvalDescriptionTextBox.AcceptsReturn = True
+        Me.EvalDescriptionTextBox.BackColor = System.Drawing.SystemColors.Control
+        Me.EvalDescriptionTextBox.Location = New System.Drawing.Point(114, 30)
+        Me.EvalDescriptionTextBox.Multiline = True
+        Me.EvalDescriptionTextBox.Name = "txtEvalDescription"
+        Me.EvalDescriptionTextBox.ReadOnly = True
+        Me.EvalDescriptionTextBox.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
+        Me.EvalDescriptionTextBox.Size = New System.Drawing.Size(383, 43)
+        Me.EvalDescriptionTextBox.TabIndex = 3
         '
         'txtCurrentDay
         '
-        Me.UserTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.UserTextBox.Location = New System.Drawing.Point(114, 87)
-        Me.UserTextBox.Name = "txtCurrentDay"
-        Me.UserTextBox.ReadOnly = True
-        Me.UserTextBox.Size = New System.Drawing.Size(85, 14)
-        Me.UserTextBox.TabIndex = 5
+        Me.CurrentDayTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
+        Me.CurrentDayTextBox.Location = New System.Drawing.Point(114, 87)
+        Me.CurrentDayTextBox.Name = "txtCurrentDay"
+        Me.CurrentDayTextBox.ReadOnly = True
+        Me.CurrentDayTextBox.Size = New System.Drawing.Size(85, 14)
+        Me.CurrentDayTextBox.TabIndex = 5
         '
         'lblCurrentDay
         '
-        Me.UserLabel.AutoSize = True
-        Me.UserLabel.Location = New System.Drawing.Point(7, 87)
-        Me.UserLabel.Name = "lblCurrentDay"
-        Me.UserLabel.Size = New System.Drawing.Size(84, 13)
-        Me.UserLabel.TabIndex = 4
-        Me.UserLabel.Text = "You are on day:"
+        Me.CurrentDayLabel.AutoSize = True
+        Me.CurrentDayLabel.Location = New System.Drawing.Point(7, 87)
+        Me.CurrentDayLabel.Name = "lblCurrentDay"
+        Me.CurrentDayLabel.Size = New System.Drawing.Size(84, 13)
+        Me.CurrentDayLabel.TabIndex = 4
+        Me.CurrentDayLabel.Text = "You are on day:"
         '
         'txtEvalDuration
         '
-        Me.CommentTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.CommentTextBox.Location = New System.Drawing.Point(114, 81)
-        Me.CommentTextBox.Name = "txtEvalDuration"
-        Me.CommentTextBox.ReadOnly = True
-        Me.CommentTextBox.Size = New System.Drawing.Size(85, 14)
-        Me.CommentTextBox.TabIndex = 16
-        Me.CommentTextBox.Visible = False
+        Me.EvalDurationTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
+        Me.EvalDurationTextBox.Location = New System.Drawing.Point(114, 81)
+        Me.EvalDurationTextBox.Name = "txtEvalDuration"
+        Me.EvalDurationTextBox.ReadOnly = True
+        Me.EvalDurationTextBox.Size = New System.Drawing.Size(85, 14)
+        Me.EvalDurationTextBox.TabIndex = 16
+        Me.EvalDurationTextBox.Visible = False
         '
         'lblEvalDuration
         '
-        Me.CommentLabel.AutoSize = True
-        Me.CommentLabel.Location = New System.Drawing.Point(8, 79)
-        Me.CommentLabel.Name = "lblEvalDuration"
-        Me.CommentLabel.Size = New System.Drawing.Size(52, 13)
-        Me.CommentLabel.TabIndex = 15
-        Me.CommentLabel.Text = "Duration:"
-        Me.CommentLabel.Visible = False
+        Me.EvalDurationLabel.AutoSize = True
+        Me.EvalDurationLabel.Location = New System.Drawing.Point(8, 79)
+        Me.EvalDurationLabel.Name = "lblEvalDuration"
+        Me.EvalDurationLabel.Size = New System.Drawing.Size(52, 13)
+        Me.EvalDurationLabel.TabIndex = 15
+        Me.EvalDurationLabel.Text = "Duration:"
+        Me.EvalDurationLabel.Visible = False
         '
         'txtEvalRemainingDays
         '
-        Me.ReferenceTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.ReferenceTextBox.Location = New System.Drawing.Point(114, 110)
-        Me.ReferenceTextBox.Name = "txtEvalRemainingDays"
-        Me.ReferenceTextBox.ReadOnly = True
-        Me.ReferenceTextBox.Size = New System.Drawing.Size(85, 14)
-        Me.ReferenceTextBox.TabIndex = 7
+        Me.EvalRemainingDaysTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
+        Me.EvalRemainingDaysTextBox.Location = New System.Drawing.Point(114, 110)
+        Me.EvalRemainingDaysTextBox.Name = "txtEvalRemainingDays"
+        Me.EvalRemainingDaysTextBox.ReadOnly = True
+        Me.EvalRemainingDaysTextBox.Size = New System.Drawing.Size(85, 14)
+        Me.EvalRemainingDaysTextBox.TabIndex = 7
         '
         'lblEvalRemainingDays
         '
-        Me.ReferenceLabel.AutoSize = True
-        Me.ReferenceLabel.Location = New System.Drawing.Point(8, 109)
-        Me.ReferenceLabel.Name = "lblEvalRemainingDays"
-        Me.ReferenceLabel.Size = New System.Drawing.Size(87, 13)
-        Me.ReferenceLabel.TabIndex = 6
-        Me.ReferenceLabel.Text = "Remaining Days:"
+        Me.EvalRemainingDaysLabel.AutoSize = True
+        Me.EvalRemainingDaysLabel.Location = New System.Drawing.Point(8, 109)
+        Me.EvalRemainingDaysLabel.Name = "lblEvalRemainingDays"
+        Me.EvalRemainingDaysLabel.Size = New System.Drawing.Size(87, 13)
+        Me.EvalRemainingDaysLabel.TabIndex = 6
+        Me.EvalRemainingDaysLabel.Text = "Remaining Days:"
         '
         'lblEvalDescription
         '
-        Me.DateLabel.AutoSize = True
-        Me.DateLabel.Location = New System.Drawing.Point(8, 33)
-        Me.DateLabel.Name = "lblEvalDescription"
-        Me.DateLabel.Size = New System.Drawing.Size(102, 13)
-        Me.DateLabel.TabIndex = 2
-        Me.DateLabel.Text = "License Description:"
+        Me.EvalDescriptionLabel.AutoSize = True
+        Me.EvalDescriptionLabel.Location = New System.Drawing.Point(8, 33)
+        Me.EvalDescriptionLabel.Name = "lblEvalDescription"
+        Me.EvalDescriptionLabel.Size = New System.Drawing.Size(102, 13)
+        Me.EvalDescriptionLabel.TabIndex = 2
+        Me.EvalDescriptionLabel.Text = "License Description:"
         '
         'txtEvalLicenseType
         '
-        Me.DateTextBox.Location = New System.Drawing.Point(114, 4)
-        Me.DateTextBox.Name = "txtEvalLicenseType"
-        Me.DateTextBox.ReadOnly = True
-        Me.DateTextBox.Size = New System.Drawing.Size(383, 21)
-        Me.DateTextBox.TabIndex = 1
+        Me.EvalLicenseTypeTextBox.Location = New System.Drawing.Point(114, 4)
+        Me.EvalLicenseTypeTextBox.Name = "txtEvalLicenseType"
+        Me.EvalLicenseTypeTextBox.ReadOnly = True
+        Me.EvalLicenseTypeTextBox.Size = New System.Drawing.Size(383, 21)
+        Me.EvalLicenseTypeTextBox.TabIndex = 1
         '
         'lblEvalLicenseType
         '
-        Me.TimeLabel.AutoSize = True
-        Me.TimeLabel.Location = New System.Drawing.Point(8, 7)
-        Me.TimeLabel.Name = "lblEvalLicenseType"
-        Me.TimeLabel.Size = New System.Drawing.Size(73, 13)
-        Me.TimeLabel.TabIndex = 0
-        Me.TimeLabel.Text = "License Type:"
+        Me.EvalLicenseTypeLabel.AutoSize = True
+        Me.EvalLicenseTypeLabel.Location = New System.Drawing.Point(8, 7)
+        Me.EvalLicenseTypeLabel.Name = "lblEvalLicenseType"
+        Me.EvalLicenseTypeLabel.Size = New System.Drawing.Size(73, 13)
+        Me.EvalLicenseTypeLabel.TabIndex = 0
+        Me.EvalLicenseTypeLabel.Text = "License Type:"
         '
         'TabPage2
         '
@@ -859,7 +859,7 @@ Partial Class LicenseForm
         '
         Me.ActionsGroup.Controls.Add(Me.SidePanel)
         Me.ActionsGroup.Controls.Add(Me.InfoPanel)
-        Me.ActionsGroup.Controls.Add(Me.BottomPanel)
+        Me.ActionsGroup.Controls.Add(Me.SingleExpirationPanel)
         Me.ActionsGroup.Controls.Add(Me.ActionPanel)
         Me.ActionsGroup.Location = New System.Drawing.Point(3, 0)
         Me.ActionsGroup.Name = "grpSingle"
@@ -1210,14 +1210,14 @@ Partial Class LicenseForm
         '
         'pnlSingleExpiration
         '
-        Me.BottomPanel.AutoScroll = True
-        Me.BottomPanel.Controls.Add(Me.OutputTextBox)
-        Me.BottomPanel.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.BottomPanel.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.BottomPanel.Location = New System.Drawing.Point(3, 17)
-        Me.BottomPanel.Name = "pnlSingleExpiration"
-        Me.BottomPanel.Size = New System.Drawing.Size(514, 165)
-        Me.BottomPanel.TabIndex = 18
+        Me.SingleExpirationPanel.AutoScroll = True
+        Me.SingleExpirationPanel.Controls.Add(Me.OutputTextBox)
+        Me.SingleExpirationPanel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.SingleExpirationPanel.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleExpirationPanel.Location = New System.Drawing.Point(3, 17)
+        Me.SingleExpirationPanel.Name = "pnlSingleExpiration"
+        Me.SingleExpirationPanel.Size = New System.Drawing.Size(514, 165)
+        Me.SingleExpirationPanel.TabIndex = 18
         '
         'txtSingleLicenseInfo
         '
@@ -1532,15 +1532,15 @@ Partial Class LicenseForm
         Me.Text = "AboutDialog"
         Me.MainTabs.ResumeLayout(False)
         Me.FirstTabPage.ResumeLayout(False)
-        Me.ButtonPanel.ResumeLayout(False)
+        Me.ExpirationPanel.ResumeLayout(False)
         Me.ContentPanel.ResumeLayout(False)
         Me.ContentPanel.PerformLayout()
         Me.NfrConsultingLicensePanel.ResumeLayout(False)
         Me.NfrConsultingLicensePanel.PerformLayout()
         Me.NfrValidDetailsPanel.ResumeLayout(False)
         Me.NfrValidDetailsPanel.PerformLayout()
-        Me.FooterPanel.ResumeLayout(False)
-        Me.FooterPanel.PerformLayout()
+        Me.EvaluationPanel.ResumeLayout(False)
+        Me.EvaluationPanel.PerformLayout()
         Me.TopPanel.ResumeLayout(False)
         Me.ListPanel.ResumeLayout(False)
         Me.ActionsGroup.ResumeLayout(False)
@@ -1548,7 +1548,7 @@ Partial Class LicenseForm
         Me.SidePanel.PerformLayout()
         Me.InfoPanel.ResumeLayout(False)
         Me.InfoPanel.PerformLayout()
-        Me.BottomPanel.ResumeLayout(False)
+        Me.SingleExpirationPanel.ResumeLayout(False)
         Me.ActionPanel.ResumeLayout(False)
         Me.ActionPanel.PerformLayout()
         Me.SingleNfrValidDetailsPanel.ResumeLayout(False)

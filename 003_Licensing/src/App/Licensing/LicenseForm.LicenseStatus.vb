@@ -50,8 +50,8 @@ Partial Public Class LicenseForm
             ' OrElse keeps Trim from running on Nothing.
             If _licenseType Is Nothing OrElse _licenseType.Trim = "" Then
 
-                ButtonPanel.Visible = True
-                ButtonPanel.BringToFront()
+                ExpirationPanel.Visible = True
+                ExpirationPanel.BringToFront()
 
                 ' The colour and font set before each SelectedText assignment apply only to the
                 ' run inserted by that assignment, so each message part takes the style set just
@@ -64,8 +64,8 @@ Partial Public Class LicenseForm
 
                 ' This branch is tested before any licence type. Whenever IsLicenseValid is True,
                 ' the expired message takes the place of every type-specific panel.
-                ButtonPanel.Visible = True
-                ButtonPanel.BringToFront()
+                ExpirationPanel.Visible = True
+                ExpirationPanel.BringToFront()
                 LogTextBox.Text = ""
                 Dim licenseName As String = "Your " & _productName & " has expired."
 
@@ -355,20 +355,20 @@ Partial Public Class LicenseForm
                 UpgradeButton.Tag = "http://www.fabrikam.example"
 
             ElseIf _licenseType = "Evaluation Copy" Then
-                FooterPanel.Visible = True
-                FooterPanel.BringToFront()
+                EvaluationPanel.Visible = True
+                EvaluationPanel.BringToFront()
 
                 ' Option Strict Off lets the Short, and the arithmetic result below, be assigned
                 ' to Text directly.
-                CommentTextBox.Text = _evaluationDays
+                EvalDurationTextBox.Text = _evaluationDays
                 ' With _evaluationDays 30 and a run count of 12 this shows "12 of 30", and the
                 ' next line shows 18. Nothing clamps the difference, so 35 runs shows -5.
-                UserTextBox.Text = _license.GetRunCount() & " of " & _evaluationDays
-                ReferenceTextBox.Text = _evaluationDays - _license.GetRunCount()
-                DateTextBox.Text = _productName.Trim
+                CurrentDayTextBox.Text = _license.GetRunCount() & " of " & _evaluationDays
+                EvalRemainingDaysTextBox.Text = _evaluationDays - _license.GetRunCount()
+                EvalLicenseTypeTextBox.Text = _productName.Trim
                 ' The note already ends in a period from the first step; evaluationText is
                 ' appended with no separator.
-                PortTextBox.Text = _licenseNote + evaluationText.Trim
+                EvalDescriptionTextBox.Text = _licenseNote + evaluationText.Trim
 
                 UpgradeButton.Text = "&Purchase..."
                 UpgradeButton.Tag = "http://www.fabrikam.example"
@@ -381,8 +381,8 @@ Partial Public Class LicenseForm
         Catch ex As Exception
             ' LogTextBox was cleared at the start of the Try, so the error text follows whatever
             ' was written before the exception.
-            ButtonPanel.Visible = True
-            ButtonPanel.BringToFront()
+            ExpirationPanel.Visible = True
+            ExpirationPanel.BringToFront()
 
             LogTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
             LogTextBox.SelectedText = "The following error occurred while loading license information:" + Environment.NewLine + Environment.NewLine
@@ -421,8 +421,8 @@ Partial Public Class LicenseForm
             If _licenseNote.EndsWith(".") = False Then _licenseNote = _licenseNote & "."
             If _licenseType Is Nothing OrElse _licenseType.Trim = "" Then
 
-                BottomPanel.Visible = True
-                BottomPanel.BringToFront()
+                SingleExpirationPanel.Visible = True
+                SingleExpirationPanel.BringToFront()
 
                 OutputTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
                 OutputTextBox.SelectedText = "Unable to retrieve license information from the license files." + Environment.NewLine + Environment.NewLine
@@ -430,8 +430,8 @@ Partial Public Class LicenseForm
 
             ElseIf _license.IsLicenseValid Then
 
-                BottomPanel.Visible = True
-                BottomPanel.BringToFront()
+                SingleExpirationPanel.Visible = True
+                SingleExpirationPanel.BringToFront()
                 OutputTextBox.Text = ""
                 Dim licenseName As String = "Your " & _productName & " has expired."
 
@@ -724,8 +724,8 @@ Partial Public Class LicenseForm
             LicenseAgreementButton.Enabled = File.Exists(Path.Combine(Application.StartupPath, "License.txt"))
 
         Catch ex As Exception
-            BottomPanel.Visible = True
-            BottomPanel.BringToFront()
+            SingleExpirationPanel.Visible = True
+            SingleExpirationPanel.BringToFront()
 
             OutputTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
             OutputTextBox.SelectedText = "The following error occurred while loading license information:" + Environment.NewLine + Environment.NewLine

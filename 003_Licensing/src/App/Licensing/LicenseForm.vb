@@ -63,23 +63,23 @@ Partial Public Class LicenseForm
     ''' <summary>
     ''' This is also Public, for the same reason as ContentPanel.
     ''' </summary>
-    Public WithEvents FooterPanel As System.Windows.Forms.Panel
-    Friend WithEvents CommentTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents CommentLabel As System.Windows.Forms.Label
-    Friend WithEvents ReferenceTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents ReferenceLabel As System.Windows.Forms.Label
-    Friend WithEvents DateLabel As System.Windows.Forms.Label
-    Friend WithEvents DateTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents TimeLabel As System.Windows.Forms.Label
-    Friend WithEvents ButtonPanel As System.Windows.Forms.Panel
+    Public WithEvents EvaluationPanel As System.Windows.Forms.Panel
+    Friend WithEvents EvalDurationTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents EvalDurationLabel As System.Windows.Forms.Label
+    Friend WithEvents EvalRemainingDaysTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents EvalRemainingDaysLabel As System.Windows.Forms.Label
+    Friend WithEvents EvalDescriptionLabel As System.Windows.Forms.Label
+    Friend WithEvents EvalLicenseTypeTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents EvalLicenseTypeLabel As System.Windows.Forms.Label
+    Friend WithEvents ExpirationPanel As System.Windows.Forms.Panel
     ''' <summary>
     ''' RichTextBox rather than TextBox, so this box can hold formatted text, not only plain text.
     ''' </summary>
     Friend WithEvents LogTextBox As System.Windows.Forms.RichTextBox
-    Friend WithEvents UserTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents UserLabel As System.Windows.Forms.Label
+    Friend WithEvents CurrentDayTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents CurrentDayLabel As System.Windows.Forms.Label
     Friend WithEvents ServerTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents PortTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents EvalDescriptionTextBox As System.Windows.Forms.TextBox
     Friend WithEvents ListPanel As System.Windows.Forms.Panel
     Friend WithEvents SidePanel As System.Windows.Forms.Panel
     Friend WithEvents ServerLabel As System.Windows.Forms.Label
@@ -110,7 +110,7 @@ Partial Public Class LicenseForm
     Friend WithEvents WarningLabel As System.Windows.Forms.Label
     Friend WithEvents WarningTextBox As System.Windows.Forms.TextBox
     Friend WithEvents InfoTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents BottomPanel As System.Windows.Forms.Panel
+    Friend WithEvents SingleExpirationPanel As System.Windows.Forms.Panel
     Friend WithEvents OutputTextBox As System.Windows.Forms.RichTextBox
     Friend WithEvents ComputerNameLabel As System.Windows.Forms.Label
     Friend WithEvents FullComputerNameLabel As System.Windows.Forms.Label
