@@ -432,9 +432,9 @@ Partial Public Class LicenseForm
                                 End If
 
                                 If _edition <> "" Then
-                                    DetailsTextBox.Text = _edition + " - " + _productName
+                                    LicenseTypeTextBox.Text = _edition + " - " + _productName
                                 Else
-                                    DetailsTextBox.Text = _productName
+                                    LicenseTypeTextBox.Text = _productName
                                 End If
 
                                 ' When a maintenance expiry date exists, OptionTwoRadio is
@@ -532,7 +532,7 @@ Partial Public Class LicenseForm
                                     MaintenanceStatusTextBox.Text = "None"
                                 End If
 
-                                QuantityTextBox.Text = _customerCompany
+                                LicensedToTextBox.Text = _customerCompany
                                 ServerTextBox.Text = _licenseNote.Trim()
                             End If
                             ' IIf evaluates both arguments and returns Object. An NFR license is

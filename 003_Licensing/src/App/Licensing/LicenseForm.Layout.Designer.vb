@@ -43,11 +43,11 @@ Partial Class LicenseForm
         Me.OptionOneRadio = New System.Windows.Forms.RadioButton()
         Me.OptionTwoRadio = New System.Windows.Forms.RadioButton()
         Me.NotesLabel = New System.Windows.Forms.Label()
-        Me.DetailsLabel = New System.Windows.Forms.Label()
-        Me.DetailsTextBox = New System.Windows.Forms.TextBox()
-        Me.QuantityLabel = New System.Windows.Forms.Label()
-        Me.QuantityTextBox = New System.Windows.Forms.TextBox()
-        Me.UnitLabel = New System.Windows.Forms.Label()
+        Me.DescriptionLabel = New System.Windows.Forms.Label()
+        Me.LicenseTypeTextBox = New System.Windows.Forms.TextBox()
+        Me.LicenseTypeLabel = New System.Windows.Forms.Label()
+        Me.LicensedToTextBox = New System.Windows.Forms.TextBox()
+        Me.LicensedToLabel = New System.Windows.Forms.Label()
         Me.NfrConsultingLicensePanel = New System.Windows.Forms.Panel()
         Me.NfrValidDetailsPanel = New System.Windows.Forms.Panel()
         Me.NfrcRemainingDaysLabel = New System.Windows.Forms.Label()
@@ -371,11 +371,11 @@ Partial Class LicenseForm
         Me.ContentPanel.Controls.Add(Me.OptionOneRadio)
         Me.ContentPanel.Controls.Add(Me.OptionTwoRadio)
         Me.ContentPanel.Controls.Add(Me.NotesLabel)
-        Me.ContentPanel.Controls.Add(Me.DetailsLabel)
-        Me.ContentPanel.Controls.Add(Me.DetailsTextBox)
-        Me.ContentPanel.Controls.Add(Me.QuantityLabel)
-        Me.ContentPanel.Controls.Add(Me.QuantityTextBox)
-        Me.ContentPanel.Controls.Add(Me.UnitLabel)
+        Me.ContentPanel.Controls.Add(Me.DescriptionLabel)
+        Me.ContentPanel.Controls.Add(Me.LicenseTypeTextBox)
+        Me.ContentPanel.Controls.Add(Me.LicenseTypeLabel)
+        Me.ContentPanel.Controls.Add(Me.LicensedToTextBox)
+        Me.ContentPanel.Controls.Add(Me.LicensedToLabel)
         Me.ContentPanel.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ContentPanel.Location = New System.Drawing.Point(3, 3)
         Me.ContentPanel.Name = "PnlLicenseDetails"
@@ -516,46 +516,46 @@ Partial Class LicenseForm
         '
         'lblDescription
         '
-        Me.DetailsLabel.AutoSize = True
-        Me.DetailsLabel.Location = New System.Drawing.Point(7, 60)
-        Me.DetailsLabel.Name = "lblDescription"
-        Me.DetailsLabel.Size = New System.Drawing.Size(102, 13)
-        Me.DetailsLabel.TabIndex = 4
-        Me.DetailsLabel.Text = "License Description:"
+        Me.DescriptionLabel.AutoSize = True
+        Me.DescriptionLabel.Location = New System.Drawing.Point(7, 60)
+        Me.DescriptionLabel.Name = "lblDescription"
+        Me.DescriptionLabel.Size = New System.Drawing.Size(102, 13)
+        Me.DescriptionLabel.TabIndex = 4
+        Me.DescriptionLabel.Text = "License Description:"
         '
         'txtLicenseType
         '
-        Me.DetailsTextBox.Location = New System.Drawing.Point(114, 30)
-        Me.DetailsTextBox.Name = "txtLicenseType"
-        Me.DetailsTextBox.ReadOnly = True
-        Me.DetailsTextBox.Size = New System.Drawing.Size(383, 21)
-        Me.DetailsTextBox.TabIndex = 3
+        Me.LicenseTypeTextBox.Location = New System.Drawing.Point(114, 30)
+        Me.LicenseTypeTextBox.Name = "txtLicenseType"
+        Me.LicenseTypeTextBox.ReadOnly = True
+        Me.LicenseTypeTextBox.Size = New System.Drawing.Size(383, 21)
+        Me.LicenseTypeTextBox.TabIndex = 3
         '
         'lblLicenseType
         '
-        Me.QuantityLabel.AutoSize = True
-        Me.QuantityLabel.Location = New System.Drawing.Point(7, 33)
-        Me.QuantityLabel.Name = "lblLicenseType"
-        Me.QuantityLabel.Size = New System.Drawing.Size(73, 13)
-        Me.QuantityLabel.TabIndex = 2
-        Me.QuantityLabel.Text = "License Type:"
+        Me.LicenseTypeLabel.AutoSize = True
+        Me.LicenseTypeLabel.Location = New System.Drawing.Point(7, 33)
+        Me.LicenseTypeLabel.Name = "lblLicenseType"
+        Me.LicenseTypeLabel.Size = New System.Drawing.Size(73, 13)
+        Me.LicenseTypeLabel.TabIndex = 2
+        Me.LicenseTypeLabel.Text = "License Type:"
         '
         'txtLicensedto
         '
-        Me.QuantityTextBox.Location = New System.Drawing.Point(114, 3)
-        Me.QuantityTextBox.Name = "txtLicensedto"
-        Me.QuantityTextBox.ReadOnly = True
-        Me.QuantityTextBox.Size = New System.Drawing.Size(383, 21)
-        Me.QuantityTextBox.TabIndex = 1
+        Me.LicensedToTextBox.Location = New System.Drawing.Point(114, 3)
+        Me.LicensedToTextBox.Name = "txtLicensedto"
+        Me.LicensedToTextBox.ReadOnly = True
+        Me.LicensedToTextBox.Size = New System.Drawing.Size(383, 21)
+        Me.LicensedToTextBox.TabIndex = 1
         '
         'lblLicensedto
         '
-        Me.UnitLabel.AutoSize = True
-        Me.UnitLabel.Location = New System.Drawing.Point(7, 6)
-        Me.UnitLabel.Name = "lblLicensedto"
-        Me.UnitLabel.Size = New System.Drawing.Size(67, 13)
-        Me.UnitLabel.TabIndex = 0
-        Me.UnitLabel.Text = "Licensed To:"
+        Me.LicensedToLabel.AutoSize = True
+        Me.LicensedToLabel.Location = New System.Drawing.Point(7, 6)
+        Me.LicensedToLabel.Name = "lblLicensedto"
+        Me.LicensedToLabel.Size = New System.Drawing.Size(67, 13)
+        Me.LicensedToLabel.TabIndex = 0
+        Me.LicensedToLabel.Text = "Licensed To:"
         '
         'PnlNFRConsultingLicenseDetails
         '

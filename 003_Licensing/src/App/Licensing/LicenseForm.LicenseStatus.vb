@@ -270,9 +270,9 @@ Partial Public Class LicenseForm
                     maintenanceStart = _license.GetMaintenanceStartDate(LicenseUtilities.ModuleName)
 
                     If _edition <> "" Then
-                        DetailsTextBox.Text = _edition & " - " & _productName
+                        LicenseTypeTextBox.Text = _edition & " - " & _productName
                     Else
-                        DetailsTextBox.Text = _productName
+                        LicenseTypeTextBox.Text = _productName
                     End If
 
                     ' With maintenance present, OptionTwo is selected and OptionOne is locked. An
@@ -345,7 +345,7 @@ Partial Public Class LicenseForm
                         MaintenanceStatusTextBox.Text = "None"
                     End If
 
-                    QuantityTextBox.Text = _customerCompany
+                    LicensedToTextBox.Text = _customerCompany
                     ServerTextBox.Text = _licenseNote.Trim
                 End If
 

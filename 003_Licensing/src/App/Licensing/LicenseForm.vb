@@ -55,11 +55,11 @@ Partial Public Class LicenseForm
     Friend WithEvents OptionOneRadio As System.Windows.Forms.RadioButton
     Friend WithEvents OptionTwoRadio As System.Windows.Forms.RadioButton
     Friend WithEvents NotesLabel As System.Windows.Forms.Label
-    Friend WithEvents DetailsLabel As System.Windows.Forms.Label
-    Friend WithEvents DetailsTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents QuantityLabel As System.Windows.Forms.Label
-    Friend WithEvents QuantityTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents UnitLabel As System.Windows.Forms.Label
+    Friend WithEvents DescriptionLabel As System.Windows.Forms.Label
+    Friend WithEvents LicenseTypeTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents LicenseTypeLabel As System.Windows.Forms.Label
+    Friend WithEvents LicensedToTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents LicensedToLabel As System.Windows.Forms.Label
     ''' <summary>
     ''' This is also Public, for the same reason as ContentPanel.
     ''' </summary>
