@@ -79,13 +79,13 @@ namespace ExternalConnector
                 password = gh.Text.Trim();
             }
             jt(url, authType, userName, lstName, grdViewInvoked, tableName, password);
-            if (hy.InvokeRequired)
+            if (progressPanel.InvokeRequired)
             {
-                hy.Invoke(new MethodInvoker(() => { hy.Visible = false; }));
+                progressPanel.Invoke(new MethodInvoker(() => { progressPanel.Visible = false; }));
             }
             else
             {
-                hy.Visible = false;
+                progressPanel.Visible = false;
             }
         }
 

@@ -9,7 +9,7 @@ namespace ExternalConnector
             GetXmlDetails _Getxml = new GetXmlDetails();
 
             ho.Text = taskname;
-            bannerText(JbBUqZ.SelectedIndex);
+            bannerText(tabControlWizard.SelectedIndex);
 
             System.Collections.Generic.List<ColumnMapping> _mappings = new System.Collections.Generic.List<ColumnMapping>();
 

@@ -47,7 +47,7 @@ namespace ExternalConnector
         /// <summary>Finish: after the last page's question, saves the connection as the trigger chosen.</summary>
         private void FinishButton_Click(object sender, EventArgs e)
         {
-            if (PreviousTabExit(JbBUqZ.SelectedIndex))
+            if (PreviousTabExit(tabControlWizard.SelectedIndex))
             {
                 StartAndScheduleTask();
             }

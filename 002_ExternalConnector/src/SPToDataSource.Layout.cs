@@ -14,17 +14,17 @@ namespace ExternalConnector
 {
     public partial class SPToDataSource
     {
-        private WizardTabControl JbBUqZ;
-        private Panel HUnUU;
-        private Label fr, fq, fy, ga, ic, id, KT0XmZ;
-        private Button fv, AbDta, kGm06, bV2XuZ, btnSiteProfiles, btnDbProfiles;
+        private WizardTabControl tabControlWizard;
+        private Panel pnlWizard;
+        private Label lblBannerTitle, lblBannerDescription, fy, ga, ic, id, lblStatus;
+        private Button btnNext, btnBack, btnFinish, bV2XuZ, btnSiteProfiles, btnDbProfiles;
         private TextBox tltru, gh, fz, hr, txt_ConnName_Task, ik, txt_UName2_Task, txtName_Task, txtspdomain;
         private ComboBox ge, iQYILZ, gd, LdOQr, fx, W90IGZ, hv, su3w1, cmbScheduleType, cmbedit3, cmbmonit32;
         private GroupBox HUnUx, HUnUX;
         private RadioButton hu, SGg0YZ, NkoNRZ, optEnableTask, optDay, rdbedit3;
         private OneClickDataGrid dgvDataMappings;
         private CheckBox hw, ij, ii, ih, chksun, chkmon, chktue, chkwed, chkthur, chkfri, chksat;
-        private Panel hy, pnldaily, pnlweekly, pnlmonthly, pnlonce, pnlwhenidle;
+        private Panel pnldaily, pnlweekly, pnlmonthly, pnlonce, pnlwhenidle;
         private NumericUpDown txttaskrepeat, txtwkday, txtmonthrepeat, NUD_WhenIdle;
         private DateTimePicker flb9MZ, T0rKR;
         private Button btmonrepeat, Button4;
@@ -46,37 +46,37 @@ namespace ExternalConnector
             StartPosition = FormStartPosition.CenterScreen;
 
             headerPanel = new Panel { Dock = DockStyle.Top, Height = 60, BackColor = Color.White };
-            fr = new Label { Location = new Point(15, 10), AutoSize = true, Font = new Font(Font, FontStyle.Bold) };
-            fq = new Label { Location = new Point(15, 32), Size = new Size(610, 20) };
-            headerPanel.Controls.AddRange(new Control[] { fr, fq });
+            lblBannerTitle = new Label { Location = new Point(15, 10), AutoSize = true, Font = new Font(Font, FontStyle.Bold) };
+            lblBannerDescription = new Label { Location = new Point(15, 32), Size = new Size(610, 20) };
+            headerPanel.Controls.AddRange(new Control[] { lblBannerTitle, lblBannerDescription });
 
             bottomPanel = new Panel { Dock = DockStyle.Bottom, Height = 45 };
             hw = new CheckBox { Text = "Map same-name columns", Location = new Point(10, 12), Size = new Size(200, 22), Visible = false };
             hw.CheckedChanged += chkAutoSrcMappings_CheckedChanged;
-            KT0XmZ = new Label { Location = new Point(215, 15), Size = new Size(80, 18) };
-            AbDta = new Button { Text = "< Back", Location = new Point(300, 10), Size = new Size(75, 25) };
-            AbDta.Click += btn_Back_Click;
-            fv = new Button { Text = "Next >", Location = new Point(380, 10), Size = new Size(75, 25) };
-            fv.Click += BtnNext_Click;
-            kGm06 = new Button { Text = "Finish", Location = new Point(465, 10), Size = new Size(75, 25) };
-            kGm06.Click += FinishButton_Click;
+            lblStatus = new Label { Location = new Point(215, 15), Size = new Size(80, 18) };
+            btnBack = new Button { Text = "< Back", Location = new Point(300, 10), Size = new Size(75, 25) };
+            btnBack.Click += btn_Back_Click;
+            btnNext = new Button { Text = "Next >", Location = new Point(380, 10), Size = new Size(75, 25) };
+            btnNext.Click += BtnNext_Click;
+            btnFinish = new Button { Text = "Finish", Location = new Point(465, 10), Size = new Size(75, 25) };
+            btnFinish.Click += FinishButton_Click;
             cancelButton = new Button { Text = "Cancel", Location = new Point(550, 10), Size = new Size(75, 25) };
             cancelButton.Click += btnCancel_Click;
-            bottomPanel.Controls.AddRange(new Control[] { hw, KT0XmZ, AbDta, fv, kGm06, cancelButton });
+            bottomPanel.Controls.AddRange(new Control[] { hw, lblStatus, btnBack, btnNext, btnFinish, cancelButton });
 
-            HUnUU = new Panel { Dock = DockStyle.Fill };
-            JbBUqZ = new WizardTabControl { Dock = DockStyle.Fill };
+            pnlWizard = new Panel { Dock = DockStyle.Fill };
+            tabControlWizard = new WizardTabControl { Dock = DockStyle.Fill };
             sourceTabPage = new TabPage("SharePoint");
             destinationTabPage = new TabPage("Data source");
             mappingTabPage = new TabPage("Mapping");
             optionsTabPage = new TabPage("Operations");
             scheduleTabPage = new TabPage("Connection");
-            JbBUqZ.TabPages.AddRange(new TabPage[] { sourceTabPage, destinationTabPage, mappingTabPage, optionsTabPage, scheduleTabPage });
-            hy = new Panel { Dock = DockStyle.Fill, Visible = false };
+            tabControlWizard.TabPages.AddRange(new TabPage[] { sourceTabPage, destinationTabPage, mappingTabPage, optionsTabPage, scheduleTabPage });
+            progressPanel = new Panel { Dock = DockStyle.Fill, Visible = false };
             progressLabel = new Label { Text = "Please wait...", Location = new Point(250, 150), AutoSize = true };
             progressBar = new ProgressBar { Style = ProgressBarStyle.Marquee, Location = new Point(200, 175), Size = new Size(240, 20) };
-            hy.Controls.AddRange(new Control[] { progressLabel, progressBar });
-            HUnUU.Controls.AddRange(new Control[] { hy, JbBUqZ });
+            progressPanel.Controls.AddRange(new Control[] { progressLabel, progressBar });
+            pnlWizard.Controls.AddRange(new Control[] { progressPanel, tabControlWizard });
 
             // 0: SharePoint site and list
             siteUrlLabel = Caption(sourceTabPage, "Site URL:", 20);
@@ -227,7 +227,7 @@ namespace ExternalConnector
             lblcmnLink = new Label();
             _selectedMonths = val;
 
-            Controls.AddRange(new Control[] { HUnUU, bottomPanel, headerPanel });
+            Controls.AddRange(new Control[] { pnlWizard, bottomPanel, headerPanel });
             ResumeLayout(false);
         }
 
@@ -327,9 +327,9 @@ namespace ExternalConnector
         private DateTimePicker dtpDyStartTime { get { return T0rKR; } }
         private DateTimePicker dtpdstarttime { get { return T0rKR; } }
         private DateTimePicker dtpdystarttime { get { return T0rKR; } }
-        private Panel pnlPleaseWait_Task { get { return hy; } }
+        private Panel pnlPleaseWait_Task { get { return progressPanel; } }
         private OpenFileDialog OpenFileDialog1 { get { return ie; } }
-        private Button btnSave2_Task { get { return kGm06; } }
+        private Button btnSave2_Task { get { return btnFinish; } }
         private TabPage tabdest { get { return destinationTabPage; } }
     }
 }

@@ -495,7 +495,7 @@ namespace ExternalConnector
                 {
                     if (MessageBox.Show("Are you sure you want to perform the selected operations?", "Records", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
                     {
-                        KT0XmZ.Text = "";
+                        lblStatus.Text = "";
                         result = true;
                     }
                     else

@@ -37,8 +37,8 @@ namespace ExternalConnector
             ge.SelectedIndex = 0;
             treeSelectedNode = taskText;
             isEditMode = EditMode;
-            HUnUU.Enabled = true;
-            bannerText(JbBUqZ.SelectedIndex);
+            pnlWizard.Enabled = true;
+            bannerText(tabControlWizard.SelectedIndex);
             //Load App.data folder location, if config exists.
             string DestPath = string.Format(@"{0}\{1}\{2}\{3}\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
             if (!Directory.Exists(DestPath))
@@ -106,21 +106,21 @@ namespace ExternalConnector
                     //Restricting user to change name of the existing task. So name is disabled.
                     ho.Enabled = false;
                     //Cant go beyond last tab
-                    if (JbBUqZ.SelectedIndex == (JbBUqZ.TabCount - 1))
+                    if (tabControlWizard.SelectedIndex == (tabControlWizard.TabCount - 1))
                     {
-                        fv.Enabled = false;
-                        kGm06.Enabled = true;
-                        AbDta.Enabled = true;
+                        btnNext.Enabled = false;
+                        btnFinish.Enabled = true;
+                        btnBack.Enabled = true;
                     }
-                    else if (JbBUqZ.SelectedIndex == 0)
+                    else if (tabControlWizard.SelectedIndex == 0)
                     {
-                        kGm06.Enabled = false;
-                        AbDta.Enabled = false;
+                        btnFinish.Enabled = false;
+                        btnBack.Enabled = false;
                     }
                     else
                     {
-                        kGm06.Enabled = false;
-                        AbDta.Enabled = true;
+                        btnFinish.Enabled = false;
+                        btnBack.Enabled = true;
                     }
                 }
                 else
@@ -137,24 +137,24 @@ namespace ExternalConnector
                     flb9MZ.Value = DateTime.Now;
                     T0rKR.Value = DateTime.Now.AddMinutes(5);
                     UnAuthenticated();
-                    bannerText(JbBUqZ.SelectedIndex);
+                    bannerText(tabControlWizard.SelectedIndex);
                     iQYILZ.Text = Environment.UserDomainName + "\\" + Environment.UserName;
 
-                    if (JbBUqZ.SelectedIndex == (JbBUqZ.TabCount - 1))
+                    if (tabControlWizard.SelectedIndex == (tabControlWizard.TabCount - 1))
                     {
-                        fv.Enabled = false;
-                        kGm06.Enabled = true;
-                        AbDta.Enabled = true;
+                        btnNext.Enabled = false;
+                        btnFinish.Enabled = true;
+                        btnBack.Enabled = true;
                     }
-                    else if (JbBUqZ.SelectedIndex == 0)
+                    else if (tabControlWizard.SelectedIndex == 0)
                     {
-                        kGm06.Enabled = false;
-                        AbDta.Enabled = false;
+                        btnFinish.Enabled = false;
+                        btnBack.Enabled = false;
                     }
                     else
                     {
-                        kGm06.Enabled = false;
-                        AbDta.Enabled = true;
+                        btnFinish.Enabled = false;
+                        btnBack.Enabled = true;
                     }
                     LdOQr.SelectedIndex = 0;
                     Utilities.LogService().WriteToLog("NewTaskInitialize", "frmSPDetails()", "Initialized");
@@ -256,47 +256,47 @@ namespace ExternalConnector
         private void BtnNext_Click(object sender, EventArgs e)
         {
             Cursor = Cursors.WaitCursor;
-            bool nxt = PreviousTabExit(JbBUqZ.SelectedIndex);
+            bool nxt = PreviousTabExit(tabControlWizard.SelectedIndex);
             if (nxt)
                 hw.Visible = false;
             if (nxt)
             {
-                if (JbBUqZ.SelectedIndex == 1 && LdOQr.SelectedIndex >= 2 && LdOQr.SelectedIndex <= 3)
+                if (tabControlWizard.SelectedIndex == 1 && LdOQr.SelectedIndex >= 2 && LdOQr.SelectedIndex <= 3)
                 {
-                    JbBUqZ.SelectedIndex = 3; // the step below goes on to 4
+                    tabControlWizard.SelectedIndex = 3; // the step below goes on to 4
                 }
-                if (JbBUqZ.SelectedIndex == 1 && LdOQr.SelectedIndex != 2 && LdOQr.SelectedIndex != 3)
+                if (tabControlWizard.SelectedIndex == 1 && LdOQr.SelectedIndex != 2 && LdOQr.SelectedIndex != 3)
                 {
                     loadMappings();
                     hw.Visible = true;
                 }
-                if (JbBUqZ.SelectedIndex == 1 && (fx.Text.ToLower().Contains("*.xlsx") || fx.Text.ToLower().Contains("*.xls") || fx.Text.ToLower().Contains("*.csv")))
+                if (tabControlWizard.SelectedIndex == 1 && (fx.Text.ToLower().Contains("*.xlsx") || fx.Text.ToLower().Contains("*.xls") || fx.Text.ToLower().Contains("*.csv")))
                 {
-                    JbBUqZ.SelectedIndex = 4;
+                    tabControlWizard.SelectedIndex = 4;
                     hw.Visible = false;
                 }
                 else
                 {
-                    JbBUqZ.SelectedIndex = JbBUqZ.SelectedIndex + 1;
+                    tabControlWizard.SelectedIndex = tabControlWizard.SelectedIndex + 1;
                 }
-                bannerText(JbBUqZ.SelectedIndex);
+                bannerText(tabControlWizard.SelectedIndex);
             }
             //Not to allow the tab to go beyond exisiting tabs
-            if (JbBUqZ.SelectedIndex == (JbBUqZ.TabCount - 1))
+            if (tabControlWizard.SelectedIndex == (tabControlWizard.TabCount - 1))
             {
-                fv.Enabled = false;
-                kGm06.Enabled = true;
-                AbDta.Enabled = true;
+                btnNext.Enabled = false;
+                btnFinish.Enabled = true;
+                btnBack.Enabled = true;
             }
-            else if (JbBUqZ.SelectedIndex == 0)
+            else if (tabControlWizard.SelectedIndex == 0)
             {
-                kGm06.Enabled = false;
-                AbDta.Enabled = false;
+                btnFinish.Enabled = false;
+                btnBack.Enabled = false;
             }
             else
             {
-                kGm06.Enabled = false;
-                AbDta.Enabled = true;
+                btnFinish.Enabled = false;
+                btnBack.Enabled = true;
             }
             Cursor = Cursors.Default;
         }
@@ -308,41 +308,41 @@ namespace ExternalConnector
         private void btn_Back_Click(object sender, EventArgs e)
         {
             hw.Visible = false;
-            if (JbBUqZ.SelectedIndex == 4 && LdOQr.SelectedIndex >= 2 && LdOQr.SelectedIndex <= 3)
+            if (tabControlWizard.SelectedIndex == 4 && LdOQr.SelectedIndex >= 2 && LdOQr.SelectedIndex <= 3)
             {
-                JbBUqZ.SelectedIndex = 1;
+                tabControlWizard.SelectedIndex = 1;
             }
-            else if (JbBUqZ.SelectedIndex == 4 && (fx.Text.ToLower().Contains("*.xls") || fx.Text.ToLower().Contains("*.xlsx") || fx.Text.ToLower().Contains("*.xls") || fx.Text.ToLower().Contains("*.csv")))
+            else if (tabControlWizard.SelectedIndex == 4 && (fx.Text.ToLower().Contains("*.xls") || fx.Text.ToLower().Contains("*.xlsx") || fx.Text.ToLower().Contains("*.xls") || fx.Text.ToLower().Contains("*.csv")))
             {
-                JbBUqZ.SelectedIndex = 1;
+                tabControlWizard.SelectedIndex = 1;
                 hw.Visible = false;
             }
             else
             {
-                JbBUqZ.SelectedIndex = JbBUqZ.SelectedIndex - 1;
+                tabControlWizard.SelectedIndex = tabControlWizard.SelectedIndex - 1;
             }
-            bannerText(JbBUqZ.SelectedIndex);
-            if (JbBUqZ.SelectedIndex == 2)
+            bannerText(tabControlWizard.SelectedIndex);
+            if (tabControlWizard.SelectedIndex == 2)
             {
                 hw.Visible = true;
             }
             //Not to allow the tab to exceed the existing tab numbers
-            if (JbBUqZ.SelectedIndex == (JbBUqZ.TabCount - 1))
+            if (tabControlWizard.SelectedIndex == (tabControlWizard.TabCount - 1))
             {
-                fv.Enabled = false;
-                kGm06.Enabled = true;
-                AbDta.Enabled = true;
+                btnNext.Enabled = false;
+                btnFinish.Enabled = true;
+                btnBack.Enabled = true;
             }
-            else if (JbBUqZ.SelectedIndex == 0)
+            else if (tabControlWizard.SelectedIndex == 0)
             {
-                kGm06.Enabled = false;
-                AbDta.Enabled = false;
+                btnFinish.Enabled = false;
+                btnBack.Enabled = false;
             }
             else
             {
-                kGm06.Enabled = false;
-                AbDta.Enabled = true;
-                fv.Enabled = true;
+                btnFinish.Enabled = false;
+                btnBack.Enabled = true;
+                btnNext.Enabled = true;
             }
         }
         /// <summary>
@@ -354,28 +354,28 @@ namespace ExternalConnector
             {
                 if (tabindex == 0)
                 {
-                    fr.Text = "Select source SharePoint location";
-                    fq.Text = "Specify the URL of a SharePoint site to create/update records in external data source";
+                    lblBannerTitle.Text = "Select source SharePoint location";
+                    lblBannerDescription.Text = "Specify the URL of a SharePoint site to create/update records in external data source";
                 }
                 else if (tabindex == 1)
                 {
-                    fr.Text = "Select the external data source";
-                    fq.Text = "Specify the data source in which the records has to be added";
+                    lblBannerTitle.Text = "Select the external data source";
+                    lblBannerDescription.Text = "Specify the data source in which the records has to be added";
                 }
                 else if (tabindex == 2)
                 {
-                    fr.Text = "Column mapping";
-                    fq.Text = "Select column from SharePoint list to match with a column in external data source";
+                    lblBannerTitle.Text = "Column mapping";
+                    lblBannerDescription.Text = "Select column from SharePoint list to match with a column in external data source";
                 }
                 else if (tabindex == 3)
                 {
-                    fr.Text = "Operations to perform";
-                    fq.Text = "Select the options to perform during synchronization";
+                    lblBannerTitle.Text = "Operations to perform";
+                    lblBannerDescription.Text = "Select the options to perform during synchronization";
                 }
                 else if (tabindex == 4)
                 {
-                    fr.Text = "Configure Connection startup";
-                    fq.Text = "Enter an unique name for the connection and specify trigger settings.";
+                    lblBannerTitle.Text = "Configure Connection startup";
+                    lblBannerDescription.Text = "Enter an unique name for the connection and specify trigger settings.";
                 }
             }
             catch (Exception ex)

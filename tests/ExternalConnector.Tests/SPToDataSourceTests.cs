@@ -191,7 +191,7 @@ namespace ExternalConnector.Tests
                 Ui.Click(form, "BtnNext_Click");
                 answers.Stop();
                 Assert.Equal("Select at least one reference column", messages.Last());
-                Assert.Equal(2, Ui.Get<TabControl>(form, "JbBUqZ").SelectedIndex);
+                Assert.Equal(2, Ui.Get<TabControl>(form, "tabControlWizard").SelectedIndex);
             });
         }
 
@@ -208,7 +208,7 @@ namespace ExternalConnector.Tests
                 Next(form, 4);
                 answers.Stop();
                 Ui.Click(form, "btn_Back_Click");
-                Assert.Equal(1, Ui.Get<TabControl>(form, "JbBUqZ").SelectedIndex);
+                Assert.Equal(1, Ui.Get<TabControl>(form, "tabControlWizard").SelectedIndex);
             });
         }
 
@@ -250,7 +250,7 @@ namespace ExternalConnector.Tests
         private static void Next(SPToDataSource form, int expectedPage)
         {
             Ui.Click(form, "BtnNext_Click");
-            Assert.Equal(expectedPage, Ui.Get<TabControl>(form, "JbBUqZ").SelectedIndex);
+            Assert.Equal(expectedPage, Ui.Get<TabControl>(form, "tabControlWizard").SelectedIndex);
         }
 
         /// <summary>Answers every message box (Yes where offered, else its first button), keeping its text, and the run-as dialog.</summary>
