@@ -22,37 +22,37 @@ namespace ExternalConnector
             OneClickDataGrid grdViewInvoked = null;
             string tableName = string.Empty;
             string password = string.Empty;
-            if (tltru.InvokeRequired)
+            if (txtSharePointSiteUrl.InvokeRequired)
             {
-                tltru.Invoke(new MethodInvoker(() => { url = tltru.Text.Trim(); }));
+                txtSharePointSiteUrl.Invoke(new MethodInvoker(() => { url = txtSharePointSiteUrl.Text.Trim(); }));
             }
             else
             {
-                url = tltru.Text.Trim();
+                url = txtSharePointSiteUrl.Text.Trim();
             }
-            if (ge.InvokeRequired)
+            if (cmbSharePointAuthentication.InvokeRequired)
             {
-                ge.Invoke(new MethodInvoker(() => { authType = ge.Text.Trim(); }));
-            }
-            else
-            {
-                authType = ge.Text.Trim();
-            }
-            if (iQYILZ.InvokeRequired)
-            {
-                iQYILZ.Invoke(new MethodInvoker(() => { userName = iQYILZ.Text.Trim(); }));
+                cmbSharePointAuthentication.Invoke(new MethodInvoker(() => { authType = cmbSharePointAuthentication.Text.Trim(); }));
             }
             else
             {
-                userName = iQYILZ.Text.Trim();
+                authType = cmbSharePointAuthentication.Text.Trim();
             }
-            if (gd.InvokeRequired)
+            if (cmbSharePointUserName.InvokeRequired)
             {
-                gd.Invoke(new MethodInvoker(() => { lstName = gd.Text.Trim(); }));
+                cmbSharePointUserName.Invoke(new MethodInvoker(() => { userName = cmbSharePointUserName.Text.Trim(); }));
             }
             else
             {
-                lstName = gd.Text.Trim();
+                userName = cmbSharePointUserName.Text.Trim();
+            }
+            if (cmbSharePointList.InvokeRequired)
+            {
+                cmbSharePointList.Invoke(new MethodInvoker(() => { lstName = cmbSharePointList.Text.Trim(); }));
+            }
+            else
+            {
+                lstName = cmbSharePointList.Text.Trim();
             }
             if (ti0Mn.InvokeRequired)
             {
@@ -70,13 +70,13 @@ namespace ExternalConnector
             {
                 tableName = hv.Text.Trim();
             }
-            if (gh.InvokeRequired)
+            if (txtSharePointPassword.InvokeRequired)
             {
-                gh.Invoke(new MethodInvoker(() => { password = gh.Text.Trim(); }));
+                txtSharePointPassword.Invoke(new MethodInvoker(() => { password = txtSharePointPassword.Text.Trim(); }));
             }
             else
             {
-                password = gh.Text.Trim();
+                password = txtSharePointPassword.Text.Trim();
             }
             jt(url, authType, userName, lstName, grdViewInvoked, tableName, password);
             if (progressPanel.InvokeRequired)
@@ -600,11 +600,11 @@ namespace ExternalConnector
         {
             ManagedProfiles mp = new ManagedProfiles();
             mp.ShowDialog();
-            iQYILZ.Items.Clear();
+            cmbSharePointUserName.Items.Clear();
             su3w1.Items.Clear();
             ProfileManager prof = new ProfileManager();
             string[] aa = prof.GetProfiles();
-            iQYILZ.Items.AddRange(aa);
+            cmbSharePointUserName.Items.AddRange(aa);
             su3w1.Items.AddRange(aa);
         }
 
@@ -616,11 +616,11 @@ namespace ExternalConnector
         private void SiteUserName_SelectedIndexChanged(object sender, EventArgs e)
         {
             ProfileManager pman = new ProfileManager();
-            if (iQYILZ.Text != "" && iQYILZ.Text != null)
+            if (cmbSharePointUserName.Text != "" && cmbSharePointUserName.Text != null)
             {
-                NetworkCredential cred = (NetworkCredential)pman.GetNetworkCredential(iQYILZ.Text);
-                iQYILZ.Text = cred.UserName;
-                gh.Text = cred.Password;
+                NetworkCredential cred = (NetworkCredential)pman.GetNetworkCredential(cmbSharePointUserName.Text);
+                cmbSharePointUserName.Text = cred.UserName;
+                txtSharePointPassword.Text = cred.Password;
             }
         }
 
@@ -628,11 +628,11 @@ namespace ExternalConnector
         {
             ManagedProfiles mp = new ManagedProfiles();
             mp.ShowDialog();
-            iQYILZ.Items.Clear();
+            cmbSharePointUserName.Items.Clear();
             su3w1.Items.Clear();
             ProfileManager prof = new ProfileManager();
             string[] aa = prof.GetProfiles();
-            iQYILZ.Items.AddRange(aa);
+            cmbSharePointUserName.Items.AddRange(aa);
             su3w1.Items.AddRange(aa);
             Refresh();
 

@@ -114,11 +114,11 @@ namespace ExternalConnector
 
             ProfileManager profilemanager = new ProfileManager();
             string[] Profiles = profilemanager.GetProfiles();
-            iQYILZ.Items.Clear();
+            cmbSharePointUserName.Items.Clear();
             su3w1.Items.Clear();
             foreach (string Profile in Profiles)
             {
-                iQYILZ.Items.Add(Profile);
+                cmbSharePointUserName.Items.Add(Profile);
                 su3w1.Items.Add(Profile);
             }
 
@@ -268,7 +268,7 @@ namespace ExternalConnector
 
             int tmpindex = int.Parse(_Getxml.DataSourceProvider.ToString());
 
-            tltru.Text = _Getxml.DestinationUrl;
+            txtSharePointSiteUrl.Text = _Getxml.DestinationUrl;
 
             if (_Getxml.DbAuthType.ToLower() == "sqlauthentication")
             {
@@ -288,59 +288,59 @@ namespace ExternalConnector
 
             if (_Getxml.DestSPAuthenticationType.ToLower() == "windowsauthentication")
             {
-                ge.SelectedIndex = 0;
+                cmbSharePointAuthentication.SelectedIndex = 0;
 
                 if (_Getxml.DestWndUserName.ToLower() == (System.Environment.UserDomainName + "\\" + System.Environment.UserName).ToLower())
                 {
-                    iQYILZ.Text = _Getxml.DestWndUserName;
-                    gh.Text = "StoredCredentials";
+                    cmbSharePointUserName.Text = _Getxml.DestWndUserName;
+                    txtSharePointPassword.Text = "StoredCredentials";
                 }
                 else
                 {
                     System.Net.NetworkCredential networkCredentials = (System.Net.NetworkCredential)profilemanager.GetNetworkCredential(_Getxml.DestWndUserName);
-                    iQYILZ.Text = networkCredentials.UserName;
-                    gh.Text = networkCredentials.Password;
+                    cmbSharePointUserName.Text = networkCredentials.UserName;
+                    txtSharePointPassword.Text = networkCredentials.Password;
                 }
 
 
             }
             else if (_Getxml.DestSPAuthenticationType.ToLower() == "formsauthentication")
             {
-                ge.SelectedIndex = 1;
+                cmbSharePointAuthentication.SelectedIndex = 1;
 
                 if (_Getxml.DestWndUserName.ToLower() == (System.Environment.UserDomainName + "\\" + System.Environment.UserName).ToLower())
                 {
-                    iQYILZ.Text = _Getxml.DestWndUserName;
-                    gh.Text = "StoredCredentials";
+                    cmbSharePointUserName.Text = _Getxml.DestWndUserName;
+                    txtSharePointPassword.Text = "StoredCredentials";
                 }
                 else
                 {
                     System.Net.NetworkCredential networkCredentials = (System.Net.NetworkCredential)profilemanager.GetNetworkCredential(_Getxml.DestWndUserName);
-                    iQYILZ.Text = networkCredentials.UserName;
-                    gh.Text = networkCredentials.Password;
+                    cmbSharePointUserName.Text = networkCredentials.UserName;
+                    txtSharePointPassword.Text = networkCredentials.Password;
                 }
 
             }
             else if (_Getxml.DestSPAuthenticationType.ToLower() == "cloudauthentication")
             {
-                ge.SelectedIndex = 2;
+                cmbSharePointAuthentication.SelectedIndex = 2;
 
                 if (_Getxml.DestWndUserName.ToLower() == (System.Environment.UserDomainName + "\\" + System.Environment.UserName).ToLower())
                 {
-                    iQYILZ.Text = _Getxml.DestWndUserName;
-                    gh.Text = "StoredCredentials";
+                    cmbSharePointUserName.Text = _Getxml.DestWndUserName;
+                    txtSharePointPassword.Text = "StoredCredentials";
                 }
                 else
                 {
                     System.Net.NetworkCredential networkCredentials = (System.Net.NetworkCredential)profilemanager.GetNetworkCredential(_Getxml.DestWndUserName);
-                    iQYILZ.Text = networkCredentials.UserName;
-                    gh.Text = networkCredentials.Password;
+                    cmbSharePointUserName.Text = networkCredentials.UserName;
+                    txtSharePointPassword.Text = networkCredentials.Password;
                 }
 
             }
             else if (_Getxml.DestSPAuthenticationType.ToLower() == "federatedauthentication")
             {
-                ge.SelectedIndex = 3;
+                cmbSharePointAuthentication.SelectedIndex = 3;
             }
 
 
@@ -594,7 +594,7 @@ namespace ExternalConnector
             hv.Text = _Getxml.TableName;
 
             getselectedtableentities();
-            gd.Text = _Getxml.DestList;
+            cmbSharePointList.Text = _Getxml.DestList;
 
             if (nodeIndex == 0)
             {

@@ -18,8 +18,8 @@ namespace ExternalConnector
         private Panel pnlWizard;
         private Label lblBannerTitle, lblBannerDescription, fy, ga, ic, id, lblStatus;
         private Button btnNext, btnBack, btnFinish, bV2XuZ, btnSiteProfiles, btnDbProfiles;
-        private TextBox tltru, gh, fz, hr, txt_ConnName_Task, ik, txt_UName2_Task, txtName_Task, txtspdomain;
-        private ComboBox ge, iQYILZ, gd, LdOQr, fx, W90IGZ, hv, su3w1, cmbScheduleType, cmbedit3, cmbmonit32;
+        private TextBox txtSharePointSiteUrl, txtSharePointPassword, fz, hr, txt_ConnName_Task, ik, txt_UName2_Task, txtName_Task, txtspdomain;
+        private ComboBox cmbSharePointAuthentication, cmbSharePointUserName, cmbSharePointList, LdOQr, fx, W90IGZ, hv, su3w1, cmbScheduleType, cmbedit3, cmbmonit32;
         private GroupBox HUnUx, HUnUX;
         private RadioButton hu, SGg0YZ, NkoNRZ, optEnableTask, optDay, rdbedit3;
         private OneClickDataGrid dgvDataMappings;
@@ -80,26 +80,26 @@ namespace ExternalConnector
 
             // 0: SharePoint site and list
             siteUrlLabel = Caption(sourceTabPage, "Site URL:", 20);
-            tltru = new TextBox { Location = new Point(150, 17), Width = 440 };
+            txtSharePointSiteUrl = new TextBox { Location = new Point(150, 17), Width = 440 };
             authTypeLabel = Caption(sourceTabPage, "Authentication:", 55);
-            ge = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Location = new Point(150, 52), Width = 250 };
-            ge.Items.AddRange(new object[] { "Windows authentication", "Forms based authentication", "Office 365", "Federated authentication (ADFS)" });
-            ge.SelectedIndexChanged += cmbdstype_SelectedIndexChanged;
-            ge.KeyDown += cmbsptype_KeyDown;
+            cmbSharePointAuthentication = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Location = new Point(150, 52), Width = 250 };
+            cmbSharePointAuthentication.Items.AddRange(new object[] { "Windows authentication", "Forms based authentication", "Office 365", "Federated authentication (ADFS)" });
+            cmbSharePointAuthentication.SelectedIndexChanged += cmbdstype_SelectedIndexChanged;
+            cmbSharePointAuthentication.KeyDown += cmbsptype_KeyDown;
             userNameLabel = Caption(sourceTabPage, "User name:", 90);
-            iQYILZ = new ComboBox { Location = new Point(150, 87), Width = 250 };
-            iQYILZ.SelectedIndexChanged += SiteUserName_SelectedIndexChanged;
-            iQYILZ.KeyDown += ddlprofiles_KeyDown;
+            cmbSharePointUserName = new ComboBox { Location = new Point(150, 87), Width = 250 };
+            cmbSharePointUserName.SelectedIndexChanged += SiteUserName_SelectedIndexChanged;
+            cmbSharePointUserName.KeyDown += ddlprofiles_KeyDown;
             btnSiteProfiles = new Button { Text = "Profiles...", Location = new Point(410, 86), Size = new Size(80, 23) };
             btnSiteProfiles.Click += ManageSiteProfiles_Click;
             passwordLabel = Caption(sourceTabPage, "Password:", 125);
-            gh = new TextBox { Location = new Point(150, 122), Width = 250, PasswordChar = '*' };
+            txtSharePointPassword = new TextBox { Location = new Point(150, 122), Width = 250, PasswordChar = '*' };
             txtspdomain = new TextBox();
             connectButton = new Button { Text = "Connect", Location = new Point(150, 157), Size = new Size(80, 25) };
             connectButton.Click += Connect_Click;
             Caption(sourceTabPage, "List:", 200);
-            gd = new ComboBox { Location = new Point(150, 197), Width = 250 };
-            sourceTabPage.Controls.AddRange(new Control[] { tltru, ge, iQYILZ, btnSiteProfiles, gh, connectButton, gd });
+            cmbSharePointList = new ComboBox { Location = new Point(150, 197), Width = 250 };
+            sourceTabPage.Controls.AddRange(new Control[] { txtSharePointSiteUrl, cmbSharePointAuthentication, cmbSharePointUserName, btnSiteProfiles, txtSharePointPassword, connectButton, cmbSharePointList });
 
             // 1: data source
             dataSourceTypeLabel = Caption(destinationTabPage, "Data source:", 20);
@@ -253,20 +253,20 @@ namespace ExternalConnector
         }
 
         // The same controls under the names the other pieces of this class use.
-        private TextBox txtSiteCollection { get { return tltru; } }
-        private TextBox txt_URL_Task { get { return tltru; } }
-        private ComboBox drpAuthentication { get { return ge; } }
-        private ComboBox cmbSPAuthType { get { return ge; } }
-        private ComboBox cmbdstype { get { return ge; } }
-        private ComboBox drpLoginName { get { return iQYILZ; } }
-        private ComboBox txt_UName_Task { get { return iQYILZ; } }
-        private ComboBox txtspuser { get { return iQYILZ; } }
-        private TextBox txtPass { get { return gh; } }
-        private TextBox txtCredentials { get { return gh; } }
-        private TextBox txtsppassword { get { return gh; } }
-        private ComboBox cmbSPLists { get { return gd; } }
-        private ComboBox cmbLists_Task { get { return gd; } }
-        private ComboBox cmbsplist { get { return gd; } }
+        private TextBox txtSiteCollection { get { return txtSharePointSiteUrl; } }
+        private TextBox txt_URL_Task { get { return txtSharePointSiteUrl; } }
+        private ComboBox drpAuthentication { get { return cmbSharePointAuthentication; } }
+        private ComboBox cmbSPAuthType { get { return cmbSharePointAuthentication; } }
+        private ComboBox cmbdstype { get { return cmbSharePointAuthentication; } }
+        private ComboBox drpLoginName { get { return cmbSharePointUserName; } }
+        private ComboBox txt_UName_Task { get { return cmbSharePointUserName; } }
+        private ComboBox txtspuser { get { return cmbSharePointUserName; } }
+        private TextBox txtPass { get { return txtSharePointPassword; } }
+        private TextBox txtCredentials { get { return txtSharePointPassword; } }
+        private TextBox txtsppassword { get { return txtSharePointPassword; } }
+        private ComboBox cmbSPLists { get { return cmbSharePointList; } }
+        private ComboBox cmbLists_Task { get { return cmbSharePointList; } }
+        private ComboBox cmbsplist { get { return cmbSharePointList; } }
         private ComboBox drpdbConnector { get { return LdOQr; } }
         private ComboBox cmbDBType { get { return LdOQr; } }
         private ComboBox cmbavailableType { get { return LdOQr; } }

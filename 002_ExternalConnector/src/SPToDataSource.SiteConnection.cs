@@ -26,40 +26,40 @@ namespace ExternalConnector
         private void fldValidation_SrcContextLoad()
         {
             isSiteValid = false;
-            if (tltru.Text != "")
+            if (txtSharePointSiteUrl.Text != "")
             {
                 try
                 {
-                    using (var srcContext = new ClientContext(tltru.Text.Trim()))
+                    using (var srcContext = new ClientContext(txtSharePointSiteUrl.Text.Trim()))
                     {
 
-                    if (ge.SelectedIndex == 0)
+                    if (cmbSharePointAuthentication.SelectedIndex == 0)
                     {
                         #region Validation for SP On-premises
 
                         try
                         {
-                            if (iQYILZ.Text == "")
+                            if (cmbSharePointUserName.Text == "")
                             {
                                 MessageBox.Show("Enter a valid user name", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                             }
                             else
                             {
-                                if (gh.Text == "StoredCredentials")
+                                if (txtSharePointPassword.Text == "StoredCredentials")
                                 {
                                     srcContext.Credentials = CredentialCache.DefaultCredentials;
                                 }
                                 else
                                 {
                                     //Network domain name\user name and password
-                                    if (iQYILZ.Text.Trim().Contains("\\"))
+                                    if (cmbSharePointUserName.Text.Trim().Contains("\\"))
                                     {
-                                        string[] credentials = iQYILZ.Text.Trim().Split('\\');
-                                        srcContext.Credentials = new NetworkCredential(credentials[1], gh.Text.Trim(), credentials[0]);
+                                        string[] credentials = cmbSharePointUserName.Text.Trim().Split('\\');
+                                        srcContext.Credentials = new NetworkCredential(credentials[1], txtSharePointPassword.Text.Trim(), credentials[0]);
                                     }
                                     else
                                     {
-                                        srcContext.Credentials = new NetworkCredential(iQYILZ.Text.Trim(), gh.Text.Trim());
+                                        srcContext.Credentials = new NetworkCredential(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                                     }
 
                                     ServicePointManager.ServerCertificateValidationCallback = new RemoteCertificateValidationCallback(ValidateServerCertificate);
@@ -80,11 +80,11 @@ namespace ExternalConnector
                                     ProfileManager profMgr = new ProfileManager();
                                     string[] str = profMgr.GetProfiles();
 
-                                    if (!(profMgr.IsProfileExists(iQYILZ.Text.Trim())))
+                                    if (!(profMgr.IsProfileExists(cmbSharePointUserName.Text.Trim())))
                                     {
                                         try
                                         {
-                                            profMgr.AddProfile(iQYILZ.Text.Trim(), gh.Text.Trim());
+                                            profMgr.AddProfile(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                                         }
                                         catch (Exception exp)
                                         {
@@ -98,14 +98,14 @@ namespace ExternalConnector
                                 ListCollection lstColl = web.Lists;
                                 srcContext.Load(lstColl);
                                 srcContext.ExecuteQuery();
-                                gd.Items.Clear();
+                                cmbSharePointList.Items.Clear();
                                 foreach (Microsoft.SharePoint.Client.List lst in lstColl)
                                 {
                                     try
                                     {
                                         if (lst.BaseType == Microsoft.SharePoint.Client.BaseType.GenericList && lst.BaseTemplate != 600 && !lst.Hidden)
                                         {
-                                            gd.Items.Add(lst.Title);
+                                            cmbSharePointList.Items.Add(lst.Title);
                                         }
 
                                     }
@@ -122,7 +122,7 @@ namespace ExternalConnector
                                 }
                                 else
                                 {
-                                    if (gd.Items.Count > 0) gd.SelectedIndex = 0;
+                                    if (cmbSharePointList.Items.Count > 0) cmbSharePointList.SelectedIndex = 0;
                                 }                                
                                 isSiteValid = true;
                             }
@@ -146,35 +146,35 @@ namespace ExternalConnector
 
                         #endregion
                     }
-                    else if (ge.SelectedIndex == 1)
+                    else if (cmbSharePointAuthentication.SelectedIndex == 1)
                     {
                         #region Validation for SP on Cloud
 
                         try
                         {
-                            if (iQYILZ.Text == "")
+                            if (cmbSharePointUserName.Text == "")
                             {
                                 MessageBox.Show("Enter a valid user name", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                             }
                             else
                             {
-                                if (gh.Text == "StoredCredentials")
+                                if (txtSharePointPassword.Text == "StoredCredentials")
                                 {
                                     srcContext.Credentials = CredentialCache.DefaultCredentials;
                                 }
                                 else
                                 {
                                     srcContext.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
-                                    srcContext.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(iQYILZ.Text.Trim(), gh.Text.Trim());
+                                    srcContext.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
 
                                     ProfileManager profMgr = new ProfileManager();
                                     string[] str = profMgr.GetProfiles();
 
-                                    if (!(profMgr.IsProfileExists(iQYILZ.Text.Trim())))
+                                    if (!(profMgr.IsProfileExists(cmbSharePointUserName.Text.Trim())))
                                     {
                                         try
                                         {
-                                            profMgr.AddProfile(iQYILZ.Text.Trim(), gh.Text.Trim());
+                                            profMgr.AddProfile(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                                         }
                                         catch (Exception exp)
                                         {
@@ -188,14 +188,14 @@ namespace ExternalConnector
                                 ListCollection lstColl = web.Lists;
                                 srcContext.Load(lstColl);
                                 srcContext.ExecuteQuery();
-                                gd.Items.Clear();
+                                cmbSharePointList.Items.Clear();
                                 foreach (Microsoft.SharePoint.Client.List lst in lstColl)
                                 {
                                     try
                                     {
                                         if (lst.BaseType == Microsoft.SharePoint.Client.BaseType.GenericList && lst.BaseTemplate != 600 && !lst.Hidden)
                                         {
-                                            gd.Items.Add(lst.Title);
+                                            cmbSharePointList.Items.Add(lst.Title);
                                         }
 
                                     }
@@ -212,7 +212,7 @@ namespace ExternalConnector
                                 }
                                 else
                                 {
-                                    if (gd.Items.Count > 0) gd.SelectedIndex = 0;
+                                    if (cmbSharePointList.Items.Count > 0) cmbSharePointList.SelectedIndex = 0;
                                 }                                
                                 isSiteValid = true;
                             }
@@ -235,41 +235,41 @@ namespace ExternalConnector
                         }
                         #endregion
                     }
-                    else if (ge.SelectedIndex == 2)
+                    else if (cmbSharePointAuthentication.SelectedIndex == 2)
                     {
                         #region Validation for Sp On Cloud(Office 365)
                         try
                         {
 
-                            if (iQYILZ.Text == "")
+                            if (cmbSharePointUserName.Text == "")
                             {
                                 MessageBox.Show("Enter a valid user name", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                             }
                             else
                             {
-                                if (gh.Text == "StoredCredentials")
+                                if (txtSharePointPassword.Text == "StoredCredentials")
                                 {
                                     srcContext.Credentials = CredentialCache.DefaultCredentials;
                                 }
                                 else
                                 {
                                     SecureString securedPassword = new SecureString();
-                                    string pwd = gh.Text.Trim();
+                                    string pwd = txtSharePointPassword.Text.Trim();
                                     for (int i = 0; i < pwd.Length; i++)
                                     {
                                         char passwordChar = pwd[i];
                                         securedPassword.AppendChar(passwordChar);
                                     }
-                                    srcContext.Credentials = new SharePointOnlineCredentials(iQYILZ.Text.Trim(), securedPassword);
+                                    srcContext.Credentials = new SharePointOnlineCredentials(cmbSharePointUserName.Text.Trim(), securedPassword);
 
                                     ProfileManager profMgr = new ProfileManager();
                                     string[] str = profMgr.GetProfiles();
 
-                                    if (!(profMgr.IsProfileExists(iQYILZ.Text.Trim())))
+                                    if (!(profMgr.IsProfileExists(cmbSharePointUserName.Text.Trim())))
                                     {
                                         try
                                         {
-                                            profMgr.AddProfile(iQYILZ.Text.Trim(), gh.Text.Trim());
+                                            profMgr.AddProfile(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                                         }
                                         catch (Exception exp)
                                         {
@@ -283,14 +283,14 @@ namespace ExternalConnector
                                 ListCollection lstColl = web.Lists;
                                 srcContext.Load(lstColl);
                                 srcContext.ExecuteQuery();
-                                gd.Items.Clear();
+                                cmbSharePointList.Items.Clear();
                                 foreach (Microsoft.SharePoint.Client.List lst in lstColl)
                                 {
                                     try
                                     {
                                         if (lst.BaseType == Microsoft.SharePoint.Client.BaseType.GenericList && lst.BaseTemplate != 600 && !lst.Hidden)
                                         {
-                                            gd.Items.Add(lst.Title);
+                                            cmbSharePointList.Items.Add(lst.Title);
                                         }
 
                                     }
@@ -307,7 +307,7 @@ namespace ExternalConnector
                                 }
                                 else
                                 {
-                                    if (gd.Items.Count > 0) gd.SelectedIndex = 0;
+                                    if (cmbSharePointList.Items.Count > 0) cmbSharePointList.SelectedIndex = 0;
                                 }                                
                                 isSiteValid = true;
                             }
@@ -329,13 +329,13 @@ namespace ExternalConnector
                         }
                         #endregion
                     }
-                    else if (ge.SelectedIndex == 3)
+                    else if (cmbSharePointAuthentication.SelectedIndex == 3)
                     {
                         #region Validation for SP Online (claims-based URL)
 
                         try
                         {
-                            string cookieURL = tltru.Text.Trim();
+                            string cookieURL = txtSharePointSiteUrl.Text.Trim();
                             im = GetAuthenticatedCookies(cookieURL);
                             if (im == null)
                             {
@@ -358,14 +358,14 @@ namespace ExternalConnector
                             var lstColl = web.Lists;
                             srcContext.Load(lstColl);
                             srcContext.ExecuteQuery();
-                            gd.Items.Clear();
+                            cmbSharePointList.Items.Clear();
                             foreach (Microsoft.SharePoint.Client.List lst in lstColl)
                             {
                                 try
                                 {
                                     if (lst.BaseType == Microsoft.SharePoint.Client.BaseType.GenericList && lst.BaseTemplate != 600 && !lst.Hidden)
                                     {
-                                        gd.Items.Add(lst.Title);
+                                        cmbSharePointList.Items.Add(lst.Title);
                                     }
 
                                 }
@@ -382,7 +382,7 @@ namespace ExternalConnector
                             }
                             else
                             {
-                                if (gd.Items.Count > 0) gd.SelectedIndex = 0;
+                                if (cmbSharePointList.Items.Count > 0) cmbSharePointList.SelectedIndex = 0;
                             }                          
                             isSiteValid = true;
                         }
@@ -426,7 +426,7 @@ namespace ExternalConnector
                                 {
                                     try
                                     {
-                                        if (MessageBox.Show(string.Format("You have selected {0} for evaluation. Evaluation license allows only a single site Collection for integration between data source and SharePoint, you cannot change this site during the 30-day trial period. Do you wish to continue?", tltru.Text.Trim()), "Evaluation", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
+                                        if (MessageBox.Show(string.Format("You have selected {0} for evaluation. Evaluation license allows only a single site Collection for integration between data source and SharePoint, you cannot change this site during the 30-day trial period. Do you wish to continue?", txtSharePointSiteUrl.Text.Trim()), "Evaluation", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
                                         {
                                             DataTable dtEval = new DataTable("EvalDetail");
                                             dtEval.Columns.Add("Site");

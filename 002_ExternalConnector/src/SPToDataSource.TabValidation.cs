@@ -30,34 +30,34 @@ namespace ExternalConnector
             {
                 if (tab == 0)
                 {
-                    if (this.tltru.Text != "")
+                    if (this.txtSharePointSiteUrl.Text != "")
                     {
-                        objContext = new ClientContext(tltru.Text);
+                        objContext = new ClientContext(txtSharePointSiteUrl.Text);
 
-                        if (ge.SelectedIndex == 0)
+                        if (cmbSharePointAuthentication.SelectedIndex == 0)
                         {
                             try
                             {
-                                if (iQYILZ.Text == "")
+                                if (cmbSharePointUserName.Text == "")
                                 {
                                     result = false;
                                 }
                                 else
                                 {
-                                    if (gh.Text == "StoredCredentials")
+                                    if (txtSharePointPassword.Text == "StoredCredentials")
                                     {
                                         objContext.Credentials = CredentialCache.DefaultCredentials;
                                     }
                                     else
                                     {
-                                        if (iQYILZ.Text.Trim().Contains(@"\"))
+                                        if (cmbSharePointUserName.Text.Trim().Contains(@"\"))
                                         {
-                                            string[] username = iQYILZ.Text.Trim().Split('\\');
-                                            objContext.Credentials = new NetworkCredential(username[1], gh.Text.Trim(), username[0]);
+                                            string[] username = cmbSharePointUserName.Text.Trim().Split('\\');
+                                            objContext.Credentials = new NetworkCredential(username[1], txtSharePointPassword.Text.Trim(), username[0]);
                                         }
                                         else
                                         {
-                                            objContext.Credentials = new NetworkCredential(iQYILZ.Text.Trim(), gh.Text.Trim());
+                                            objContext.Credentials = new NetworkCredential(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                                         }
 
                                         ServicePointManager.ServerCertificateValidationCallback = kg;
@@ -76,12 +76,12 @@ namespace ExternalConnector
 
                                         ProfileManager objProfileManager = new ProfileManager();
                                         string[] profiles = objProfileManager.GetProfiles();
-                                        if (!objProfileManager.IsProfileExists(iQYILZ.Text.Trim()))
+                                        if (!objProfileManager.IsProfileExists(cmbSharePointUserName.Text.Trim()))
                                         {
                                             try
                                             {
-                                                objProfileManager.AddProfile(iQYILZ.Text.Trim(), gh.Text.Trim());
-                                                this.LogHandler.WriteToLog("ProfileManager", "AddProfile", iQYILZ.Text.Trim() + " added in credential manager");
+                                                objProfileManager.AddProfile(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
+                                                this.LogHandler.WriteToLog("ProfileManager", "AddProfile", cmbSharePointUserName.Text.Trim() + " added in credential manager");
                                             }
                                             catch (Exception Ex)
                                             {
@@ -104,33 +104,33 @@ namespace ExternalConnector
                                 result = false;
                             }
                         }
-                        else if (ge.SelectedIndex == 1)
+                        else if (cmbSharePointAuthentication.SelectedIndex == 1)
                         {
                             try
                             {
-                                if (iQYILZ.Text == "")
+                                if (cmbSharePointUserName.Text == "")
                                 {
                                     result = false;
                                 }
                                 else
                                 {
-                                    if (gh.Text == "StoredCredentials")
+                                    if (txtSharePointPassword.Text == "StoredCredentials")
                                     {
                                         objContext.Credentials = CredentialCache.DefaultCredentials;
                                     }
                                     else
                                     {
                                         objContext.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
-                                        objContext.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(iQYILZ.Text.Trim(), gh.Text.Trim());
+                                        objContext.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
 
                                         ProfileManager objProfileManager = new ProfileManager();
                                         string[] profiles = objProfileManager.GetProfiles();
-                                        if (!objProfileManager.IsProfileExists(iQYILZ.Text.Trim()))
+                                        if (!objProfileManager.IsProfileExists(cmbSharePointUserName.Text.Trim()))
                                         {
                                             try
                                             {
-                                                objProfileManager.AddProfile(iQYILZ.Text.Trim(), gh.Text.Trim());
-                                                this.LogHandler.WriteToLog("ProfileManager", "AddProfile", iQYILZ.Text.Trim() + "added in credential manager");
+                                                objProfileManager.AddProfile(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
+                                                this.LogHandler.WriteToLog("ProfileManager", "AddProfile", cmbSharePointUserName.Text.Trim() + "added in credential manager");
                                             }
                                             catch (Exception Ex)
                                             {
@@ -153,40 +153,40 @@ namespace ExternalConnector
                                 result = false;
                             }
                         }
-                        else if (ge.SelectedIndex == 2)
+                        else if (cmbSharePointAuthentication.SelectedIndex == 2)
                         {
                             try
                             {
-                                if (iQYILZ.Text == "")
+                                if (cmbSharePointUserName.Text == "")
                                 {
                                     result = false;
                                 }
                                 else
                                 {
-                                    if (gh.Text == "StoredCredentials")
+                                    if (txtSharePointPassword.Text == "StoredCredentials")
                                     {
                                         objContext.Credentials = CredentialCache.DefaultCredentials;
                                     }
                                     else
                                     {
                                         SecureString temp = new SecureString();
-                                        string pwd = gh.Text.Trim();
+                                        string pwd = txtSharePointPassword.Text.Trim();
                                         for (int i = 0; i < pwd.Length; i++)
                                         {
                                             char ch = pwd[i];
                                             temp.AppendChar(ch);
                                         }
 
-                                        objContext.Credentials = new SharePointOnlineCredentials(iQYILZ.Text.Trim(), temp);
+                                        objContext.Credentials = new SharePointOnlineCredentials(cmbSharePointUserName.Text.Trim(), temp);
 
                                         ProfileManager objProfileManager = new ProfileManager();
                                         string[] profiles = objProfileManager.GetProfiles();
-                                        if (!objProfileManager.IsProfileExists(iQYILZ.Text.Trim()))
+                                        if (!objProfileManager.IsProfileExists(cmbSharePointUserName.Text.Trim()))
                                         {
                                             try
                                             {
-                                                objProfileManager.AddProfile(iQYILZ.Text.Trim(), gh.Text.Trim());
-                                                this.LogHandler.WriteToLog("ProfileManager", "AddProfile", iQYILZ.Text.Trim() + "added in credential manager");
+                                                objProfileManager.AddProfile(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
+                                                this.LogHandler.WriteToLog("ProfileManager", "AddProfile", cmbSharePointUserName.Text.Trim() + "added in credential manager");
                                             }
                                             catch (Exception Ex)
                                             {
@@ -209,11 +209,11 @@ namespace ExternalConnector
                                 result = false;
                             }
                         }
-                        else if (ge.SelectedIndex == 3)
+                        else if (cmbSharePointAuthentication.SelectedIndex == 3)
                         {
                             try
                             {
-                                string sURL = tltru.Text.Trim();
+                                string sURL = txtSharePointSiteUrl.Text.Trim();
 
                                 this.coll = GetAuthenticatedCookies(sURL);
 
@@ -275,7 +275,7 @@ namespace ExternalConnector
                         }
                     }
 
-                    if ((gd.Text.Trim() == string.Empty) && result)
+                    if ((cmbSharePointList.Text.Trim() == string.Empty) && result)
                     {
                         MessageBox.Show("Select a valid list", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                         result = false;

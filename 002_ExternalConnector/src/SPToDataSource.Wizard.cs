@@ -34,7 +34,7 @@ namespace ExternalConnector
             InitializeComponent();
 
             nodeIndex = treeIndex;
-            ge.SelectedIndex = 0;
+            cmbSharePointAuthentication.SelectedIndex = 0;
             treeSelectedNode = taskText;
             isEditMode = EditMode;
             pnlWizard.Enabled = true;
@@ -132,13 +132,13 @@ namespace ExternalConnector
                     //to get all the authentication profile names
                     ProfileManager profileMGR = new ProfileManager();
                     string[] profileNames = profileMGR.GetProfiles();
-                    iQYILZ.Items.AddRange(profileNames);
+                    cmbSharePointUserName.Items.AddRange(profileNames);
                     su3w1.Items.AddRange(profileNames);
                     flb9MZ.Value = DateTime.Now;
                     T0rKR.Value = DateTime.Now.AddMinutes(5);
                     UnAuthenticated();
                     bannerText(tabControlWizard.SelectedIndex);
-                    iQYILZ.Text = Environment.UserDomainName + "\\" + Environment.UserName;
+                    cmbSharePointUserName.Text = Environment.UserDomainName + "\\" + Environment.UserName;
 
                     if (tabControlWizard.SelectedIndex == (tabControlWizard.TabCount - 1))
                     {

@@ -157,7 +157,7 @@ namespace ExternalConnector.Tests
                 Assert.Contains("UserName=" + Environment.UserDomainName + "\\" + Environment.UserName, registration);
 
                 SPToDataSource edit = new SPToDataSource("StaffWeekly", true, 0);
-                Assert.Equal(SiteUrl, Ui.Get<TextBox>(edit, "tltru").Text);
+                Assert.Equal(SiteUrl, Ui.Get<TextBox>(edit, "txtSharePointSiteUrl").Text);
                 Assert.Equal(4, Ui.Get<ComboBox>(edit, "LdOQr").SelectedIndex);
                 Assert.Equal("MySQL ODBC MariaDB Driver", Ui.Get<ComboBox>(edit, "fx").Text);
                 Assert.Equal("edcsample", Ui.Get<ComboBox>(edit, "W90IGZ").Text);
@@ -214,10 +214,10 @@ namespace ExternalConnector.Tests
 
         private void ConnectToList(SPToDataSource form)
         {
-            Ui.Get<TextBox>(form, "tltru").Text = SiteUrl;
-            Ui.Get<TextBox>(form, "gh").Text = "secret";
+            Ui.Get<TextBox>(form, "txtSharePointSiteUrl").Text = SiteUrl;
+            Ui.Get<TextBox>(form, "txtSharePointPassword").Text = "secret";
             Ui.Click(form, "Connect_Click");
-            Ui.Get<ComboBox>(form, "gd").SelectedItem = "Staff";
+            Ui.Get<ComboBox>(form, "cmbSharePointList").SelectedItem = "Staff";
             Next(form, 1);
         }
 
