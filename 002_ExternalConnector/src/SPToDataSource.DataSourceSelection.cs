@@ -62,13 +62,13 @@ namespace ExternalConnector
             {
                 grdViewInvoked = ti0Mn;
             }
-            if (hv.InvokeRequired)
+            if (cmbTableName.InvokeRequired)
             {
-                hv.Invoke(new MethodInvoker(() => { tableName = hv.Text.Trim(); }));
+                cmbTableName.Invoke(new MethodInvoker(() => { tableName = cmbTableName.Text.Trim(); }));
             }
             else
             {
-                tableName = hv.Text.Trim();
+                tableName = cmbTableName.Text.Trim();
             }
             if (txtSharePointPassword.InvokeRequired)
             {
@@ -91,42 +91,42 @@ namespace ExternalConnector
 
         private void BrowseFileLocation_Click(object sender, EventArgs e)
         {
-            ia.FileName = "";
-            if (LdOQr.Text.ToLower().Contains(".xlsx"))
+            saveFileDialog.FileName = "";
+            if (cmbDatabaseType.Text.ToLower().Contains(".xlsx"))
             {
-                ia.Filter = ".xlsx files |*.xlsx";
+                saveFileDialog.Filter = ".xlsx files |*.xlsx";
             }
-            if (LdOQr.Text.ToLower().Contains(".csv"))
+            if (cmbDatabaseType.Text.ToLower().Contains(".csv"))
             {
-                ia.Filter = ".csv files |*.csv";
+                saveFileDialog.Filter = ".csv files |*.csv";
             }
-            if (LdOQr.SelectedIndex == 4 && (fx.Text.ToLower().Contains("*.xlsx") || fx.Text.ToLower().Contains("*.xls")))
+            if (cmbDatabaseType.SelectedIndex == 4 && (cmbOdbcDriver.Text.ToLower().Contains("*.xlsx") || cmbOdbcDriver.Text.ToLower().Contains("*.xls")))
             {
-                ia.Filter = ".xlsx files |*.xlsx";
+                saveFileDialog.Filter = ".xlsx files |*.xlsx";
             }
-            if (LdOQr.SelectedIndex == 4 && (fx.Text.ToLower().Contains("*.mdb") || fx.Text.ToLower().Contains("*.accdb") || fx.Text.ToLower().Contains("*.db") || fx.Text.ToLower().Contains("*.dbf")))
+            if (cmbDatabaseType.SelectedIndex == 4 && (cmbOdbcDriver.Text.ToLower().Contains("*.mdb") || cmbOdbcDriver.Text.ToLower().Contains("*.accdb") || cmbOdbcDriver.Text.ToLower().Contains("*.db") || cmbOdbcDriver.Text.ToLower().Contains("*.dbf")))
             {
-                ie.Filter = "Access Files|*.mdb;*.accdb;*.db;*.dbf";
+                openFileDialog.Filter = "Access Files|*.mdb;*.accdb;*.db;*.dbf";
             }
-            if (LdOQr.SelectedIndex == 4 && fx.Text.ToLower().Contains("*.csv"))
+            if (cmbDatabaseType.SelectedIndex == 4 && cmbOdbcDriver.Text.ToLower().Contains("*.csv"))
             {
-                ia.Filter = ".csv files |*.csv";
+                saveFileDialog.Filter = ".csv files |*.csv";
             }
 
-            if (bV2XuZ.Text == "Save As" && (LdOQr.SelectedIndex != 4 || !fx.Text.ToLower().Contains("*.mdb") && !fx.Text.ToLower().Contains("*.accdb") && !fx.Text.ToLower().Contains("*.db") && !fx.Text.ToLower().Contains("*.dbf")))
+            if (btnBrowseFile.Text == "Save As" && (cmbDatabaseType.SelectedIndex != 4 || !cmbOdbcDriver.Text.ToLower().Contains("*.mdb") && !cmbOdbcDriver.Text.ToLower().Contains("*.accdb") && !cmbOdbcDriver.Text.ToLower().Contains("*.db") && !cmbOdbcDriver.Text.ToLower().Contains("*.dbf")))
             {
-                var result = ia.ShowDialog();
+                var result = saveFileDialog.ShowDialog();
                 if (result == DialogResult.OK)
                 {
-                    fz.Text = ia.FileName;
+                    txtDataSource.Text = saveFileDialog.FileName;
                 }
             }
-            else if (LdOQr.SelectedIndex == 4 && (fx.Text.ToLower().Contains("*.mdb") || fx.Text.ToLower().Contains("*.accdb") || fx.Text.ToLower().Contains("*.db") || fx.Text.ToLower().Contains("*.dbf")))
+            else if (cmbDatabaseType.SelectedIndex == 4 && (cmbOdbcDriver.Text.ToLower().Contains("*.mdb") || cmbOdbcDriver.Text.ToLower().Contains("*.accdb") || cmbOdbcDriver.Text.ToLower().Contains("*.db") || cmbOdbcDriver.Text.ToLower().Contains("*.dbf")))
             {
-                var result = ie.ShowDialog();
+                var result = openFileDialog.ShowDialog();
                 if (result == DialogResult.OK)
                 {
-                    fz.Text = ie.FileName;
+                    txtDataSource.Text = openFileDialog.FileName;
                 }
             }
         }
@@ -140,23 +140,23 @@ namespace ExternalConnector
 
         private void Tables_DropDown(object sender, EventArgs e)
         {
-            if (LdOQr.SelectedIndex != 1)
+            if (cmbDatabaseType.SelectedIndex != 1)
             {
-                hv.Items.Clear();
-                hv.Text = "";
-                if (W90IGZ.Text == "")
+                cmbTableName.Items.Clear();
+                cmbTableName.Text = "";
+                if (cmbDatabaseName.Text == "")
                 {
                     MessageBox.Show("Select a database before proceeding this operation", "Select Table", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                     return;
                 }
-                if (fz.Text == "")
+                if (txtDataSource.Text == "")
                 {
                     MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                     return;
                 }
-                if (SGg0YZ.Checked)
+                if (rdbSqlAuthentication.Checked)
                 {
-                    if (su3w1.Text == "")
+                    if (cmbDatabaseUserName.Text == "")
                     {
                         MessageBox.Show("User name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                         return;
@@ -165,31 +165,31 @@ namespace ExternalConnector
                 try
                 {
                     string connString = string.Empty;
-                    if (LdOQr.SelectedIndex == 0)
+                    if (cmbDatabaseType.SelectedIndex == 0)
                     {
-                        if (hu.Checked)
+                        if (rdbWindowsAuthentication.Checked)
                         {
                             connString = "Data Source=" +
-                                          fz.Text.Trim() +
+                                          txtDataSource.Text.Trim() +
                                           "; Initial Catalog=" +
-                                          W90IGZ.Text.Trim() + "; Integrated Security=True;";
+                                          cmbDatabaseName.Text.Trim() + "; Integrated Security=True;";
                         }
-                        else if (SGg0YZ.Checked)
+                        else if (rdbSqlAuthentication.Checked)
                         {
                             SqlConnectionStringBuilder builder = new SqlConnectionStringBuilder();
-                            builder.DataSource = fz.Text.Trim();
-                            builder.InitialCatalog = W90IGZ.Text.Trim();
-                            builder.UserID = su3w1.Text.Trim();
-                            builder.Password = hr.Text.Trim();
+                            builder.DataSource = txtDataSource.Text.Trim();
+                            builder.InitialCatalog = cmbDatabaseName.Text.Trim();
+                            builder.UserID = cmbDatabaseUserName.Text.Trim();
+                            builder.Password = txtDatabasePassword.Text.Trim();
                             connString = builder.ConnectionString;
                             ProfileManager prof = new ProfileManager();
                             var addedProfiles = prof.GetProfiles();
-                            if (!prof.IsProfileExists(su3w1.Text.Trim()))
+                            if (!prof.IsProfileExists(cmbDatabaseUserName.Text.Trim()))
                             {
                                 try
                                 {
-                                    prof.AddProfile(su3w1.Text.Trim(), hr.Text.Trim());
-                                    ManagingLogs.GetInstance().WriteToLog("AddProfile", "combobox2_Dropdown", su3w1.Text.Trim() + " added to credential manager");
+                                    prof.AddProfile(cmbDatabaseUserName.Text.Trim(), txtDatabasePassword.Text.Trim());
+                                    ManagingLogs.GetInstance().WriteToLog("AddProfile", "combobox2_Dropdown", cmbDatabaseUserName.Text.Trim() + " added to credential manager");
                                 }
                                 catch (Exception ex)
                                 {
@@ -198,23 +198,23 @@ namespace ExternalConnector
                             }
                         }
                     }
-                    else if (LdOQr.SelectedIndex == 1)
+                    else if (cmbDatabaseType.SelectedIndex == 1)
                     {
 
-                        if (hu.Checked)
+                        if (rdbWindowsAuthentication.Checked)
                             connString = "Data Source=" +
-                                         fz.Text.Trim() + "; Integrated Security=yes;";
-                        else if (SGg0YZ.Checked)
+                                         txtDataSource.Text.Trim() + "; Integrated Security=yes;";
+                        else if (rdbSqlAuthentication.Checked)
                         {
-                            connString = new OracleConnectionStringBuilder { DataSource = fz.Text.Trim(), UserID = su3w1.Text.Trim(), Password = hr.Text.Trim() }.ConnectionString;
+                            connString = new OracleConnectionStringBuilder { DataSource = txtDataSource.Text.Trim(), UserID = cmbDatabaseUserName.Text.Trim(), Password = txtDatabasePassword.Text.Trim() }.ConnectionString;
                             ProfileManager prof = new ProfileManager();
                             var addedProfiles = prof.GetProfiles();
-                            if (!prof.IsProfileExists(su3w1.Text.Trim()))
+                            if (!prof.IsProfileExists(cmbDatabaseUserName.Text.Trim()))
                             {
                                 try
                                 {
-                                    prof.AddProfile(su3w1.Text.Trim(), hr.Text.Trim());
-                                    ManagingLogs.GetInstance().WriteToLog("AddProfile", "combobox2_Dropdown", su3w1.Text.Trim() + " added to credential manager");
+                                    prof.AddProfile(cmbDatabaseUserName.Text.Trim(), txtDatabasePassword.Text.Trim());
+                                    ManagingLogs.GetInstance().WriteToLog("AddProfile", "combobox2_Dropdown", cmbDatabaseUserName.Text.Trim() + " added to credential manager");
                                 }
                                 catch (Exception ex)
                                 {
@@ -223,17 +223,17 @@ namespace ExternalConnector
                             }
                         }
                     }
-                    else if (LdOQr.SelectedIndex == 4)
+                    else if (cmbDatabaseType.SelectedIndex == 4)
                     {
-                        connString = jr(fx.Text);
+                        connString = jr(cmbOdbcDriver.Text);
                         ProfileManager prof = new ProfileManager();
                         var addedProfiles = prof.GetProfiles();
-                        if (!prof.IsProfileExists(su3w1.Text.Trim()))
+                        if (!prof.IsProfileExists(cmbDatabaseUserName.Text.Trim()))
                         {
                             try
                             {
-                                prof.AddProfile(su3w1.Text.Trim(), hr.Text.Trim());
-                                ManagingLogs.GetInstance().WriteToLog("AddProfile", "combobox2_Dropdown", su3w1.Text.Trim() + " added to credential manager");
+                                prof.AddProfile(cmbDatabaseUserName.Text.Trim(), txtDatabasePassword.Text.Trim());
+                                ManagingLogs.GetInstance().WriteToLog("AddProfile", "combobox2_Dropdown", cmbDatabaseUserName.Text.Trim() + " added to credential manager");
                             }
                             catch (Exception ex)
                             {
@@ -243,25 +243,25 @@ namespace ExternalConnector
                     }
                     try
                     {
-                        if (LdOQr.SelectedIndex == 0 || LdOQr.SelectedIndex == 1)
+                        if (cmbDatabaseType.SelectedIndex == 0 || cmbDatabaseType.SelectedIndex == 1)
                         {
-                            if (LdOQr.SelectedIndex == 0)
+                            if (cmbDatabaseType.SelectedIndex == 0)
                             {
                                 using (SqlConnection conn = new SqlConnection(connString))
                                 {
                                     conn.Open();
-                                    string query = string.Format("use [{0}] SELECT TABLE_SCHEMA,TABLE_NAME FROM information_schema.TABLES order by TABLE_SCHEMA", W90IGZ.Text.Trim().Replace("]", "]]"));
+                                    string query = string.Format("use [{0}] SELECT TABLE_SCHEMA,TABLE_NAME FROM information_schema.TABLES order by TABLE_SCHEMA", cmbDatabaseName.Text.Trim().Replace("]", "]]"));
                                     SqlCommand cmd = new SqlCommand(query, conn);
                                     SqlDataReader reader = cmd.ExecuteReader();
                                     while (reader.Read())
                                     {
                                         if (reader.GetString(0).ToLower() == "dbo")
                                         {
-                                            hv.Items.Add(reader.GetString(1));
+                                            cmbTableName.Items.Add(reader.GetString(1));
                                         }
                                         else
                                         {
-                                            hv.Items.Add(string.Format("[{0}].[{1}]", reader.GetString(0), reader.GetString(1)));
+                                            cmbTableName.Items.Add(string.Format("[{0}].[{1}]", reader.GetString(0), reader.GetString(1)));
 
                                         }
 
@@ -273,18 +273,18 @@ namespace ExternalConnector
                                 using (OracleConnection conn = new OracleConnection(connString))
                                 {
                                     conn.Open();
-                                    string query = string.Format("use [{0}] SELECT TABLE_SCHEMA,TABLE_NAME FROM information_schema.TABLES order by TABLE_SCHEMA", W90IGZ.Text.Trim().Replace("]", "]]"));
+                                    string query = string.Format("use [{0}] SELECT TABLE_SCHEMA,TABLE_NAME FROM information_schema.TABLES order by TABLE_SCHEMA", cmbDatabaseName.Text.Trim().Replace("]", "]]"));
                                     OracleCommand cmd = new OracleCommand(query, conn);
                                     OracleDataReader reader = cmd.ExecuteReader();
                                     while (reader.Read())
                                     {
                                         if (reader.GetString(0).ToLower() == "dbo")
                                         {
-                                            hv.Items.Add(reader.GetString(1));
+                                            cmbTableName.Items.Add(reader.GetString(1));
                                         }
                                         else
                                         {
-                                            hv.Items.Add(string.Format("[{0}].[{1}]", reader.GetString(0), reader.GetString(1)));
+                                            cmbTableName.Items.Add(string.Format("[{0}].[{1}]", reader.GetString(0), reader.GetString(1)));
 
                                         }
                                     }
@@ -292,7 +292,7 @@ namespace ExternalConnector
                             }
                         }
                         else
-                            if (LdOQr.SelectedIndex == 4)
+                            if (cmbDatabaseType.SelectedIndex == 4)
                             {
                                 using (OdbcConnection conn = new OdbcConnection(connString))
                                 {
@@ -308,7 +308,7 @@ namespace ExternalConnector
                                         OdbcDataReader r = cmd.ExecuteReader();
                                         while (r.Read())
                                         {
-                                            hv.Items.Add(r.GetString(0));
+                                            cmbTableName.Items.Add(r.GetString(0));
                                         }
                                     }
                                     else
@@ -319,33 +319,33 @@ namespace ExternalConnector
                                             {
                                                 if (row["TABLE_TYPE"].ToString() == "TABLE")
                                                 {
-                                                    hv.Items.Add(row["TABLE_NAME"].ToString());
+                                                    cmbTableName.Items.Add(row["TABLE_NAME"].ToString());
                                                 }
                                             }
                                         }
                                         else
                                         {
-                                            string sql = string.Format("use [{0}] SELECT TABLE_SCHEMA,TABLE_NAME FROM information_schema.TABLES order by TABLE_SCHEMA", W90IGZ.Text.Trim().Replace("]", "]]"));
+                                            string sql = string.Format("use [{0}] SELECT TABLE_SCHEMA,TABLE_NAME FROM information_schema.TABLES order by TABLE_SCHEMA", cmbDatabaseName.Text.Trim().Replace("]", "]]"));
                                             OdbcCommand cmd = new OdbcCommand(sql, conn);
                                             OdbcDataReader r = cmd.ExecuteReader();
                                             while (r.Read())
                                             {
                                                 if (r.GetString(0).ToLower() == "dbo")
                                                 {
-                                                    hv.Items.Add(r.GetString(1));
+                                                    cmbTableName.Items.Add(r.GetString(1));
                                                 }
                                                 else
                                                 {
-                                                    hv.Items.Add(string.Format("[{0}].[{1}]", r.GetString(0), r.GetString(1)));
+                                                    cmbTableName.Items.Add(string.Format("[{0}].[{1}]", r.GetString(0), r.GetString(1)));
 
                                                 }
                                             }
                                         }
                                 }
                             }
-                        if (hv.Items.Count != 0)
+                        if (cmbTableName.Items.Count != 0)
                         {
-                            hv.SelectedIndex = 0;
+                            cmbTableName.SelectedIndex = 0;
                         }
 
                         ManagingLogs.GetInstance().WriteToLog("TablesNamesAdd", "drpTables_Add", "Tables names added");
@@ -366,18 +366,18 @@ namespace ExternalConnector
         private void DatabaseNames_DropDown(object sender, EventArgs e)
         {
             this.Cursor = Cursors.WaitCursor;
-            W90IGZ.Text = "";
-            hv.Items.Clear();
-            hv.Text = "";
-            if (fz.Text == "")
+            cmbDatabaseName.Text = "";
+            cmbTableName.Items.Clear();
+            cmbTableName.Text = "";
+            if (txtDataSource.Text == "")
             {
                 MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                 this.Cursor = Cursors.Default;
                 return;
             }
-            if (SGg0YZ.Checked)
+            if (rdbSqlAuthentication.Checked)
             {
-                if (su3w1.Text == "")
+                if (cmbDatabaseUserName.Text == "")
                 {
                     MessageBox.Show("User name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                     this.Cursor = Cursors.Default;
@@ -388,31 +388,31 @@ namespace ExternalConnector
             {
                 List<string> names = new List<string>();
                 string connString = string.Empty;
-                if (LdOQr.SelectedIndex == 0)
+                if (cmbDatabaseType.SelectedIndex == 0)
                 {
-                    if (hu.Checked)
+                    if (rdbWindowsAuthentication.Checked)
                     {
                         connString = "Data Source=" +
-                                      fz.Text.Trim() +
+                                      txtDataSource.Text.Trim() +
                                       "; Initial Catalog=" +
-                                      W90IGZ.Text.Trim() + "; Integrated Security=True;";
+                                      cmbDatabaseName.Text.Trim() + "; Integrated Security=True;";
                     }
-                    else if (SGg0YZ.Checked)
+                    else if (rdbSqlAuthentication.Checked)
                     {
                         SqlConnectionStringBuilder builder = new SqlConnectionStringBuilder();
-                        builder.DataSource = fz.Text.Trim();
-                        builder.InitialCatalog = W90IGZ.Text.Trim();
-                        builder.UserID = su3w1.Text.Trim();
-                        builder.Password = hr.Text.Trim();
+                        builder.DataSource = txtDataSource.Text.Trim();
+                        builder.InitialCatalog = cmbDatabaseName.Text.Trim();
+                        builder.UserID = cmbDatabaseUserName.Text.Trim();
+                        builder.Password = txtDatabasePassword.Text.Trim();
                         connString = builder.ConnectionString;
                         ProfileManager prof = new ProfileManager();
                         var addedProfiles = prof.GetProfiles();
-                        if (!prof.IsProfileExists(su3w1.Text.Trim()))
+                        if (!prof.IsProfileExists(cmbDatabaseUserName.Text.Trim()))
                         {
                             try
                             {
-                                prof.AddProfile(su3w1.Text.Trim(), hr.Text.Trim());
-                                ManagingLogs.GetInstance().WriteToLog("AddProfile", "combobox2_Dropdown", su3w1.Text.Trim() + " added to credential manager");
+                                prof.AddProfile(cmbDatabaseUserName.Text.Trim(), txtDatabasePassword.Text.Trim());
+                                ManagingLogs.GetInstance().WriteToLog("AddProfile", "combobox2_Dropdown", cmbDatabaseUserName.Text.Trim() + " added to credential manager");
                             }
                             catch (Exception ex)
                             {
@@ -421,31 +421,31 @@ namespace ExternalConnector
                         }
                     }
                 }
-                else if (LdOQr.SelectedIndex == 1)
+                else if (cmbDatabaseType.SelectedIndex == 1)
                 {
-                    if (hu.Checked)
+                    if (rdbWindowsAuthentication.Checked)
                     {
                         OracleConnectionStringBuilder builder = new OracleConnectionStringBuilder();
-                        builder.DataSource = fz.Text.Trim();
+                        builder.DataSource = txtDataSource.Text.Trim();
                         builder.IntegratedSecurity = true;
                         connString = builder.ConnectionString;
                     }
-                    else if (SGg0YZ.Checked)
+                    else if (rdbSqlAuthentication.Checked)
                     {
                         OracleConnectionStringBuilder builder = new OracleConnectionStringBuilder();
-                        builder.DataSource = fz.Text.Trim();
+                        builder.DataSource = txtDataSource.Text.Trim();
                         builder.IntegratedSecurity = false;
-                        builder.UserID = su3w1.Text.Trim();
-                        builder.Password = hr.Text.Trim();
+                        builder.UserID = cmbDatabaseUserName.Text.Trim();
+                        builder.Password = txtDatabasePassword.Text.Trim();
                         connString = builder.ConnectionString;
                         ProfileManager prof = new ProfileManager();
                         var addedProfiles = prof.GetProfiles();
-                        if (!prof.IsProfileExists(su3w1.Text.Trim()))
+                        if (!prof.IsProfileExists(cmbDatabaseUserName.Text.Trim()))
                         {
                             try
                             {
-                                prof.AddProfile(su3w1.Text.Trim(), hr.Text.Trim());
-                                ManagingLogs.GetInstance().WriteToLog("AddProfile", "combobox2_Dropdown", su3w1.Text.Trim() + " added to credential manager");
+                                prof.AddProfile(cmbDatabaseUserName.Text.Trim(), txtDatabasePassword.Text.Trim());
+                                ManagingLogs.GetInstance().WriteToLog("AddProfile", "combobox2_Dropdown", cmbDatabaseUserName.Text.Trim() + " added to credential manager");
                             }
                             catch (Exception ex)
                             {
@@ -454,16 +454,16 @@ namespace ExternalConnector
                         }
                     }
                 }
-                else if (LdOQr.SelectedIndex == 4)
+                else if (cmbDatabaseType.SelectedIndex == 4)
                 {
-                    connString = jr(fx.Text);
+                    connString = jr(cmbOdbcDriver.Text);
                 }
 
                 try
                 {
-                    if ((LdOQr.SelectedIndex == 0 || LdOQr.SelectedIndex == 1))
+                    if ((cmbDatabaseType.SelectedIndex == 0 || cmbDatabaseType.SelectedIndex == 1))
                     {
-                        if ((LdOQr.SelectedIndex == 0))
+                        if ((cmbDatabaseType.SelectedIndex == 0))
                         {
                             using (SqlConnection conn = new SqlConnection(connString))
                             {
@@ -492,12 +492,12 @@ namespace ExternalConnector
                             }
                         }
                     }
-                    else if ((LdOQr.SelectedIndex == 4))
+                    else if ((cmbDatabaseType.SelectedIndex == 4))
                     {
                         using (OdbcConnection conn = new OdbcConnection(connString))
                         {
                             conn.Open();
-                            if (fx.Text.ToLower().Contains("mysql odbc"))
+                            if (cmbOdbcDriver.Text.ToLower().Contains("mysql odbc"))
                             {
                                 string query = "SELECT SCHEMA_NAME,DEFAULT_CHARACTER_SET_NAME,DEFAULT_COLLATION_NAME FROM information_schema.SCHEMATA";
                                 OdbcCommand cmd = new OdbcCommand(query, conn);
@@ -509,7 +509,7 @@ namespace ExternalConnector
                             }
                             else
                             {
-                                if (fx.Text.ToLower().Contains("oracle"))
+                                if (cmbOdbcDriver.Text.ToLower().Contains("oracle"))
                                 {
                                     string query = "select distinct owner from all_tables order by owner";
                                     OdbcCommand cmd = new OdbcCommand(query, conn);
@@ -519,7 +519,7 @@ namespace ExternalConnector
                                         names.Add(reader.GetString(0));
                                     }
                                 }
-                                else if (fx.Text.ToLower().Contains("*.mdb") || fx.Text.ToLower().Contains("*.accdb") || fx.Text.ToLower().Contains("*.dbf") || fx.Text.ToLower().Contains("*.db"))
+                                else if (cmbOdbcDriver.Text.ToLower().Contains("*.mdb") || cmbOdbcDriver.Text.ToLower().Contains("*.accdb") || cmbOdbcDriver.Text.ToLower().Contains("*.dbf") || cmbOdbcDriver.Text.ToLower().Contains("*.db"))
                                 {
                                     names.Add(conn.Database);
                                 }
@@ -537,9 +537,9 @@ namespace ExternalConnector
                         }
 
                     }
-                    W90IGZ.DataSource = names;
+                    cmbDatabaseName.DataSource = names;
                     if (!isEditMode)
-                        W90IGZ.SelectedIndex = 0;
+                        cmbDatabaseName.SelectedIndex = 0;
 
                     ManagingLogs.GetInstance().WriteToLog("DbNamesAdd", "drpDatabaseName_Add", "Database names added");
                 }
@@ -559,40 +559,40 @@ namespace ExternalConnector
 
         private void AuthenticationMode_CheckedChanged(object sender, EventArgs e)
         {
-            if (SGg0YZ.Checked)
+            if (rdbSqlAuthentication.Checked)
             {
-                su3w1.Enabled = true;
-                hr.Enabled = true;
+                cmbDatabaseUserName.Enabled = true;
+                txtDatabasePassword.Enabled = true;
             }
             else
             {
-                su3w1.Enabled = false;
-                hr.Enabled = false;
+                cmbDatabaseUserName.Enabled = false;
+                txtDatabasePassword.Enabled = false;
             }
         }
 
         private void AuthenticationModeOther_CheckedChanged(object sender, EventArgs e)
         {
-            if (SGg0YZ.Checked)
+            if (rdbSqlAuthentication.Checked)
             {
-                su3w1.Enabled = true;
-                hr.Enabled = true;
+                cmbDatabaseUserName.Enabled = true;
+                txtDatabasePassword.Enabled = true;
             }
             else
             {
-                su3w1.Enabled = false;
-                hr.Enabled = false;
+                cmbDatabaseUserName.Enabled = false;
+                txtDatabasePassword.Enabled = false;
             }
         }
 
         private void DatabaseUserName_SelectedIndexChanged(object sender, EventArgs e)
         {
             ProfileManager pman = new ProfileManager();
-            if (su3w1.Text != "" && su3w1.Text != null)
+            if (cmbDatabaseUserName.Text != "" && cmbDatabaseUserName.Text != null)
             {
-                NetworkCredential cred = (NetworkCredential)pman.GetNetworkCredential(su3w1.Text);
-                su3w1.Text = cred.UserName;
-                hr.Text = cred.Password;
+                NetworkCredential cred = (NetworkCredential)pman.GetNetworkCredential(cmbDatabaseUserName.Text);
+                cmbDatabaseUserName.Text = cred.UserName;
+                txtDatabasePassword.Text = cred.Password;
             }
         }
 
@@ -601,11 +601,11 @@ namespace ExternalConnector
             ManagedProfiles mp = new ManagedProfiles();
             mp.ShowDialog();
             cmbSharePointUserName.Items.Clear();
-            su3w1.Items.Clear();
+            cmbDatabaseUserName.Items.Clear();
             ProfileManager prof = new ProfileManager();
             string[] aa = prof.GetProfiles();
             cmbSharePointUserName.Items.AddRange(aa);
-            su3w1.Items.AddRange(aa);
+            cmbDatabaseUserName.Items.AddRange(aa);
         }
 
         private bool ValidateServerCertificate(Object sender, X509Certificate certificate, X509Chain chain, SslPolicyErrors sslPolicyErrors)
@@ -629,11 +629,11 @@ namespace ExternalConnector
             ManagedProfiles mp = new ManagedProfiles();
             mp.ShowDialog();
             cmbSharePointUserName.Items.Clear();
-            su3w1.Items.Clear();
+            cmbDatabaseUserName.Items.Clear();
             ProfileManager prof = new ProfileManager();
             string[] aa = prof.GetProfiles();
             cmbSharePointUserName.Items.AddRange(aa);
-            su3w1.Items.AddRange(aa);
+            cmbDatabaseUserName.Items.AddRange(aa);
             Refresh();
 
         }

@@ -115,11 +115,11 @@ namespace ExternalConnector
             ProfileManager profilemanager = new ProfileManager();
             string[] Profiles = profilemanager.GetProfiles();
             cmbSharePointUserName.Items.Clear();
-            su3w1.Items.Clear();
+            cmbDatabaseUserName.Items.Clear();
             foreach (string Profile in Profiles)
             {
                 cmbSharePointUserName.Items.Add(Profile);
-                su3w1.Items.Add(Profile);
+                cmbDatabaseUserName.Items.Add(Profile);
             }
 
             System.Xml.Linq.XDocument taskXmlDocument = System.Xml.Linq.XDocument.Load(XmlPath);
@@ -272,16 +272,16 @@ namespace ExternalConnector
 
             if (_Getxml.DbAuthType.ToLower() == "sqlauthentication")
             {
-                SGg0YZ.Checked = true;
+                rdbSqlAuthentication.Checked = true;
 
-                su3w1.Enabled = true;
-                hr.Enabled = true;
+                cmbDatabaseUserName.Enabled = true;
+                txtDatabasePassword.Enabled = true;
             }
             else
             {
-                hu.Checked = true;
-                su3w1.Enabled = false;
-                hr.Enabled = false;
+                rdbWindowsAuthentication.Checked = true;
+                cmbDatabaseUserName.Enabled = false;
+                txtDatabasePassword.Enabled = false;
 
             }
 
@@ -344,61 +344,61 @@ namespace ExternalConnector
             }
 
 
-            LdOQr.SelectedIndex = _Getxml.DataSourceProvider;
+            cmbDatabaseType.SelectedIndex = _Getxml.DataSourceProvider;
 
-            if (LdOQr.SelectedIndex == 4)
+            if (cmbDatabaseType.SelectedIndex == 4)
             {
-                int pos = fx.Items.IndexOf(_Getxml.OdbcDriver);
-                fx.SelectedIndex = pos;
+                int pos = cmbOdbcDriver.Items.IndexOf(_Getxml.OdbcDriver);
+                cmbOdbcDriver.SelectedIndex = pos;
             }
 
-            fz.Text = _Getxml.DataSource;
+            txtDataSource.Text = _Getxml.DataSource;
 
             if (!(tmpindex > 1))
             {
                 if (_Getxml.DbAuthType.ToLower() == "windowsauthentication")
                 {
-                    hu.Checked = true;
+                    rdbWindowsAuthentication.Checked = true;
                 }
                 else
                 {
                     System.Net.NetworkCredential networkCredentials = (System.Net.NetworkCredential)profilemanager.GetNetworkCredential(_Getxml.DbUserName);
-                    su3w1.Text = networkCredentials.UserName;
-                    hr.Text = networkCredentials.Password;
+                    cmbDatabaseUserName.Text = networkCredentials.UserName;
+                    txtDatabasePassword.Text = networkCredentials.Password;
                 }
 
-                W90IGZ.Text = _Getxml.DataBaseName;
+                cmbDatabaseName.Text = _Getxml.DataBaseName;
 
                 if (_Getxml.DbAuthType.ToLower() == "windowsauthentication")
                 {
-                    connectionString = string.Format("Data Source={0}; Initial Catalog={1}; Integrated Security=True;", fz.Text, W90IGZ.Text.Trim());
+                    connectionString = string.Format("Data Source={0}; Initial Catalog={1}; Integrated Security=True;", txtDataSource.Text, cmbDatabaseName.Text.Trim());
 
                     if (tmpindex == 1)
                     {
 
-                        connectionString = string.Format("Data Source={0}; Integrated Security=True;", fz.Text);
+                        connectionString = string.Format("Data Source={0}; Integrated Security=True;", txtDataSource.Text);
                     }
 
                     databaseDisplayName = connectionString;
                 }
                 else
                 {
-                    connectionString = new System.Data.SqlClient.SqlConnectionStringBuilder { DataSource = fz.Text.Trim(), InitialCatalog = W90IGZ.Text.Trim(), UserID = su3w1.Text, Password = hr.Text }.ConnectionString;
-                    databaseDisplayName = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", fz.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text);
+                    connectionString = new System.Data.SqlClient.SqlConnectionStringBuilder { DataSource = txtDataSource.Text.Trim(), InitialCatalog = cmbDatabaseName.Text.Trim(), UserID = cmbDatabaseUserName.Text, Password = txtDatabasePassword.Text }.ConnectionString;
+                    databaseDisplayName = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", txtDataSource.Text.Trim(), cmbDatabaseName.Text.Trim(), cmbDatabaseUserName.Text);
 
 
                     if (tmpindex == 1)
                     {
-                        connectionString = new System.Data.OracleClient.OracleConnectionStringBuilder { DataSource = fz.Text.Trim(), UserID = su3w1.Text, Password = hr.Text }.ConnectionString;
-                        databaseDisplayName = string.Format("Data Source={0}; User ID={1}; ", fz.Text.Trim(), su3w1.Text);
+                        connectionString = new System.Data.OracleClient.OracleConnectionStringBuilder { DataSource = txtDataSource.Text.Trim(), UserID = cmbDatabaseUserName.Text, Password = txtDatabasePassword.Text }.ConnectionString;
+                        databaseDisplayName = string.Format("Data Source={0}; User ID={1}; ", txtDataSource.Text.Trim(), cmbDatabaseUserName.Text);
                     }
                 }
 
-                if (fz.Text == "")
+                if (txtDataSource.Text == "")
                 {
                     System.Windows.Forms.MessageBox.Show("Database server name cannot be null", "Connection Wizard", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
                 }
-                else if (SGg0YZ.Checked && su3w1.Text == "")
+                else if (rdbSqlAuthentication.Checked && cmbDatabaseUserName.Text == "")
                 {
                     System.Windows.Forms.MessageBox.Show("User name cannot be null", "Connection Wizard", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
                 }
@@ -410,22 +410,22 @@ namespace ExternalConnector
 
                         string connectionstring = string.Empty;
 
-                        if (hu.Checked)
+                        if (rdbWindowsAuthentication.Checked)
                         {
-                            connectionstring = "Data Source=" + fz.Text.Trim() + "; Initial Catalog=" + W90IGZ.Text.Trim() + "; Integrated Security=True;";
+                            connectionstring = "Data Source=" + txtDataSource.Text.Trim() + "; Initial Catalog=" + cmbDatabaseName.Text.Trim() + "; Integrated Security=True;";
                         }
-                        else if (SGg0YZ.Checked)
+                        else if (rdbSqlAuthentication.Checked)
                         {
-                            connectionstring = new System.Data.SqlClient.SqlConnectionStringBuilder { DataSource = fz.Text.Trim(), InitialCatalog = W90IGZ.Text.Trim(), UserID = su3w1.Text.Trim(), Password = hr.Text.Trim() }.ConnectionString;
+                            connectionstring = new System.Data.SqlClient.SqlConnectionStringBuilder { DataSource = txtDataSource.Text.Trim(), InitialCatalog = cmbDatabaseName.Text.Trim(), UserID = cmbDatabaseUserName.Text.Trim(), Password = txtDatabasePassword.Text.Trim() }.ConnectionString;
                             profilemanager = new ProfileManager();
                             string[] _Profiles = profilemanager.GetProfiles();
 
-                            if (!profilemanager.IsProfileExists(su3w1.Text.Trim()))
+                            if (!profilemanager.IsProfileExists(cmbDatabaseUserName.Text.Trim()))
                             {
                                 try
                                 {
-                                    profilemanager.AddProfile(su3w1.Text.Trim(), hr.Text.Trim());
-                                    Logger.GetInstance().WriteToLog("AddProfile", "combobox2_Dropdown", su3w1.Text.Trim() + " added to credential manager");
+                                    profilemanager.AddProfile(cmbDatabaseUserName.Text.Trim(), txtDatabasePassword.Text.Trim());
+                                    Logger.GetInstance().WriteToLog("AddProfile", "combobox2_Dropdown", cmbDatabaseUserName.Text.Trim() + " added to credential manager");
                                 }
                                 catch (System.Exception ex)
                                 {
@@ -473,10 +473,10 @@ namespace ExternalConnector
                             }
 
 
-                            W90IGZ.DataSource = dbNames;
+                            cmbDatabaseName.DataSource = dbNames;
 
-                            int pos = W90IGZ.Items.IndexOf(_Getxml.DataBaseName);
-                            W90IGZ.SelectedIndex = pos;
+                            int pos = cmbDatabaseName.Items.IndexOf(_Getxml.DataBaseName);
+                            cmbDatabaseName.SelectedIndex = pos;
 
                             Logger.GetInstance().WriteToLog("DbNamesAdd", "drpDatabaseName_Add", "Database names added");
                         }
@@ -497,26 +497,26 @@ namespace ExternalConnector
             {
                 if (_Getxml.DbAuthType.ToLower() == "windowsauthentication")
                 {
-                    hu.Checked = true;
+                    rdbWindowsAuthentication.Checked = true;
                 }
                 else
                 {
                     System.Net.NetworkCredential networkCredentials = (System.Net.NetworkCredential)profilemanager.GetNetworkCredential(_Getxml.DbUserName);
-                    su3w1.Text = networkCredentials.UserName;
-                    hr.Text = networkCredentials.Password;
+                    cmbDatabaseUserName.Text = networkCredentials.UserName;
+                    txtDatabasePassword.Text = networkCredentials.Password;
                 }
 
-                W90IGZ.Text = _Getxml.DataBaseName;
+                cmbDatabaseName.Text = _Getxml.DataBaseName;
 
                 connectionString = string.Empty;
 
-                connectionString = getdatabasename(fx.Text);
+                connectionString = getdatabasename(cmbOdbcDriver.Text);
 
-                if (fz.Text == "")
+                if (txtDataSource.Text == "")
                 {
                     System.Windows.Forms.MessageBox.Show("Database server name cannot be null", "Connection Wizard", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
                 }
-                else if (SGg0YZ.Checked && su3w1.Text == "")
+                else if (rdbSqlAuthentication.Checked && cmbDatabaseUserName.Text == "")
                 {
                     System.Windows.Forms.MessageBox.Show("User name cannot be null", "Connection Wizard", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
                 }
@@ -528,24 +528,24 @@ namespace ExternalConnector
 
                         string connectionstring = string.Empty;
 
-                        if (hu.Checked)
+                        if (rdbWindowsAuthentication.Checked)
                         {
                             connectionstring = getdatabasename(_Getxml.OdbcDriver);
 
                         }
-                        else if (SGg0YZ.Checked)
+                        else if (rdbSqlAuthentication.Checked)
                         {
                             connectionstring = getdatabasename(_Getxml.OdbcDriver);
 
                             profilemanager = new ProfileManager();
                             string[] _Profiles = profilemanager.GetProfiles();
 
-                            if (!profilemanager.IsProfileExists(su3w1.Text.Trim()))
+                            if (!profilemanager.IsProfileExists(cmbDatabaseUserName.Text.Trim()))
                             {
                                 try
                                 {
-                                    profilemanager.AddProfile(su3w1.Text.Trim(), hr.Text.Trim());
-                                    Logger.GetInstance().WriteToLog("AddProfile", "combobox2_Dropdown", su3w1.Text.Trim() + " added to credential manager");
+                                    profilemanager.AddProfile(cmbDatabaseUserName.Text.Trim(), txtDatabasePassword.Text.Trim());
+                                    Logger.GetInstance().WriteToLog("AddProfile", "combobox2_Dropdown", cmbDatabaseUserName.Text.Trim() + " added to credential manager");
                                 }
                                 catch (System.Exception ex)
                                 {
@@ -571,9 +571,9 @@ namespace ExternalConnector
 
 
 
-                            W90IGZ.DataSource = dbNames;
-                            int pos = W90IGZ.Items.IndexOf(_Getxml.DataBaseName);
-                            W90IGZ.SelectedIndex = pos;
+                            cmbDatabaseName.DataSource = dbNames;
+                            int pos = cmbDatabaseName.Items.IndexOf(_Getxml.DataBaseName);
+                            cmbDatabaseName.SelectedIndex = pos;
 
                             Logger.GetInstance().WriteToLog("DbNamesAdd", "drpDatabaseName_Add", "Database names added");
                         }
@@ -591,7 +591,7 @@ namespace ExternalConnector
                 }
 
             }
-            hv.Text = _Getxml.TableName;
+            cmbTableName.Text = _Getxml.TableName;
 
             getselectedtableentities();
             cmbSharePointList.Text = _Getxml.DestList;

@@ -75,12 +75,12 @@ namespace ExternalConnector
         /// <summary>Edit mode: lists the tables of the saved database and keeps the saved table chosen.</summary>
         private void getselectedtableentities()
         {
-            string savedTable = hv.Text;
-            if ((LdOQr.SelectedIndex == 0 || LdOQr.SelectedIndex == 4) && W90IGZ.Text != "" && fz.Text != "")
+            string savedTable = cmbTableName.Text;
+            if ((cmbDatabaseType.SelectedIndex == 0 || cmbDatabaseType.SelectedIndex == 4) && cmbDatabaseName.Text != "" && txtDataSource.Text != "")
             {
-                Tables_DropDown(hv, EventArgs.Empty);
+                Tables_DropDown(cmbTableName, EventArgs.Empty);
             }
-            hv.Text = savedTable;
+            cmbTableName.Text = savedTable;
         }
 
         private void ScheduleType_SelectedIndexChanged(object sender, EventArgs e)

@@ -16,20 +16,18 @@ namespace ExternalConnector
     {
         private WizardTabControl tabControlWizard;
         private Panel pnlWizard;
-        private Label lblBannerTitle, lblBannerDescription, fy, ga, ic, id, lblStatus;
-        private Button btnNext, btnBack, btnFinish, bV2XuZ, btnSiteProfiles, btnDbProfiles;
-        private TextBox txtSharePointSiteUrl, txtSharePointPassword, fz, hr, txt_ConnName_Task, ik, txt_UName2_Task, txtName_Task, txtspdomain;
-        private ComboBox cmbSharePointAuthentication, cmbSharePointUserName, cmbSharePointList, LdOQr, fx, W90IGZ, hv, su3w1, cmbScheduleType, cmbedit3, cmbmonit32;
-        private GroupBox HUnUx, HUnUX;
-        private RadioButton hu, SGg0YZ, NkoNRZ, optEnableTask, optDay, rdbedit3;
+        private Label lblBannerTitle, lblBannerDescription, lblOdbcDriver, lblServerName, lblDatabaseName, lblNoDatabase, lblStatus;
+        private Button btnNext, btnBack, btnFinish, btnBrowseFile, btnSiteProfiles, btnDbProfiles;
+        private TextBox txtSharePointSiteUrl, txtSharePointPassword, txtDataSource, txtDatabasePassword, txt_ConnName_Task, ik, txt_UName2_Task, txtName_Task, txtspdomain;
+        private ComboBox cmbSharePointAuthentication, cmbSharePointUserName, cmbSharePointList, cmbDatabaseType, cmbOdbcDriver, cmbDatabaseName, cmbTableName, cmbDatabaseUserName, cmbScheduleType, cmbedit3, cmbmonit32;
+        private GroupBox grpDatabaseAuthentication, grpDatabase;
+        private RadioButton rdbWindowsAuthentication, rdbSqlAuthentication, NkoNRZ, optEnableTask, optDay, rdbedit3;
         private OneClickDataGrid dgvDataMappings;
         private CheckBox hw, ij, ii, ih, chksun, chkmon, chktue, chkwed, chkthur, chkfri, chksat;
         private Panel pnldaily, pnlweekly, pnlmonthly, pnlonce, pnlwhenidle;
         private NumericUpDown txttaskrepeat, txtwkday, txtmonthrepeat, NUD_WhenIdle;
         private DateTimePicker flb9MZ, T0rKR;
         private Button btmonrepeat, Button4;
-        private SaveFileDialog ia;
-        private OpenFileDialog ie;
         private BackgroundWorker bgWorker;
         // Named only by Hide/ShowCommonLink, which nothing calls; not placed.
         private Label lblcmnLink;
@@ -103,40 +101,40 @@ namespace ExternalConnector
 
             // 1: data source
             dataSourceTypeLabel = Caption(destinationTabPage, "Data source:", 20);
-            LdOQr = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Location = new Point(150, 17), Width = 250 };
-            LdOQr.Items.AddRange(new object[] { "SQL Server", "Oracle", "CSV file (.csv)", "Excel workbook (.xlsx)", "ODBC" });
-            LdOQr.SelectedIndexChanged += cmbConfigType_SelectedIndexChanged;
-            LdOQr.KeyDown += selDS_KeyDown;
-            fy = Caption(destinationTabPage, "ODBC driver:", 55);
-            fx = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Location = new Point(150, 52), Width = 250 };
-            ga = Caption(destinationTabPage, "Server name:", 90);
-            fz = new TextBox { Location = new Point(150, 87), Width = 300 };
-            bV2XuZ = new Button { Text = "Save As", Location = new Point(460, 86), Size = new Size(80, 23) };
-            bV2XuZ.Click += BrowseFileLocation_Click;
-            HUnUx = new GroupBox { Text = "Authentication", Location = new Point(20, 120), Size = new Size(590, 110) };
-            hu = new RadioButton { Text = "Windows authentication", Location = new Point(15, 20), Size = new Size(180, 22), Checked = true };
-            hu.CheckedChanged += AuthenticationMode_CheckedChanged;
-            SGg0YZ = new RadioButton { Text = "Database (SQL) authentication", Location = new Point(200, 20), Size = new Size(220, 22) };
-            SGg0YZ.CheckedChanged += AuthenticationModeOther_CheckedChanged;
-            Caption(HUnUx, "User name:", 53);
-            su3w1 = new ComboBox { Location = new Point(130, 50), Width = 220, Enabled = false };
-            su3w1.SelectedIndexChanged += DatabaseUserName_SelectedIndexChanged;
-            su3w1.KeyDown += Combobox2_KeyDown;
+            cmbDatabaseType = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Location = new Point(150, 17), Width = 250 };
+            cmbDatabaseType.Items.AddRange(new object[] { "SQL Server", "Oracle", "CSV file (.csv)", "Excel workbook (.xlsx)", "ODBC" });
+            cmbDatabaseType.SelectedIndexChanged += cmbConfigType_SelectedIndexChanged;
+            cmbDatabaseType.KeyDown += selDS_KeyDown;
+            lblOdbcDriver = Caption(destinationTabPage, "ODBC driver:", 55);
+            cmbOdbcDriver = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Location = new Point(150, 52), Width = 250 };
+            lblServerName = Caption(destinationTabPage, "Server name:", 90);
+            txtDataSource = new TextBox { Location = new Point(150, 87), Width = 300 };
+            btnBrowseFile = new Button { Text = "Save As", Location = new Point(460, 86), Size = new Size(80, 23) };
+            btnBrowseFile.Click += BrowseFileLocation_Click;
+            grpDatabaseAuthentication = new GroupBox { Text = "Authentication", Location = new Point(20, 120), Size = new Size(590, 110) };
+            rdbWindowsAuthentication = new RadioButton { Text = "Windows authentication", Location = new Point(15, 20), Size = new Size(180, 22), Checked = true };
+            rdbWindowsAuthentication.CheckedChanged += AuthenticationMode_CheckedChanged;
+            rdbSqlAuthentication = new RadioButton { Text = "Database (SQL) authentication", Location = new Point(200, 20), Size = new Size(220, 22) };
+            rdbSqlAuthentication.CheckedChanged += AuthenticationModeOther_CheckedChanged;
+            Caption(grpDatabaseAuthentication, "User name:", 53);
+            cmbDatabaseUserName = new ComboBox { Location = new Point(130, 50), Width = 220, Enabled = false };
+            cmbDatabaseUserName.SelectedIndexChanged += DatabaseUserName_SelectedIndexChanged;
+            cmbDatabaseUserName.KeyDown += Combobox2_KeyDown;
             btnDbProfiles = new Button { Text = "Profiles...", Location = new Point(360, 49), Size = new Size(80, 23) };
             btnDbProfiles.Click += ManageDatabaseProfiles_Click;
-            Caption(HUnUx, "Password:", 83);
-            hr = new TextBox { Location = new Point(130, 80), Width = 220, PasswordChar = '*', Enabled = false };
-            HUnUx.Controls.AddRange(new Control[] { hu, SGg0YZ, su3w1, btnDbProfiles, hr });
-            HUnUX = new GroupBox { Text = "Database", Location = new Point(20, 235), Size = new Size(590, 90) };
-            ic = Caption(HUnUX, "Database:", 25);
-            W90IGZ = new ComboBox { Location = new Point(130, 22), Width = 220 };
-            W90IGZ.DropDown += DatabaseNames_DropDown;
-            id = new Label { Text = "(none to choose for this source)", Location = new Point(360, 25), AutoSize = true, Visible = false };
-            tableNameLabel = Caption(HUnUX, "Table:", 58);
-            hv = new ComboBox { Location = new Point(130, 55), Width = 220 };
-            hv.DropDown += Tables_DropDown;
-            HUnUX.Controls.AddRange(new Control[] { W90IGZ, id, hv });
-            destinationTabPage.Controls.AddRange(new Control[] { LdOQr, fx, fz, bV2XuZ, HUnUx, HUnUX });
+            Caption(grpDatabaseAuthentication, "Password:", 83);
+            txtDatabasePassword = new TextBox { Location = new Point(130, 80), Width = 220, PasswordChar = '*', Enabled = false };
+            grpDatabaseAuthentication.Controls.AddRange(new Control[] { rdbWindowsAuthentication, rdbSqlAuthentication, cmbDatabaseUserName, btnDbProfiles, txtDatabasePassword });
+            grpDatabase = new GroupBox { Text = "Database", Location = new Point(20, 235), Size = new Size(590, 90) };
+            lblDatabaseName = Caption(grpDatabase, "Database:", 25);
+            cmbDatabaseName = new ComboBox { Location = new Point(130, 22), Width = 220 };
+            cmbDatabaseName.DropDown += DatabaseNames_DropDown;
+            lblNoDatabase = new Label { Text = "(none to choose for this source)", Location = new Point(360, 25), AutoSize = true, Visible = false };
+            tableNameLabel = Caption(grpDatabase, "Table:", 58);
+            cmbTableName = new ComboBox { Location = new Point(130, 55), Width = 220 };
+            cmbTableName.DropDown += Tables_DropDown;
+            grpDatabase.Controls.AddRange(new Control[] { cmbDatabaseName, lblNoDatabase, cmbTableName });
+            destinationTabPage.Controls.AddRange(new Control[] { cmbDatabaseType, cmbOdbcDriver, txtDataSource, btnBrowseFile, grpDatabaseAuthentication, grpDatabase });
 
             // 2: column mapping
             mappingInfoLabel = new Label { Dock = DockStyle.Top, Height = 30, Text = "Pick the data source column for each SharePoint column; tick the reference column(s) that identify a record." };
@@ -219,8 +217,8 @@ namespace ExternalConnector
             }
             scheduleTabPage.Controls.AddRange(new Control[] { txt_ConnName_Task, ik, txt_UName2_Task, txtName_Task, NkoNRZ, optEnableTask, cmbScheduleType, startTimeLabel, T0rKR, schedulePanel });
 
-            ia = new SaveFileDialog();
-            ie = new OpenFileDialog();
+            saveFileDialog = new SaveFileDialog();
+            openFileDialog = new OpenFileDialog();
             bgWorker = new BackgroundWorker();
             bgWorker.DoWork += bgWorker_DoWork;
             bgWorker.RunWorkerCompleted += bgWorker_RunWorkerCompleted;
@@ -267,32 +265,30 @@ namespace ExternalConnector
         private ComboBox cmbSPLists { get { return cmbSharePointList; } }
         private ComboBox cmbLists_Task { get { return cmbSharePointList; } }
         private ComboBox cmbsplist { get { return cmbSharePointList; } }
-        private ComboBox drpdbConnector { get { return LdOQr; } }
-        private ComboBox cmbDBType { get { return LdOQr; } }
-        private ComboBox cmbavailableType { get { return LdOQr; } }
-        private ComboBox drpODBCConnections { get { return fx; } }
-        private ComboBox cmbOdbcDriver { get { return fx; } }
-        private ComboBox TextBox1 { get { return fx; } }
-        private TextBox txtDataSource { get { return fz; } }
-        private TextBox txtServerCon_Task { get { return fz; } }
-        private TextBox TextBox2 { get { return fz; } }
-        private ComboBox drpDatabases { get { return W90IGZ; } }
-        private ComboBox cmbMultipleDBNames { get { return W90IGZ; } }
-        private ComboBox tband { get { return W90IGZ; } }
-        private ComboBox drpTables { get { return hv; } }
-        private ComboBox cmbTableName_Task { get { return hv; } }
-        private ComboBox cmbdstable { get { return hv; } }
-        private RadioButton rdbWindowsAuth { get { return hu; } }
-        private RadioButton rdbDBWindowsAuth_Task { get { return hu; } }
-        private RadioButton rdbwindowsql { get { return hu; } }
-        private RadioButton rdbSqlAuth { get { return SGg0YZ; } }
-        private RadioButton rdbDBSQLAuth_Task { get { return SGg0YZ; } }
-        private RadioButton oRauth { get { return SGg0YZ; } }
-        private ComboBox txtUsername { get { return su3w1; } }
-        private ComboBox cmbDBUserName_Task { get { return su3w1; } }
-        private ComboBox txtuserid { get { return su3w1; } }
-        private TextBox txtPassword { get { return hr; } }
-        private TextBox txtpassword { get { return hr; } }
+        private ComboBox drpdbConnector { get { return cmbDatabaseType; } }
+        private ComboBox cmbDBType { get { return cmbDatabaseType; } }
+        private ComboBox cmbavailableType { get { return cmbDatabaseType; } }
+        private ComboBox drpODBCConnections { get { return cmbOdbcDriver; } }
+        private ComboBox TextBox1 { get { return cmbOdbcDriver; } }
+        private TextBox txtServerCon_Task { get { return txtDataSource; } }
+        private TextBox TextBox2 { get { return txtDataSource; } }
+        private ComboBox drpDatabases { get { return cmbDatabaseName; } }
+        private ComboBox cmbMultipleDBNames { get { return cmbDatabaseName; } }
+        private ComboBox tband { get { return cmbDatabaseName; } }
+        private ComboBox drpTables { get { return cmbTableName; } }
+        private ComboBox cmbTableName_Task { get { return cmbTableName; } }
+        private ComboBox cmbdstable { get { return cmbTableName; } }
+        private RadioButton rdbWindowsAuth { get { return rdbWindowsAuthentication; } }
+        private RadioButton rdbDBWindowsAuth_Task { get { return rdbWindowsAuthentication; } }
+        private RadioButton rdbwindowsql { get { return rdbWindowsAuthentication; } }
+        private RadioButton rdbSqlAuth { get { return rdbSqlAuthentication; } }
+        private RadioButton rdbDBSQLAuth_Task { get { return rdbSqlAuthentication; } }
+        private RadioButton oRauth { get { return rdbSqlAuthentication; } }
+        private ComboBox txtUsername { get { return cmbDatabaseUserName; } }
+        private ComboBox cmbDBUserName_Task { get { return cmbDatabaseUserName; } }
+        private ComboBox txtuserid { get { return cmbDatabaseUserName; } }
+        private TextBox txtPassword { get { return txtDatabasePassword; } }
+        private TextBox txtpassword { get { return txtDatabasePassword; } }
         private OneClickDataGrid ti0Mn { get { return dgvDataMappings; } }
         private OneClickDataGrid dgView_Tab7_Task { get { return dgvDataMappings; } }
         private OneClickDataGrid DataGridView2 { get { return dgvDataMappings; } }
@@ -328,7 +324,7 @@ namespace ExternalConnector
         private DateTimePicker dtpdstarttime { get { return T0rKR; } }
         private DateTimePicker dtpdystarttime { get { return T0rKR; } }
         private Panel pnlPleaseWait_Task { get { return progressPanel; } }
-        private OpenFileDialog OpenFileDialog1 { get { return ie; } }
+        private OpenFileDialog OpenFileDialog1 { get { return openFileDialog; } }
         private Button btnSave2_Task { get { return btnFinish; } }
         private TabPage tabdest { get { return destinationTabPage; } }
     }

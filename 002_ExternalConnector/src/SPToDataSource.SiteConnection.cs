@@ -628,51 +628,51 @@ namespace ExternalConnector
             string daConnectionString = string.Empty;
             if (daOde.ToLower().Contains("sql server"))
             {
-                if (hu.Checked)
+                if (rdbWindowsAuthentication.Checked)
                 {
-                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};Trusted_Connection=yes;", daOde, fz.Text.Trim(), W90IGZ.SelectedItem);
+                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};Trusted_Connection=yes;", daOde, txtDataSource.Text.Trim(), cmbDatabaseName.SelectedItem);
                 }
                 else
                 {
-                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", daOde, fz.Text.Trim(), W90IGZ.SelectedItem, su3w1.Text, hr.Text.Trim());
+                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", daOde, txtDataSource.Text.Trim(), cmbDatabaseName.SelectedItem, cmbDatabaseUserName.Text, txtDatabasePassword.Text.Trim());
                 }
             }
             if (daOde.ToLower().Contains("mysql odbc"))
             {
-                daConnectionString = string.Format("Driver={0}; Server={1}; Database={2}; User={3}; PWD={4}; Option=3", daOde, fz.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text.Trim(), hr.Text.Trim());
+                daConnectionString = string.Format("Driver={0}; Server={1}; Database={2}; User={3}; PWD={4}; Option=3", daOde, txtDataSource.Text.Trim(), cmbDatabaseName.Text.Trim(), cmbDatabaseUserName.Text.Trim(), txtDatabasePassword.Text.Trim());
             }
             else if (daOde.ToLower().Contains("oracle"))
             {
-                if (hu.Checked)
+                if (rdbWindowsAuthentication.Checked)
                 {
-                    daConnectionString = string.Format("Driver={0};Server={1};Trusted_Connection=yes;", daOde, fz.Text.Trim());
+                    daConnectionString = string.Format("Driver={0};Server={1};Trusted_Connection=yes;", daOde, txtDataSource.Text.Trim());
                 }
                 else
                 {
-                    daConnectionString = string.Format("Driver={0};Server={1};UID={2};PWD={3};", daOde, fz.Text.Trim(), su3w1.Text, hr.Text.Trim());
+                    daConnectionString = string.Format("Driver={0};Server={1};UID={2};PWD={3};", daOde, txtDataSource.Text.Trim(), cmbDatabaseUserName.Text, txtDatabasePassword.Text.Trim());
                 }
             }
             else if (daOde.ToLower().Contains("*.mdb") || daOde.ToLower().Contains("*.accdb") || daOde.ToLower().Contains("*.db") || daOde.ToLower().Contains("*.dbf"))
             {
-                daConnectionString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", daOde, fz.Text.Trim());
+                daConnectionString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", daOde, txtDataSource.Text.Trim());
             }
             else if (daOde.ToLower().Contains("*.xls") || daOde.ToLower().Contains("*.xlsx") || daOde.ToLower().Contains("*.xlsm"))
             {
-                daConnectionString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", daOde, fz.Text.Trim());
+                daConnectionString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", daOde, txtDataSource.Text.Trim());
             }
             else if (daOde.ToLower().Contains("*.csv"))
             {
-                daConnectionString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", @"{" + daOde + @"}", Path.GetDirectoryName(fz.Text.Trim()));
+                daConnectionString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", @"{" + daOde + @"}", Path.GetDirectoryName(txtDataSource.Text.Trim()));
             }
             else
             {
-                if (hu.Checked)
+                if (rdbWindowsAuthentication.Checked)
                 {
-                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};Trusted_Connection=yes;", daOde, fz.Text.Trim(), W90IGZ.SelectedItem);
+                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};Trusted_Connection=yes;", daOde, txtDataSource.Text.Trim(), cmbDatabaseName.SelectedItem);
                 }
                 else
                 {
-                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", daOde, fz.Text.Trim(), W90IGZ.SelectedItem, su3w1.Text, hr.Text.Trim());
+                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", daOde, txtDataSource.Text.Trim(), cmbDatabaseName.SelectedItem, cmbDatabaseUserName.Text, txtDatabasePassword.Text.Trim());
                 }
             }
             return daConnectionString;

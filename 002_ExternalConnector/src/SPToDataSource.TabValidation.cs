@@ -286,57 +286,57 @@ namespace ExternalConnector
                 {
                     try
                     {
-                        if (LdOQr.SelectedIndex == 0)
+                        if (cmbDatabaseType.SelectedIndex == 0)
                         {
-                            if (fz.Text == "")
+                            if (txtDataSource.Text == "")
                             {
                                 MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                 result = false;
                             }
-                            else if (SGg0YZ.Checked && su3w1.Text == "")
+                            else if (rdbSqlAuthentication.Checked && cmbDatabaseUserName.Text == "")
                             {
                                 MessageBox.Show("User name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                 result = false;
                             }
-                            else if (W90IGZ.Text.Trim() == "" || hv.Text.Trim() == "")
+                            else if (cmbDatabaseName.Text.Trim() == "" || cmbTableName.Text.Trim() == "")
                             {
                                 MessageBox.Show("Select an external data source for integration", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                 result = false;
                             }
                         }
-                        else if (LdOQr.SelectedIndex == 1)
+                        else if (cmbDatabaseType.SelectedIndex == 1)
                         {
-                            if (fz.Text == "")
+                            if (txtDataSource.Text == "")
                             {
                                 MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                 result = false;
                             }
-                            else if (SGg0YZ.Checked && su3w1.Text == "")
+                            else if (rdbSqlAuthentication.Checked && cmbDatabaseUserName.Text == "")
                             {
                                 MessageBox.Show("User name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                 result = false;
                             }
                         }
-                        else if (LdOQr.SelectedIndex > 1 && LdOQr.SelectedIndex < 4)
+                        else if (cmbDatabaseType.SelectedIndex > 1 && cmbDatabaseType.SelectedIndex < 4)
                         {
-                            if (fz.Text == "")
+                            if (txtDataSource.Text == "")
                             {
                                 MessageBox.Show("Specify the path to export list items", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                 result = false;
                             }
                             else
                             {
-                                if (LdOQr.SelectedIndex == 2)
+                                if (cmbDatabaseType.SelectedIndex == 2)
                                 {
-                                    if (Path.GetExtension(fz.Text.Trim().ToLower()) != ".csv")
+                                    if (Path.GetExtension(txtDataSource.Text.Trim().ToLower()) != ".csv")
                                     {
                                         MessageBox.Show("Specify the path to export .csv file", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                         result = false;
                                     }
                                 }
-                                else if (LdOQr.SelectedIndex == 3)
+                                else if (cmbDatabaseType.SelectedIndex == 3)
                                 {
-                                    if (Path.GetExtension(fz.Text.Trim().ToLower()) != ".xlsx")
+                                    if (Path.GetExtension(txtDataSource.Text.Trim().ToLower()) != ".xlsx")
                                     {
                                         MessageBox.Show("Specify the path to export .xlsx file", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                         result = false;
@@ -344,46 +344,46 @@ namespace ExternalConnector
                                 }
                             }
                         }
-                        else if (LdOQr.SelectedIndex == 4)
+                        else if (cmbDatabaseType.SelectedIndex == 4)
                         {
-                            if (fx.Text.ToLower().Contains("*.mdb"))
+                            if (cmbOdbcDriver.Text.ToLower().Contains("*.mdb"))
                             {
-                                if (fz.Text == "")
+                                if (txtDataSource.Text == "")
                                 {
                                     MessageBox.Show("Select a local database to integrate list items", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                     result = false;
                                 }
-                                else if (!File.Exists(fz.Text.Trim()))
+                                else if (!File.Exists(txtDataSource.Text.Trim()))
                                 {
                                     MessageBox.Show("Select a valid database", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                     result = false;
                                 }
-                                else if (hv.Text.Trim() == "")
+                                else if (cmbTableName.Text.Trim() == "")
                                 {
                                     MessageBox.Show("Select a valid table to integrate list items", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                     result = false;
                                 }
                             }
-                            else if (fx.Text.ToLower().Contains("*.xls") || fx.Text.ToLower().Contains("*.xlsx") || fx.Text.ToLower().Contains("*.csv"))
+                            else if (cmbOdbcDriver.Text.ToLower().Contains("*.xls") || cmbOdbcDriver.Text.ToLower().Contains("*.xlsx") || cmbOdbcDriver.Text.ToLower().Contains("*.csv"))
                             {
-                                if (fz.Text == "")
+                                if (txtDataSource.Text == "")
                                 {
                                     MessageBox.Show("Specify the path to export list items", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                     result = false;
                                 }
                                 else
                                 {
-                                    if (fx.Text.ToLower().Contains("*.csv"))
+                                    if (cmbOdbcDriver.Text.ToLower().Contains("*.csv"))
                                     {
-                                        if (Path.GetExtension(fz.Text.Trim().ToLower()) != ".csv")
+                                        if (Path.GetExtension(txtDataSource.Text.Trim().ToLower()) != ".csv")
                                         {
                                             MessageBox.Show("Specify the path to export .csv file", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                             result = false;
                                         }
                                     }
-                                    else if (fx.Text.ToLower().Contains("*.xls") || fx.Text.ToLower().Contains("*.xlsx"))
+                                    else if (cmbOdbcDriver.Text.ToLower().Contains("*.xls") || cmbOdbcDriver.Text.ToLower().Contains("*.xlsx"))
                                     {
-                                        if (Path.GetExtension(fz.Text.Trim().ToLower()) != ".xlsx")
+                                        if (Path.GetExtension(txtDataSource.Text.Trim().ToLower()) != ".xlsx")
                                         {
                                             MessageBox.Show("Specify the path to export .xlsx file", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                             result = false;
@@ -391,14 +391,14 @@ namespace ExternalConnector
                                     }
                                 }
                             }
-                            else if (fx.Text.ToLower().Contains("oracle"))
+                            else if (cmbOdbcDriver.Text.ToLower().Contains("oracle"))
                             {
-                                if (fz.Text == "")
+                                if (txtDataSource.Text == "")
                                 {
                                     MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                     result = false;
                                 }
-                                else if (SGg0YZ.Checked && su3w1.Text == "")
+                                else if (rdbSqlAuthentication.Checked && cmbDatabaseUserName.Text == "")
                                 {
                                     MessageBox.Show("User name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                     result = false;
@@ -406,17 +406,17 @@ namespace ExternalConnector
                             }
                             else
                             {
-                                if (fz.Text == "")
+                                if (txtDataSource.Text == "")
                                 {
                                     MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                     result = false;
                                 }
-                                else if (SGg0YZ.Checked && su3w1.Text == "")
+                                else if (rdbSqlAuthentication.Checked && cmbDatabaseUserName.Text == "")
                                 {
                                     MessageBox.Show("User name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                     result = false;
                                 }
-                                else if (W90IGZ.Text.Trim() == "" || hv.Text.Trim() == "")
+                                else if (cmbDatabaseName.Text.Trim() == "" || cmbTableName.Text.Trim() == "")
                                 {
                                     MessageBox.Show("Select an external data source for integration", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                     result = false;

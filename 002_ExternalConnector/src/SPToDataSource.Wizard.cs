@@ -80,7 +80,7 @@ namespace ExternalConnector
             Utilities.LogService().ErrorLogPath = logFolder + @"\ErrorLog";
             Utilities.LogService().WriteToLog("App Start", "", "");
 
-            LdOQr.SelectedIndex = 0;
+            cmbDatabaseType.SelectedIndex = 0;
 
             //To get the version , path and current machine's GUID/ID
             string WritePath = string.Format(@"{0}\{1}\{2}\{3}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x");
@@ -126,14 +126,14 @@ namespace ExternalConnector
                 else
                 {
                     ///To ensure if there is any item selected in the combo box from the previous operation
-                    LdOQr.SelectedIndex = 0;
+                    cmbDatabaseType.SelectedIndex = 0;
                     hk.SelectedIndex = 0;
                     hg.Dock = DockStyle.Fill;
                     //to get all the authentication profile names
                     ProfileManager profileMGR = new ProfileManager();
                     string[] profileNames = profileMGR.GetProfiles();
                     cmbSharePointUserName.Items.AddRange(profileNames);
-                    su3w1.Items.AddRange(profileNames);
+                    cmbDatabaseUserName.Items.AddRange(profileNames);
                     flb9MZ.Value = DateTime.Now;
                     T0rKR.Value = DateTime.Now.AddMinutes(5);
                     UnAuthenticated();
@@ -156,7 +156,7 @@ namespace ExternalConnector
                         btnFinish.Enabled = false;
                         btnBack.Enabled = true;
                     }
-                    LdOQr.SelectedIndex = 0;
+                    cmbDatabaseType.SelectedIndex = 0;
                     Utilities.LogService().WriteToLog("NewTaskInitialize", "frmSPDetails()", "Initialized");
                 }
             }
@@ -176,50 +176,50 @@ namespace ExternalConnector
         /// <param name="e"></param>
         private void cmbConfigType_SelectedIndexChanged(object sender, EventArgs e)
         {
-            fz.Text = string.Empty;
-            HUnUx.Visible = false;
-            HUnUX.Visible = false;
-            fx.Visible = false;
-            id.Visible = false;
-            ic.Enabled = true;
-            HUnUx.Enabled = true;
-            W90IGZ.Enabled = true;
-            fy.Visible = false;
-            fx.Items.Clear();
-            if (LdOQr.SelectedIndex == 4)
+            txtDataSource.Text = string.Empty;
+            grpDatabaseAuthentication.Visible = false;
+            grpDatabase.Visible = false;
+            cmbOdbcDriver.Visible = false;
+            lblNoDatabase.Visible = false;
+            lblDatabaseName.Enabled = true;
+            grpDatabaseAuthentication.Enabled = true;
+            cmbDatabaseName.Enabled = true;
+            lblOdbcDriver.Visible = false;
+            cmbOdbcDriver.Items.Clear();
+            if (cmbDatabaseType.SelectedIndex == 4)
             {
-                bV2XuZ.Visible = false;
-                fy.Visible = true;
-                ga.Text = "Server name:";
-                HUnUx.Visible = true;
-                HUnUX.Visible = true;
-                fz.Visible = true;
-                fx.Visible = true;
+                btnBrowseFile.Visible = false;
+                lblOdbcDriver.Visible = true;
+                lblServerName.Text = "Server name:";
+                grpDatabaseAuthentication.Visible = true;
+                grpDatabase.Visible = true;
+                txtDataSource.Visible = true;
+                cmbOdbcDriver.Visible = true;
                 String[] allDrivers = GetOdbcDriverNames();
                 if (allDrivers != null && allDrivers.Length > 0)
                 {
                     foreach (string name in allDrivers)
                     {
-                        fx.Items.Add(name);
+                        cmbOdbcDriver.Items.Add(name);
                     }
-                    fx.SelectedIndex = 0;
+                    cmbOdbcDriver.SelectedIndex = 0;
                 }
             }
-            if (LdOQr.SelectedIndex == 0 || LdOQr.SelectedIndex == 1)
+            if (cmbDatabaseType.SelectedIndex == 0 || cmbDatabaseType.SelectedIndex == 1)
             {
-                bV2XuZ.Visible = false;
-                ga.Text = "Server name:";
-                HUnUx.Visible = true;
-                HUnUX.Visible = true;
-                fz.Visible = true;
+                btnBrowseFile.Visible = false;
+                lblServerName.Text = "Server name:";
+                grpDatabaseAuthentication.Visible = true;
+                grpDatabase.Visible = true;
+                txtDataSource.Visible = true;
             }
-            else if (LdOQr.SelectedIndex == 2 || LdOQr.SelectedIndex == 3)
+            else if (cmbDatabaseType.SelectedIndex == 2 || cmbDatabaseType.SelectedIndex == 3)
             {
-                bV2XuZ.Visible = true;
-                ga.Text = @"Export Path:";
-                HUnUx.Visible = false;
-                HUnUX.Visible = false;
-                fz.Visible = true;
+                btnBrowseFile.Visible = true;
+                lblServerName.Text = @"Export Path:";
+                grpDatabaseAuthentication.Visible = false;
+                grpDatabase.Visible = false;
+                txtDataSource.Visible = true;
             }
         }
         /// <summary>
@@ -261,16 +261,16 @@ namespace ExternalConnector
                 hw.Visible = false;
             if (nxt)
             {
-                if (tabControlWizard.SelectedIndex == 1 && LdOQr.SelectedIndex >= 2 && LdOQr.SelectedIndex <= 3)
+                if (tabControlWizard.SelectedIndex == 1 && cmbDatabaseType.SelectedIndex >= 2 && cmbDatabaseType.SelectedIndex <= 3)
                 {
                     tabControlWizard.SelectedIndex = 3; // the step below goes on to 4
                 }
-                if (tabControlWizard.SelectedIndex == 1 && LdOQr.SelectedIndex != 2 && LdOQr.SelectedIndex != 3)
+                if (tabControlWizard.SelectedIndex == 1 && cmbDatabaseType.SelectedIndex != 2 && cmbDatabaseType.SelectedIndex != 3)
                 {
                     loadMappings();
                     hw.Visible = true;
                 }
-                if (tabControlWizard.SelectedIndex == 1 && (fx.Text.ToLower().Contains("*.xlsx") || fx.Text.ToLower().Contains("*.xls") || fx.Text.ToLower().Contains("*.csv")))
+                if (tabControlWizard.SelectedIndex == 1 && (cmbOdbcDriver.Text.ToLower().Contains("*.xlsx") || cmbOdbcDriver.Text.ToLower().Contains("*.xls") || cmbOdbcDriver.Text.ToLower().Contains("*.csv")))
                 {
                     tabControlWizard.SelectedIndex = 4;
                     hw.Visible = false;
@@ -308,11 +308,11 @@ namespace ExternalConnector
         private void btn_Back_Click(object sender, EventArgs e)
         {
             hw.Visible = false;
-            if (tabControlWizard.SelectedIndex == 4 && LdOQr.SelectedIndex >= 2 && LdOQr.SelectedIndex <= 3)
+            if (tabControlWizard.SelectedIndex == 4 && cmbDatabaseType.SelectedIndex >= 2 && cmbDatabaseType.SelectedIndex <= 3)
             {
                 tabControlWizard.SelectedIndex = 1;
             }
-            else if (tabControlWizard.SelectedIndex == 4 && (fx.Text.ToLower().Contains("*.xls") || fx.Text.ToLower().Contains("*.xlsx") || fx.Text.ToLower().Contains("*.xls") || fx.Text.ToLower().Contains("*.csv")))
+            else if (tabControlWizard.SelectedIndex == 4 && (cmbOdbcDriver.Text.ToLower().Contains("*.xls") || cmbOdbcDriver.Text.ToLower().Contains("*.xlsx") || cmbOdbcDriver.Text.ToLower().Contains("*.xls") || cmbOdbcDriver.Text.ToLower().Contains("*.csv")))
             {
                 tabControlWizard.SelectedIndex = 1;
                 hw.Visible = false;
@@ -397,62 +397,62 @@ namespace ExternalConnector
         /// </summary>
         private void UnAuthenticated()
         {
-            HUnUx.Visible = false;
-            HUnUX.Visible = false;
-            id.Visible = false;
-            ic.Enabled = true;
-            HUnUx.Enabled = true;
-            W90IGZ.Enabled = true;
-            bV2XuZ.Text = "Save As";
-            if (fx.Text.ToLower().Contains("*.xlsx") || fx.Text.ToLower().Contains("*.xls"))//Excel Without mDAC
+            grpDatabaseAuthentication.Visible = false;
+            grpDatabase.Visible = false;
+            lblNoDatabase.Visible = false;
+            lblDatabaseName.Enabled = true;
+            grpDatabaseAuthentication.Enabled = true;
+            cmbDatabaseName.Enabled = true;
+            btnBrowseFile.Text = "Save As";
+            if (cmbOdbcDriver.Text.ToLower().Contains("*.xlsx") || cmbOdbcDriver.Text.ToLower().Contains("*.xls"))//Excel Without mDAC
             {
-                HUnUx.Visible = false;
-                HUnUX.Visible = false;
-                bV2XuZ.Visible = true;
-                ga.Text = "Export Path:";
-                ga.Visible = true;
-                fz.Visible = true;
+                grpDatabaseAuthentication.Visible = false;
+                grpDatabase.Visible = false;
+                btnBrowseFile.Visible = true;
+                lblServerName.Text = "Export Path:";
+                lblServerName.Visible = true;
+                txtDataSource.Visible = true;
             }
-            else if (fx.Text.ToLower().Contains("*.csv"))
+            else if (cmbOdbcDriver.Text.ToLower().Contains("*.csv"))
             {
-                HUnUx.Visible = false;
-                HUnUX.Visible = false;
-                bV2XuZ.Visible = true;
-                ga.Text = "Export Path:";
-                ga.Visible = true;
-                fz.Visible = true;
+                grpDatabaseAuthentication.Visible = false;
+                grpDatabase.Visible = false;
+                btnBrowseFile.Visible = true;
+                lblServerName.Text = "Export Path:";
+                lblServerName.Visible = true;
+                txtDataSource.Visible = true;
             }
-            else if (fx.Text.ToLower().Contains("*.mdb") || fx.Text.ToLower().Contains("*.accdb") || fx.Text.ToLower().Contains("*.dbf") || fx.Text.ToLower().Contains("*.db"))
+            else if (cmbOdbcDriver.Text.ToLower().Contains("*.mdb") || cmbOdbcDriver.Text.ToLower().Contains("*.accdb") || cmbOdbcDriver.Text.ToLower().Contains("*.dbf") || cmbOdbcDriver.Text.ToLower().Contains("*.db"))
             {
-                bV2XuZ.Text = "Save As";
-                HUnUx.Visible = true;
-                HUnUx.Enabled = false;
-                HUnUX.Visible = true;
-                HUnUX.Enabled = true;
-                id.Visible = true;
-                W90IGZ.Enabled = false;
-                ic.Enabled = false;
-                bV2XuZ.Visible = true;
-                ga.Text = "Select a Database:";
-                ga.Visible = true;
-                fz.Visible = true;
+                btnBrowseFile.Text = "Save As";
+                grpDatabaseAuthentication.Visible = true;
+                grpDatabaseAuthentication.Enabled = false;
+                grpDatabase.Visible = true;
+                grpDatabase.Enabled = true;
+                lblNoDatabase.Visible = true;
+                cmbDatabaseName.Enabled = false;
+                lblDatabaseName.Enabled = false;
+                btnBrowseFile.Visible = true;
+                lblServerName.Text = "Select a Database:";
+                lblServerName.Visible = true;
+                txtDataSource.Visible = true;
             }
-            else if (fx.Text.ToLower().Contains("oracle"))//Oracle
+            else if (cmbOdbcDriver.Text.ToLower().Contains("oracle"))//Oracle
             {
-                HUnUx.Visible = true;
-                HUnUX.Visible = true;
-                bV2XuZ.Visible = false;
-                ga.Text = "Server name:";
-                W90IGZ.Enabled = false;
-                id.Visible = true;
-                ic.Enabled = false;
+                grpDatabaseAuthentication.Visible = true;
+                grpDatabase.Visible = true;
+                btnBrowseFile.Visible = false;
+                lblServerName.Text = "Server name:";
+                cmbDatabaseName.Enabled = false;
+                lblNoDatabase.Visible = true;
+                lblDatabaseName.Enabled = false;
             }
             else
             {
-                HUnUx.Visible = true;
-                HUnUX.Visible = true;
-                bV2XuZ.Visible = false;
-                ga.Text = "Server name:";
+                grpDatabaseAuthentication.Visible = true;
+                grpDatabase.Visible = true;
+                btnBrowseFile.Visible = false;
+                lblServerName.Text = "Server name:";
             }
         }
         #endregion

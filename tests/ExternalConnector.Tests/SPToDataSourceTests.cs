@@ -158,11 +158,11 @@ namespace ExternalConnector.Tests
 
                 SPToDataSource edit = new SPToDataSource("StaffWeekly", true, 0);
                 Assert.Equal(SiteUrl, Ui.Get<TextBox>(edit, "txtSharePointSiteUrl").Text);
-                Assert.Equal(4, Ui.Get<ComboBox>(edit, "LdOQr").SelectedIndex);
-                Assert.Equal("MySQL ODBC MariaDB Driver", Ui.Get<ComboBox>(edit, "fx").Text);
-                Assert.Equal("edcsample", Ui.Get<ComboBox>(edit, "W90IGZ").Text);
-                Assert.Equal("sptodb_staff", Ui.Get<ComboBox>(edit, "hv").Text);
-                Assert.Equal("edcpass", Ui.Get<TextBox>(edit, "hr").Text);
+                Assert.Equal(4, Ui.Get<ComboBox>(edit, "cmbDatabaseType").SelectedIndex);
+                Assert.Equal("MySQL ODBC MariaDB Driver", Ui.Get<ComboBox>(edit, "cmbOdbcDriver").Text);
+                Assert.Equal("edcsample", Ui.Get<ComboBox>(edit, "cmbDatabaseName").Text);
+                Assert.Equal("sptodb_staff", Ui.Get<ComboBox>(edit, "cmbTableName").Text);
+                Assert.Equal("edcpass", Ui.Get<TextBox>(edit, "txtDatabasePassword").Text);
                 Assert.Equal("staff list to MariaDB", Ui.Get<TextBox>(edit, "ik").Text);
                 Assert.Equal(new[] { true, true, false }, new[] { "ij", "ii", "ih" }.Select(n => Ui.Get<CheckBox>(edit, n).Checked));
                 Assert.True(Ui.Get<RadioButton>(edit, "optEnableTask").Checked);
@@ -203,8 +203,8 @@ namespace ExternalConnector.Tests
                 Timer answers = AnswerDialogs();
                 SPToDataSource form = new SPToDataSource("", false, 0);
                 ConnectToList(form);
-                Ui.Get<ComboBox>(form, "LdOQr").SelectedIndex = 2;
-                Ui.Get<TextBox>(form, "fz").Text = Path.Combine(root, "staff.csv");
+                Ui.Get<ComboBox>(form, "cmbDatabaseType").SelectedIndex = 2;
+                Ui.Get<TextBox>(form, "txtDataSource").Text = Path.Combine(root, "staff.csv");
                 Next(form, 4);
                 answers.Stop();
                 Ui.Click(form, "btn_Back_Click");
@@ -226,14 +226,14 @@ namespace ExternalConnector.Tests
         {
             form.Show();
             ConnectToList(form);
-            Ui.Get<ComboBox>(form, "LdOQr").SelectedIndex = 4;
-            Ui.Get<ComboBox>(form, "fx").SelectedItem = "MySQL ODBC MariaDB Driver";
-            Ui.Get<TextBox>(form, "fz").Text = "localhost";
-            Ui.Get<RadioButton>(form, "SGg0YZ").Checked = true;
-            Ui.Get<ComboBox>(form, "su3w1").Text = "edcuser";
-            Ui.Get<TextBox>(form, "hr").Text = "edcpass";
-            Ui.Get<ComboBox>(form, "W90IGZ").Text = "edcsample";
-            ComboBox tables = Ui.Get<ComboBox>(form, "hv");
+            Ui.Get<ComboBox>(form, "cmbDatabaseType").SelectedIndex = 4;
+            Ui.Get<ComboBox>(form, "cmbOdbcDriver").SelectedItem = "MySQL ODBC MariaDB Driver";
+            Ui.Get<TextBox>(form, "txtDataSource").Text = "localhost";
+            Ui.Get<RadioButton>(form, "rdbSqlAuthentication").Checked = true;
+            Ui.Get<ComboBox>(form, "cmbDatabaseUserName").Text = "edcuser";
+            Ui.Get<TextBox>(form, "txtDatabasePassword").Text = "edcpass";
+            Ui.Get<ComboBox>(form, "cmbDatabaseName").Text = "edcsample";
+            ComboBox tables = Ui.Get<ComboBox>(form, "cmbTableName");
             Ui.Click(form, "Tables_DropDown");
             Assert.Contains("sptodb_staff", tables.Items.Cast<string>());
             tables.SelectedItem = "sptodb_staff";
