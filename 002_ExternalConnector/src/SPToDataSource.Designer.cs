@@ -178,9 +178,9 @@ namespace ExternalConnector
                     _Getxml.PerformUpdate = bool.Parse(taskDetails.Element("PerformUpdate").Value);
                     _Getxml.PerformDelete = bool.Parse(taskDetails.Element("PerformDelete").Value);
 
-                    ij.Checked = _Getxml.PerformAdd;
-                    ih.Checked = _Getxml.PerformDelete;
-                    ii.Checked = _Getxml.PerformUpdate;
+                    chkPerformAdd.Checked = _Getxml.PerformAdd;
+                    chkPerformDelete.Checked = _Getxml.PerformDelete;
+                    chkPerformUpdate.Checked = _Getxml.PerformUpdate;
 
 
                     _Getxml.TaskDescription = taskDetails.Element("Description").Value;
@@ -194,10 +194,10 @@ namespace ExternalConnector
 
             
 
-            ik.Text = _Getxml.TaskDescription;
-            ij.Checked = _Getxml.PerformAdd;
-            ih.Checked = _Getxml.PerformDelete;
-            ii.Checked = _Getxml.PerformUpdate;
+            txtDescription.Text = _Getxml.TaskDescription;
+            chkPerformAdd.Checked = _Getxml.PerformAdd;
+            chkPerformDelete.Checked = _Getxml.PerformDelete;
+            chkPerformUpdate.Checked = _Getxml.PerformUpdate;
 
             if (_Getxml.RdbDestination.ToLower() == "true")
             {
@@ -602,7 +602,7 @@ namespace ExternalConnector
             }
             else
             {
-                NkoNRZ.Checked = true;
+                rdbRunNow.Checked = true;
 
             }
 

@@ -59,7 +59,7 @@ namespace ExternalConnector
         /// </summary>
         private void StartAndScheduleTask()
         {
-            runNowTask = NkoNRZ.Checked;
+            runNowTask = rdbRunNow.Checked;
             TaskScheduler();
         }
 
@@ -92,7 +92,7 @@ namespace ExternalConnector
                 pnlmonthly.Visible = cmbScheduleType.Text == "Monthly";
                 pnlonce.Visible = cmbScheduleType.Text == "Once";
                 pnlwhenidle.Visible = cmbScheduleType.Text == "When idle";
-                T0rKR.Enabled = cmbScheduleType.SelectedIndex <= 3;
+                dtpStartTime.Enabled = cmbScheduleType.SelectedIndex <= 3;
             }
             catch (Exception ex)
             {

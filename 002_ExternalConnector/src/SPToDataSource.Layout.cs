@@ -18,15 +18,15 @@ namespace ExternalConnector
         private Panel pnlWizard;
         private Label lblBannerTitle, lblBannerDescription, lblOdbcDriver, lblServerName, lblDatabaseName, lblNoDatabase, lblStatus;
         private Button btnNext, btnBack, btnFinish, btnBrowseFile, btnSiteProfiles, btnDbProfiles;
-        private TextBox txtSharePointSiteUrl, txtSharePointPassword, txtDataSource, txtDatabasePassword, txt_ConnName_Task, ik, txt_UName2_Task, txtName_Task, txtspdomain;
+        private TextBox txtSharePointSiteUrl, txtSharePointPassword, txtDataSource, txtDatabasePassword, txt_ConnName_Task, txtDescription, txt_UName2_Task, txtName_Task, txtspdomain;
         private ComboBox cmbSharePointAuthentication, cmbSharePointUserName, cmbSharePointList, cmbDatabaseType, cmbOdbcDriver, cmbDatabaseName, cmbTableName, cmbDatabaseUserName, cmbScheduleType, cmbedit3, cmbmonit32;
         private GroupBox grpDatabaseAuthentication, grpDatabase;
-        private RadioButton rdbWindowsAuthentication, rdbSqlAuthentication, NkoNRZ, optEnableTask, optDay, rdbedit3;
+        private RadioButton rdbWindowsAuthentication, rdbSqlAuthentication, rdbRunNow, optEnableTask, optDay, rdbedit3;
         private OneClickDataGrid dgvDataMappings;
-        private CheckBox hw, ij, ii, ih, chksun, chkmon, chktue, chkwed, chkthur, chkfri, chksat;
+        private CheckBox chkAutoSrcMappings, chkPerformAdd, chkPerformUpdate, chkPerformDelete, chksun, chkmon, chktue, chkwed, chkthur, chkfri, chksat;
         private Panel pnldaily, pnlweekly, pnlmonthly, pnlonce, pnlwhenidle;
         private NumericUpDown txttaskrepeat, txtwkday, txtmonthrepeat, NUD_WhenIdle;
-        private DateTimePicker flb9MZ, T0rKR;
+        private DateTimePicker dtpStartDate, dtpStartTime;
         private Button btmonrepeat, Button4;
         private BackgroundWorker bgWorker;
         // Named only by Hide/ShowCommonLink, which nothing calls; not placed.
@@ -49,8 +49,8 @@ namespace ExternalConnector
             headerPanel.Controls.AddRange(new Control[] { lblBannerTitle, lblBannerDescription });
 
             bottomPanel = new Panel { Dock = DockStyle.Bottom, Height = 45 };
-            hw = new CheckBox { Text = "Map same-name columns", Location = new Point(10, 12), Size = new Size(200, 22), Visible = false };
-            hw.CheckedChanged += chkAutoSrcMappings_CheckedChanged;
+            chkAutoSrcMappings = new CheckBox { Text = "Map same-name columns", Location = new Point(10, 12), Size = new Size(200, 22), Visible = false };
+            chkAutoSrcMappings.CheckedChanged += chkAutoSrcMappings_CheckedChanged;
             lblStatus = new Label { Location = new Point(215, 15), Size = new Size(80, 18) };
             btnBack = new Button { Text = "< Back", Location = new Point(300, 10), Size = new Size(75, 25) };
             btnBack.Click += btn_Back_Click;
@@ -60,7 +60,7 @@ namespace ExternalConnector
             btnFinish.Click += FinishButton_Click;
             cancelButton = new Button { Text = "Cancel", Location = new Point(550, 10), Size = new Size(75, 25) };
             cancelButton.Click += btnCancel_Click;
-            bottomPanel.Controls.AddRange(new Control[] { hw, lblStatus, btnBack, btnNext, btnFinish, cancelButton });
+            bottomPanel.Controls.AddRange(new Control[] { chkAutoSrcMappings, lblStatus, btnBack, btnNext, btnFinish, cancelButton });
 
             pnlWizard = new Panel { Dock = DockStyle.Fill };
             tabControlWizard = new WizardTabControl { Dock = DockStyle.Fill };
@@ -144,28 +144,28 @@ namespace ExternalConnector
 
             // 3: operations
             optionsLabel = new Label { Text = "Operations to perform on the data source:", Location = new Point(20, 20), AutoSize = true };
-            ij = new CheckBox { Text = "Add records for new list items", Location = new Point(40, 50), Size = new Size(400, 22), Checked = true };
-            ii = new CheckBox { Text = "Update records that match a list item on the reference columns", Location = new Point(40, 80), Size = new Size(450, 22) };
-            ih = new CheckBox { Text = "Delete records that match no list item", Location = new Point(40, 110), Size = new Size(400, 22) };
-            optionsTabPage.Controls.AddRange(new Control[] { optionsLabel, ij, ii, ih });
+            chkPerformAdd = new CheckBox { Text = "Add records for new list items", Location = new Point(40, 50), Size = new Size(400, 22), Checked = true };
+            chkPerformUpdate = new CheckBox { Text = "Update records that match a list item on the reference columns", Location = new Point(40, 80), Size = new Size(450, 22) };
+            chkPerformDelete = new CheckBox { Text = "Delete records that match no list item", Location = new Point(40, 110), Size = new Size(400, 22) };
+            optionsTabPage.Controls.AddRange(new Control[] { optionsLabel, chkPerformAdd, chkPerformUpdate, chkPerformDelete });
 
             // 4: connection name and trigger
             taskNameLabel = Caption(scheduleTabPage, "Connection name:", 15);
             txt_ConnName_Task = new TextBox { Location = new Point(150, 12), Width = 300 };
             Caption(scheduleTabPage, "Description:", 45);
-            ik = new TextBox { Location = new Point(150, 42), Width = 440 };
+            txtDescription = new TextBox { Location = new Point(150, 42), Width = 440 };
             Caption(scheduleTabPage, "SharePoint user:", 75);
             txt_UName2_Task = new TextBox { Location = new Point(150, 72), Width = 200, ReadOnly = true };
             Caption(scheduleTabPage, "Database user:", 105);
             txtName_Task = new TextBox { Location = new Point(150, 102), Width = 200, ReadOnly = true };
-            NkoNRZ = new RadioButton { Text = "Run now", Location = new Point(20, 135), Size = new Size(100, 22), Checked = true };
+            rdbRunNow = new RadioButton { Text = "Run now", Location = new Point(20, 135), Size = new Size(100, 22), Checked = true };
             optEnableTask = new RadioButton { Text = "Schedule", Location = new Point(150, 135), Size = new Size(100, 22) };
             frequencyLabel = Caption(scheduleTabPage, "Schedule:", 170);
             cmbScheduleType = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Location = new Point(150, 167), Width = 160 };
             cmbScheduleType.Items.AddRange(new object[] { "Daily", "Weekly", "Monthly", "Once", "At System startup", "At Logon", "When idle" });
             cmbScheduleType.SelectedIndexChanged += ScheduleType_SelectedIndexChanged;
             startTimeLabel = new Label { Text = "Start time:", Location = new Point(330, 170), AutoSize = true };
-            T0rKR = new DateTimePicker { Format = DateTimePickerFormat.Custom, CustomFormat = "HH:mm", ShowUpDown = true, Location = new Point(410, 167), Width = 80 };
+            dtpStartTime = new DateTimePicker { Format = DateTimePickerFormat.Custom, CustomFormat = "HH:mm", ShowUpDown = true, Location = new Point(410, 167), Width = 80 };
             schedulePanel = new Panel { Location = new Point(20, 200), Size = new Size(590, 105), BorderStyle = BorderStyle.FixedSingle };
 
             pnldaily = new Panel();
@@ -203,8 +203,8 @@ namespace ExternalConnector
             pnlmonthly.Controls.AddRange(new Control[] { optDay, btmonrepeat, rdbedit3, cmbedit3, cmbmonit32, Button4 });
             pnlonce = new Panel();
             Caption(pnlonce, "On", 15);
-            flb9MZ = new DateTimePicker { Format = DateTimePickerFormat.Short, Location = new Point(130, 12), Width = 120 };
-            pnlonce.Controls.Add(flb9MZ);
+            dtpStartDate = new DateTimePicker { Format = DateTimePickerFormat.Short, Location = new Point(130, 12), Width = 120 };
+            pnlonce.Controls.Add(dtpStartDate);
             pnlwhenidle = new Panel();
             Caption(pnlwhenidle, "Idle for", 15);
             NUD_WhenIdle = Number(pnlwhenidle, 1, 999, 12);
@@ -215,7 +215,7 @@ namespace ExternalConnector
                 panel.Visible = false;
                 schedulePanel.Controls.Add(panel);
             }
-            scheduleTabPage.Controls.AddRange(new Control[] { txt_ConnName_Task, ik, txt_UName2_Task, txtName_Task, NkoNRZ, optEnableTask, cmbScheduleType, startTimeLabel, T0rKR, schedulePanel });
+            scheduleTabPage.Controls.AddRange(new Control[] { txt_ConnName_Task, txtDescription, txt_UName2_Task, txtName_Task, rdbRunNow, optEnableTask, cmbScheduleType, startTimeLabel, dtpStartTime, schedulePanel });
 
             saveFileDialog = new SaveFileDialog();
             openFileDialog = new OpenFileDialog();
@@ -292,11 +292,9 @@ namespace ExternalConnector
         private OneClickDataGrid ti0Mn { get { return dgvDataMappings; } }
         private OneClickDataGrid dgView_Tab7_Task { get { return dgvDataMappings; } }
         private OneClickDataGrid DataGridView2 { get { return dgvDataMappings; } }
-        private CheckBox chkAutoSrcMappings { get { return hw; } }
-        private CheckBox chkAdd_RunNow { get { return ij; } }
-        private CheckBox chkUpdate_Runnow { get { return ii; } }
-        private CheckBox chkDel_Runnow { get { return ih; } }
-        private TextBox txtDescription { get { return ik; } }
+        private CheckBox chkAdd_RunNow { get { return chkPerformAdd; } }
+        private CheckBox chkUpdate_Runnow { get { return chkPerformUpdate; } }
+        private CheckBox chkDel_Runnow { get { return chkPerformDelete; } }
         private TextBox ho { get { return txt_ConnName_Task; } }
         private TextBox txtSchName { get { return txt_ConnName_Task; } }
         private TextBox TextBox8 { get { return txt_UName2_Task; } }
@@ -317,12 +315,12 @@ namespace ExternalConnector
         private RadioButton rdbdaily { get { return optDay; } }
         private ComboBox cboWeek { get { return cmbedit3; } }
         private ComboBox cboDays { get { return cmbmonit32; } }
-        private DateTimePicker dtpStart { get { return flb9MZ; } }
-        private DateTimePicker txtoncetime { get { return flb9MZ; } }
-        private DateTimePicker dtpTime { get { return T0rKR; } }
-        private DateTimePicker dtpDyStartTime { get { return T0rKR; } }
-        private DateTimePicker dtpdstarttime { get { return T0rKR; } }
-        private DateTimePicker dtpdystarttime { get { return T0rKR; } }
+        private DateTimePicker dtpStart { get { return dtpStartDate; } }
+        private DateTimePicker txtoncetime { get { return dtpStartDate; } }
+        private DateTimePicker dtpTime { get { return dtpStartTime; } }
+        private DateTimePicker dtpDyStartTime { get { return dtpStartTime; } }
+        private DateTimePicker dtpdstarttime { get { return dtpStartTime; } }
+        private DateTimePicker dtpdystarttime { get { return dtpStartTime; } }
         private Panel pnlPleaseWait_Task { get { return progressPanel; } }
         private OpenFileDialog OpenFileDialog1 { get { return openFileDialog; } }
         private Button btnSave2_Task { get { return btnFinish; } }

@@ -485,7 +485,7 @@ namespace ExternalConnector
                 }
                 else if (tab == 3)
                 {
-                    if (!ii.Checked && !ih.Checked && !ij.Checked)
+                    if (!chkPerformUpdate.Checked && !chkPerformDelete.Checked && !chkPerformAdd.Checked)
                     {
                         result = false;
                         MessageBox.Show("Select atleast one option to proceed", "Perform operation", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);

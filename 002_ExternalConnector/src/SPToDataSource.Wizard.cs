@@ -97,8 +97,8 @@ namespace ExternalConnector
                     //If user is editing a task can add\update|remove data to data source.
                     //So these two controls will be initialised to not be considered as deletion
                     hk.SelectedIndex = 0;
-                    flb9MZ.Value = DateTime.Now;
-                    T0rKR.Value = DateTime.Now.AddMinutes(5);
+                    dtpStartDate.Value = DateTime.Now;
+                    dtpStartTime.Value = DateTime.Now.AddMinutes(5);
 
                     Utilities.LogService().WriteToLog("NewTaskInitialize", "frmSPDetails()", "Edit task Initialized");
                     //Loads task info selected node
@@ -134,8 +134,8 @@ namespace ExternalConnector
                     string[] profileNames = profileMGR.GetProfiles();
                     cmbSharePointUserName.Items.AddRange(profileNames);
                     cmbDatabaseUserName.Items.AddRange(profileNames);
-                    flb9MZ.Value = DateTime.Now;
-                    T0rKR.Value = DateTime.Now.AddMinutes(5);
+                    dtpStartDate.Value = DateTime.Now;
+                    dtpStartTime.Value = DateTime.Now.AddMinutes(5);
                     UnAuthenticated();
                     bannerText(tabControlWizard.SelectedIndex);
                     cmbSharePointUserName.Text = Environment.UserDomainName + "\\" + Environment.UserName;
@@ -258,7 +258,7 @@ namespace ExternalConnector
             Cursor = Cursors.WaitCursor;
             bool nxt = PreviousTabExit(tabControlWizard.SelectedIndex);
             if (nxt)
-                hw.Visible = false;
+                chkAutoSrcMappings.Visible = false;
             if (nxt)
             {
                 if (tabControlWizard.SelectedIndex == 1 && cmbDatabaseType.SelectedIndex >= 2 && cmbDatabaseType.SelectedIndex <= 3)
@@ -268,12 +268,12 @@ namespace ExternalConnector
                 if (tabControlWizard.SelectedIndex == 1 && cmbDatabaseType.SelectedIndex != 2 && cmbDatabaseType.SelectedIndex != 3)
                 {
                     loadMappings();
-                    hw.Visible = true;
+                    chkAutoSrcMappings.Visible = true;
                 }
                 if (tabControlWizard.SelectedIndex == 1 && (cmbOdbcDriver.Text.ToLower().Contains("*.xlsx") || cmbOdbcDriver.Text.ToLower().Contains("*.xls") || cmbOdbcDriver.Text.ToLower().Contains("*.csv")))
                 {
                     tabControlWizard.SelectedIndex = 4;
-                    hw.Visible = false;
+                    chkAutoSrcMappings.Visible = false;
                 }
                 else
                 {
@@ -307,7 +307,7 @@ namespace ExternalConnector
         /// <param name="e"></param>
         private void btn_Back_Click(object sender, EventArgs e)
         {
-            hw.Visible = false;
+            chkAutoSrcMappings.Visible = false;
             if (tabControlWizard.SelectedIndex == 4 && cmbDatabaseType.SelectedIndex >= 2 && cmbDatabaseType.SelectedIndex <= 3)
             {
                 tabControlWizard.SelectedIndex = 1;
@@ -315,7 +315,7 @@ namespace ExternalConnector
             else if (tabControlWizard.SelectedIndex == 4 && (cmbOdbcDriver.Text.ToLower().Contains("*.xls") || cmbOdbcDriver.Text.ToLower().Contains("*.xlsx") || cmbOdbcDriver.Text.ToLower().Contains("*.xls") || cmbOdbcDriver.Text.ToLower().Contains("*.csv")))
             {
                 tabControlWizard.SelectedIndex = 1;
-                hw.Visible = false;
+                chkAutoSrcMappings.Visible = false;
             }
             else
             {
@@ -324,7 +324,7 @@ namespace ExternalConnector
             bannerText(tabControlWizard.SelectedIndex);
             if (tabControlWizard.SelectedIndex == 2)
             {
-                hw.Visible = true;
+                chkAutoSrcMappings.Visible = true;
             }
             //Not to allow the tab to exceed the existing tab numbers
             if (tabControlWizard.SelectedIndex == (tabControlWizard.TabCount - 1))

@@ -85,8 +85,8 @@ namespace ExternalConnector.Tests
                 WalkToMapping(form);
                 Ui.Get<DataGridView>(form, "dgvDataMappings").Rows[1].Cells[2].Value = true;
                 Next(form, 3);
-                Ui.Get<CheckBox>(form, "ii").Checked = true;
-                Ui.Get<CheckBox>(form, "ih").Checked = true;
+                Ui.Get<CheckBox>(form, "chkPerformUpdate").Checked = true;
+                Ui.Get<CheckBox>(form, "chkPerformDelete").Checked = true;
                 Next(form, 4);
                 Ui.Get<TextBox>(form, "txt_ConnName_Task").Text = "StaffNow";
                 Ui.PostToThisThread();
@@ -133,10 +133,10 @@ namespace ExternalConnector.Tests
                 WalkToMapping(form);
                 Ui.Get<DataGridView>(form, "dgvDataMappings").Rows[1].Cells[2].Value = true;
                 Next(form, 3);
-                Ui.Get<CheckBox>(form, "ii").Checked = true;
+                Ui.Get<CheckBox>(form, "chkPerformUpdate").Checked = true;
                 Next(form, 4);
                 Ui.Get<TextBox>(form, "txt_ConnName_Task").Text = "StaffWeekly";
-                Ui.Get<TextBox>(form, "ik").Text = "staff list to MariaDB";
+                Ui.Get<TextBox>(form, "txtDescription").Text = "staff list to MariaDB";
                 Ui.Get<RadioButton>(form, "optEnableTask").Checked = true;
                 Ui.Get<ComboBox>(form, "cmbScheduleType").Text = "Weekly";
                 Ui.Get<CheckBox>(form, "chkmon").Checked = true;
@@ -163,8 +163,8 @@ namespace ExternalConnector.Tests
                 Assert.Equal("edcsample", Ui.Get<ComboBox>(edit, "cmbDatabaseName").Text);
                 Assert.Equal("sptodb_staff", Ui.Get<ComboBox>(edit, "cmbTableName").Text);
                 Assert.Equal("edcpass", Ui.Get<TextBox>(edit, "txtDatabasePassword").Text);
-                Assert.Equal("staff list to MariaDB", Ui.Get<TextBox>(edit, "ik").Text);
-                Assert.Equal(new[] { true, true, false }, new[] { "ij", "ii", "ih" }.Select(n => Ui.Get<CheckBox>(edit, n).Checked));
+                Assert.Equal("staff list to MariaDB", Ui.Get<TextBox>(edit, "txtDescription").Text);
+                Assert.Equal(new[] { true, true, false }, new[] { "chkPerformAdd", "chkPerformUpdate", "chkPerformDelete" }.Select(n => Ui.Get<CheckBox>(edit, n).Checked));
                 Assert.True(Ui.Get<RadioButton>(edit, "optEnableTask").Checked);
                 Assert.Equal("Weekly", Ui.Get<ComboBox>(edit, "cmbScheduleType").Text);
                 Assert.Equal(2, Ui.Get<NumericUpDown>(edit, "txtwkday").Value);
@@ -239,7 +239,7 @@ namespace ExternalConnector.Tests
             tables.SelectedItem = "sptodb_staff";
             Next(form, 2);
             // ticked, unticked and ticked again (the grid fills while its first cell is current), then a click on another cell
-            CheckBox sameNames = Ui.Get<CheckBox>(form, "hw");
+            CheckBox sameNames = Ui.Get<CheckBox>(form, "chkAutoSrcMappings");
             sameNames.Checked = true;
             sameNames.Checked = false;
             sameNames.Checked = true;
