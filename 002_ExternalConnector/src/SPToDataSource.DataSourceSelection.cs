@@ -54,13 +54,13 @@ namespace ExternalConnector
             {
                 lstName = cmbSharePointList.Text.Trim();
             }
-            if (ti0Mn.InvokeRequired)
+            if (dgvDataMappings.InvokeRequired)
             {
-                ti0Mn.Invoke(new MethodInvoker(() => { grdViewInvoked = ti0Mn; }));
+                dgvDataMappings.Invoke(new MethodInvoker(() => { grdViewInvoked = dgvDataMappings; }));
             }
             else
             {
-                grdViewInvoked = ti0Mn;
+                grdViewInvoked = dgvDataMappings;
             }
             if (cmbTableName.InvokeRequired)
             {
@@ -134,7 +134,7 @@ namespace ExternalConnector
         private void Connect_Click(object sender, EventArgs e)
         {
             this.Cursor = Cursors.WaitCursor;
-            jp();
+            fldValidation_SrcContextLoad();
             this.Cursor = Cursors.Default;
         }
 
@@ -225,7 +225,7 @@ namespace ExternalConnector
                     }
                     else if (cmbDatabaseType.SelectedIndex == 4)
                     {
-                        connString = jr(cmbOdbcDriver.Text);
+                        connString = getConnectionString(cmbOdbcDriver.Text);
                         ProfileManager prof = new ProfileManager();
                         var addedProfiles = prof.GetProfiles();
                         if (!prof.IsProfileExists(cmbDatabaseUserName.Text.Trim()))
@@ -456,7 +456,7 @@ namespace ExternalConnector
                 }
                 else if (cmbDatabaseType.SelectedIndex == 4)
                 {
-                    connString = jr(cmbOdbcDriver.Text);
+                    connString = getConnectionString(cmbOdbcDriver.Text);
                 }
 
                 try

@@ -8,7 +8,7 @@ namespace ExternalConnector
         {
             GetXmlDetails _Getxml = new GetXmlDetails();
 
-            ho.Text = taskname;
+            txt_ConnName_Task.Text = taskname;
             bannerText(tabControlWizard.SelectedIndex);
 
             System.Collections.Generic.List<ColumnMapping> _mappings = new System.Collections.Generic.List<ColumnMapping>();

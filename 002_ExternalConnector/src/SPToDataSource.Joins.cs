@@ -29,15 +29,10 @@ namespace ExternalConnector
         private LogManager LogHandler { get { return LogManager.GetInstance(); } }
 
         private bool PreviousTabExit(int tab) { return fldsValidation(tab); }
-        private void jp() { fldValidation_SrcContextLoad(); }
-        private RemoteCertificateValidationCallback kg { get { return ValidateServerCertificate; } }
-        private string jr(string driver) { return getConnectionString(driver); }
         private string getdatabasename(string driver) { return getConnectionString(driver); }
         private string GetODBCConnStr(string driver) { return getConnectionString(driver); }
         private string odbcConnectionString(string driver) { return getConnectionString(driver); }
-        private string kp() { return Tab7_ValidateColumnMappings(); }
         private string ValidateMappings() { return Tab7_ValidateColumnMappings(); }
-        private void kq() { LoadTaskSettings(); }
         private GetXmlDetails GetTaskDetails(string taskname) { return DisplaySelected(taskname); }
         private void DisplayScheduleDetails(GetScheduleDetails e) { LoadScheduleDetails(e); }
         private List<ColumnMapping> LoadSavedMappings(string tId) { return LoadMappingDetails(tId); }

@@ -269,12 +269,10 @@ namespace ExternalConnector
         private ComboBox cmbDBType { get { return cmbDatabaseType; } }
         private ComboBox cmbavailableType { get { return cmbDatabaseType; } }
         private ComboBox drpODBCConnections { get { return cmbOdbcDriver; } }
-        private ComboBox TextBox1 { get { return cmbOdbcDriver; } }
         private TextBox txtServerCon_Task { get { return txtDataSource; } }
         private TextBox TextBox2 { get { return txtDataSource; } }
         private ComboBox drpDatabases { get { return cmbDatabaseName; } }
         private ComboBox cmbMultipleDBNames { get { return cmbDatabaseName; } }
-        private ComboBox tband { get { return cmbDatabaseName; } }
         private ComboBox drpTables { get { return cmbTableName; } }
         private ComboBox cmbTableName_Task { get { return cmbTableName; } }
         private ComboBox cmbdstable { get { return cmbTableName; } }
@@ -283,25 +281,20 @@ namespace ExternalConnector
         private RadioButton rdbwindowsql { get { return rdbWindowsAuthentication; } }
         private RadioButton rdbSqlAuth { get { return rdbSqlAuthentication; } }
         private RadioButton rdbDBSQLAuth_Task { get { return rdbSqlAuthentication; } }
-        private RadioButton oRauth { get { return rdbSqlAuthentication; } }
         private ComboBox txtUsername { get { return cmbDatabaseUserName; } }
         private ComboBox cmbDBUserName_Task { get { return cmbDatabaseUserName; } }
         private ComboBox txtuserid { get { return cmbDatabaseUserName; } }
         private TextBox txtPassword { get { return txtDatabasePassword; } }
         private TextBox txtpassword { get { return txtDatabasePassword; } }
-        private OneClickDataGrid ti0Mn { get { return dgvDataMappings; } }
         private OneClickDataGrid dgView_Tab7_Task { get { return dgvDataMappings; } }
         private OneClickDataGrid DataGridView2 { get { return dgvDataMappings; } }
         private CheckBox chkAdd_RunNow { get { return chkPerformAdd; } }
         private CheckBox chkUpdate_Runnow { get { return chkPerformUpdate; } }
         private CheckBox chkDel_Runnow { get { return chkPerformDelete; } }
-        private TextBox ho { get { return txt_ConnName_Task; } }
         private TextBox txtSchName { get { return txt_ConnName_Task; } }
         private TextBox TextBox8 { get { return txt_UName2_Task; } }
         private TextBox TextBox9 { get { return txtName_Task; } }
-        private ComboBox hk { get { return cmbScheduleType; } }
         private ComboBox cmbschtype { get { return cmbScheduleType; } }
-        private Panel hg { get { return pnldaily; } }
         private NumericUpDown numDays { get { return txttaskrepeat; } }
         private NumericUpDown numWeeks { get { return txtwkday; } }
         private NumericUpDown numDay { get { return txtmonthrepeat; } }

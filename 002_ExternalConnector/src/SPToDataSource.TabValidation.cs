@@ -60,7 +60,7 @@ namespace ExternalConnector
                                             objContext.Credentials = new NetworkCredential(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                                         }
 
-                                        ServicePointManager.ServerCertificateValidationCallback = kg;
+                                        ServicePointManager.ServerCertificateValidationCallback = ValidateServerCertificate;
 
                                         try
                                         {
@@ -259,7 +259,7 @@ namespace ExternalConnector
                     {
                         result = false;
 
-                        jp();
+                        fldValidation_SrcContextLoad();
                     }
                     else if (Product.EvalType == Product.EvalTypeEnum.Eval)
                     {
@@ -271,7 +271,7 @@ namespace ExternalConnector
                         string strEvalType = string.Format("{0}\\\\eval.xml", dataFolderPath);
                         if (!File.Exists(strEvalType))
                         {
-                            jp();
+                            fldValidation_SrcContextLoad();
                         }
                     }
 
@@ -434,11 +434,11 @@ namespace ExternalConnector
                 else if (tab == 2)
                 {
                     int noOfReferenceColumns = 0;
-                    for (int i = 0; i <= ti0Mn.Rows.Count - 1; i++)
+                    for (int i = 0; i <= dgvDataMappings.Rows.Count - 1; i++)
                     {
                         try
                         {
-                            DataGridViewCheckBoxCell checkBoxCell = ti0Mn.Rows[i].Cells[2] as DataGridViewCheckBoxCell;
+                            DataGridViewCheckBoxCell checkBoxCell = dgvDataMappings.Rows[i].Cells[2] as DataGridViewCheckBoxCell;
 
                             if (checkBoxCell.Value != null)
                             {
@@ -454,7 +454,7 @@ namespace ExternalConnector
                         }
                     }
 
-                    string validationMessage = kp();
+                    string validationMessage = Tab7_ValidateColumnMappings();
 
                     if (validationMessage == string.Empty)
                     {
@@ -467,7 +467,7 @@ namespace ExternalConnector
                         {
                             try
                             {
-                                kq();
+                                LoadTaskSettings();
                             }
                             catch (Exception Ex)
                             {

@@ -96,7 +96,7 @@ namespace ExternalConnector
                 {
                     //If user is editing a task can add\update|remove data to data source.
                     //So these two controls will be initialised to not be considered as deletion
-                    hk.SelectedIndex = 0;
+                    cmbScheduleType.SelectedIndex = 0;
                     dtpStartDate.Value = DateTime.Now;
                     dtpStartTime.Value = DateTime.Now.AddMinutes(5);
 
@@ -104,7 +104,7 @@ namespace ExternalConnector
                     //Loads task info selected node
                     taskDetails = GetTaskDetails(treeSelectedNode);
                     //Restricting user to change name of the existing task. So name is disabled.
-                    ho.Enabled = false;
+                    txt_ConnName_Task.Enabled = false;
                     //Cant go beyond last tab
                     if (tabControlWizard.SelectedIndex == (tabControlWizard.TabCount - 1))
                     {
@@ -127,8 +127,8 @@ namespace ExternalConnector
                 {
                     ///To ensure if there is any item selected in the combo box from the previous operation
                     cmbDatabaseType.SelectedIndex = 0;
-                    hk.SelectedIndex = 0;
-                    hg.Dock = DockStyle.Fill;
+                    cmbScheduleType.SelectedIndex = 0;
+                    pnldaily.Dock = DockStyle.Fill;
                     //to get all the authentication profile names
                     ProfileManager profileMGR = new ProfileManager();
                     string[] profileNames = profileMGR.GetProfiles();

@@ -373,7 +373,7 @@ namespace ExternalConnector
 			this.Cursor = Cursors.WaitCursor;
 			if (this.cmbavailableType.SelectedIndex != 1)
 			{
-				this.tband.Text = "";
+				this.cmbDatabaseName.Text = "";
 			}
 			this.cmbdstable.Items.Clear();
 			this.cmbdstable.Text = "";
@@ -382,7 +382,7 @@ namespace ExternalConnector
 			{
 				MessageBox.Show("Database name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
 			}
-			else if (this.oRauth.Checked && Operators.CompareString(this.txtuserid.Text, "", false) == 0)
+			else if (this.rdbSqlAuthentication.Checked && Operators.CompareString(this.txtuserid.Text, "", false) == 0)
 			{
 				MessageBox.Show("User name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
 			}
@@ -396,12 +396,12 @@ namespace ExternalConnector
 						string[] ss;
 						if (this.rdbwindowsql.Checked)
 						{
-							ss = new string[] { "Data Source=", this.TextBox2.Text.Trim(), "; Initial Catalog=", this.tband.Text.Trim(), "; Integrated Security=True;" };
+							ss = new string[] { "Data Source=", this.TextBox2.Text.Trim(), "; Initial Catalog=", this.cmbDatabaseName.Text.Trim(), "; Integrated Security=True;" };
 							connectionstring = string.Concat(ss);
 						}
-						else if (this.oRauth.Checked)
+						else if (this.rdbSqlAuthentication.Checked)
 						{
-							ss = new string[] { "Data Source=", this.TextBox2.Text.Trim(), "; Initial Catalog=", this.tband.Text.Trim(), "; User ID=", this.txtuserid.Text.Trim(), "; Password=", this.txtpassword.Text.Trim(), ";" };
+							ss = new string[] { "Data Source=", this.TextBox2.Text.Trim(), "; Initial Catalog=", this.cmbDatabaseName.Text.Trim(), "; User ID=", this.txtuserid.Text.Trim(), "; Password=", this.txtpassword.Text.Trim(), ";" };
 							connectionstring = string.Concat(ss);
 							ProfileManager pm = new ProfileManager();
 							string[] op = pm.GetProfiles();
@@ -429,7 +429,7 @@ namespace ExternalConnector
                             builder.IntegratedSecurity = true;
                             connectionstring = builder.ConnectionString;
 						}
-						else if (this.oRauth.Checked)
+						else if (this.rdbSqlAuthentication.Checked)
 						{
                             OracleConnectionStringBuilder builder = new OracleConnectionStringBuilder();
                             builder.DataSource = this.TextBox2.Text.Trim();
@@ -457,9 +457,9 @@ namespace ExternalConnector
 					}
 					else if (this.cmbavailableType.SelectedIndex == 4)
 					{
-						connectionstring = this.odbcConnectionString(this.TextBox1.Text);
+						connectionstring = this.odbcConnectionString(this.cmbOdbcDriver.Text);
 					}
-					if (this.TextBox1.Text.ToLower().Contains("*.mdb") || this.TextBox1.Text.ToLower().Contains("*.accdb") || this.TextBox1.Text.ToLower().Contains("*.dbf") || this.TextBox1.Text.ToLower().Contains("*.db"))
+					if (this.cmbOdbcDriver.Text.ToLower().Contains("*.mdb") || this.cmbOdbcDriver.Text.ToLower().Contains("*.accdb") || this.cmbOdbcDriver.Text.ToLower().Contains("*.dbf") || this.cmbOdbcDriver.Text.ToLower().Contains("*.db"))
 					{
 						using (OdbcConnection conn = new OdbcConnection(connectionstring))
 						{
@@ -479,7 +479,7 @@ namespace ExternalConnector
 							}
 						}
 					}
-					else if (this.cmbavailableType.SelectedIndex == 1 || this.TextBox1.Text.ToLower().Contains("*.oracle"))
+					else if (this.cmbavailableType.SelectedIndex == 1 || this.cmbOdbcDriver.Text.ToLower().Contains("*.oracle"))
 					{
 						DataTable dtcols = new DataTable();
 						if (this.cmbavailableType.SelectedIndex == 1)
@@ -488,14 +488,14 @@ namespace ExternalConnector
 							{
 								conn.Open();
 								OracleCommand cmd = new OracleCommand();
-								if (this.tband.Text == string.Empty)
+								if (this.cmbDatabaseName.Text == string.Empty)
 								{
 									cmd.CommandText = "select owner,table_name from all_tables order by owner";
 								}
 								else
 								{
 									cmd.CommandText = "select owner,table_name from all_tables where owner = :owner order by table_name";
-									cmd.Parameters.AddWithValue("owner", this.tband.Text);
+									cmd.Parameters.AddWithValue("owner", this.cmbDatabaseName.Text);
 								}
 								cmd.CommandType = CommandType.Text;
 								cmd.Connection = conn;
@@ -633,7 +633,7 @@ namespace ExternalConnector
                     {
                         this.TextBox9.Text = this.txtspuser.Text.Trim();
                     }
-                    if (this.oRauth.Checked)
+                    if (this.rdbSqlAuthentication.Checked)
                     {
                         this.TextBox9.Text = this.txtuserid.Text.Trim();
                     }
@@ -767,7 +767,7 @@ namespace ExternalConnector
 		}
 		private void SetDataBaseName()
 		{
-			DataBaseName = this.tband.Text.Trim();
+			DataBaseName = this.cmbDatabaseName.Text.Trim();
 		}
 		private void HideCommonLink()
 		{
