@@ -78,7 +78,7 @@ namespace ExternalConnector
             {
                 password = txtSharePointPassword.Text.Trim();
             }
-            jt(url, authType, userName, lstName, grdViewInvoked, tableName, password);
+            CopyListToDataSource(url, authType, userName, lstName, grdViewInvoked, tableName, password);
             if (progressPanel.InvokeRequired)
             {
                 progressPanel.Invoke(new MethodInvoker(() => { progressPanel.Visible = false; }));

@@ -15,13 +15,13 @@ namespace ExternalConnector
 {
     public partial class SPToDataSource
     {
-        private string io, iq, ir, it, iu, iw, iy, iz, jb, jd;
-        private PublishAuthTypes ip;
-        private bool iv, jc;
-        private int ix;
-        private GetXmlDetails ja;
-        private static CookieCollection im;
-        private static string oUKutZ;
+        private string _fldTypeAsString, _commonDocumentsFolder, _logFolder, _logPath, _historyPath, _treeSelectedNode, _queryStatement, _connectionString, _evalUrl, _dataBaseName;
+        private PublishAuthTypes _authSettings;
+        private bool _isEditMode, _isSiteValid;
+        private int _nodeIndex;
+        private GetXmlDetails _taskDetails;
+        private static CookieCollection claimsCookies;
+        private static string cookieString;
         private string _selectedMonths;
         private string months { get { return _selectedMonths; } }
         private bool runNowTask;
@@ -62,7 +62,7 @@ namespace ExternalConnector
         /// The copy of the list into the data source: the run-now runner (TempTaskRunner, task type sptodb)
         /// copies it as the task just saved under RunnowTasks describes.
         /// </summary>
-        private void jt(string url, string authType, string userName, string lstName, OneClickDataGrid mappings, string tableName, string password)
+        private void CopyListToDataSource(string url, string authType, string userName, string lstName, OneClickDataGrid mappings, string tableName, string password)
         {
             new TempTaskRunner(txt_ConnName_Task.Text.Trim()).Show();
         }

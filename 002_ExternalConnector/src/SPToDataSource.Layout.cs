@@ -223,7 +223,7 @@ namespace ExternalConnector
             bgWorker.DoWork += bgWorker_DoWork;
             bgWorker.RunWorkerCompleted += bgWorker_RunWorkerCompleted;
             lblcmnLink = new Label();
-            _selectedMonths = val;
+            _selectedMonths = allMonths;
 
             Controls.AddRange(new Control[] { pnlWizard, bottomPanel, headerPanel });
             ResumeLayout(false);

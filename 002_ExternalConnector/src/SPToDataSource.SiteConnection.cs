@@ -336,10 +336,10 @@ namespace ExternalConnector
                         try
                         {
                             string cookieURL = txtSharePointSiteUrl.Text.Trim();
-                            im = GetAuthenticatedCookies(cookieURL);
-                            if (im == null)
+                            claimsCookies = GetAuthenticatedCookies(cookieURL);
+                            if (claimsCookies == null)
                             {
-                                im = GetAuthenticatedCookies(cookieURL, cookieURL, this, false);
+                                claimsCookies = GetAuthenticatedCookies(cookieURL, cookieURL, this, false);
                             }
 
                             srcContext.ExecutingWebRequest +=
@@ -348,7 +348,7 @@ namespace ExternalConnector
                                     reqe.WebRequestExecutor.WebRequest.CookieContainer = new CookieContainer();
                                     reqe.WebRequestExecutor.WebRequest.Proxy.Credentials = CredentialCache.DefaultNetworkCredentials;
 
-                                    foreach (Cookie cookie in im)
+                                    foreach (Cookie cookie in claimsCookies)
                                     {
                                         reqe.WebRequestExecutor.WebRequest.CookieContainer.Add(cookie);
                                     }
@@ -541,14 +541,14 @@ namespace ExternalConnector
                 //we want to block until the response comes back from our method so....
                 if (parentWindow == null)
                 {
-                    im = claimsAuth.Show(isSecondAttempt);
+                    claimsCookies = claimsAuth.Show(isSecondAttempt);
                 }
                 else
                 {
-                    im = claimsAuth.Show(parentWindow, isSecondAttempt);
+                    claimsCookies = claimsAuth.Show(parentWindow, isSecondAttempt);
                 }
-                oUKutZ = claimsAuth.CookieString;
-                return im;
+                cookieString = claimsAuth.CookieString;
+                return claimsCookies;
 
             }
         }
@@ -560,7 +560,7 @@ namespace ExternalConnector
         /// <returns>Authenticated client context object</returns>
         public static ClientContext GetAuthenticatedContext(string targetSiteUrl)
         {
-            if (im == null) return null;
+            if (claimsCookies == null) return null;
             //attempt to connect to site with no auth
             ClientContext clientContext = new ClientContext(targetSiteUrl);
             
@@ -572,7 +572,7 @@ namespace ExternalConnector
                     {
                         e.WebRequestExecutor.WebRequest.CookieContainer = new CookieContainer();
                         e.WebRequestExecutor.WebRequest.Proxy.Credentials = CredentialCache.DefaultNetworkCredentials;
-                        foreach (Cookie cookie in im)
+                        foreach (Cookie cookie in claimsCookies)
                             e.WebRequestExecutor.WebRequest.CookieContainer.Add(cookie);
                     };
             }
@@ -593,10 +593,10 @@ namespace ExternalConnector
         {
             using (ClaimsWebAuth claimsAuth = new ClaimsWebAuth())
             {
-                im = claimsAuth.ExtractAuthCookiesFromUrl(url);
-                oUKutZ = claimsAuth.CookieString;
+                claimsCookies = claimsAuth.ExtractAuthCookiesFromUrl(url);
+                cookieString = claimsAuth.CookieString;
 
-                return im;
+                return claimsCookies;
             }
         }
         
@@ -609,7 +609,7 @@ namespace ExternalConnector
         {
             get
             {
-                return oUKutZ;
+                return cookieString;
             }
         }
 
@@ -623,56 +623,56 @@ namespace ExternalConnector
 
         }
 
-        private string getConnectionString(string daOde)
+        private string getConnectionString(string odbcDriver)
         {
             string daConnectionString = string.Empty;
-            if (daOde.ToLower().Contains("sql server"))
+            if (odbcDriver.ToLower().Contains("sql server"))
             {
                 if (rdbWindowsAuthentication.Checked)
                 {
-                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};Trusted_Connection=yes;", daOde, txtDataSource.Text.Trim(), cmbDatabaseName.SelectedItem);
+                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};Trusted_Connection=yes;", odbcDriver, txtDataSource.Text.Trim(), cmbDatabaseName.SelectedItem);
                 }
                 else
                 {
-                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", daOde, txtDataSource.Text.Trim(), cmbDatabaseName.SelectedItem, cmbDatabaseUserName.Text, txtDatabasePassword.Text.Trim());
+                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", odbcDriver, txtDataSource.Text.Trim(), cmbDatabaseName.SelectedItem, cmbDatabaseUserName.Text, txtDatabasePassword.Text.Trim());
                 }
             }
-            if (daOde.ToLower().Contains("mysql odbc"))
+            if (odbcDriver.ToLower().Contains("mysql odbc"))
             {
-                daConnectionString = string.Format("Driver={0}; Server={1}; Database={2}; User={3}; PWD={4}; Option=3", daOde, txtDataSource.Text.Trim(), cmbDatabaseName.Text.Trim(), cmbDatabaseUserName.Text.Trim(), txtDatabasePassword.Text.Trim());
+                daConnectionString = string.Format("Driver={0}; Server={1}; Database={2}; User={3}; PWD={4}; Option=3", odbcDriver, txtDataSource.Text.Trim(), cmbDatabaseName.Text.Trim(), cmbDatabaseUserName.Text.Trim(), txtDatabasePassword.Text.Trim());
             }
-            else if (daOde.ToLower().Contains("oracle"))
+            else if (odbcDriver.ToLower().Contains("oracle"))
             {
                 if (rdbWindowsAuthentication.Checked)
                 {
-                    daConnectionString = string.Format("Driver={0};Server={1};Trusted_Connection=yes;", daOde, txtDataSource.Text.Trim());
+                    daConnectionString = string.Format("Driver={0};Server={1};Trusted_Connection=yes;", odbcDriver, txtDataSource.Text.Trim());
                 }
                 else
                 {
-                    daConnectionString = string.Format("Driver={0};Server={1};UID={2};PWD={3};", daOde, txtDataSource.Text.Trim(), cmbDatabaseUserName.Text, txtDatabasePassword.Text.Trim());
+                    daConnectionString = string.Format("Driver={0};Server={1};UID={2};PWD={3};", odbcDriver, txtDataSource.Text.Trim(), cmbDatabaseUserName.Text, txtDatabasePassword.Text.Trim());
                 }
             }
-            else if (daOde.ToLower().Contains("*.mdb") || daOde.ToLower().Contains("*.accdb") || daOde.ToLower().Contains("*.db") || daOde.ToLower().Contains("*.dbf"))
+            else if (odbcDriver.ToLower().Contains("*.mdb") || odbcDriver.ToLower().Contains("*.accdb") || odbcDriver.ToLower().Contains("*.db") || odbcDriver.ToLower().Contains("*.dbf"))
             {
-                daConnectionString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", daOde, txtDataSource.Text.Trim());
+                daConnectionString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", odbcDriver, txtDataSource.Text.Trim());
             }
-            else if (daOde.ToLower().Contains("*.xls") || daOde.ToLower().Contains("*.xlsx") || daOde.ToLower().Contains("*.xlsm"))
+            else if (odbcDriver.ToLower().Contains("*.xls") || odbcDriver.ToLower().Contains("*.xlsx") || odbcDriver.ToLower().Contains("*.xlsm"))
             {
-                daConnectionString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", daOde, txtDataSource.Text.Trim());
+                daConnectionString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", odbcDriver, txtDataSource.Text.Trim());
             }
-            else if (daOde.ToLower().Contains("*.csv"))
+            else if (odbcDriver.ToLower().Contains("*.csv"))
             {
-                daConnectionString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", @"{" + daOde + @"}", Path.GetDirectoryName(txtDataSource.Text.Trim()));
+                daConnectionString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", @"{" + odbcDriver + @"}", Path.GetDirectoryName(txtDataSource.Text.Trim()));
             }
             else
             {
                 if (rdbWindowsAuthentication.Checked)
                 {
-                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};Trusted_Connection=yes;", daOde, txtDataSource.Text.Trim(), cmbDatabaseName.SelectedItem);
+                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};Trusted_Connection=yes;", odbcDriver, txtDataSource.Text.Trim(), cmbDatabaseName.SelectedItem);
                 }
                 else
                 {
-                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", daOde, txtDataSource.Text.Trim(), cmbDatabaseName.SelectedItem, cmbDatabaseUserName.Text, txtDatabasePassword.Text.Trim());
+                    daConnectionString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", odbcDriver, txtDataSource.Text.Trim(), cmbDatabaseName.SelectedItem, cmbDatabaseUserName.Text, txtDatabasePassword.Text.Trim());
                 }
             }
             return daConnectionString;

@@ -12,22 +12,22 @@ namespace ExternalConnector
         #region "  List of local/global varaibles "
         private System.ComponentModel.IContainer components = null;
 
-        public string fldTypeAsString { get { return io; } set { io = value; } }//Get type of sharepoint field to handle choice,multichoice & lookup field only while mapping
+        public string fldTypeAsString { get { return _fldTypeAsString; } set { _fldTypeAsString = value; } }//Get type of sharepoint field to handle choice,multichoice & lookup field only while mapping
         //Variables for authentication settings
-        public PublishAuthTypes authSettings { get { return ip; } set { ip = value; } }
-        public string CommonDocumentsFolder { get { return iq; } set { iq = value; } }
-        public string logFolder { get { return ir; } set { ir = value; } }
-        public string logPath { get { return it; } set { it = value; } }//Path where logs are to be stored
-        public string historyPath { get { return iu; } set { iu = value; } }//Path wherehistory of the tasks allocated to this group of pc will be stored
-        public bool isEditMode { get { return iv; } set { iv = value; } }//To identify if the tasks is new or it is being edited.
-        public string treeSelectedNode { get { return iw; } set { iw = value; } }//Selected Tree node in the main form.(represents taskname)
-        public int nodeIndex { get { return ix; } set { ix = value; } }//Node associated with the search result
-        public string QueryStatement { get { return iy; } set { iy = value; } }//Query statement created using queryBuilder
-        public string ConnectionString { get { return iz; } set { iz = value; } }//Contains the connection string needed for DB connection-User Created
-        public GetXmlDetails taskDetails { get { return ja; } set { ja = value; } }//For holding the all the details of the task which is being edited.
-        public string evalUrl { get { return jb; } set { jb = value; } }//trial license url
-        public bool isSiteValid { get { return jc; } set { jc = value; } }// check for site certificate validity while export
-        public string DataBaseName { get { return jd; } set { jd = value; } }
+        public PublishAuthTypes authSettings { get { return _authSettings; } set { _authSettings = value; } }
+        public string CommonDocumentsFolder { get { return _commonDocumentsFolder; } set { _commonDocumentsFolder = value; } }
+        public string logFolder { get { return _logFolder; } set { _logFolder = value; } }
+        public string logPath { get { return _logPath; } set { _logPath = value; } }//Path where logs are to be stored
+        public string historyPath { get { return _historyPath; } set { _historyPath = value; } }//Path wherehistory of the tasks allocated to this group of pc will be stored
+        public bool isEditMode { get { return _isEditMode; } set { _isEditMode = value; } }//To identify if the tasks is new or it is being edited.
+        public string treeSelectedNode { get { return _treeSelectedNode; } set { _treeSelectedNode = value; } }//Selected Tree node in the main form.(represents taskname)
+        public int nodeIndex { get { return _nodeIndex; } set { _nodeIndex = value; } }//Node associated with the search result
+        public string QueryStatement { get { return _queryStatement; } set { _queryStatement = value; } }//Query statement created using queryBuilder
+        public string ConnectionString { get { return _connectionString; } set { _connectionString = value; } }//Contains the connection string needed for DB connection-User Created
+        public GetXmlDetails taskDetails { get { return _taskDetails; } set { _taskDetails = value; } }//For holding the all the details of the task which is being edited.
+        public string evalUrl { get { return _evalUrl; } set { _evalUrl = value; } }//trial license url
+        public bool isSiteValid { get { return _isSiteValid; } set { _isSiteValid = value; } }// check for site certificate validity while export
+        public string DataBaseName { get { return _dataBaseName; } set { _dataBaseName = value; } }
         #endregion
         public SPToDataSource(string taskText, bool EditMode, int treeIndex)
         {
@@ -166,7 +166,7 @@ namespace ExternalConnector
                 Close();
             }
         }
-        private string val = "JANUARY | FEBRUARY | MARCH | APRIL | MAY | JUNE | JULY | AUGUST | SEPTEMBER | OCTOBER | NOVEMBER | DECEMBER";
+        private string allMonths = "JANUARY | FEBRUARY | MARCH | APRIL | MAY | JUNE | JULY | AUGUST | SEPTEMBER | OCTOBER | NOVEMBER | DECEMBER";
         public System.Net.CookieCollection coll = null;
         public List<ColumnMapping> mappingcolumnsDetails = new List<ColumnMapping>();//Binds Sharepoint and external Data source columns 
         /// <summary>
