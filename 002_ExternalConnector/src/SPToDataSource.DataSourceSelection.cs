@@ -603,9 +603,9 @@ namespace ExternalConnector
             cmbSharePointUserName.Items.Clear();
             cmbDatabaseUserName.Items.Clear();
             ProfileManager prof = new ProfileManager();
-            string[] aa = prof.GetProfiles();
-            cmbSharePointUserName.Items.AddRange(aa);
-            cmbDatabaseUserName.Items.AddRange(aa);
+            string[] profiles = prof.GetProfiles();
+            cmbSharePointUserName.Items.AddRange(profiles);
+            cmbDatabaseUserName.Items.AddRange(profiles);
         }
 
         private bool ValidateServerCertificate(Object sender, X509Certificate certificate, X509Chain chain, SslPolicyErrors sslPolicyErrors)
@@ -631,9 +631,9 @@ namespace ExternalConnector
             cmbSharePointUserName.Items.Clear();
             cmbDatabaseUserName.Items.Clear();
             ProfileManager prof = new ProfileManager();
-            string[] aa = prof.GetProfiles();
-            cmbSharePointUserName.Items.AddRange(aa);
-            cmbDatabaseUserName.Items.AddRange(aa);
+            string[] profiles = prof.GetProfiles();
+            cmbSharePointUserName.Items.AddRange(profiles);
+            cmbDatabaseUserName.Items.AddRange(profiles);
             Refresh();
 
         }

@@ -266,7 +266,7 @@ namespace ExternalConnector
 
            
 
-            int tmpindex = int.Parse(_Getxml.DataSourceProvider.ToString());
+            int tmpindex = _Getxml.DataSourceProvider;
 
             txtSharePointSiteUrl.Text = _Getxml.DestinationUrl;
 

@@ -404,9 +404,8 @@ namespace ExternalConnector
 							ss = new string[] { "Data Source=", this.TextBox2.Text.Trim(), "; Initial Catalog=", this.cmbDatabaseName.Text.Trim(), "; User ID=", this.txtuserid.Text.Trim(), "; Password=", this.txtpassword.Text.Trim(), ";" };
 							connectionstring = string.Concat(ss);
 							ProfileManager pm = new ProfileManager();
-							string[] op = pm.GetProfiles();
-							bool flag = pm.IsProfileExists(this.txtuserid.Text.Trim());
-							if (!flag)
+							string[] profiles = pm.GetProfiles();
+							if (!pm.IsProfileExists(this.txtuserid.Text.Trim()))
 							{
 								try
 								{
@@ -439,9 +438,8 @@ namespace ExternalConnector
                             connectionstring = builder.ConnectionString;
 
                             ProfileManager pm = new ProfileManager();
-                            string[] op = pm.GetProfiles();
-                            bool flag = pm.IsProfileExists(this.txtuserid.Text.Trim());
-                            if (!flag)
+                            string[] profiles = pm.GetProfiles();
+                            if (!pm.IsProfileExists(this.txtuserid.Text.Trim()))
                             {
                                 try
                                 {
@@ -706,8 +704,7 @@ namespace ExternalConnector
 			reqe.WebRequestExecutor.WebRequest.Proxy.Credentials = System.Net.CredentialCache.DefaultNetworkCredentials;
 			foreach (Cookie cookie in this.coll)
 			{
-				var docAllFarm = reqe;
-				docAllFarm.WebRequestExecutor.WebRequest.CookieContainer.Add(cookie);
+				reqe.WebRequestExecutor.WebRequest.CookieContainer.Add(cookie);
 			}
 		}
 		private void CookieAuthentication_ExecutingWebRequest1(object sender, WebRequestEventArgs e)
@@ -716,8 +713,7 @@ namespace ExternalConnector
 			e.WebRequestExecutor.WebRequest.Proxy.Credentials = System.Net.CredentialCache.DefaultNetworkCredentials;
 			foreach (Cookie cookie in this.coll)
 			{
-				var listFarm = e;
-				listFarm.WebRequestExecutor.WebRequest.CookieContainer.Add(cookie);
+				e.WebRequestExecutor.WebRequest.CookieContainer.Add(cookie);
 			}
 		}
 		private static void Authentication_ExecutingWebRequest1(object objsender, WebRequestEventArgs obje)
@@ -734,8 +730,7 @@ namespace ExternalConnector
 			e.WebRequestExecutor.WebRequest.Proxy.Credentials = System.Net.CredentialCache.DefaultNetworkCredentials;
 			foreach (Cookie cookie in this.coll)
 			{
-				var rlistFarm = e;
-				rlistFarm.WebRequestExecutor.WebRequest.CookieContainer.Add(cookie);
+				e.WebRequestExecutor.WebRequest.CookieContainer.Add(cookie);
 			}
 		}
 		private void CookieAuthentication_ExecutingWebRequest3(object srcsender, WebRequestEventArgs eSrc)
@@ -744,8 +739,7 @@ namespace ExternalConnector
 			eSrc.WebRequestExecutor.WebRequest.Proxy.Credentials = System.Net.CredentialCache.DefaultNetworkCredentials;
 			foreach (Cookie cookie in this.coll)
 			{
-				var docAllFarm = eSrc;
-				docAllFarm.WebRequestExecutor.WebRequest.CookieContainer.Add(cookie);
+				eSrc.WebRequestExecutor.WebRequest.CookieContainer.Add(cookie);
 			}
 		}
 		private static void Authentication_ExecutingWebRequest3(object objsender, WebRequestEventArgs obje)
