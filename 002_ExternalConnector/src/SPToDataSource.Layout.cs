@@ -2,7 +2,7 @@
  * Layout of the wizard "SharePoint list to data source" (no designer file survived). Five pages:
  * 0 SharePoint site and list, 1 data source (database table, or CSV/XLSX file to export to),
  * 2 column mapping, 3 operations, 4 connection name and trigger. Each control is declared once,
- * under the name the code uses most; the other names the code's pieces use for the same control
+ * under a name saying what it holds; the other names the code's pieces use for the same control
  * are the properties at the end.
  */
 using System;
