@@ -24,45 +24,45 @@ namespace ExternalConnector
                 }
                 if (qp.SelectedIndex == 0)
                 {
-                    pe.Text = iQYILZ.Text.Trim();
+                    txtDestinationUser.Text = iQYILZ.Text.Trim();
                 }
                 if (qp.SelectedIndex == 1)
                 {
-                    pe.Text = iQYILZ.Text.Trim();
+                    txtDestinationUser.Text = iQYILZ.Text.Trim();
                 }
                 if (qp.SelectedIndex == 2)
                 {
-                    pe.Text = iQYILZ.Text.Trim();
+                    txtDestinationUser.Text = iQYILZ.Text.Trim();
                 }
                 if (qp.SelectedIndex == 3)
                 {
-                    pe.Text = "Use Federated Authentication";
+                    txtDestinationUser.Text = "Use Federated Authentication";
                 }
 
-                if ((LdOQr.SelectedIndex != 4) && (ri.Checked))
+                if ((LdOQr.SelectedIndex != 4) && (rdbWindowsAuthentication.Checked))
                 {
-                    pf.Text = iQYILZ.Text.Trim();
+                    txtSourceUser.Text = iQYILZ.Text.Trim();
                 }
-                if ((LdOQr.SelectedIndex != 4) && (SGg0YZ.Checked))
+                if ((LdOQr.SelectedIndex != 4) && (rdbSqlAuthentication.Checked))
                 {
-                    pf.Text = su3w1.Text.Trim();
+                    txtSourceUser.Text = su3w1.Text.Trim();
                 }
                 if ((qz.SelectedIndex == 0) && (LdOQr.SelectedIndex == 4))
                 {
-                    pf.Text = rb.Text.Trim();
+                    txtSourceUser.Text = rb.Text.Trim();
                 }
                 if ((qz.SelectedIndex == 1) && (LdOQr.SelectedIndex == 4))
                 {
-                    pf.Text = rb.Text.Trim();
+                    txtSourceUser.Text = rb.Text.Trim();
                 }
 
                 if ((qz.SelectedIndex == 2) && (LdOQr.SelectedIndex == 4))
                 {
-                    pf.Text = rb.Text.Trim();
+                    txtSourceUser.Text = rb.Text.Trim();
                 }
                 if ((qz.SelectedIndex == 3) && (LdOQr.SelectedIndex == 4))
                 {
-                    pf.Text = "Use Federated Authentication";
+                    txtSourceUser.Text = "Use Federated Authentication";
                 }
 
                 #endregion Load Task Settings
@@ -150,38 +150,38 @@ namespace ExternalConnector
             {
                 if (tabindex == 1)
                 {
-                    nw.Text = "Select destination SharePoint location";
-                    nx.Text = "Specify the URL of a SharePoint site to create list items from external data source";
+                    lblBannerTitle.Text = "Select destination SharePoint location";
+                    lblBannerDescription.Text = "Specify the URL of a SharePoint site to create list items from external data source";
                 }
                 if (tabindex == 0)
                 {
-                    nw.Text = "Select the external data source";
-                    nx.Text = "Specify the data source details which contains the details to create list items";
+                    lblBannerTitle.Text = "Select the external data source";
+                    lblBannerDescription.Text = "Specify the data source details which contains the details to create list items";
                 }
                 if (tabindex == 2)
                 {
-                    nw.Text = "Specify the list details to add/publish items";
-                    nx.Text = "Select a list to add list items or specify a list name to add items from data source";
+                    lblBannerTitle.Text = "Specify the list details to add/publish items";
+                    lblBannerDescription.Text = "Select a list to add list items or specify a list name to add items from data source";
                 }
                 if (tabindex == 3)
                 {
-                    nw.Text = "External Data Source summary";
-                    nx.Text = "Shows the summary of external data source to be imported";
+                    lblBannerTitle.Text = "External Data Source summary";
+                    lblBannerDescription.Text = "Shows the summary of external data source to be imported";
                 }
                 if (tabindex == 4)
                 {
-                    nw.Text = "File Contents";
-                    nx.Text = "Shows the content of the file which is to be imported";
+                    lblBannerTitle.Text = "File Contents";
+                    lblBannerDescription.Text = "Shows the content of the file which is to be imported";
                 }
                 if (tabindex == 5)
                 {
-                    nw.Text = "Column mapping";
-                    nx.Text = "Select column from SharePoint list to match with a column in external data source";
+                    lblBannerTitle.Text = "Column mapping";
+                    lblBannerDescription.Text = "Select column from SharePoint list to match with a column in external data source";
                 }
                 if (tabindex == 6)
                 {
-                    nw.Text = "Configure Connection startup";
-                    nx.Text = "Enter an unique name for the Connection and specify trigger settings.";
+                    lblBannerTitle.Text = "Configure Connection startup";
+                    lblBannerDescription.Text = "Enter an unique name for the Connection and specify trigger settings.";
                 }
             }
             catch (Exception eBanner)
@@ -192,61 +192,61 @@ namespace ExternalConnector
 
         void radMyCredentials_CheckedChanged(object sender, EventArgs e)
         {
-            if (SGg0YZ.Checked)
+            if (rdbSqlAuthentication.Checked)
             {
                 su3w1.Enabled = true;
-                rf.Enabled = true;
+                txtDatabasePassword.Enabled = true;
             }
             else
             {
                 su3w1.Enabled = false;
-                rf.Enabled = false;
+                txtDatabasePassword.Enabled = false;
             }
         }
 
         void radMyCredentials_CheckedChanged_1(object sender, EventArgs e)
         {
-            if (SGg0YZ.Checked)
+            if (rdbSqlAuthentication.Checked)
             {
                 su3w1.Enabled = true;
-                rf.Enabled = true;
+                txtDatabasePassword.Enabled = true;
             }
             else
             {
                 su3w1.Enabled = false;
-                rf.Enabled = false;
+                txtDatabasePassword.Enabled = false;
             }
         }
 
         void radIntegratedAuthentication_CheckedChanged(object sender, EventArgs e)
         {
-            if (qh.Checked)
+            if (rdbExistingList.Checked)
             {
-                qf.Enabled = false;
+                txtNewListName.Enabled = false;
                 qc.Enabled = false;
-                qe.Enabled = true;
+                cmbExistingList.Enabled = true;
             }
             else
             {
-                qf.Enabled = true;
+                txtNewListName.Enabled = true;
                 qc.Enabled = true;
-                qe.Enabled = false;
+                cmbExistingList.Enabled = false;
             }
         }
 
         void radIntegratedAuthentication_CheckedChanged_1(object sender, EventArgs e)
         {
-            if (qh.Checked)
+            if (rdbExistingList.Checked)
             {
-                qf.Enabled = false;
+                txtNewListName.Enabled = false;
                 qc.Enabled = false;
-                qe.Enabled = true;
+                cmbExistingList.Enabled = true;
             }
             else
             {
-                qf.Enabled = true;
+                txtNewListName.Enabled = true;
                 qc.Enabled = true;
-                qe.Enabled = false;
+                cmbExistingList.Enabled = false;
             }
         }
         public int lstTemplateType(string selectTemplate)

@@ -39,14 +39,14 @@ namespace ExternalConnector
             int index = pc.Items.IndexOf(schedules.ScheduleType);
             pc.SelectedIndex = index;
             oy.Visible = false;
-            os.Visible = false;
-            ol.Visible = false;
-            oj.Visible = false;
-            AiZokZ.Visible = false;
+            pnlTaskMonthly.Visible = false;
+            pnlTaskWeekly.Visible = false;
+            pnlTaskOnce.Visible = false;
+            idleSettings.Visible = false;
             pg.Text = schedules.TaskName;
             oe.Checked = true;
             aRtfPZ.Enabled = true;
-            of.Enabled = true;
+            pnlScheduleSettings.Enabled = true;
             T0rKR.Value = DateTime.Parse(schedules.StartTime);
             switch (schedules.ScheduleType)
             {
@@ -54,31 +54,31 @@ namespace ExternalConnector
                     oy.Visible = true;
                     oy.Dock = DockStyle.Fill;
                     oy.BringToFront();
-                    oz.Value = decimal.Parse(schedules.DaysInterval);
+                    numDaysInterval.Value = decimal.Parse(schedules.DaysInterval);
                     break;
                 case "Monthly":
-                    os.Visible = true;
-                    os.Dock = DockStyle.Fill;
-                    os.BringToFront();
+                    pnlTaskMonthly.Visible = true;
+                    pnlTaskMonthly.Dock = DockStyle.Fill;
+                    pnlTaskMonthly.BringToFront();
                     monthNames = schedules.SelectedMonths;
                     if (schedules.OptDayChecked.ToLower() == "false")
                     {
-                        ou.Checked = true;
+                        rdbDayOfWeek.Checked = true;
                         ov.Text = schedules.WeekPart;
-                        ox.Text = schedules.WeekDays;
+                        cmbWeekDay.Text = schedules.WeekDays;
                         SelectMonths publishSelectedMonths = new SelectMonths(schedules.SelectedMonths);
                     }
                     else
-                        ow.Value = decimal.Parse(schedules.DayOfMonth);
+                        numDayOfMonth.Value = decimal.Parse(schedules.DayOfMonth);
                     break;
                 case "Weekly":
-                    oq.Checked = false;
-                    ArHZx.Checked = false;
-                    oo.Checked = false;
-                    yXepuZ.Checked = false;
-                    op.Checked = false;
-                    vWG0nZ.Checked = false;
-                    UlUCKZ.Checked = false;
+                    chkMonday.Checked = false;
+                    chkTuesday.Checked = false;
+                    chkWednesday.Checked = false;
+                    chkThursday.Checked = false;
+                    chkFriday.Checked = false;
+                    chkSaturday.Checked = false;
+                    chkSunday.Checked = false;
                     string[] words = null;
                     words = Strings.Split(schedules.SelectedWeekDays, " | ");
                     int k = 0;
@@ -87,44 +87,44 @@ namespace ExternalConnector
                         switch ((words[k]).ToString())
                         {
                             case "MONDAY":
-                                oq.Checked = true;
+                                chkMonday.Checked = true;
                                 break;
                             case "TUESDAY":
-                                ArHZx.Checked = true;
+                                chkTuesday.Checked = true;
                                 break;
                             case "WEDNESDAY":
-                                oo.Checked = true;
+                                chkWednesday.Checked = true;
                                 break;
                             case "THURSDAY":
-                                yXepuZ.Checked = true;
+                                chkThursday.Checked = true;
                                 break;
                             case "FRIDAY":
-                                op.Checked = true;
+                                chkFriday.Checked = true;
                                 break;
                             case "SATURDAY":
-                                vWG0nZ.Checked = true;
+                                chkSaturday.Checked = true;
                                 break;
                             case "SUNDAY":
-                                UlUCKZ.Checked = true;
+                                chkSunday.Checked = true;
                                 break;
                         }
                     }
-                    ol.Visible = true;
-                    ol.Dock = DockStyle.Fill;
-                    ol.BringToFront();
-                    om.Value = decimal.Parse(schedules.WeeksInterval);
+                    pnlTaskWeekly.Visible = true;
+                    pnlTaskWeekly.Dock = DockStyle.Fill;
+                    pnlTaskWeekly.BringToFront();
+                    numWeeksInterval.Value = decimal.Parse(schedules.WeeksInterval);
                     break;
                 case "Once":
-                    oj.Visible = true;
-                    oj.Dock = DockStyle.Fill;
-                    oj.BringToFront();
+                    pnlTaskOnce.Visible = true;
+                    pnlTaskOnce.Dock = DockStyle.Fill;
+                    pnlTaskOnce.BringToFront();
                     flb9MZ.Value = DateTime.Parse(schedules.StartDate);
                     break;
                 case "When idle":
-                    AiZokZ.Visible = true;
-                    AiZokZ.Dock = DockStyle.Fill;
-                    AiZokZ.BringToFront();
-                    Bki0lZ.Value = decimal.Parse(schedules.IdleInterval);
+                    idleSettings.Visible = true;
+                    idleSettings.Dock = DockStyle.Fill;
+                    idleSettings.BringToFront();
+                    numIdleMinutes.Value = decimal.Parse(schedules.IdleInterval);
                     break;
                 case "At System startup":
                     break;
@@ -134,7 +134,7 @@ namespace ExternalConnector
                     oy.Visible = true;
                     oy.Dock = DockStyle.Fill;
                     oy.BringToFront();
-                    oz.Value = decimal.Parse(schedules.DaysInterval);
+                    numDaysInterval.Value = decimal.Parse(schedules.DaysInterval);
                     break;
             }
         }
@@ -308,82 +308,82 @@ namespace ExternalConnector
         {
             if (driver.ToLower().Contains("sql server"))
             {
-                if (ri.Checked)
+                if (rdbWindowsAuthentication.Checked)
                 {
-                    connString = string.Format("Driver={0};Server={1};Database={2};Trusted_Connection=yes;", driver, qj.Text.Trim(), W90IGZ.Text.Trim());
+                    connString = string.Format("Driver={0};Server={1};Database={2};Trusted_Connection=yes;", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim());
                     displayConnString = connString;
                 }
                 else
                 {
-                    connString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", driver, qj.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text, rf.Text.Trim());
-                    displayConnString = string.Format("Driver={0};Server={1};Database={2};UID={3};", driver, qj.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text);
+                    connString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim(), su3w1.Text, txtDatabasePassword.Text.Trim());
+                    displayConnString = string.Format("Driver={0};Server={1};Database={2};UID={3};", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim(), su3w1.Text);
 
                 }
 
             }
              else if (driver.ToLower().Contains("sql anywhere"))
             {
-                if (ri.Checked)
+                if (rdbWindowsAuthentication.Checked)
                 {
-                    connString = string.Format("Driver={0};DatabaseName={1};EngineName={2};Trusted_Connection=yes;LINKs=tcpip(host={3})", driver, W90IGZ.Text.Trim(), qj.Text.Trim(), se.Text.Trim());
+                    connString = string.Format("Driver={0};DatabaseName={1};EngineName={2};Trusted_Connection=yes;LINKs=tcpip(host={3})", driver, cmbDatabaseName.Text.Trim(), txtServerName.Text.Trim(), txtSAPHost.Text.Trim());
                     displayConnString = connString;
                 }
                 else
                 {
-                    connString = string.Format("Driver={0};DatabaseName={1};EngineName={2};uid={3};pwd={4};LINKs=tcpip(host={5})", driver, W90IGZ.Text.Trim(), qj.Text.Trim(), su3w1.Text.Trim(), rf.Text.Trim(), se.Text.Trim());
+                    connString = string.Format("Driver={0};DatabaseName={1};EngineName={2};uid={3};pwd={4};LINKs=tcpip(host={5})", driver, cmbDatabaseName.Text.Trim(), txtServerName.Text.Trim(), su3w1.Text.Trim(), txtDatabasePassword.Text.Trim(), txtSAPHost.Text.Trim());
 
-                    displayConnString = string.Format("Driver={0};DatabaseName={1};EngineName={2};uid={3};LINKs=tcpip(host={4})", driver, W90IGZ.Text.Trim(), qj.Text.Trim(), su3w1.Text.Trim(), se.Text.Trim());
+                    displayConnString = string.Format("Driver={0};DatabaseName={1};EngineName={2};uid={3};LINKs=tcpip(host={4})", driver, cmbDatabaseName.Text.Trim(), txtServerName.Text.Trim(), su3w1.Text.Trim(), txtSAPHost.Text.Trim());
 
                 }
 
             }
             else if (driver.ToLower().Contains("mysql odbc"))
             {
-                connString = string.Format("Driver={0}; Server={1}; Database={2}; User={3}; PWD={4}; Option=3", driver, qj.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text.Trim(), rf.Text.Trim());
-                displayConnString = string.Format("Driver={0}; Server={1}; Database={2}; User={3}; Option=3", driver, qj.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text.Trim());
+                connString = string.Format("Driver={0}; Server={1}; Database={2}; User={3}; PWD={4}; Option=3", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim(), su3w1.Text.Trim(), txtDatabasePassword.Text.Trim());
+                displayConnString = string.Format("Driver={0}; Server={1}; Database={2}; User={3}; Option=3", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim(), su3w1.Text.Trim());
 
             }
             else if (driver.ToLower().Contains("oracle"))
             {
-                if (ri.Checked)
+                if (rdbWindowsAuthentication.Checked)
                 {
-                    connString = string.Format("Driver={0};Server={1};Trusted_Connection=yes;", driver, qj.Text.Trim());
+                    connString = string.Format("Driver={0};Server={1};Trusted_Connection=yes;", driver, txtServerName.Text.Trim());
                     displayConnString = connString;
                 }
                 else
                 {
-                    connString = string.Format("Driver={0};Server={1};UID={2};PWD={3};", driver, qj.Text.Trim(), su3w1.Text, rf.Text.Trim());
-                    displayConnString = string.Format("Driver={0};Server={1};UID={2};", driver, qj.Text.Trim(), su3w1.Text);
+                    connString = string.Format("Driver={0};Server={1};UID={2};PWD={3};", driver, txtServerName.Text.Trim(), su3w1.Text, txtDatabasePassword.Text.Trim());
+                    displayConnString = string.Format("Driver={0};Server={1};UID={2};", driver, txtServerName.Text.Trim(), su3w1.Text);
 
                 }
 
             }
             else if (driver.ToLower().Contains("*.mdb") || driver.ToLower().Contains("*.accdb") || driver.ToLower().Contains("*.db") || driver.ToLower().Contains("*.dbf"))
             {
-                connString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", driver, qj.Text.Trim());
+                connString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", driver, txtServerName.Text.Trim());
                 displayConnString = connString;
             }
             else if (driver.ToLower().Contains("*.xls") || driver.ToLower().Contains("*.xlsx") || driver.ToLower().Contains("*.xlsm"))
             {
-                connString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", driver, qj.Text.Trim());
+                connString = string.Format("Driver={0};DBQ={1};UID=;PWD=;", driver, txtServerName.Text.Trim());
                 displayConnString = connString;
             }
             else if (driver.ToLower().Contains("*.csv"))
             {
-                connString = string.Format("Driver={{{0}}};DBQ={1};UID=;PWD=;", driver, Path.GetDirectoryName( qj.Text.Trim()));
+                connString = string.Format("Driver={{{0}}};DBQ={1};UID=;PWD=;", driver, Path.GetDirectoryName( txtServerName.Text.Trim()));
                 displayConnString = connString;
             }
             else
             {
-                if (ri.Checked)
+                if (rdbWindowsAuthentication.Checked)
                 {
-                    connString = string.Format("Driver={0};Server={1};Database={2};Trusted_Connection=yes;", driver, qj.Text.Trim(), W90IGZ.Text.Trim());
+                    connString = string.Format("Driver={0};Server={1};Database={2};Trusted_Connection=yes;", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim());
                     displayConnString = connString;
                 }
                 else
                 {
-                    connString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", driver, qj.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text, rf.Text.Trim());
-                    displayConnString = string.Format("Driver={0};Server={1};Database={2};UID={3};", driver, qj.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text);
+                    connString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim(), su3w1.Text, txtDatabasePassword.Text.Trim());
+                    displayConnString = string.Format("Driver={0};Server={1};Database={2};UID={3};", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim(), su3w1.Text);
 
                 }
 
@@ -399,64 +399,64 @@ namespace ExternalConnector
 
         private void SetVisibility()
         {
-            HUnUx.Visible = false;
-            HUnUX.Visible = false;
-            aHVBgZ.Visible = false;
-            se.Visible = false;
-            if (rt.Text.ToLower().Contains("*.xls") || rt.Text.ToLower().Contains("*.xlsx"))
+            grpDatabaseAuthentication.Visible = false;
+            grpDatabase.Visible = false;
+            lblSAPHost.Visible = false;
+            txtSAPHost.Visible = false;
+            if (cboODBCDriver.Text.ToLower().Contains("*.xls") || cboODBCDriver.Text.ToLower().Contains("*.xlsx"))
             {
 
-                HUnUx.Visible = false;
-                HUnUX.Visible = false;
-                bV2XuZ.Visible = true;
-                qk.Text = "Browse:";
-                qk.Visible = true;
-                qj.Visible = true;
+                grpDatabaseAuthentication.Visible = false;
+                grpDatabase.Visible = false;
+                btnBrowseFile.Visible = true;
+                lblServerName.Text = "Browse:";
+                lblServerName.Visible = true;
+                txtServerName.Visible = true;
             }
-            else if (rt.Text.ToLower().Contains("*.csv"))
+            else if (cboODBCDriver.Text.ToLower().Contains("*.csv"))
             {
-                HUnUx.Visible = false;
-                HUnUX.Visible = false;
-                bV2XuZ.Visible = true;
-                qk.Text = "Browse:";
-                qk.Visible = true;
-                qj.Visible = true;
+                grpDatabaseAuthentication.Visible = false;
+                grpDatabase.Visible = false;
+                btnBrowseFile.Visible = true;
+                lblServerName.Text = "Browse:";
+                lblServerName.Visible = true;
+                txtServerName.Visible = true;
             }
-            else if (rt.Text.ToLower().Contains("*.mdb") || rt.Text.ToLower().Contains("*.accdb") || rt.Text.ToLower().Contains("*.dbf") || rt.Text.ToLower().Contains("*.db"))
+            else if (cboODBCDriver.Text.ToLower().Contains("*.mdb") || cboODBCDriver.Text.ToLower().Contains("*.accdb") || cboODBCDriver.Text.ToLower().Contains("*.dbf") || cboODBCDriver.Text.ToLower().Contains("*.db"))
             {
 
-                HUnUx.Visible = false;
-                HUnUX.Visible = false;
-                bV2XuZ.Visible = true;
-                qk.Text = "Browse:";
-                qk.Visible = true;
-                qj.Visible = true;
+                grpDatabaseAuthentication.Visible = false;
+                grpDatabase.Visible = false;
+                btnBrowseFile.Visible = true;
+                lblServerName.Text = "Browse:";
+                lblServerName.Visible = true;
+                txtServerName.Visible = true;
             }
-           else if (rt.Text.ToLower().Contains("oracle"))
+           else if (cboODBCDriver.Text.ToLower().Contains("oracle"))
             {
-                HUnUx.Visible = true;
-                HUnUX.Visible = true;
-                bV2XuZ.Visible = false;
-                qk.Text = "Server name:";
-                HUnUX.Visible = false;
+                grpDatabaseAuthentication.Visible = true;
+                grpDatabase.Visible = true;
+                btnBrowseFile.Visible = false;
+                lblServerName.Text = "Server name:";
+                grpDatabase.Visible = false;
             }
-            else if (rt.Text.ToLower().Contains("sql anywhere"))
+            else if (cboODBCDriver.Text.ToLower().Contains("sql anywhere"))
             {
-                HUnUx.Visible = true;
-                HUnUX.Visible = true;
-                bV2XuZ.Visible = false;
-                qk.Text = "Server name:";
-                aHVBgZ.Visible = true;
-                se.Visible = true;
+                grpDatabaseAuthentication.Visible = true;
+                grpDatabase.Visible = true;
+                btnBrowseFile.Visible = false;
+                lblServerName.Text = "Server name:";
+                lblSAPHost.Visible = true;
+                txtSAPHost.Visible = true;
 
             }
             else
             {
 
-                HUnUx.Visible = true;
-                HUnUX.Visible = true;
-                bV2XuZ.Visible = false;
-                qk.Text = "Server name:";
+                grpDatabaseAuthentication.Visible = true;
+                grpDatabase.Visible = true;
+                btnBrowseFile.Visible = false;
+                lblServerName.Text = "Server name:";
             }
         }
 
@@ -464,26 +464,26 @@ namespace ExternalConnector
         private void rdWAuth_CheckedChanged(object sender, EventArgs e)
         {
             rb.Enabled = true;
-            rc.Enabled = true;
-            ra.Enabled = true;
+            txtSourcePassword.Enabled = true;
+            btnSourceProfiles.Enabled = true;
             if (qz.SelectedIndex == 3)
             {
                 rb.Enabled = false;
-                rc.Enabled = false;
-                ra.Enabled = false;
+                txtSourcePassword.Enabled = false;
+                btnSourceProfiles.Enabled = false;
             }
         }
 
         private void rdSqlAuth_CheckedChanged(object sender, EventArgs e)
         {
             iQYILZ.Enabled = true;
-            qs.Enabled = true;
-            qr.Enabled = true;
+            txtSharePointPassword.Enabled = true;
+            btnSharePointProfiles.Enabled = true;
             if (qp.SelectedIndex == 3)
             {
                 iQYILZ.Enabled = false;
-                qs.Enabled = false;
-                qr.Enabled = false;
+                txtSharePointPassword.Enabled = false;
+                btnSharePointProfiles.Enabled = false;
             }
         }
 
@@ -493,9 +493,9 @@ namespace ExternalConnector
             {
                 ti0Mn.DataSource = null;
                 int n = 0;
-                if (qh.Checked)
+                if (rdbExistingList.Checked)
                 {
-                    if (yW8wx.Checked)
+                    if (chkMapSameNameColumns.Checked)
                     {
                         DataGridViewComboBoxCell cmdsrcCol = (DataGridViewComboBoxCell)ti0Mn[1, 0];
                         DataGridViewComboBoxCell cmddstCol = (DataGridViewComboBoxCell)ti0Mn[0, 0];
@@ -548,7 +548,7 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    if (yW8wx.Checked)
+                    if (chkMapSameNameColumns.Checked)
                     {
                         DataGridViewComboBoxCell cmdsrcCol = (DataGridViewComboBoxCell)ti0Mn[2, 0];
                         DataGridViewComboBoxCell cmddstCol = (DataGridViewComboBoxCell)ti0Mn[1, 0];
@@ -649,7 +649,7 @@ namespace ExternalConnector
         private void chkssl_CheckedChanged(object sender, EventArgs e)
         {
             qb.Enabled = false;
-            if (pt.Checked)
+            if (chkDestination.Checked)
             {
                 qb.Enabled = true;
             }
@@ -657,10 +657,10 @@ namespace ExternalConnector
 
         private void chkauth_CheckedChanged(object sender, EventArgs e)
         {
-            pu.Enabled = false;
-            if (tVjtMZ.Checked)
+            pnlPublish.Enabled = false;
+            if (chkPublish.Checked)
             {
-                pu.Enabled = true;
+                pnlPublish.Enabled = true;
             }
         }
 

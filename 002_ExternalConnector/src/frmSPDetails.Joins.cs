@@ -123,7 +123,7 @@ namespace ExternalConnector
         /// <summary>A context on the destination site, signed in as the destination page says.</summary>
         private ClientContext DestinationContext()
         {
-            ClientContext context = new ClientContext(tltru.Text.Trim());
+            ClientContext context = new ClientContext(txtSharePointSiteUrl.Text.Trim());
             if (qp.SelectedIndex == 3)
             {
                 context.ExecutingWebRequest += (sender, e) =>
@@ -138,7 +138,7 @@ namespace ExternalConnector
             else if (qp.SelectedIndex == 2)
             {
                 SecureString password = new SecureString();
-                foreach (char c in qs.Text.Trim())
+                foreach (char c in txtSharePointPassword.Text.Trim())
                 {
                     password.AppendChar(c);
                 }
@@ -147,16 +147,16 @@ namespace ExternalConnector
             else if (qp.SelectedIndex == 1)
             {
                 context.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
-                context.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(iQYILZ.Text.Trim(), qs.Text.Trim());
+                context.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(iQYILZ.Text.Trim(), txtSharePointPassword.Text.Trim());
             }
-            else if (qs.Text == "StoredCredentials")
+            else if (txtSharePointPassword.Text == "StoredCredentials")
             {
                 context.Credentials = CredentialCache.DefaultCredentials;
             }
             else
             {
                 string[] user = iQYILZ.Text.Trim().Split('\\');
-                context.Credentials = user.Length > 1 ? new NetworkCredential(user[1], qs.Text.Trim(), user[0]) : new NetworkCredential(user[0], qs.Text.Trim());
+                context.Credentials = user.Length > 1 ? new NetworkCredential(user[1], txtSharePointPassword.Text.Trim(), user[0]) : new NetworkCredential(user[0], txtSharePointPassword.Text.Trim());
             }
             return context;
         }
@@ -274,7 +274,7 @@ namespace ExternalConnector
         /// <summary>The query page's query builder: its final query becomes the source query.</summary>
         private void btnQueryBuilder_Click(object sender, EventArgs e)
         {
-            using (MainForm builder = new MainForm(connString, cboSourceType.SelectedIndex, W90IGZ.Text.Trim(), "dbtosp"))
+            using (MainForm builder = new MainForm(connString, cboSourceType.SelectedIndex, cmbDatabaseName.Text.Trim(), "dbtosp"))
             {
                 builder.ShowDialog();
             }
@@ -288,7 +288,7 @@ namespace ExternalConnector
         /// <summary>Choosing to publish asks for the publish site's credentials (PublishUrl).</summary>
         private void PublishOption_CheckedChanged(object sender, EventArgs e)
         {
-            if (tVjtMZ.Checked && Visible)
+            if (chkPublish.Checked && Visible)
             {
                 authSettings = null;
                 PublishDestinationList();
@@ -309,15 +309,15 @@ namespace ExternalConnector
                         authSettings = credentials.authSettings;
                     }
                 }
-                if (authSettings == null || qa.Text.Trim() == string.Empty)
+                if (authSettings == null || txtPublishUrl.Text.Trim() == string.Empty)
                 {
                     return;
                 }
-                using (ClientContext context = new ClientContext(qa.Text.Trim()))
+                using (ClientContext context = new ClientContext(txtPublishUrl.Text.Trim()))
                 {
                     if (authSettings.AuthType == 3)
                     {
-                        CookieCollection cookies = GetAuthenticatedCookies(qa.Text.Trim()) ?? GetAuthenticatedCookies(qa.Text.Trim(), qa.Text.Trim(), this, false);
+                        CookieCollection cookies = GetAuthenticatedCookies(txtPublishUrl.Text.Trim()) ?? GetAuthenticatedCookies(txtPublishUrl.Text.Trim(), txtPublishUrl.Text.Trim(), this, false);
                         context.ExecutingWebRequest += (s, args) =>
                         {
                             args.WebRequestExecutor.WebRequest.CookieContainer = new CookieContainer();
@@ -348,16 +348,16 @@ namespace ExternalConnector
                     }
                     context.Load(context.Web.Lists);
                     context.ExecuteQuery();
-                    string library = py.Text;
-                    py.Items.Clear();
+                    string library = cmbPublishLibrary.Text;
+                    cmbPublishLibrary.Items.Clear();
                     foreach (List list in context.Web.Lists)
                     {
                         if (list.BaseType == BaseType.DocumentLibrary && !list.Hidden)
                         {
-                            py.Items.Add(list.Title);
+                            cmbPublishLibrary.Items.Add(list.Title);
                         }
                     }
-                    py.Text = library;
+                    cmbPublishLibrary.Text = library;
                 }
             }
             catch (Exception ex)

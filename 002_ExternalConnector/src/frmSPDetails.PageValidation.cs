@@ -33,9 +33,9 @@ namespace ExternalConnector
             {
                 if (PageIndex == 1)
                 {
-                    if (tltru.Text != "")
+                    if (txtSharePointSiteUrl.Text != "")
                     {
-                        using (ClientContext clientContext = new ClientContext(tltru.Text))
+                        using (ClientContext clientContext = new ClientContext(txtSharePointSiteUrl.Text))
                         {
                         if (cmboAuthType.SelectedIndex == 0)
                         {
@@ -359,7 +359,7 @@ namespace ExternalConnector
                             {
 
 
-                                string url = tltru.Text.Trim();
+                                string url = txtSharePointSiteUrl.Text.Trim();
                                 coll = GetAuthenticatedCookies(url);
                                 if (coll == null)
                                 {
@@ -448,7 +448,7 @@ namespace ExternalConnector
                                 {
                                     try
                                     {
-                                        if (MessageBox.Show(string.Format("You have selected {0} for evaluation. Evaluation license allows only a single site Collection for integration between data source and SharePoint, you cannot change this site during the 30-day trial period. Do you wish to continue?", tltru.Text.Trim()), "Evaluation", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
+                                        if (MessageBox.Show(string.Format("You have selected {0} for evaluation. Evaluation license allows only a single site Collection for integration between data source and SharePoint, you cannot change this site during the 30-day trial period. Do you wish to continue?", txtSharePointSiteUrl.Text.Trim()), "Evaluation", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
                                         {
                                             DataTable evalDT = new DataTable("EvalDetail");
                                             evalDT.Columns.Add("Site");

@@ -94,7 +94,7 @@ namespace ExternalConnector
             object retVal = fieldValue;
             try
             {
-                using (ClientContext clientContext = new ClientContext(tltru.Text))
+                using (ClientContext clientContext = new ClientContext(txtSharePointSiteUrl.Text))
                 {                    
                     if (qp.SelectedIndex == 3)
                     {
@@ -111,18 +111,18 @@ namespace ExternalConnector
                     else if (qp.SelectedIndex == 2)
                     {
                         var securePassword = new SecureString();
-                        string pass = qs.Text.Trim();
+                        string pass = txtSharePointPassword.Text.Trim();
                         foreach (char c in pass) { securePassword.AppendChar(c); }
                         clientContext.Credentials = new SharePointOnlineCredentials(iQYILZ.Text.Trim(), securePassword);
                     }
                     else if (qp.SelectedIndex == 1)
                     {
                         clientContext.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
-                        clientContext.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(iQYILZ.Text.Trim(), qs.Text.Trim());    
+                        clientContext.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(iQYILZ.Text.Trim(), txtSharePointPassword.Text.Trim());    
                     }
                     else if (qp.SelectedIndex == 0)
                     {
-                        if (qs.Text == "StoredCredentials")
+                        if (txtSharePointPassword.Text == "StoredCredentials")
                         {                            
                                 clientContext.Credentials = System.Net.CredentialCache.DefaultCredentials;
                         }
@@ -131,11 +131,11 @@ namespace ExternalConnector
                             if (iQYILZ.Text.Trim().Contains("\\"))
                             {
                                 string[] strArray = iQYILZ.Text.Trim().Split('\\');
-                                clientContext.Credentials = new NetworkCredential(strArray[1], qs.Text.Trim(), strArray[0]);
+                                clientContext.Credentials = new NetworkCredential(strArray[1], txtSharePointPassword.Text.Trim(), strArray[0]);
                             } 
                             else
                             {
-                                clientContext.Credentials = new NetworkCredential(iQYILZ.Text.Trim(), qs.Text.Trim());
+                                clientContext.Credentials = new NetworkCredential(iQYILZ.Text.Trim(), txtSharePointPassword.Text.Trim());
                             }                            
                             ServicePointManager.ServerCertificateValidationCallback = RemoteCertificateValidate;
                             try
@@ -449,7 +449,7 @@ namespace ExternalConnector
         {
             this.Cursor = Cursors.WaitCursor;
             string selectStatement = string.Empty;
-            if (rr.Checked == true)
+            if (rdbManualQuery.Checked == true)
             {
                 selectStatement = hFj3oZ.Text.Trim();
             }
@@ -464,74 +464,74 @@ namespace ExternalConnector
         }
         private void cbLocation_SelectedIndexChanged(object sender, EventArgs e)
         {
-            itXElZ.Visible = false;
-            Ux3Xs.Visible = false;
-            HUnUX.Text = "Connect to a database";
-            H5dqoZ.Text = "Select or enter a database name";
-            W90IGZ.DataSource = null;
-            qj.Text = string.Empty;
+            pnlDatabaseSource.Visible = false;
+            pnlSharePointSource.Visible = false;
+            grpDatabase.Text = "Connect to a database";
+            lblDatabaseName.Text = "Select or enter a database name";
+            cmbDatabaseName.DataSource = null;
+            txtServerName.Text = string.Empty;
             if (this.LdOQr.SelectedIndex == 4)
             {
-                Ux3Xs.Visible = true;
-                Ux3Xs.Dock = DockStyle.Fill;
+                pnlSharePointSource.Visible = true;
+                pnlSharePointSource.Dock = DockStyle.Fill;
             }
             else
             {
-                itXElZ.Visible = true;
-                itXElZ.Dock = DockStyle.Fill;
+                pnlDatabaseSource.Visible = true;
+                pnlDatabaseSource.Dock = DockStyle.Fill;
             }                   
-            ru.Visible = false;
-            rt.Visible = false;
+            lblOdbcDriver.Visible = false;
+            cboODBCDriver.Visible = false;
             if (this.LdOQr.SelectedIndex == 5)
             {
-                bV2XuZ.Visible = false;
+                btnBrowseFile.Visible = false;
                 if (isEditMode == false)
-                    this.rr.Checked = true;
-                qk.Text = "Server name:";
-                HUnUx.Visible = true;
-                HUnUX.Visible = true;
-                qk.Visible = true;
-                qj.Visible = true;
-                ru.Visible = true;
-                rt.Visible = true;
+                    this.rdbManualQuery.Checked = true;
+                lblServerName.Text = "Server name:";
+                grpDatabaseAuthentication.Visible = true;
+                grpDatabase.Visible = true;
+                lblServerName.Visible = true;
+                txtServerName.Visible = true;
+                lblOdbcDriver.Visible = true;
+                cboODBCDriver.Visible = true;
                 string[] files = ReadCsvFile();
                 if (files.Length > 0)
                 {
-                    rt.DataSource = files;
-                    rt.SelectedIndex = 0;
+                    cboODBCDriver.DataSource = files;
+                    cboODBCDriver.SelectedIndex = 0;
                 }
             }
             if (this.LdOQr.SelectedIndex == 0 || this.LdOQr.SelectedIndex == 1)
             {
-                bV2XuZ.Visible = false;
-                qk.Text = "Server name:";
-                HUnUx.Visible = true;
-                HUnUX.Visible = true;
-                qk.Visible = true;
-                qj.Visible = true;
+                btnBrowseFile.Visible = false;
+                lblServerName.Text = "Server name:";
+                grpDatabaseAuthentication.Visible = true;
+                grpDatabase.Visible = true;
+                lblServerName.Visible = true;
+                txtServerName.Visible = true;
                 if (this.LdOQr.SelectedIndex == 1)
                 {
-                    HUnUX.Text = "Connect to a schema";
-                    H5dqoZ.Text = "Select or enter a schema name";
+                    grpDatabase.Text = "Connect to a schema";
+                    lblDatabaseName.Text = "Select or enter a schema name";
                 }                            
             }
             else if (this.LdOQr.SelectedIndex == 4)
             {
-                bV2XuZ.Visible = false;
-                qk.Text = "Server name:";
-                HUnUx.Visible = false;
-                HUnUX.Visible = false;
-                qk.Visible = false;
-                qj.Visible = false;
+                btnBrowseFile.Visible = false;
+                lblServerName.Text = "Server name:";
+                grpDatabaseAuthentication.Visible = false;
+                grpDatabase.Visible = false;
+                lblServerName.Visible = false;
+                txtServerName.Visible = false;
             }
             else if (this.LdOQr.SelectedIndex == 2 || this.LdOQr.SelectedIndex == 3 || this.LdOQr.SelectedIndex == 6)
             {
-                bV2XuZ.Visible = true;
-                qk.Text = "Browse:";
-                HUnUx.Visible = false;
-                HUnUX.Visible = false;
-                qk.Visible = true;
-                qj.Visible = true;
+                btnBrowseFile.Visible = true;
+                lblServerName.Text = "Browse:";
+                grpDatabaseAuthentication.Visible = false;
+                grpDatabase.Visible = false;
+                lblServerName.Visible = true;
+                txtServerName.Visible = true;
             }
         }
         private void btnFileNamePath_Click(object sender, EventArgs e)
@@ -551,15 +551,15 @@ namespace ExternalConnector
             }
             if (LdOQr.SelectedIndex == 5)
             {
-                if (rt.Text.ToLower().Contains("*.xlsx") || rt.Text.ToLower().Contains("*.xls"))
+                if (cboODBCDriver.Text.ToLower().Contains("*.xlsx") || cboODBCDriver.Text.ToLower().Contains("*.xls"))
                 {
                     nY1ZQ.Filter = "Excel Files|*.xls;*.xlsx;*.xlsm";
                 }
-                if (rt.Text.ToLower().Contains("*.mdb") || rt.Text.ToLower().Contains("*.accdb") || rt.Text.ToLower().Contains("*.db") || rt.Text.ToLower().Contains("*.dbf"))
+                if (cboODBCDriver.Text.ToLower().Contains("*.mdb") || cboODBCDriver.Text.ToLower().Contains("*.accdb") || cboODBCDriver.Text.ToLower().Contains("*.db") || cboODBCDriver.Text.ToLower().Contains("*.dbf"))
                 {
                     nY1ZQ.Filter = "Access Files|*.mdb;*.accdb;*.db;*.dbf";
                 }
-                if (rt.Text.ToLower().Contains("*.csv"))
+                if (cboODBCDriver.Text.ToLower().Contains("*.csv"))
                 {
                     nY1ZQ.Filter = ".csv files |*.csv";
                 }
@@ -567,7 +567,7 @@ namespace ExternalConnector
             DialogResult dr = nY1ZQ.ShowDialog();
             if (dr == DialogResult.OK)
             {
-                qj.Text = nY1ZQ.FileName;
+                txtServerName.Text = nY1ZQ.FileName;
             }            
         }
     }

@@ -16,9 +16,9 @@ namespace ExternalConnector
     {
         private void RadioOnDay_CheckedChanged(object sender, EventArgs e)
         {
-            ov.Enabled = ou.Checked;
-            ox.Enabled = ou.Checked;
-            H65UrZ.Enabled = ou.Checked;
+            ov.Enabled = rdbDayOfWeek.Checked;
+            cmbWeekDay.Enabled = rdbDayOfWeek.Checked;
+            lblOfTheMonth.Enabled = rdbDayOfWeek.Checked;
         }
 
         private void nodays_KeyPress(object sender, KeyPressEventArgs e)
@@ -29,7 +29,7 @@ namespace ExternalConnector
                     e.Handled = true;
                 }
 
-                if (Strings.Len(om.Text) == 4 && char.IsNumber(e.KeyChar))
+                if (Strings.Len(numWeeksInterval.Text) == 4 && char.IsNumber(e.KeyChar))
                 {
                     e.Handled = true;
                 }
@@ -43,7 +43,7 @@ namespace ExternalConnector
                 e.Handled = true;
             }
 
-            if (Strings.Len(Bki0lZ.Text) == 3 && char.IsNumber(e.KeyChar))
+            if (Strings.Len(numIdleMinutes.Text) == 3 && char.IsNumber(e.KeyChar))
             {
                 e.Handled = true;
             }
@@ -66,33 +66,33 @@ namespace ExternalConnector
                 {
                     case "Daily":
                         ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.Daily;
-                        ScheduleSettingObj.DaysInterval = int.Parse(oz.Value.ToString());
+                        ScheduleSettingObj.DaysInterval = int.Parse(numDaysInterval.Value.ToString());
                         break;
                     case "Weekly":
                         ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.Weekly;
-                        ScheduleSettingObj.WeeksInterval = int.Parse(om.Value.ToString());
+                        ScheduleSettingObj.WeeksInterval = int.Parse(numWeeksInterval.Value.ToString());
                         string Sel_Days = string.Empty;
 
-                        Sel_Days = UlUCKZ.Checked ? "Sunday" : "";
-                        Sel_Days += oq.Checked ? (Sel_Days != string.Empty ? " | " : "") + "Monday" : "";
-                        Sel_Days += ArHZx.Checked ? (Sel_Days != string.Empty ? " | " : "") + "Tuesday" : "";
-                        Sel_Days += oo.Checked ? (Sel_Days != string.Empty ? " | " : "") + "Wednesday" : "";
-                        Sel_Days += yXepuZ.Checked ? (Sel_Days != string.Empty ? " | " : "") + "Thursday" : "";
-                        Sel_Days += op.Checked ? (Sel_Days != string.Empty ? " | " : "") + "Friday" : "";
-                        Sel_Days += vWG0nZ.Checked ? (Sel_Days != string.Empty ? " | " : "") + "Saturday" : "";
+                        Sel_Days = chkSunday.Checked ? "Sunday" : "";
+                        Sel_Days += chkMonday.Checked ? (Sel_Days != string.Empty ? " | " : "") + "Monday" : "";
+                        Sel_Days += chkTuesday.Checked ? (Sel_Days != string.Empty ? " | " : "") + "Tuesday" : "";
+                        Sel_Days += chkWednesday.Checked ? (Sel_Days != string.Empty ? " | " : "") + "Wednesday" : "";
+                        Sel_Days += chkThursday.Checked ? (Sel_Days != string.Empty ? " | " : "") + "Thursday" : "";
+                        Sel_Days += chkFriday.Checked ? (Sel_Days != string.Empty ? " | " : "") + "Friday" : "";
+                        Sel_Days += chkSaturday.Checked ? (Sel_Days != string.Empty ? " | " : "") + "Saturday" : "";
                         ScheduleSettingObj.SelectedWeekDays = Sel_Days.ToUpper();
                         break;
                     case "Monthly":
-                        if (ot.Checked)
+                        if (rdbDayOfMonth.Checked)
                         {
                             ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.Monthly;
-                            ScheduleSettingObj.DayOfMonth = int.Parse(ow.Value.ToString());
+                            ScheduleSettingObj.DayOfMonth = int.Parse(numDayOfMonth.Value.ToString());
                         }
                         else
                         {
                             ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.MonthlyDayOfWeek;
                             ScheduleSettingObj.WeekPart = (ScheduleTaskWeekPart)ov.SelectedIndex;
-                            ScheduleSettingObj.WeekDays = (ScheduleTaskWeekDays)ox.SelectedIndex;
+                            ScheduleSettingObj.WeekDays = (ScheduleTaskWeekDays)cmbWeekDay.SelectedIndex;
                         }
                         ScheduleSettingObj.SelectedMonths = SelectedSchedulerMonths;
                         break;
@@ -109,7 +109,7 @@ namespace ExternalConnector
                         break;
                     case "When idle":
                         ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.WhenIdle;
-                        ScheduleSettingObj.IdleInterval = int.Parse(Bki0lZ.Value.ToString());
+                        ScheduleSettingObj.IdleInterval = int.Parse(numIdleMinutes.Value.ToString());
                         break;
 
                 }
@@ -177,7 +177,7 @@ namespace ExternalConnector
                 {
                     NetworkCredential objCredential = (NetworkCredential)ObjProfile.GetNetworkCredential(iQYILZ.Text);
                     iQYILZ.Text = objCredential.UserName;
-                    qs.Text = objCredential.Password;
+                    txtSharePointPassword.Text = objCredential.Password;
                 }
             }
             catch (Exception ex)
@@ -216,7 +216,7 @@ namespace ExternalConnector
                  {
                      NetworkCredential objCredential = (NetworkCredential)ObjProfile.GetNetworkCredential(su3w1.Text);
                      su3w1.Text = objCredential.UserName;
-                     rf.Text = objCredential.Password;
+                     txtDatabasePassword.Text = objCredential.Password;
                  }
             }
             catch (Exception ex)
@@ -232,7 +232,7 @@ namespace ExternalConnector
             {
                 NetworkCredential objCredential = (NetworkCredential)ObjProfile.GetNetworkCredential(rb.Text);
                 rb.Text = objCredential.UserName;
-                rc.Text = objCredential.Password;
+                txtSourcePassword.Text = objCredential.Password;
             }
         }
 
@@ -344,7 +344,7 @@ namespace ExternalConnector
                 dr["WeekDays"] = ObjSchule.WeekDays;
                 dr["WeekPart"] = ObjSchule.WeekPart;
                 dr["SelectedMonths"] = ObjSchule.SelectedMonths;
-                dr["OptDayChecked"] = ot.Checked;
+                dr["OptDayChecked"] = rdbDayOfMonth.Checked;
                 dr["ScheduleType"] = pc.Text;
 
                 dtSchedueProps.Rows.Add(dr);
@@ -360,12 +360,12 @@ namespace ExternalConnector
 
         private void SPDetails_Load(object sender, EventArgs e)
         {
-            of.Enabled = false;
+            pnlScheduleSettings.Enabled = false;
         }
 
         private void RadioButton2_CheckedChanged(object sender, EventArgs e)
         {
-            of.Enabled = true;
+            pnlScheduleSettings.Enabled = true;
         }
     }
 }

@@ -135,11 +135,11 @@ namespace ExternalConnector
                             DataRow row = dt.NewRow();
 
                             row["TaskType"] = "dbtosp";
-                            row["RdbDestination"] = pt.Checked;
-                            row["RdbPublish"] = tVjtMZ.Checked;
-                            row["AutoSync"] = qw.Checked;
+                            row["RdbDestination"] = chkDestination.Checked;
+                            row["RdbPublish"] = chkPublish.Checked;
+                            row["AutoSync"] = chkAutoSync.Checked;
                             row["TableName"] = string.Empty;
-                            row["ExportChecked"] = sa.Checked;
+                            row["ExportChecked"] = chkExport.Checked;
                             row["AdName"] = string.Empty;
                             row["AdUserName"] = string.Empty;
                             row["ItemFilterSettings"] = string.Empty;
@@ -148,13 +148,13 @@ namespace ExternalConnector
                             row["MailItemSettings"] = string.Empty;
                             row["MultipleList"] = false;
                             row["TemplateName"] = string.Empty;
-                            row["Description"] = sb.Text.Trim();
+                            row["Description"] = txtDescription.Text.Trim();
 
                             try
                             {
-                                if ((LdOQr.SelectedIndex == 5 && rt.Text.ToLower().Contains("sql anywhere")))
+                                if ((LdOQr.SelectedIndex == 5 && cboODBCDriver.Text.ToLower().Contains("sql anywhere")))
                                 {
-                                    row["SAPHost"] = se.Text.Trim();
+                                    row["SAPHost"] = txtSAPHost.Text.Trim();
                                 }
                                 else
                                 {
@@ -163,16 +163,16 @@ namespace ExternalConnector
                             }
                             catch { }
 
-                            if (rx.Text.Trim() == string.Empty)
+                            if (txtCompleteAction.Text.Trim() == string.Empty)
                             {
                                 row["CompleteAction"] = string.Empty;
                             }
 
                             try
                             {
-                                if (System.IO.File.Exists(rx.Text.Trim()))
+                                if (System.IO.File.Exists(txtCompleteAction.Text.Trim()))
                                 {
-                                    row["CompleteAction"] = rx.Text.Trim();
+                                    row["CompleteAction"] = txtCompleteAction.Text.Trim();
                                 }
                                 else
                                 {
@@ -185,21 +185,21 @@ namespace ExternalConnector
                             }
 
 
-                            if (sa.Checked)
+                            if (chkExport.Checked)
                             {
-                                row["ExportPath"] = rz.Text.Trim();
+                                row["ExportPath"] = txtExportPath.Text.Trim();
                             }
 
-                            if (!sa.Checked)
+                            if (!chkExport.Checked)
                             {
                                 row["ExportPath"] = string.Empty;
                             }
 
-                            if (tVjtMZ.Checked == true)
+                            if (chkPublish.Checked == true)
                             {
-                                row["PublishUrl"] = qa.Text.Trim();
-                                row["PublishListName"] = py.Text;
-                                row["PublishFileName"] = px.Text.Trim();
+                                row["PublishUrl"] = txtPublishUrl.Text.Trim();
+                                row["PublishListName"] = cmbPublishLibrary.Text;
+                                row["PublishFileName"] = txtPublishFileName.Text.Trim();
                                 row["PublishFileFormat"] = pw.Text;
                                 row["PublishOverwriteConditions"] = pv.Text;
                                 row["PublishAuthType"] = authSettings.AuthType;
@@ -227,14 +227,14 @@ namespace ExternalConnector
                             }
 
 
-                            row["DestinationUrl"] = tltru.Text.Trim();
+                            row["DestinationUrl"] = txtSharePointSiteUrl.Text.Trim();
 
                             if (qp.SelectedIndex == 0)
                             {
                                 row["DestSpAuthenticationType"] = "WindowsAuthentication";
                                 row["DestWndUserName"] = iQYILZ.Text.Trim();
 
-                                if (qs.Text.ToLower() == "storedcredentials")
+                                if (txtSharePointPassword.Text.ToLower() == "storedcredentials")
                                 {
                                     row["WndCredType"] = "Default";
                                 }
@@ -249,7 +249,7 @@ namespace ExternalConnector
                                     {
                                         try
                                         {
-                                            p.AddProfile(iQYILZ.Text.Trim(), qs.Text.Trim());
+                                            p.AddProfile(iQYILZ.Text.Trim(), txtSharePointPassword.Text.Trim());
                                         }
                                         catch (Exception ex)
                                         {
@@ -258,14 +258,14 @@ namespace ExternalConnector
                                     }
                                 }
                                 row["FedAuthUrl"] = string.Empty;
-                                pe.Text = iQYILZ.Text.Trim();
+                                txtDestinationUser.Text = iQYILZ.Text.Trim();
                             }
 
                             if (qp.SelectedIndex == 1)
                             {
                                 row["DestSpAuthenticationType"] = "FormsAuthentication";
                                 row["DestWndUserName"] = iQYILZ.Text.Trim();
-                                if (qs.Text.ToLower() == "storedcredentials")
+                                if (txtSharePointPassword.Text.ToLower() == "storedcredentials")
                                 {
                                     row["WndCredType"] = "Default";
                                 }
@@ -280,7 +280,7 @@ namespace ExternalConnector
                                     {
                                         try
                                         {
-                                            p.AddProfile(iQYILZ.Text.Trim(), qs.Text.Trim());
+                                            p.AddProfile(iQYILZ.Text.Trim(), txtSharePointPassword.Text.Trim());
                                         }
                                         catch (Exception ex)
                                         {
@@ -289,14 +289,14 @@ namespace ExternalConnector
                                     }
                                 }
                                 row["FedAuthUrl"] = string.Empty;
-                                pe.Text = iQYILZ.Text.Trim();
+                                txtDestinationUser.Text = iQYILZ.Text.Trim();
                             }
 
                             if (qp.SelectedIndex == 2)
                             {
                                 row["DestSpAuthenticationType"] = "CloudAuthentication";
                                 row["DestWndUserName"] = iQYILZ.Text.Trim();
-                                if (qs.Text.ToLower() == "storedcredentials")
+                                if (txtSharePointPassword.Text.ToLower() == "storedcredentials")
                                 {
                                     row["WndCredType"] = "Default";
                                 }
@@ -311,7 +311,7 @@ namespace ExternalConnector
                                     {
                                         try
                                         {
-                                            p.AddProfile(iQYILZ.Text.Trim(), qs.Text.Trim());
+                                            p.AddProfile(iQYILZ.Text.Trim(), txtSharePointPassword.Text.Trim());
                                         }
                                         catch (Exception ex)
                                         {
@@ -320,25 +320,25 @@ namespace ExternalConnector
                                     }
                                 }
                                 row["FedAuthUrl"] = string.Empty;
-                                pe.Text = iQYILZ.Text.Trim();
+                                txtDestinationUser.Text = iQYILZ.Text.Trim();
                             }
 
                             if (qp.SelectedIndex == 3)
                             {
                                 row["DestSpAuthenticationType"] = "FederatedAuthentication";
                                 row["DestWndUserName"] = string.Empty;
-                                row["FedAuthUrl"] = tltru.Text.Trim();
-                                pe.Text = "Use Federated Authentication";
+                                row["FedAuthUrl"] = txtSharePointSiteUrl.Text.Trim();
+                                txtDestinationUser.Text = "Use Federated Authentication";
                                 row["WndCredType"] = string.Empty;
                             }
 
                             row["DataSourceProvider"] = LdOQr.SelectedIndex;
                             if (LdOQr.SelectedIndex != 4)
                             {
-                                row["DataSource"] = qj.Text.Trim();
+                                row["DataSource"] = txtServerName.Text.Trim();
                                 if (LdOQr.SelectedIndex == 5)
                                 {
-                                    row["OdbcDriver"] = rt.SelectedItem;
+                                    row["OdbcDriver"] = cboODBCDriver.SelectedItem;
                                 }
                                 else
                                 {
@@ -351,17 +351,17 @@ namespace ExternalConnector
                                 row["OdbcDriver"] = string.Empty;
                             }
 
-                            if (LdOQr.SelectedIndex != 4 && ri.Checked == true)
+                            if (LdOQr.SelectedIndex != 4 && rdbWindowsAuthentication.Checked == true)
                             {
                                 row["DbAuthType"] = "WindowsAuthentication";
                                 row["DbUserName"] = Environment.UserDomainName + "\\" + Environment.UserName;
-                                pf.Text = Environment.UserDomainName + "\\" + Environment.UserName;
+                                txtSourceUser.Text = Environment.UserDomainName + "\\" + Environment.UserName;
                             }
-                            else if (LdOQr.SelectedIndex != 4 && SGg0YZ.Checked == true)
+                            else if (LdOQr.SelectedIndex != 4 && rdbSqlAuthentication.Checked == true)
                             {
                                 row["DbAuthType"] = "SqlAuthentication";
                                 row["DbUserName"] = su3w1.Text.Trim();
-                                pf.Text = su3w1.Text.Trim();
+                                txtSourceUser.Text = su3w1.Text.Trim();
                             }
                             else
                             {
@@ -369,17 +369,17 @@ namespace ExternalConnector
                                 row["DbUserName"] = string.Empty;
                             }
 
-                            row["DataBaseName"] = W90IGZ.Text.Trim();
+                            row["DataBaseName"] = cmbDatabaseName.Text.Trim();
 
                             if (LdOQr.SelectedIndex == 4 || LdOQr.SelectedIndex == 2 || LdOQr.SelectedIndex == 3 || LdOQr.SelectedIndex == 6)
                             { row["DataBaseName"] = string.Empty; }
 
-                            if (W90IGZ.Text.Trim() == "")
+                            if (cmbDatabaseName.Text.Trim() == "")
                             {
                                 row["DataBaseName"] = string.Empty;
                             }
 
-                            row["SrcSPUrl"] = AX6cAZ.Text.Trim();
+                            row["SrcSPUrl"] = txtSourceSiteUrl.Text.Trim();
 
                             if (LdOQr.SelectedIndex == 4)
                             {
@@ -387,9 +387,9 @@ namespace ExternalConnector
                                 {
                                     row["SrcSpAuthType"] = "WindowsAuthentication";
                                     row["SrcWndUserName"] = rb.Text.Trim();
-                                    pf.Text = rb.Text.Trim();
-                                    row["SrcList"] = rj.SelectedItem.ToString();
-                                    if (rc.Text.ToLower() == "storedcredentials")
+                                    txtSourceUser.Text = rb.Text.Trim();
+                                    row["SrcList"] = cmbSourceList.SelectedItem.ToString();
+                                    if (txtSourcePassword.Text.ToLower() == "storedcredentials")
                                     {
                                         row["SrcWndCredType"] = "Default";
                                     }
@@ -404,7 +404,7 @@ namespace ExternalConnector
                                         {
                                             try
                                             {
-                                                p.AddProfile(rb.Text.Trim(), rc.Text.Trim());
+                                                p.AddProfile(rb.Text.Trim(), txtSourcePassword.Text.Trim());
                                             }
                                             catch (Exception ex)
                                             {
@@ -418,9 +418,9 @@ namespace ExternalConnector
                                 {
                                     row["SrcSpAuthType"] = "FormsAuthentication";
                                     row["SrcWndUserName"] = rb.Text.Trim();
-                                    pf.Text = rb.Text.Trim();
-                                    row["SrcList"] = rj.SelectedItem.ToString();
-                                    if (rc.Text.ToLower() == "storedcredentials")
+                                    txtSourceUser.Text = rb.Text.Trim();
+                                    row["SrcList"] = cmbSourceList.SelectedItem.ToString();
+                                    if (txtSourcePassword.Text.ToLower() == "storedcredentials")
                                     {
                                         row["SrcWndCredType"] = "Default";
                                     }
@@ -435,7 +435,7 @@ namespace ExternalConnector
                                         {
                                             try
                                             {
-                                                p.AddProfile(rb.Text.Trim(), rc.Text.Trim());
+                                                p.AddProfile(rb.Text.Trim(), txtSourcePassword.Text.Trim());
                                             }
                                             catch (Exception ex)
                                             {
@@ -448,9 +448,9 @@ namespace ExternalConnector
                                 {
                                     row["SrcSpAuthType"] = "CloudAuthentication";
                                     row["SrcWndUserName"] = rb.Text.Trim();
-                                    pf.Text = rb.Text.Trim();
-                                    row["SrcList"] = rj.SelectedItem.ToString();
-                                    if (rc.Text.ToLower() == "storedcredentials")
+                                    txtSourceUser.Text = rb.Text.Trim();
+                                    row["SrcList"] = cmbSourceList.SelectedItem.ToString();
+                                    if (txtSourcePassword.Text.ToLower() == "storedcredentials")
                                     {
                                         row["SrcWndCredType"] = "Default";
                                     }
@@ -465,7 +465,7 @@ namespace ExternalConnector
                                         {
                                             try
                                             {
-                                                p.AddProfile(rb.Text.Trim(), rc.Text.Trim());
+                                                p.AddProfile(rb.Text.Trim(), txtSourcePassword.Text.Trim());
                                             }
                                             catch (Exception ex)
                                             {
@@ -478,9 +478,9 @@ namespace ExternalConnector
                                 if (qz.SelectedIndex == 3)
                                 {
                                     row["SrcSpAuthType"] = "FederatedAuthentication";
-                                    row["SrcFedAuthUrl"] = AX6cAZ.Text.Trim();
-                                    pf.Text = "Use Federated Authentication";
-                                    row["SrcList"] = rj.SelectedItem.ToString();
+                                    row["SrcFedAuthUrl"] = txtSourceSiteUrl.Text.Trim();
+                                    txtSourceUser.Text = "Use Federated Authentication";
+                                    row["SrcList"] = cmbSourceList.SelectedItem.ToString();
                                 }
                             }
                             else
@@ -491,22 +491,22 @@ namespace ExternalConnector
                                 row["SrcWndCredType"] = string.Empty;
                             }
 
-                            if (qh.Checked == true)
+                            if (rdbExistingList.Checked == true)
                             {
-                                row["DestList"] = qe.Text.Trim();
+                                row["DestList"] = cmbExistingList.Text.Trim();
                                 row["ListCreated"] = "false";
                                 row["ListTemplateType"] = string.Empty;
                             }
-                            if (qg.Checked == true)
+                            if (rdbNewList.Checked == true)
                             {
                                 //validate List Name
-                                ValidateListName(qf.Text.Trim());
-                                row["DestList"] = qf.Text.Trim();
+                                ValidateListName(txtNewListName.Text.Trim());
+                                row["DestList"] = txtNewListName.Text.Trim();
                                 row["ListCreated"] = "true";
                                 row["ListTemplateType"] = qc.Text;
                             }
 
-                            if (rr.Checked == true)
+                            if (rdbManualQuery.Checked == true)
                             {
                                 row["QueryType"] = "Manual";
                                 row["SelectStatement"] = hFj3oZ.Text.Trim();
@@ -520,7 +520,7 @@ namespace ExternalConnector
                             row["OverWriteConditions"] = V1If3.Text;
 
 
-                            if (pt.Checked == true)
+                            if (chkDestination.Checked == true)
                             {
                                 //List Mapping model while mapping columns manually
                                 ColumnMappingList mappingList = new ColumnMappingList();
@@ -534,7 +534,7 @@ namespace ExternalConnector
                                         string dbColumnName = string.Empty;
                                         string refColumn = string.Empty;
 
-                                        if (qg.Checked == true)
+                                        if (rdbNewList.Checked == true)
                                         {
                                             DataGridViewTextBoxCell listCell =
                                                 ti0Mn.Rows[i].Cells[0] as DataGridViewTextBoxCell;

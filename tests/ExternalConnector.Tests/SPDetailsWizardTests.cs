@@ -106,7 +106,7 @@ namespace ExternalConnector.Tests
         private static void MapSameNamesAndTickFirstReference(Form form, int referenceColumn)
         {
             DataGridView grid = Get<DataGridView>(form, "ti0Mn");
-            CheckBox sameNames = Get<CheckBox>(form, "yW8wx");
+            CheckBox sameNames = Get<CheckBox>(form, "chkMapSameNameColumns");
             Tick(sameNames);
             sameNames.Checked = false;
             sameNames.Checked = true;
@@ -137,10 +137,10 @@ namespace ExternalConnector.Tests
         private void DestinationPage(Form form)
         {
             Assert.Equal(1, Page(form));
-            Get<TextBox>(form, "tltru").Text = Site;
+            Get<TextBox>(form, "txtSharePointSiteUrl").Text = Site;
             Get<ComboBox>(form, "comboBox1").SelectedIndex = 0;
             Get<ComboBox>(form, "cbDataLoadParam").Text = @"CONTOSO\alice";
-            Get<TextBox>(form, "qs").Text = "alice-pw";
+            Get<TextBox>(form, "txtSharePointPassword").Text = "alice-pw";
             File.Delete(Path.Combine(config, "eval.xml"));
             Ui.AnswerMessageBox("Yes");
             Next(form);
@@ -156,17 +156,17 @@ namespace ExternalConnector.Tests
                 form.Show();
                 Assert.Equal(Product.EvalTypeEnum.Eval, Product.EvalType);
                 Get<ComboBox>(form, "cboSourceType").SelectedIndex = 5;
-                Get<ComboBox>(form, "rt").SelectedItem = "MySQL ODBC MariaDB Driver";
-                Get<TextBox>(form, "qj").Text = "localhost";
-                Get<RadioButton>(form, "SGg0YZ").Checked = true;
+                Get<ComboBox>(form, "cboODBCDriver").SelectedItem = "MySQL ODBC MariaDB Driver";
+                Get<TextBox>(form, "txtServerName").Text = "localhost";
+                Get<RadioButton>(form, "rdbSqlAuthentication").Checked = true;
                 Get<ComboBox>(form, "cbMapping").Text = "edcuser";
-                Get<TextBox>(form, "rf").Text = "edcpass";
-                Get<ComboBox>(form, "W90IGZ").Text = "edcsample";
+                Get<TextBox>(form, "txtDatabasePassword").Text = "edcpass";
+                Get<ComboBox>(form, "cmbDatabaseName").Text = "edcsample";
                 Next(form);
                 DestinationPage(form);
 
-                Assert.Contains("Customers", Get<ComboBox>(form, "qe").Items.Cast<string>());
-                Get<ComboBox>(form, "qe").SelectedItem = "Customers";
+                Assert.Contains("Customers", Get<ComboBox>(form, "cmbExistingList").Items.Cast<string>());
+                Get<ComboBox>(form, "cmbExistingList").SelectedItem = "Customers";
                 Get<ComboBox>(form, "comboBox6").SelectedIndex = 2;
                 Next(form);
                 Assert.Equal(3, Page(form));
@@ -198,12 +198,12 @@ namespace ExternalConnector.Tests
                 Assert.Equal(6, Page(form));
 
                 Get<TextBox>(form, "txtTaskName").Text = "MariaCustomers";
-                Get<TextBox>(form, "sb").Text = "customers from MariaDB";
+                Get<TextBox>(form, "txtDescription").Text = "customers from MariaDB";
                 Get<RadioButton>(form, "ScheduleRadioButton").Checked = true;
                 Get<ComboBox>(form, "cboScheduleType").SelectedItem = "Weekly";
-                Get<NumericUpDown>(form, "om").Value = 2;
-                Get<CheckBox>(form, "oq").Checked = true;
-                Get<CheckBox>(form, "op").Checked = true;
+                Get<NumericUpDown>(form, "numWeeksInterval").Value = 2;
+                Get<CheckBox>(form, "chkMonday").Checked = true;
+                Get<CheckBox>(form, "chkFriday").Checked = true;
                 Ui.WhenShown(f => f is ScheduleTaskCredentials, f =>
                 {
                     Ui.Get<TextBox>(f, "txtUserName").Text = @"CONTOSO\runner";
@@ -284,12 +284,12 @@ namespace ExternalConnector.Tests
                 frmSPDetails form = new frmSPDetails("", false, 0);
                 form.Show();
                 Get<ComboBox>(form, "cboSourceType").SelectedIndex = 2;
-                Get<TextBox>(form, "qj").Text = Csv;
+                Get<TextBox>(form, "txtServerName").Text = Csv;
                 Next(form);
                 DestinationPage(form);
 
-                Get<RadioButton>(form, "qg").Checked = true;
-                Get<TextBox>(form, "qf").Text = "People";
+                Get<RadioButton>(form, "rdbNewList").Checked = true;
+                Get<TextBox>(form, "txtNewListName").Text = "People";
                 Get<ComboBox>(form, "cboTargetType").SelectedItem = "Contacts";
                 Next(form);
                 Assert.Equal(4, Page(form));
@@ -341,26 +341,26 @@ namespace ExternalConnector.Tests
                 frmSPDetails form = new frmSPDetails("", false, 0);
                 form.Show();
                 Get<ComboBox>(form, "cboSourceType").SelectedIndex = 5;
-                Get<ComboBox>(form, "rt").SelectedItem = "MySQL ODBC MariaDB Driver";
+                Get<ComboBox>(form, "cboODBCDriver").SelectedItem = "MySQL ODBC MariaDB Driver";
                 Func<string> text = MessageText();
                 Next(form);
                 Assert.Equal("Database server name cannot be null", text());
                 Assert.Equal(0, Page(form));
 
-                Get<TextBox>(form, "qj").Text = "localhost";
-                Get<RadioButton>(form, "SGg0YZ").Checked = true;
+                Get<TextBox>(form, "txtServerName").Text = "localhost";
+                Get<RadioButton>(form, "rdbSqlAuthentication").Checked = true;
                 text = MessageText();
                 Next(form);
                 Assert.Equal("User name cannot be null", text());
                 Assert.Equal(0, Page(form));
 
                 Get<ComboBox>(form, "cboSourceType").SelectedIndex = 2;
-                Get<TextBox>(form, "qj").Text = Path.Combine(root, "missing.csv");
+                Get<TextBox>(form, "txtServerName").Text = Path.Combine(root, "missing.csv");
                 text = MessageText();
                 Next(form);
                 Assert.Equal("Select a valid .csv file", text());
 
-                Get<TextBox>(form, "qj").Text = Csv;
+                Get<TextBox>(form, "txtServerName").Text = Csv;
                 Next(form);
                 text = MessageText();
                 Next(form);
@@ -379,27 +379,27 @@ namespace ExternalConnector.Tests
                 frmSPDetails form = new frmSPDetails("MariaCustomers", true, 0);
                 form.Show();
                 Assert.Equal(5, Get<ComboBox>(form, "cboSourceType").SelectedIndex);
-                Assert.Equal("MySQL ODBC MariaDB Driver", Get<ComboBox>(form, "rt").SelectedItem);
-                Assert.Equal("localhost", Get<TextBox>(form, "qj").Text);
-                Assert.True(Get<RadioButton>(form, "SGg0YZ").Checked);
+                Assert.Equal("MySQL ODBC MariaDB Driver", Get<ComboBox>(form, "cboODBCDriver").SelectedItem);
+                Assert.Equal("localhost", Get<TextBox>(form, "txtServerName").Text);
+                Assert.True(Get<RadioButton>(form, "rdbSqlAuthentication").Checked);
                 Assert.Equal("edcuser", Get<ComboBox>(form, "cbMapping").Text);
-                Assert.Equal("edcpass", Get<TextBox>(form, "rf").Text);
-                Assert.Equal("edcsample", Get<ComboBox>(form, "W90IGZ").Text);
+                Assert.Equal("edcpass", Get<TextBox>(form, "txtDatabasePassword").Text);
+                Assert.Equal("edcsample", Get<ComboBox>(form, "cmbDatabaseName").Text);
                 Assert.Equal("Driver=MySQL ODBC MariaDB Driver; Server=localhost; Database=edcsample; User=edcuser; Option=3", Get<Label>(form, "lbl_Conn_string").Text);
-                Assert.Equal(Site, Get<TextBox>(form, "tltru").Text);
-                Assert.Equal("alice-pw", Get<TextBox>(form, "qs").Text);
+                Assert.Equal(Site, Get<TextBox>(form, "txtSharePointSiteUrl").Text);
+                Assert.Equal("alice-pw", Get<TextBox>(form, "txtSharePointPassword").Text);
                 Assert.Equal("select customer_id, name, city from customers", Get<TextBox>(form, "txt_query").Text);
                 Assert.Equal("Update the existing list item", Get<ComboBox>(form, "comboBox6").Text);
                 Assert.Equal("MariaCustomers", Get<TextBox>(form, "txtTaskName").Text);
-                Assert.Equal("customers from MariaDB", Get<TextBox>(form, "sb").Text);
+                Assert.Equal("customers from MariaDB", Get<TextBox>(form, "txtDescription").Text);
                 Assert.True(Get<RadioButton>(form, "ScheduleRadioButton").Checked);
                 Assert.Equal("Weekly", Get<ComboBox>(form, "cboScheduleType").Text);
-                Assert.Equal(2, Get<NumericUpDown>(form, "om").Value);
-                Assert.True(Get<CheckBox>(form, "oq").Checked && Get<CheckBox>(form, "op").Checked && !Get<CheckBox>(form, "UlUCKZ").Checked);
+                Assert.Equal(2, Get<NumericUpDown>(form, "numWeeksInterval").Value);
+                Assert.True(Get<CheckBox>(form, "chkMonday").Checked && Get<CheckBox>(form, "chkFriday").Checked && !Get<CheckBox>(form, "chkSunday").Checked);
 
                 Next(form);
                 Next(form);
-                Assert.Equal("Customers", Get<ComboBox>(form, "qe").Text);
+                Assert.Equal("Customers", Get<ComboBox>(form, "cmbExistingList").Text);
                 Next(form);
                 Next(form);
                 Assert.Equal(5, Page(form));
