@@ -321,12 +321,12 @@ namespace ExternalConnector
 
             if (editTask.RdbDestination.ToLower() == "true")
             {
-                groupBox8.Enabled = true;
+                grpDestinationList.Enabled = true;
                 rdbtnDestination.Checked = true;
             }
             if (editTask.RdbDestination.ToLower() == "false")
             {
-                groupBox8.Enabled = false;
+                grpDestinationList.Enabled = false;
                 rdbtnDestination.Checked = false;
             }
 

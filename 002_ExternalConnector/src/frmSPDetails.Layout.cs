@@ -53,11 +53,11 @@ namespace ExternalConnector
         private RadioButton rbCredentials { get { return rdbSqlAuthentication; } }
         private RadioButton rdbtnSQLAuth { get { return rdbSqlAuthentication; } }
         private RadioButton txtsqlauth { get { return rdbSqlAuthentication; } }
-        private ComboBox su3w1 { get { return cbMapping; } }
-        private ComboBox txt_username { get { return cbMapping; } }
-        private ComboBox txtDBUserName { get { return cbMapping; } }
-        private ComboBox txtSqlUserName { get { return cbMapping; } }
-        private ComboBox cboDBUserName { get { return cbMapping; } }
+        private ComboBox su3w1 { get { return cmbDatabaseUserName; } }
+        private ComboBox txt_username { get { return cmbDatabaseUserName; } }
+        private ComboBox txtDBUserName { get { return cmbDatabaseUserName; } }
+        private ComboBox txtSqlUserName { get { return cmbDatabaseUserName; } }
+        private ComboBox cboDBUserName { get { return cmbDatabaseUserName; } }
         private TextBox rtf_password { get { return txtDatabasePassword; } }
         private TextBox txtDBPassword { get { return txtDatabasePassword; } }
         private TextBox txtPassword { get { return txtDatabasePassword; } }
@@ -75,18 +75,18 @@ namespace ExternalConnector
         private TextBox txtsrc_Url { get { return txtSourceSiteUrl; } }
         private TextBox txtSrcSPUrl { get { return txtSourceSiteUrl; } }
         private TextBox txtSrcSiteURL { get { return txtSourceSiteUrl; } }
-        private ComboBox qz { get { return comboBox5; } }
-        private ComboBox drpSPAuthentication { get { return comboBox5; } }
-        private ComboBox cbAuth { get { return comboBox5; } }
-        private ComboBox cbosrc_AuthType { get { return comboBox5; } }
-        private ComboBox cmbSrcAuthentication { get { return comboBox5; } }
-        private ComboBox rdbSrcOffice { get { return comboBox5; } }
-        private ComboBox rb { get { return cscDataRetrParam; } }
-        private ComboBox txtSPUserName { get { return cscDataRetrParam; } }
-        private ComboBox txtUserNameSrc { get { return cscDataRetrParam; } }
-        private ComboBox txtDbUserName { get { return cscDataRetrParam; } }
-        private ComboBox cboSrcUserName { get { return cscDataRetrParam; } }
-        private ComboBox txtSrcUserName { get { return cscDataRetrParam; } }
+        private ComboBox qz { get { return cmbSourceAuthentication; } }
+        private ComboBox drpSPAuthentication { get { return cmbSourceAuthentication; } }
+        private ComboBox cbAuth { get { return cmbSourceAuthentication; } }
+        private ComboBox cbosrc_AuthType { get { return cmbSourceAuthentication; } }
+        private ComboBox cmbSrcAuthentication { get { return cmbSourceAuthentication; } }
+        private ComboBox rdbSrcOffice { get { return cmbSourceAuthentication; } }
+        private ComboBox rb { get { return cmbSourceUserName; } }
+        private ComboBox txtSPUserName { get { return cmbSourceUserName; } }
+        private ComboBox txtUserNameSrc { get { return cmbSourceUserName; } }
+        private ComboBox txtDbUserName { get { return cmbSourceUserName; } }
+        private ComboBox cboSrcUserName { get { return cmbSourceUserName; } }
+        private ComboBox txtSrcUserName { get { return cmbSourceUserName; } }
         private TextBox txtSPPassword { get { return txtSourcePassword; } }
         private TextBox txtPasswordSrc { get { return txtSourcePassword; } }
         private TextBox txtSrcSPPassword { get { return txtSourcePassword; } }
@@ -101,17 +101,17 @@ namespace ExternalConnector
         private TextBox txtSiteUrl { get { return txtSharePointSiteUrl; } }
         private TextBox txtUrl { get { return txtSharePointSiteUrl; } }
         private TextBox txtDestinationUrl { get { return txtSharePointSiteUrl; } }
-        private ComboBox qp { get { return comboBox1; } }
-        private ComboBox cmboAuthType { get { return comboBox1; } }
-        private ComboBox drpSPAuthenticationWeb { get { return comboBox1; } }
-        private ComboBox cboSpAuthenticationType { get { return comboBox1; } }
-        private ComboBox cmbDestSpAuthType { get { return comboBox1; } }
-        private ComboBox iQYILZ { get { return cbDataLoadParam; } }
-        private ComboBox txtUser { get { return cbDataLoadParam; } }
-        private ComboBox txtSPUserNameWeb { get { return cbDataLoadParam; } }
-        private ComboBox txtUserName { get { return cbDataLoadParam; } }
-        private ComboBox txtuserName { get { return cbDataLoadParam; } }
-        private ComboBox cboUserName { get { return cbDataLoadParam; } }
+        private ComboBox qp { get { return cmbSharePointAuthentication; } }
+        private ComboBox cmboAuthType { get { return cmbSharePointAuthentication; } }
+        private ComboBox drpSPAuthenticationWeb { get { return cmbSharePointAuthentication; } }
+        private ComboBox cboSpAuthenticationType { get { return cmbSharePointAuthentication; } }
+        private ComboBox cmbDestSpAuthType { get { return cmbSharePointAuthentication; } }
+        private ComboBox iQYILZ { get { return cmbSharePointUserName; } }
+        private ComboBox txtUser { get { return cmbSharePointUserName; } }
+        private ComboBox txtSPUserNameWeb { get { return cmbSharePointUserName; } }
+        private ComboBox txtUserName { get { return cmbSharePointUserName; } }
+        private ComboBox txtuserName { get { return cmbSharePointUserName; } }
+        private ComboBox cboUserName { get { return cmbSharePointUserName; } }
         private TextBox txtpwd { get { return txtSharePointPassword; } }
         private TextBox txtSPPasswordWeb { get { return txtSharePointPassword; } }
         private TextBox cbCredentials { get { return txtSharePointPassword; } }
@@ -121,7 +121,7 @@ namespace ExternalConnector
         private CheckBox radionextNlist { get { return chkDestination; } }
         private CheckBox rdbtnSPList { get { return chkDestination; } }
         private CheckBox rdbtnDestination { get { return chkDestination; } }
-        private GroupBox qb { get { return groupBox8; } }
+        private GroupBox qb { get { return grpDestinationList; } }
         private RadioButton dr_lstUpdate { get { return rdbExistingList; } }
         private RadioButton rbExisting { get { return rdbExistingList; } }
         private RadioButton rdbtnCreateNewList { get { return rdbExistingList; } }
@@ -135,12 +135,12 @@ namespace ExternalConnector
         private RadioButton rdbtnAddList { get { return rdbNewList; } }
         private TextBox txtListName { get { return txtNewListName; } }
         private TextBox tbxCreateNewList { get { return txtNewListName; } }
-        private ComboBox qc { get { return cboTargetType; } }
-        private ComboBox cmbListTemplates { get { return cboTargetType; } }
-        private ComboBox cbListTemplates { get { return cboTargetType; } }
-        private ComboBox V1If3 { get { return comboBox6; } }
-        private ComboBox cbOverwrite { get { return comboBox6; } }
-        private ComboBox cbxWriteCondition { get { return comboBox6; } }
+        private ComboBox qc { get { return cmbListTemplate; } }
+        private ComboBox cmbListTemplates { get { return cmbListTemplate; } }
+        private ComboBox cbListTemplates { get { return cmbListTemplate; } }
+        private ComboBox V1If3 { get { return cmbOverwriteCondition; } }
+        private ComboBox cbOverwrite { get { return cmbOverwriteCondition; } }
+        private ComboBox cbxWriteCondition { get { return cmbOverwriteCondition; } }
         private CheckBox cbAutoSync { get { return chkAutoSync; } }
         private CheckBox chkNextExstList { get { return chkPublish; } }
         private CheckBox rdbtnFileShare { get { return chkPublish; } }
@@ -154,12 +154,11 @@ namespace ExternalConnector
         private ComboBox cmbpubTaskname { get { return cmbPublishLibrary; } }
         private TextBox txtsiteFile { get { return txtPublishFileName; } }
         private TextBox txtPublishDocName { get { return txtPublishFileName; } }
-        private ComboBox pw { get { return cbohtmlTableIndex; } }
-        private ComboBox cbPublishFileFormat { get { return cbohtmlTableIndex; } }
-        private ComboBox cmbPublishFileFormat { get { return cbohtmlTableIndex; } }
-        private ComboBox pv { get { return cbotblIndex; } }
-        private ComboBox cbPublishingOverwriteCondition { get { return cbotblIndex; } }
-        private ComboBox cmbPublishOverWriteCond { get { return cbotblIndex; } }
+        private ComboBox pw { get { return cmbPublishFileFormat; } }
+        private ComboBox cbPublishFileFormat { get { return cmbPublishFileFormat; } }
+        private ComboBox pv { get { return cmbPublishOverwriteCondition; } }
+        private ComboBox cbPublishingOverwriteCondition { get { return cmbPublishOverwriteCondition; } }
+        private ComboBox cmbPublishOverWriteCond { get { return cmbPublishOverwriteCondition; } }
         private CheckBox chkPublishFile { get { return chkExport; } }
         private CheckBox cbExportOldData { get { return chkExport; } }
         private TextBox txtsitePath { get { return txtExportPath; } }
@@ -186,11 +185,11 @@ namespace ExternalConnector
         private TextBox txtSourceQueryStep3 { get { return txt_stp; } }
         private TextBox txtDBQuery { get { return txt_stp; } }
         // Column mapping (page 5)
-        private DataGridView ti0Mn { get { return oneClickDataGrid1; } }
-        private DataGridView dataGridView_ColumnMappings { get { return oneClickDataGrid1; } }
-        private DataGridView dgSPDetails { get { return oneClickDataGrid1; } }
-        private DataGridView grdViewMappings { get { return oneClickDataGrid1; } }
-        private DataGridView colMapGridVw { get { return oneClickDataGrid1; } }
+        private DataGridView ti0Mn { get { return gridColumnMapping; } }
+        private DataGridView dataGridView_ColumnMappings { get { return gridColumnMapping; } }
+        private DataGridView dgSPDetails { get { return gridColumnMapping; } }
+        private DataGridView grdViewMappings { get { return gridColumnMapping; } }
+        private DataGridView colMapGridVw { get { return gridColumnMapping; } }
         private CheckBox chkUseCredentials { get { return chkMapSameNameColumns; } }
         // Name and trigger (page 6)
         private TextBox pg { get { return txtTaskName; } }
@@ -207,9 +206,8 @@ namespace ExternalConnector
         private ComboBox pc { get { return cboScheduleType; } }
         private DateTimePicker T0rKR { get { return TimeTextBox; } }
         private DateTimePicker flb9MZ { get { return DateTextBox; } }
-        private GroupBox oy { get { return xmlNodePanel; } }
-        private GroupBox pnlTaskDaily { get { return xmlNodePanel; } }
-        private ComboBox ov { get { return cscTblType; } }
+        private GroupBox oy { get { return pnlTaskDaily; } }
+        private ComboBox ov { get { return cmbWeekPart; } }
         private GroupBox pnlTaskWhileIdle { get { return idleSettings; } }
         private CheckBox chkTaskWeeklySunday { get { return chkSunday; } }
         private CheckBox chkTaskWeeklyMonday { get { return chkMonday; } }
@@ -278,8 +276,8 @@ namespace ExternalConnector
             rdbWindowsAuthentication = Rdo(grpDatabaseAuthentication, "Windows authentication", 140, 2, 200);
             rdbSqlAuthentication = Rdo(grpDatabaseAuthentication, "SQL authentication", 350, 2, 200);
             Lbl(grpDatabaseAuthentication, "User name:", 10, 34, 120);
-            cbMapping = Cbo(grpDatabaseAuthentication, 140, 30, 300);
-            cbMapping.DropDownStyle = ComboBoxStyle.DropDown;
+            cmbDatabaseUserName = Cbo(grpDatabaseAuthentication, 140, 30, 300);
+            cmbDatabaseUserName.DropDownStyle = ComboBoxStyle.DropDown;
             btnDbProfiles = Btn(grpDatabaseAuthentication, "Profiles...", 450, 29, btnProfmanager_Click);
             Lbl(grpDatabaseAuthentication, "Password:", 10, 66, 120);
             txtDatabasePassword = Txt(grpDatabaseAuthentication, 140, 62, 300);
@@ -296,10 +294,10 @@ namespace ExternalConnector
             Lbl(pnlSharePointSource, "Site URL:", 10, 8, 120);
             txtSourceSiteUrl = Txt(pnlSharePointSource, 140, 4, 440);
             Lbl(pnlSharePointSource, "Authentication:", 10, 40, 120);
-            comboBox5 = Cbo(pnlSharePointSource, 140, 36, 300, AuthTypes());
+            cmbSourceAuthentication = Cbo(pnlSharePointSource, 140, 36, 300, AuthTypes());
             Lbl(pnlSharePointSource, "User name:", 10, 72, 120);
-            cscDataRetrParam = Cbo(pnlSharePointSource, 140, 68, 300);
-            cscDataRetrParam.DropDownStyle = ComboBoxStyle.DropDown;
+            cmbSourceUserName = Cbo(pnlSharePointSource, 140, 68, 300);
+            cmbSourceUserName.DropDownStyle = ComboBoxStyle.DropDown;
             btnSourceProfiles = Btn(pnlSharePointSource, "Profiles...", 450, 67, btnSourceBrowse_Click);
             Lbl(pnlSharePointSource, "Password:", 10, 104, 120);
             txtSourcePassword = Txt(pnlSharePointSource, 140, 100, 300);
@@ -314,10 +312,10 @@ namespace ExternalConnector
             Lbl(tabPage2, "Site URL:", 10, 14, 120);
             txtSharePointSiteUrl = Txt(tabPage2, 140, 10, 440);
             Lbl(tabPage2, "Authentication:", 10, 46, 120);
-            comboBox1 = Cbo(tabPage2, 140, 42, 300, AuthTypes());
+            cmbSharePointAuthentication = Cbo(tabPage2, 140, 42, 300, AuthTypes());
             Lbl(tabPage2, "User name:", 10, 78, 120);
-            cbDataLoadParam = Cbo(tabPage2, 140, 74, 300);
-            cbDataLoadParam.DropDownStyle = ComboBoxStyle.DropDown;
+            cmbSharePointUserName = Cbo(tabPage2, 140, 74, 300);
+            cmbSharePointUserName.DropDownStyle = ComboBoxStyle.DropDown;
             btnSharePointProfiles = Btn(tabPage2, "Profiles...", 450, 73, btnManageProfile_Click);
             Lbl(tabPage2, "Password:", 10, 110, 120);
             txtSharePointPassword = Txt(tabPage2, 140, 106, 300);
@@ -325,17 +323,17 @@ namespace ExternalConnector
 
             // Page 2: the destination list, publishing and export.
             chkDestination = Chk(tabPage3, "Add the items to a SharePoint list", 10, 8, 400);
-            groupBox8 = new GroupBox { Text = "Destination list", Location = new Point(10, 32), Size = new Size(720, 150) };
-            tabPage3.Controls.Add(groupBox8);
-            rdbExistingList = Rdo(groupBox8, "Existing list:", 10, 22, 120);
-            cmbExistingList = Cbo(groupBox8, 140, 20, 300);
-            rdbNewList = Rdo(groupBox8, "New list:", 10, 52, 120);
-            txtNewListName = Txt(groupBox8, 140, 50, 300);
-            Lbl(groupBox8, "Template:", 450, 54, 70);
-            cboTargetType = Cbo(groupBox8, 520, 50, 180, "GenericList", "Announcements", "Contacts", "Tasks");
-            Lbl(groupBox8, "If the item exists:", 10, 86, 120);
-            comboBox6 = Cbo(groupBox8, 140, 82, 300, "Skip the list item if already exists", "Overwrite the existing list item", "Update the existing list item", "Add as new list item", "");
-            chkAutoSync = Chk(groupBox8, "Keep the list in step with the source (AutoSync)", 140, 114, 400);
+            grpDestinationList = new GroupBox { Text = "Destination list", Location = new Point(10, 32), Size = new Size(720, 150) };
+            tabPage3.Controls.Add(grpDestinationList);
+            rdbExistingList = Rdo(grpDestinationList, "Existing list:", 10, 22, 120);
+            cmbExistingList = Cbo(grpDestinationList, 140, 20, 300);
+            rdbNewList = Rdo(grpDestinationList, "New list:", 10, 52, 120);
+            txtNewListName = Txt(grpDestinationList, 140, 50, 300);
+            Lbl(grpDestinationList, "Template:", 450, 54, 70);
+            cmbListTemplate = Cbo(grpDestinationList, 520, 50, 180, "GenericList", "Announcements", "Contacts", "Tasks");
+            Lbl(grpDestinationList, "If the item exists:", 10, 86, 120);
+            cmbOverwriteCondition = Cbo(grpDestinationList, 140, 82, 300, "Skip the list item if already exists", "Overwrite the existing list item", "Update the existing list item", "Add as new list item", "");
+            chkAutoSync = Chk(grpDestinationList, "Keep the list in step with the source (AutoSync)", 140, 114, 400);
             chkPublish = Chk(tabPage3, "Publish the data as a file to a document library", 10, 190, 400);
             pnlPublish = new Panel { Location = new Point(10, 214), Size = new Size(720, 90), Enabled = false };
             tabPage3.Controls.Add(pnlPublish);
@@ -348,9 +346,9 @@ namespace ExternalConnector
             Lbl(pnlPublish, "File name:", 10, 36, 120);
             txtPublishFileName = Txt(pnlPublish, 140, 32, 300);
             Lbl(pnlPublish, "Format:", 450, 36, 70);
-            cbohtmlTableIndex = Cbo(pnlPublish, 520, 32, 180, ".csv", ".xlsx", ".html");
+            cmbPublishFileFormat = Cbo(pnlPublish, 520, 32, 180, ".csv", ".xlsx", ".html");
             Lbl(pnlPublish, "If the file exists:", 10, 66, 120);
-            cbotblIndex = Cbo(pnlPublish, 140, 62, 300, "Skip the file if already exists", "Overwrite the existing file", "Add as new list item", "Add as a new version");
+            cmbPublishOverwriteCondition = Cbo(pnlPublish, 140, 62, 300, "Skip the file if already exists", "Overwrite the existing file", "Add as new list item", "Add as a new version");
             chkExport = Chk(tabPage3, "Export the data to a file:", 10, 314, 200);
             txtExportPath = Txt(tabPage3, 220, 312, 360);
 
@@ -377,8 +375,8 @@ namespace ExternalConnector
             tabPage5.Controls.Add(dataGridView1);
 
             // Page 5: list column <-> source column (+ the key column flag).
-            oneClickDataGrid1 = new OneClickDataGrid { Dock = DockStyle.Fill, EditMode = DataGridViewEditMode.EditOnKeystrokeOrF2 };
-            tabPage6.Controls.Add(oneClickDataGrid1);
+            gridColumnMapping = new OneClickDataGrid { Dock = DockStyle.Fill, EditMode = DataGridViewEditMode.EditOnKeystrokeOrF2 };
+            tabPage6.Controls.Add(gridColumnMapping);
             chkMapSameNameColumns = new CheckBox { Text = "Map the columns of the same name", Dock = DockStyle.Top };
             tabPage6.Controls.Add(chkMapSameNameColumns);
 
@@ -408,10 +406,10 @@ namespace ExternalConnector
             pnlScheduleSettings.Controls.Add(TimeTextBox);
             Panel recurrence = new Panel { Location = new Point(0, 32), Size = new Size(720, 150) };
             pnlScheduleSettings.Controls.Add(recurrence);
-            xmlNodePanel = Grp(recurrence, "Daily");
-            Lbl(xmlNodePanel, "Every", 10, 26, 50);
-            numDaysInterval = Num(xmlNodePanel, 60, 22, 1, 365);
-            Lbl(xmlNodePanel, "days", 130, 26, 50);
+            pnlTaskDaily = Grp(recurrence, "Daily");
+            Lbl(pnlTaskDaily, "Every", 10, 26, 50);
+            numDaysInterval = Num(pnlTaskDaily, 60, 22, 1, 365);
+            Lbl(pnlTaskDaily, "days", 130, 26, 50);
             pnlTaskWeekly = Grp(recurrence, "Weekly");
             Lbl(pnlTaskWeekly, "Every", 10, 26, 50);
             numWeeksInterval = Num(pnlTaskWeekly, 60, 22, 1, 52);
@@ -427,7 +425,7 @@ namespace ExternalConnector
             rdbDayOfMonth = Rdo(pnlTaskMonthly, "Day", 10, 24, 60);
             numDayOfMonth = Num(pnlTaskMonthly, 80, 22, 1, 31);
             rdbDayOfWeek = Rdo(pnlTaskMonthly, "The", 10, 56, 60);
-            cscTblType = Cbo(pnlTaskMonthly, 80, 54, 100, "First", "Second", "Third", "Fourth", "Last");
+            cmbWeekPart = Cbo(pnlTaskMonthly, 80, 54, 100, "First", "Second", "Third", "Fourth", "Last");
             cmbWeekDay = Cbo(pnlTaskMonthly, 190, 54, 110, "Sunday", "Monday", "Tuesday", "Wednesday", "Thursday", "Friday", "Saturday");
             lblOfTheMonth = Lbl(pnlTaskMonthly, "of the months chosen:", 310, 58, 140);
             btnSelMonths = Btn(pnlTaskMonthly, "Months...", 460, 53, btnSelMonths_Click);
@@ -462,18 +460,18 @@ namespace ExternalConnector
             ov.Enabled = cmbWeekDay.Enabled = lblOfTheMonth.Enabled = false;
             ov.SelectedIndex = 0;
             cmbWeekDay.SelectedIndex = 0;
-            comboBox1.SelectedIndex = 0;
+            cmbSharePointAuthentication.SelectedIndex = 0;
 
             // The existing handlers.
             Load += SPDetails_Load;
             cboSourceType.SelectedIndexChanged += cbLocation_SelectedIndexChanged;
             cboODBCDriver.SelectedIndexChanged += cmbDriver_SelectedIndexChanged;
             rdbSqlAuthentication.CheckedChanged += radMyCredentials_CheckedChanged;
-            cbMapping.SelectedIndexChanged += drpSqlUserName_SelectedIndexChanged_1;
-            comboBox5.SelectedIndexChanged += rdWAuth_CheckedChanged;
-            cscDataRetrParam.SelectedIndexChanged += drpOracleUserName_SelectedIndexChanged;
-            comboBox1.SelectedIndexChanged += rdSqlAuth_CheckedChanged;
-            cbDataLoadParam.SelectedIndexChanged += drpUserName_SelectedIndexChanged;
+            cmbDatabaseUserName.SelectedIndexChanged += drpSqlUserName_SelectedIndexChanged_1;
+            cmbSourceAuthentication.SelectedIndexChanged += rdWAuth_CheckedChanged;
+            cmbSourceUserName.SelectedIndexChanged += drpOracleUserName_SelectedIndexChanged;
+            cmbSharePointAuthentication.SelectedIndexChanged += rdSqlAuth_CheckedChanged;
+            cmbSharePointUserName.SelectedIndexChanged += drpUserName_SelectedIndexChanged;
             chkDestination.CheckedChanged += chkssl_CheckedChanged;
             chkPublish.CheckedChanged += chkauth_CheckedChanged;
             chkPublish.CheckedChanged += PublishOption_CheckedChanged;

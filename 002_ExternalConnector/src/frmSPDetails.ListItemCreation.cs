@@ -243,7 +243,7 @@ namespace ExternalConnector
                 ClientContext context = new ClientContext(txtSiteUrl.Text);
 
                 #region Permission Denied For Tokenauthentication
-                if (comboBox1.SelectedIndex == 3)
+                if (cmbSharePointAuthentication.SelectedIndex == 3)
                 {
                     try
                     {
@@ -265,7 +265,7 @@ namespace ExternalConnector
                 #endregion Permission Denied For Tokenauthentication
 
                 #region Online-msoid
-                if (comboBox1.SelectedIndex == 2)
+                if (cmbSharePointAuthentication.SelectedIndex == 2)
                 {
                     try
                     {
@@ -286,7 +286,7 @@ namespace ExternalConnector
                 #endregion Online-msoid
 
                 #region WindowsAuth
-                else if (comboBox1.SelectedIndex == 0)
+                else if (cmbSharePointAuthentication.SelectedIndex == 0)
                 {
                     try
                     {
@@ -336,7 +336,7 @@ namespace ExternalConnector
                 #endregion WindowsAuth
 
                 #region Claims-msoid
-                else if (comboBox1.SelectedIndex == 1)
+                else if (cmbSharePointAuthentication.SelectedIndex == 1)
                 {
                     context.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
                     context.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(txtUserName.Text, cbCredentials.Text);

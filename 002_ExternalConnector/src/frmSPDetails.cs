@@ -84,12 +84,12 @@ namespace ExternalConnector
 		internal Button button1;
 		internal RadioButton radioButton1;
 		internal RadioButton radioButton2;
-		internal ComboBox comboBox1;
+		internal ComboBox cmbSharePointAuthentication;
 		internal Label label11;
 		internal Label label12;
 		internal NumericUpDown numericUpDown3;
 		internal ComboBox comboBox2;
-		internal GroupBox xmlNodePanel;
+		internal GroupBox pnlTaskDaily;
 		internal NumericUpDown numericUpDown4;
 		internal Label label13;
 		internal Label label14;
@@ -106,7 +106,7 @@ namespace ExternalConnector
 		private TextBox txtTaskName;
 		private Label label20;
 		private TabPage tabPage2;
-		private OneClickDataGrid oneClickDataGrid1;
+		private OneClickDataGrid gridColumnMapping;
 		private Panel panel5;
 		private Label label21;
 		private CheckBox checkBox8;
@@ -126,8 +126,8 @@ namespace ExternalConnector
 		private CheckBox chkOnlyETL;
 		private Panel panel7;
 		private Label label28;
-		private ComboBox cbohtmlTableIndex;
-		private ComboBox cbotblIndex;
+		private ComboBox cmbPublishFileFormat;
+		private ComboBox cmbPublishOverwriteCondition;
 		private TextBox textBox4;
 		private Label label29;
 		private ComboBox comboBox3;
@@ -136,8 +136,8 @@ namespace ExternalConnector
 		private Label label31;
 		private Panel panel8;
 		private Label label32;
-		private ComboBox cscTblType;
-		private ComboBox cboTargetType;
+		private ComboBox cmbWeekPart;
+		private ComboBox cmbListTemplate;
 		private Label label33;
 		private ComboBox comboBox4;
 		private TextBox textBox6;
@@ -154,9 +154,9 @@ namespace ExternalConnector
 		private Panel panel9;
 		private Panel panel10;
 		private Label label37;
-		private ComboBox comboBox5;
+		private ComboBox cmbSourceAuthentication;
 		private Label label38;
-		private ComboBox cscDataRetrParam;
+		private ComboBox cmbSourceUserName;
 		private Button button3;
 		private Label label39;
 		private TextBox textBox8;
@@ -171,21 +171,21 @@ namespace ExternalConnector
 		private Panel panel12;
 		private GroupBox groupBox7;
 		private Label label44;
-		private ComboBox comboBox6;
+		private ComboBox cmbOverwriteCondition;
 		private Label label45;
 		private Button button4;
-		private ComboBox cbDataLoadParam;
+		private ComboBox cmbSharePointUserName;
 		private Label label46;
 		private TextBox textBox10;
 		private Label label47;
 		private Label label48;
 		private Panel panel13;
-		private GroupBox groupBox8;
+		private GroupBox grpDestinationList;
 		private ComboBox comboBox7;
 		private Label label49;
 		private GroupBox groupBox9;
 		private Button button5;
-		private ComboBox cbMapping;
+		private ComboBox cmbDatabaseUserName;
 		private TextBox textBox11;
 		private Label label50;
 		private Label label51;
@@ -251,13 +251,13 @@ namespace ExternalConnector
 			{
 				initializeDialog();
 				nodeIndex = treeIndex;
-				comboBox5.SelectedIndex = 0; 
-				comboBox6.SelectedIndex = 0; 
+				cmbSourceAuthentication.SelectedIndex = 0; 
+				cmbOverwriteCondition.SelectedIndex = 0; 
 				treeSelectedNode = taskText;
 				isEditMode = EditMode;
-				cscTblType.SelectedIndex = 0;
-				cbohtmlTableIndex.SelectedIndex = 0;
-				cbotblIndex.SelectedIndex = 0;
+				cmbWeekPart.SelectedIndex = 0;
+				cmbPublishFileFormat.SelectedIndex = 0;
+				cmbPublishOverwriteCondition.SelectedIndex = 0;
 				grpTaskRunType.Enabled =true;
 
 				string appPath = string.Format(@"{0}\{1}\{2}\{3}\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
@@ -328,21 +328,21 @@ namespace ExternalConnector
 					else {
 						cboSourceType.SelectedIndex = 0;
 						cboScheduleType.SelectedIndex = 0;
-						xmlNodePanel.Dock = DockStyle.Fill;
+						pnlTaskDaily.Dock = DockStyle.Fill;
 
 						ProfileManager objProfMan = new ProfileManager();
 						string[] fileNames = objProfMan.GetProfiles();
-						cscDataRetrParam.Items.AddRange(fileNames);
-						cbMapping.Items.AddRange(fileNames);
+						cmbSourceUserName.Items.AddRange(fileNames);
+						cmbDatabaseUserName.Items.AddRange(fileNames);
 						//Target
-						cbDataLoadParam.Items.AddRange(fileNames);
+						cmbSharePointUserName.Items.AddRange(fileNames);
 
 						DateTextBox.Value = DateTime.Now;
 						TimeTextBox.Value = DateTime.Now.AddMinutes(5);
 						tabOnLoad();
 						bannerText(wizardTab.SelectedIndex);
-						cscDataRetrParam.Text = Environment.UserDomainName + "\\" + Environment.UserName;
-						cbDataLoadParam.Text = Environment.UserDomainName + "\\" + Environment.UserName;
+						cmbSourceUserName.Text = Environment.UserDomainName + "\\" + Environment.UserName;
+						cmbSharePointUserName.Text = Environment.UserDomainName + "\\" + Environment.UserName;
 						if (wizardTab.SelectedIndex == wizardTab.TabCount - 1)
 						{
 							btnNext.Enabled = false;
@@ -359,7 +359,7 @@ namespace ExternalConnector
 							btnBack.Enabled = true;
 						}
 						cboSourceType.SelectedIndex = 0;
-						cboTargetType.SelectedIndex = 0;
+						cmbListTemplate.SelectedIndex = 0;
 						mFunctionLibrary.mLog.WriteToLog("NewTaskInitialize","frmSPDetails()","Initialized");
 					}
 				}

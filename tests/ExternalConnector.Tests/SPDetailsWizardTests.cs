@@ -138,8 +138,8 @@ namespace ExternalConnector.Tests
         {
             Assert.Equal(1, Page(form));
             Get<TextBox>(form, "txtSharePointSiteUrl").Text = Site;
-            Get<ComboBox>(form, "comboBox1").SelectedIndex = 0;
-            Get<ComboBox>(form, "cbDataLoadParam").Text = @"CONTOSO\alice";
+            Get<ComboBox>(form, "cmbSharePointAuthentication").SelectedIndex = 0;
+            Get<ComboBox>(form, "cmbSharePointUserName").Text = @"CONTOSO\alice";
             Get<TextBox>(form, "txtSharePointPassword").Text = "alice-pw";
             File.Delete(Path.Combine(config, "eval.xml"));
             Ui.AnswerMessageBox("Yes");
@@ -159,7 +159,7 @@ namespace ExternalConnector.Tests
                 Get<ComboBox>(form, "cboODBCDriver").SelectedItem = "MySQL ODBC MariaDB Driver";
                 Get<TextBox>(form, "txtServerName").Text = "localhost";
                 Get<RadioButton>(form, "rdbSqlAuthentication").Checked = true;
-                Get<ComboBox>(form, "cbMapping").Text = "edcuser";
+                Get<ComboBox>(form, "cmbDatabaseUserName").Text = "edcuser";
                 Get<TextBox>(form, "txtDatabasePassword").Text = "edcpass";
                 Get<ComboBox>(form, "cmbDatabaseName").Text = "edcsample";
                 Next(form);
@@ -167,7 +167,7 @@ namespace ExternalConnector.Tests
 
                 Assert.Contains("Customers", Get<ComboBox>(form, "cmbExistingList").Items.Cast<string>());
                 Get<ComboBox>(form, "cmbExistingList").SelectedItem = "Customers";
-                Get<ComboBox>(form, "comboBox6").SelectedIndex = 2;
+                Get<ComboBox>(form, "cmbOverwriteCondition").SelectedIndex = 2;
                 Next(form);
                 Assert.Equal(3, Page(form));
                 Assert.Equal("Driver=MySQL ODBC MariaDB Driver; Server=localhost; Database=edcsample; User=edcuser; Option=3", Get<Label>(form, "lbl_Conn_string").Text);
@@ -290,7 +290,7 @@ namespace ExternalConnector.Tests
 
                 Get<RadioButton>(form, "rdbNewList").Checked = true;
                 Get<TextBox>(form, "txtNewListName").Text = "People";
-                Get<ComboBox>(form, "cboTargetType").SelectedItem = "Contacts";
+                Get<ComboBox>(form, "cmbListTemplate").SelectedItem = "Contacts";
                 Next(form);
                 Assert.Equal(4, Page(form));
                 Assert.Equal(2, Get<DataGridView>(form, "dataGridView1").Rows.Count);
@@ -382,14 +382,14 @@ namespace ExternalConnector.Tests
                 Assert.Equal("MySQL ODBC MariaDB Driver", Get<ComboBox>(form, "cboODBCDriver").SelectedItem);
                 Assert.Equal("localhost", Get<TextBox>(form, "txtServerName").Text);
                 Assert.True(Get<RadioButton>(form, "rdbSqlAuthentication").Checked);
-                Assert.Equal("edcuser", Get<ComboBox>(form, "cbMapping").Text);
+                Assert.Equal("edcuser", Get<ComboBox>(form, "cmbDatabaseUserName").Text);
                 Assert.Equal("edcpass", Get<TextBox>(form, "txtDatabasePassword").Text);
                 Assert.Equal("edcsample", Get<ComboBox>(form, "cmbDatabaseName").Text);
                 Assert.Equal("Driver=MySQL ODBC MariaDB Driver; Server=localhost; Database=edcsample; User=edcuser; Option=3", Get<Label>(form, "lbl_Conn_string").Text);
                 Assert.Equal(Site, Get<TextBox>(form, "txtSharePointSiteUrl").Text);
                 Assert.Equal("alice-pw", Get<TextBox>(form, "txtSharePointPassword").Text);
                 Assert.Equal("select customer_id, name, city from customers", Get<TextBox>(form, "txt_query").Text);
-                Assert.Equal("Update the existing list item", Get<ComboBox>(form, "comboBox6").Text);
+                Assert.Equal("Update the existing list item", Get<ComboBox>(form, "cmbOverwriteCondition").Text);
                 Assert.Equal("MariaCustomers", Get<TextBox>(form, "txtTaskName").Text);
                 Assert.Equal("customers from MariaDB", Get<TextBox>(form, "txtDescription").Text);
                 Assert.True(Get<RadioButton>(form, "ScheduleRadioButton").Checked);
