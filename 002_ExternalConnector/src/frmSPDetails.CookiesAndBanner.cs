@@ -15,52 +15,52 @@ namespace ExternalConnector
                 #region Load Task Settings
                 if (isEditMode)
                 {
-                    pg.Text = treeSelectedNode;
-                    pg.Enabled = false;
+                    txtTaskName.Text = treeSelectedNode;
+                    txtTaskName.Enabled = false;
                 }
                 else
                 {
-                    pg.Text = "";
+                    txtTaskName.Text = "";
                 }
-                if (qp.SelectedIndex == 0)
+                if (cmbSharePointAuthentication.SelectedIndex == 0)
                 {
-                    txtDestinationUser.Text = iQYILZ.Text.Trim();
+                    txtDestinationUser.Text = cmbSharePointUserName.Text.Trim();
                 }
-                if (qp.SelectedIndex == 1)
+                if (cmbSharePointAuthentication.SelectedIndex == 1)
                 {
-                    txtDestinationUser.Text = iQYILZ.Text.Trim();
+                    txtDestinationUser.Text = cmbSharePointUserName.Text.Trim();
                 }
-                if (qp.SelectedIndex == 2)
+                if (cmbSharePointAuthentication.SelectedIndex == 2)
                 {
-                    txtDestinationUser.Text = iQYILZ.Text.Trim();
+                    txtDestinationUser.Text = cmbSharePointUserName.Text.Trim();
                 }
-                if (qp.SelectedIndex == 3)
+                if (cmbSharePointAuthentication.SelectedIndex == 3)
                 {
                     txtDestinationUser.Text = "Use Federated Authentication";
                 }
 
-                if ((LdOQr.SelectedIndex != 4) && (rdbWindowsAuthentication.Checked))
+                if ((cboSourceType.SelectedIndex != 4) && (rdbWindowsAuthentication.Checked))
                 {
-                    txtSourceUser.Text = iQYILZ.Text.Trim();
+                    txtSourceUser.Text = cmbSharePointUserName.Text.Trim();
                 }
-                if ((LdOQr.SelectedIndex != 4) && (rdbSqlAuthentication.Checked))
+                if ((cboSourceType.SelectedIndex != 4) && (rdbSqlAuthentication.Checked))
                 {
-                    txtSourceUser.Text = su3w1.Text.Trim();
+                    txtSourceUser.Text = cmbDatabaseUserName.Text.Trim();
                 }
-                if ((qz.SelectedIndex == 0) && (LdOQr.SelectedIndex == 4))
+                if ((cmbSourceAuthentication.SelectedIndex == 0) && (cboSourceType.SelectedIndex == 4))
                 {
-                    txtSourceUser.Text = rb.Text.Trim();
+                    txtSourceUser.Text = cmbSourceUserName.Text.Trim();
                 }
-                if ((qz.SelectedIndex == 1) && (LdOQr.SelectedIndex == 4))
+                if ((cmbSourceAuthentication.SelectedIndex == 1) && (cboSourceType.SelectedIndex == 4))
                 {
-                    txtSourceUser.Text = rb.Text.Trim();
+                    txtSourceUser.Text = cmbSourceUserName.Text.Trim();
                 }
 
-                if ((qz.SelectedIndex == 2) && (LdOQr.SelectedIndex == 4))
+                if ((cmbSourceAuthentication.SelectedIndex == 2) && (cboSourceType.SelectedIndex == 4))
                 {
-                    txtSourceUser.Text = rb.Text.Trim();
+                    txtSourceUser.Text = cmbSourceUserName.Text.Trim();
                 }
-                if ((qz.SelectedIndex == 3) && (LdOQr.SelectedIndex == 4))
+                if ((cmbSourceAuthentication.SelectedIndex == 3) && (cboSourceType.SelectedIndex == 4))
                 {
                     txtSourceUser.Text = "Use Federated Authentication";
                 }
@@ -194,12 +194,12 @@ namespace ExternalConnector
         {
             if (rdbSqlAuthentication.Checked)
             {
-                su3w1.Enabled = true;
+                cmbDatabaseUserName.Enabled = true;
                 txtDatabasePassword.Enabled = true;
             }
             else
             {
-                su3w1.Enabled = false;
+                cmbDatabaseUserName.Enabled = false;
                 txtDatabasePassword.Enabled = false;
             }
         }
@@ -208,12 +208,12 @@ namespace ExternalConnector
         {
             if (rdbSqlAuthentication.Checked)
             {
-                su3w1.Enabled = true;
+                cmbDatabaseUserName.Enabled = true;
                 txtDatabasePassword.Enabled = true;
             }
             else
             {
-                su3w1.Enabled = false;
+                cmbDatabaseUserName.Enabled = false;
                 txtDatabasePassword.Enabled = false;
             }
         }
@@ -223,13 +223,13 @@ namespace ExternalConnector
             if (rdbExistingList.Checked)
             {
                 txtNewListName.Enabled = false;
-                qc.Enabled = false;
+                cmbListTemplate.Enabled = false;
                 cmbExistingList.Enabled = true;
             }
             else
             {
                 txtNewListName.Enabled = true;
-                qc.Enabled = true;
+                cmbListTemplate.Enabled = true;
                 cmbExistingList.Enabled = false;
             }
         }
@@ -239,13 +239,13 @@ namespace ExternalConnector
             if (rdbExistingList.Checked)
             {
                 txtNewListName.Enabled = false;
-                qc.Enabled = false;
+                cmbListTemplate.Enabled = false;
                 cmbExistingList.Enabled = true;
             }
             else
             {
                 txtNewListName.Enabled = true;
-                qc.Enabled = true;
+                cmbListTemplate.Enabled = true;
                 cmbExistingList.Enabled = false;
             }
         }

@@ -17,43 +17,43 @@ namespace ExternalConnector
             switch (w)
             {
                 case "skip the list item if already exists":
-                    V1If3.SelectedIndex = 0;
+                    cmbOverwriteCondition.SelectedIndex = 0;
                     break;
                 case "overwrite the existing list item":
-                    V1If3.SelectedIndex = 1;
+                    cmbOverwriteCondition.SelectedIndex = 1;
                     break;
                 case "update the existing list item":
-                    V1If3.SelectedIndex = 2;
+                    cmbOverwriteCondition.SelectedIndex = 2;
                     break;
                 case "add as new list item":
-                    V1If3.SelectedIndex = 3;
+                    cmbOverwriteCondition.SelectedIndex = 3;
                     break;
                 default:
-                    V1If3.SelectedIndex = 4;
+                    cmbOverwriteCondition.SelectedIndex = 4;
                     break;
             }
         }
 
         private void LoadRecurrenceSettings(GetScheduleDetails schedules)
         {
-            int index = pc.Items.IndexOf(schedules.ScheduleType);
-            pc.SelectedIndex = index;
-            oy.Visible = false;
+            int index = cboScheduleType.Items.IndexOf(schedules.ScheduleType);
+            cboScheduleType.SelectedIndex = index;
+            pnlTaskDaily.Visible = false;
             pnlTaskMonthly.Visible = false;
             pnlTaskWeekly.Visible = false;
             pnlTaskOnce.Visible = false;
             idleSettings.Visible = false;
-            pg.Text = schedules.TaskName;
-            oe.Checked = true;
-            aRtfPZ.Enabled = true;
+            txtTaskName.Text = schedules.TaskName;
+            ScheduleRadioButton.Checked = true;
             pnlScheduleSettings.Enabled = true;
-            T0rKR.Value = DateTime.Parse(schedules.StartTime);
+            pnlScheduleSettings.Enabled = true;
+            TimeTextBox.Value = DateTime.Parse(schedules.StartTime);
             switch (schedules.ScheduleType)
             {
                 case "Daily":
-                    oy.Visible = true;
-                    oy.Dock = DockStyle.Fill;
-                    oy.BringToFront();
+                    pnlTaskDaily.Visible = true;
+                    pnlTaskDaily.Dock = DockStyle.Fill;
+                    pnlTaskDaily.BringToFront();
                     numDaysInterval.Value = decimal.Parse(schedules.DaysInterval);
                     break;
                 case "Monthly":
@@ -64,7 +64,7 @@ namespace ExternalConnector
                     if (schedules.OptDayChecked.ToLower() == "false")
                     {
                         rdbDayOfWeek.Checked = true;
-                        ov.Text = schedules.WeekPart;
+                        cmbWeekPart.Text = schedules.WeekPart;
                         cmbWeekDay.Text = schedules.WeekDays;
                         SelectMonths publishSelectedMonths = new SelectMonths(schedules.SelectedMonths);
                     }
@@ -118,7 +118,7 @@ namespace ExternalConnector
                     pnlTaskOnce.Visible = true;
                     pnlTaskOnce.Dock = DockStyle.Fill;
                     pnlTaskOnce.BringToFront();
-                    flb9MZ.Value = DateTime.Parse(schedules.StartDate);
+                    DateTextBox.Value = DateTime.Parse(schedules.StartDate);
                     break;
                 case "When idle":
                     idleSettings.Visible = true;
@@ -131,9 +131,9 @@ namespace ExternalConnector
                 case "At Logon":
                     break;
                 default:
-                    oy.Visible = true;
-                    oy.Dock = DockStyle.Fill;
-                    oy.BringToFront();
+                    pnlTaskDaily.Visible = true;
+                    pnlTaskDaily.Dock = DockStyle.Fill;
+                    pnlTaskDaily.BringToFront();
                     numDaysInterval.Value = decimal.Parse(schedules.DaysInterval);
                     break;
             }
@@ -236,9 +236,9 @@ namespace ExternalConnector
                     lstsrc = new List<string>();
                     lstdst = new List<string>();
 
-                    ti0Mn.Rows.Add();
+                    gridColumnMapping.Rows.Add();
                     var mapping1 = mapping[i];
-                    var cboCmbSrcCol = (DataGridViewComboBoxCell)(ti0Mn.Rows[i].Cells[0]);
+                    var cboCmbSrcCol = (DataGridViewComboBoxCell)(gridColumnMapping.Rows[i].Cells[0]);
                     foreach (var itms in cboCmbSrcCol.Items)
                     {
                         object objitms = itms;
@@ -250,7 +250,7 @@ namespace ExternalConnector
                         cboCmbSrcCol.Value = mapping1.listColumn;
                     }
 
-                    var cboCmbDstCol = (DataGridViewComboBoxCell)(ti0Mn.Rows[i].Cells[1]);
+                    var cboCmbDstCol = (DataGridViewComboBoxCell)(gridColumnMapping.Rows[i].Cells[1]);
                     foreach (var itms in cboCmbDstCol.Items)
                     {
                         object objitms = itms;
@@ -261,7 +261,7 @@ namespace ExternalConnector
                     {
                         cboCmbDstCol.Value = mapping1.dbColumn;
                     }
-                    var ChkCmbSrcCol = (DataGridViewCheckBoxCell)(ti0Mn.Rows[i].Cells[2]);
+                    var ChkCmbSrcCol = (DataGridViewCheckBoxCell)(gridColumnMapping.Rows[i].Cells[2]);
                     ChkCmbSrcCol.Value = bool.Parse(mapping1.refColumn);
 
                 }
@@ -315,8 +315,8 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    connString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim(), su3w1.Text, txtDatabasePassword.Text.Trim());
-                    displayConnString = string.Format("Driver={0};Server={1};Database={2};UID={3};", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim(), su3w1.Text);
+                    connString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim(), cmbDatabaseUserName.Text, txtDatabasePassword.Text.Trim());
+                    displayConnString = string.Format("Driver={0};Server={1};Database={2};UID={3};", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim(), cmbDatabaseUserName.Text);
 
                 }
 
@@ -330,17 +330,17 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    connString = string.Format("Driver={0};DatabaseName={1};EngineName={2};uid={3};pwd={4};LINKs=tcpip(host={5})", driver, cmbDatabaseName.Text.Trim(), txtServerName.Text.Trim(), su3w1.Text.Trim(), txtDatabasePassword.Text.Trim(), txtSAPHost.Text.Trim());
+                    connString = string.Format("Driver={0};DatabaseName={1};EngineName={2};uid={3};pwd={4};LINKs=tcpip(host={5})", driver, cmbDatabaseName.Text.Trim(), txtServerName.Text.Trim(), cmbDatabaseUserName.Text.Trim(), txtDatabasePassword.Text.Trim(), txtSAPHost.Text.Trim());
 
-                    displayConnString = string.Format("Driver={0};DatabaseName={1};EngineName={2};uid={3};LINKs=tcpip(host={4})", driver, cmbDatabaseName.Text.Trim(), txtServerName.Text.Trim(), su3w1.Text.Trim(), txtSAPHost.Text.Trim());
+                    displayConnString = string.Format("Driver={0};DatabaseName={1};EngineName={2};uid={3};LINKs=tcpip(host={4})", driver, cmbDatabaseName.Text.Trim(), txtServerName.Text.Trim(), cmbDatabaseUserName.Text.Trim(), txtSAPHost.Text.Trim());
 
                 }
 
             }
             else if (driver.ToLower().Contains("mysql odbc"))
             {
-                connString = string.Format("Driver={0}; Server={1}; Database={2}; User={3}; PWD={4}; Option=3", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim(), su3w1.Text.Trim(), txtDatabasePassword.Text.Trim());
-                displayConnString = string.Format("Driver={0}; Server={1}; Database={2}; User={3}; Option=3", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim(), su3w1.Text.Trim());
+                connString = string.Format("Driver={0}; Server={1}; Database={2}; User={3}; PWD={4}; Option=3", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim(), cmbDatabaseUserName.Text.Trim(), txtDatabasePassword.Text.Trim());
+                displayConnString = string.Format("Driver={0}; Server={1}; Database={2}; User={3}; Option=3", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim(), cmbDatabaseUserName.Text.Trim());
 
             }
             else if (driver.ToLower().Contains("oracle"))
@@ -352,8 +352,8 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    connString = string.Format("Driver={0};Server={1};UID={2};PWD={3};", driver, txtServerName.Text.Trim(), su3w1.Text, txtDatabasePassword.Text.Trim());
-                    displayConnString = string.Format("Driver={0};Server={1};UID={2};", driver, txtServerName.Text.Trim(), su3w1.Text);
+                    connString = string.Format("Driver={0};Server={1};UID={2};PWD={3};", driver, txtServerName.Text.Trim(), cmbDatabaseUserName.Text, txtDatabasePassword.Text.Trim());
+                    displayConnString = string.Format("Driver={0};Server={1};UID={2};", driver, txtServerName.Text.Trim(), cmbDatabaseUserName.Text);
 
                 }
 
@@ -382,8 +382,8 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    connString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim(), su3w1.Text, txtDatabasePassword.Text.Trim());
-                    displayConnString = string.Format("Driver={0};Server={1};Database={2};UID={3};", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim(), su3w1.Text);
+                    connString = string.Format("Driver={0};Server={1};Database={2};UID={3};PWD={4};", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim(), cmbDatabaseUserName.Text, txtDatabasePassword.Text.Trim());
+                    displayConnString = string.Format("Driver={0};Server={1};Database={2};UID={3};", driver, txtServerName.Text.Trim(), cmbDatabaseName.Text.Trim(), cmbDatabaseUserName.Text);
 
                 }
 
@@ -463,12 +463,12 @@ namespace ExternalConnector
 
         private void rdWAuth_CheckedChanged(object sender, EventArgs e)
         {
-            rb.Enabled = true;
+            cmbSourceUserName.Enabled = true;
             txtSourcePassword.Enabled = true;
             btnSourceProfiles.Enabled = true;
-            if (qz.SelectedIndex == 3)
+            if (cmbSourceAuthentication.SelectedIndex == 3)
             {
-                rb.Enabled = false;
+                cmbSourceUserName.Enabled = false;
                 txtSourcePassword.Enabled = false;
                 btnSourceProfiles.Enabled = false;
             }
@@ -476,12 +476,12 @@ namespace ExternalConnector
 
         private void rdSqlAuth_CheckedChanged(object sender, EventArgs e)
         {
-            iQYILZ.Enabled = true;
+            cmbSharePointUserName.Enabled = true;
             txtSharePointPassword.Enabled = true;
             btnSharePointProfiles.Enabled = true;
-            if (qp.SelectedIndex == 3)
+            if (cmbSharePointAuthentication.SelectedIndex == 3)
             {
-                iQYILZ.Enabled = false;
+                cmbSharePointUserName.Enabled = false;
                 txtSharePointPassword.Enabled = false;
                 btnSharePointProfiles.Enabled = false;
             }
@@ -491,14 +491,14 @@ namespace ExternalConnector
         {
             try
             {
-                ti0Mn.DataSource = null;
+                gridColumnMapping.DataSource = null;
                 int n = 0;
                 if (rdbExistingList.Checked)
                 {
                     if (chkMapSameNameColumns.Checked)
                     {
-                        DataGridViewComboBoxCell cmdsrcCol = (DataGridViewComboBoxCell)ti0Mn[1, 0];
-                        DataGridViewComboBoxCell cmddstCol = (DataGridViewComboBoxCell)ti0Mn[0, 0];
+                        DataGridViewComboBoxCell cmdsrcCol = (DataGridViewComboBoxCell)gridColumnMapping[1, 0];
+                        DataGridViewComboBoxCell cmddstCol = (DataGridViewComboBoxCell)gridColumnMapping[0, 0];
 
                         List<string> lstdg = new List<string>();
                         foreach (var itms in cmddstCol.Items)
@@ -524,9 +524,9 @@ namespace ExternalConnector
                                 if (srcindexOf != -1)
                                 {
 
-                                    ti0Mn.Rows.Add();
-                                    cmdsrcCol = (DataGridViewComboBoxCell)ti0Mn[1, n];
-                                    cmddstCol = (DataGridViewComboBoxCell)ti0Mn[0, n];
+                                    gridColumnMapping.Rows.Add();
+                                    cmdsrcCol = (DataGridViewComboBoxCell)gridColumnMapping[1, n];
+                                    cmddstCol = (DataGridViewComboBoxCell)gridColumnMapping[0, n];
                                     cmdsrcCol.Value = s;
                                     cmddstCol.Value = cmddstCol.Items[srcindexOf].ToString();
                                     n++;
@@ -541,7 +541,7 @@ namespace ExternalConnector
                     }
                     else
                     {
-                        ti0Mn.Rows.Clear();
+                        gridColumnMapping.Rows.Clear();
                     }
 
 
@@ -550,9 +550,9 @@ namespace ExternalConnector
                 {
                     if (chkMapSameNameColumns.Checked)
                     {
-                        DataGridViewComboBoxCell cmdsrcCol = (DataGridViewComboBoxCell)ti0Mn[2, 0];
-                        DataGridViewComboBoxCell cmddstCol = (DataGridViewComboBoxCell)ti0Mn[1, 0];
-                        DataGridViewTextBoxCell txtdstCol = (DataGridViewTextBoxCell)ti0Mn[0, 0];
+                        DataGridViewComboBoxCell cmdsrcCol = (DataGridViewComboBoxCell)gridColumnMapping[2, 0];
+                        DataGridViewComboBoxCell cmddstCol = (DataGridViewComboBoxCell)gridColumnMapping[1, 0];
+                        DataGridViewTextBoxCell txtdstCol = (DataGridViewTextBoxCell)gridColumnMapping[0, 0];
                         foreach (var itms in cmdsrcCol.Items)
                         {
                             var s = itms;
@@ -560,10 +560,10 @@ namespace ExternalConnector
                             {
                                 var WordS = s.ToString().Split('(')[0].Trim();
                                 var WordN = s.ToString().Split('(')[1].Trim().TrimEnd(')');
-                                ti0Mn.Rows.Add();
-                                cmdsrcCol = (DataGridViewComboBoxCell)ti0Mn[2, n];
-                                cmddstCol = (DataGridViewComboBoxCell)ti0Mn[1, n];
-                                txtdstCol = (DataGridViewTextBoxCell)ti0Mn[0, n];
+                                gridColumnMapping.Rows.Add();
+                                cmdsrcCol = (DataGridViewComboBoxCell)gridColumnMapping[2, n];
+                                cmddstCol = (DataGridViewComboBoxCell)gridColumnMapping[1, n];
+                                txtdstCol = (DataGridViewTextBoxCell)gridColumnMapping[0, n];
                                 cmdsrcCol.Value = s;
                                 cmddstCol.Value = typecast(WordN);
                                 txtdstCol.Value = WordS;
@@ -582,7 +582,7 @@ namespace ExternalConnector
                     }
                     else
                     {
-                        ti0Mn.Rows.Clear();
+                        gridColumnMapping.Rows.Clear();
                     }
                 }
 
@@ -598,7 +598,7 @@ namespace ExternalConnector
         }
         private string typecast(string srcCol)
         {
-            if (LdOQr.SelectedIndex == 4)
+            if (cboSourceType.SelectedIndex == 4)
             {
                 switch (srcCol.ToLower())
                 {
@@ -648,10 +648,10 @@ namespace ExternalConnector
 
         private void chkssl_CheckedChanged(object sender, EventArgs e)
         {
-            qb.Enabled = false;
+            grpDestinationList.Enabled = false;
             if (chkDestination.Checked)
             {
-                qb.Enabled = true;
+                grpDestinationList.Enabled = true;
             }
         }
 

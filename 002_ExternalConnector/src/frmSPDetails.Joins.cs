@@ -84,7 +84,7 @@ namespace ExternalConnector
             List<string> listColumns = new List<string>();
             List<string> sourceColumns = new List<string>();
             int sourceCell = chkDestNewList.Checked ? 2 : 1;
-            foreach (DataGridViewRow row in ti0Mn.Rows)
+            foreach (DataGridViewRow row in gridColumnMapping.Rows)
             {
                 object listColumn = row.Cells[0].Value;
                 object sourceColumn = row.Cells[sourceCell].Value;
@@ -124,7 +124,7 @@ namespace ExternalConnector
         private ClientContext DestinationContext()
         {
             ClientContext context = new ClientContext(txtSharePointSiteUrl.Text.Trim());
-            if (qp.SelectedIndex == 3)
+            if (cmbSharePointAuthentication.SelectedIndex == 3)
             {
                 context.ExecutingWebRequest += (sender, e) =>
                 {
@@ -135,19 +135,19 @@ namespace ExternalConnector
                     }
                 };
             }
-            else if (qp.SelectedIndex == 2)
+            else if (cmbSharePointAuthentication.SelectedIndex == 2)
             {
                 SecureString password = new SecureString();
                 foreach (char c in txtSharePointPassword.Text.Trim())
                 {
                     password.AppendChar(c);
                 }
-                context.Credentials = new SharePointOnlineCredentials(iQYILZ.Text.Trim(), password);
+                context.Credentials = new SharePointOnlineCredentials(cmbSharePointUserName.Text.Trim(), password);
             }
-            else if (qp.SelectedIndex == 1)
+            else if (cmbSharePointAuthentication.SelectedIndex == 1)
             {
                 context.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
-                context.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(iQYILZ.Text.Trim(), txtSharePointPassword.Text.Trim());
+                context.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
             }
             else if (txtSharePointPassword.Text == "StoredCredentials")
             {
@@ -155,7 +155,7 @@ namespace ExternalConnector
             }
             else
             {
-                string[] user = iQYILZ.Text.Trim().Split('\\');
+                string[] user = cmbSharePointUserName.Text.Trim().Split('\\');
                 context.Credentials = user.Length > 1 ? new NetworkCredential(user[1], txtSharePointPassword.Text.Trim(), user[0]) : new NetworkCredential(user[0], txtSharePointPassword.Text.Trim());
             }
             return context;
@@ -170,7 +170,7 @@ namespace ExternalConnector
                 {
                     ListCreationInformation list = new ListCreationInformation();
                     list.Title = listName;
-                    list.TemplateType = lstTemplateType(qc.Text);
+                    list.TemplateType = lstTemplateType(cmbListTemplate.Text);
                     context.Web.Lists.Add(list);
                     context.ExecuteQuery();
                     CreateColumns(context, listName);
@@ -205,7 +205,7 @@ namespace ExternalConnector
             context.Load(list.Fields);
             context.ExecuteQuery();
             List<string> titles = list.Fields.Select(f => f.Title.ToLower()).ToList();
-            foreach (DataGridViewRow row in ti0Mn.Rows)
+            foreach (DataGridViewRow row in gridColumnMapping.Rows)
             {
                 object name = row.Cells[0].Value;
                 object type = row.Cells[1].Value;
@@ -302,8 +302,8 @@ namespace ExternalConnector
             {
                 if (authSettings == null)
                 {
-                    string taskFile = string.Format(@"{0}\{1}\{2}\{2}.xml", logFolder, nodeIndex == 0 ? "TaskSettings" : "RunnowTasks", pg.Text.Trim());
-                    using (PublishUrl credentials = new PublishUrl(isEditMode, pg.Text.Trim(), taskFile))
+                    string taskFile = string.Format(@"{0}\{1}\{2}\{2}.xml", logFolder, nodeIndex == 0 ? "TaskSettings" : "RunnowTasks", txtTaskName.Text.Trim());
+                    using (PublishUrl credentials = new PublishUrl(isEditMode, txtTaskName.Text.Trim(), taskFile))
                     {
                         credentials.ShowDialog();
                         authSettings = credentials.authSettings;

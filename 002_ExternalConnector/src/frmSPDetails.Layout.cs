@@ -28,7 +28,6 @@ namespace ExternalConnector
 
         #region Other names of the same controls
         // Data source (page 0)
-        private ComboBox LdOQr { get { return cboSourceType; } }
         private ComboBox cmb_databasename { get { return cboSourceType; } }
         private ComboBox drpDatabases { get { return cboSourceType; } }
         private ComboBox cbDataBase { get { return cboSourceType; } }
@@ -53,7 +52,6 @@ namespace ExternalConnector
         private RadioButton rbCredentials { get { return rdbSqlAuthentication; } }
         private RadioButton rdbtnSQLAuth { get { return rdbSqlAuthentication; } }
         private RadioButton txtsqlauth { get { return rdbSqlAuthentication; } }
-        private ComboBox su3w1 { get { return cmbDatabaseUserName; } }
         private ComboBox txt_username { get { return cmbDatabaseUserName; } }
         private ComboBox txtDBUserName { get { return cmbDatabaseUserName; } }
         private ComboBox txtSqlUserName { get { return cmbDatabaseUserName; } }
@@ -67,7 +65,6 @@ namespace ExternalConnector
         private ComboBox txtDatabase { get { return cmbDatabaseName; } }
         private ComboBox txtDbName { get { return cmbDatabaseName; } }
         private ComboBox drpDataBaseName { get { return cmbDatabaseName; } }
-        private OpenFileDialog nY1ZQ { get { return openFileDialog1; } }
         // Source SharePoint list (page 0, provider 4)
         private TextBox txtSrcSiteColl { get { return txtSourceSiteUrl; } }
         private TextBox txtSPURL { get { return txtSourceSiteUrl; } }
@@ -75,13 +72,11 @@ namespace ExternalConnector
         private TextBox txtsrc_Url { get { return txtSourceSiteUrl; } }
         private TextBox txtSrcSPUrl { get { return txtSourceSiteUrl; } }
         private TextBox txtSrcSiteURL { get { return txtSourceSiteUrl; } }
-        private ComboBox qz { get { return cmbSourceAuthentication; } }
         private ComboBox drpSPAuthentication { get { return cmbSourceAuthentication; } }
         private ComboBox cbAuth { get { return cmbSourceAuthentication; } }
         private ComboBox cbosrc_AuthType { get { return cmbSourceAuthentication; } }
         private ComboBox cmbSrcAuthentication { get { return cmbSourceAuthentication; } }
         private ComboBox rdbSrcOffice { get { return cmbSourceAuthentication; } }
-        private ComboBox rb { get { return cmbSourceUserName; } }
         private ComboBox txtSPUserName { get { return cmbSourceUserName; } }
         private ComboBox txtUserNameSrc { get { return cmbSourceUserName; } }
         private ComboBox txtDbUserName { get { return cmbSourceUserName; } }
@@ -101,12 +96,10 @@ namespace ExternalConnector
         private TextBox txtSiteUrl { get { return txtSharePointSiteUrl; } }
         private TextBox txtUrl { get { return txtSharePointSiteUrl; } }
         private TextBox txtDestinationUrl { get { return txtSharePointSiteUrl; } }
-        private ComboBox qp { get { return cmbSharePointAuthentication; } }
         private ComboBox cmboAuthType { get { return cmbSharePointAuthentication; } }
         private ComboBox drpSPAuthenticationWeb { get { return cmbSharePointAuthentication; } }
         private ComboBox cboSpAuthenticationType { get { return cmbSharePointAuthentication; } }
         private ComboBox cmbDestSpAuthType { get { return cmbSharePointAuthentication; } }
-        private ComboBox iQYILZ { get { return cmbSharePointUserName; } }
         private ComboBox txtUser { get { return cmbSharePointUserName; } }
         private ComboBox txtSPUserNameWeb { get { return cmbSharePointUserName; } }
         private ComboBox txtUserName { get { return cmbSharePointUserName; } }
@@ -121,7 +114,6 @@ namespace ExternalConnector
         private CheckBox radionextNlist { get { return chkDestination; } }
         private CheckBox rdbtnSPList { get { return chkDestination; } }
         private CheckBox rdbtnDestination { get { return chkDestination; } }
-        private GroupBox qb { get { return grpDestinationList; } }
         private RadioButton dr_lstUpdate { get { return rdbExistingList; } }
         private RadioButton rbExisting { get { return rdbExistingList; } }
         private RadioButton rdbtnCreateNewList { get { return rdbExistingList; } }
@@ -135,10 +127,8 @@ namespace ExternalConnector
         private RadioButton rdbtnAddList { get { return rdbNewList; } }
         private TextBox txtListName { get { return txtNewListName; } }
         private TextBox tbxCreateNewList { get { return txtNewListName; } }
-        private ComboBox qc { get { return cmbListTemplate; } }
         private ComboBox cmbListTemplates { get { return cmbListTemplate; } }
         private ComboBox cbListTemplates { get { return cmbListTemplate; } }
-        private ComboBox V1If3 { get { return cmbOverwriteCondition; } }
         private ComboBox cbOverwrite { get { return cmbOverwriteCondition; } }
         private ComboBox cbxWriteCondition { get { return cmbOverwriteCondition; } }
         private CheckBox cbAutoSync { get { return chkAutoSync; } }
@@ -154,9 +144,7 @@ namespace ExternalConnector
         private ComboBox cmbpubTaskname { get { return cmbPublishLibrary; } }
         private TextBox txtsiteFile { get { return txtPublishFileName; } }
         private TextBox txtPublishDocName { get { return txtPublishFileName; } }
-        private ComboBox pw { get { return cmbPublishFileFormat; } }
         private ComboBox cbPublishFileFormat { get { return cmbPublishFileFormat; } }
-        private ComboBox pv { get { return cmbPublishOverwriteCondition; } }
         private ComboBox cbPublishingOverwriteCondition { get { return cmbPublishOverwriteCondition; } }
         private ComboBox cmbPublishOverWriteCond { get { return cmbPublishOverwriteCondition; } }
         private CheckBox chkPublishFile { get { return chkExport; } }
@@ -171,28 +159,23 @@ namespace ExternalConnector
         private RadioButton rbQuery { get { return rdbManualQuery; } }
         private RadioButton rdbtnManual { get { return rdbManualQuery; } }
         private RadioButton raManual { get { return rdbManualQuery; } }
-        private TextBox hFj3oZ { get { return txt_query; } }
         private TextBox txtQuery { get { return txt_query; } }
         private TextBox tbxManual { get { return txt_query; } }
         private TextBox txtSelectQuery { get { return txt_query; } }
         private TextBox txtTableOrView { get { return txt_query; } }
-        private RadioButton ro { get { return optstoreproc; } }
         private RadioButton rdbtnQueryBuilder { get { return optstoreproc; } }
         private RadioButton CBuilder { get { return optstoreproc; } }
-        private TextBox Bz5b4Z { get { return txt_stp; } }
         private TextBox txtSource { get { return txt_stp; } }
         private TextBox txtQueryBuilder { get { return txt_stp; } }
         private TextBox txtSourceQueryStep3 { get { return txt_stp; } }
         private TextBox txtDBQuery { get { return txt_stp; } }
         // Column mapping (page 5)
-        private DataGridView ti0Mn { get { return gridColumnMapping; } }
         private DataGridView dataGridView_ColumnMappings { get { return gridColumnMapping; } }
         private DataGridView dgSPDetails { get { return gridColumnMapping; } }
         private DataGridView grdViewMappings { get { return gridColumnMapping; } }
         private DataGridView colMapGridVw { get { return gridColumnMapping; } }
         private CheckBox chkUseCredentials { get { return chkMapSameNameColumns; } }
         // Name and trigger (page 6)
-        private TextBox pg { get { return txtTaskName; } }
         private TextBox tbxConnectionName { get { return txtTaskName; } }
         private TextBox tbxDescription { get { return txtDescription; } }
         private TextBox rtbDescription { get { return txtDescription; } }
@@ -201,13 +184,6 @@ namespace ExternalConnector
         private TextBox tbxCompleteAction { get { return txtCompleteAction; } }
         private TextBox cmbCompleteAction { get { return txtCompleteAction; } }
         private RadioButton radNoneSchedule { get { return TempRadioButton; } }
-        private RadioButton oe { get { return ScheduleRadioButton; } }
-        private Panel aRtfPZ { get { return pnlScheduleSettings; } }
-        private ComboBox pc { get { return cboScheduleType; } }
-        private DateTimePicker T0rKR { get { return TimeTextBox; } }
-        private DateTimePicker flb9MZ { get { return DateTextBox; } }
-        private GroupBox oy { get { return pnlTaskDaily; } }
-        private ComboBox ov { get { return cmbWeekPart; } }
         private GroupBox pnlTaskWhileIdle { get { return idleSettings; } }
         private CheckBox chkTaskWeeklySunday { get { return chkSunday; } }
         private CheckBox chkTaskWeeklyMonday { get { return chkMonday; } }
@@ -457,8 +433,8 @@ namespace ExternalConnector
             rdbManualQuery.Checked = true;
             TempRadioButton.Checked = true;
             rdbDayOfMonth.Checked = true;
-            ov.Enabled = cmbWeekDay.Enabled = lblOfTheMonth.Enabled = false;
-            ov.SelectedIndex = 0;
+            cmbWeekPart.Enabled = cmbWeekDay.Enabled = lblOfTheMonth.Enabled = false;
+            cmbWeekPart.SelectedIndex = 0;
             cmbWeekDay.SelectedIndex = 0;
             cmbSharePointAuthentication.SelectedIndex = 0;
 

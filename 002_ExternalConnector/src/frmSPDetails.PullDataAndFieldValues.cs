@@ -96,7 +96,7 @@ namespace ExternalConnector
             {
                 using (ClientContext clientContext = new ClientContext(txtSharePointSiteUrl.Text))
                 {                    
-                    if (qp.SelectedIndex == 3)
+                    if (cmbSharePointAuthentication.SelectedIndex == 3)
                     {
                         clientContext.ExecutingWebRequest += (senderWebRequest, eWebRequest) =>
                                 {
@@ -108,19 +108,19 @@ namespace ExternalConnector
                                     }
                                 };
                     }
-                    else if (qp.SelectedIndex == 2)
+                    else if (cmbSharePointAuthentication.SelectedIndex == 2)
                     {
                         var securePassword = new SecureString();
                         string pass = txtSharePointPassword.Text.Trim();
                         foreach (char c in pass) { securePassword.AppendChar(c); }
-                        clientContext.Credentials = new SharePointOnlineCredentials(iQYILZ.Text.Trim(), securePassword);
+                        clientContext.Credentials = new SharePointOnlineCredentials(cmbSharePointUserName.Text.Trim(), securePassword);
                     }
-                    else if (qp.SelectedIndex == 1)
+                    else if (cmbSharePointAuthentication.SelectedIndex == 1)
                     {
                         clientContext.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
-                        clientContext.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(iQYILZ.Text.Trim(), txtSharePointPassword.Text.Trim());    
+                        clientContext.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());    
                     }
-                    else if (qp.SelectedIndex == 0)
+                    else if (cmbSharePointAuthentication.SelectedIndex == 0)
                     {
                         if (txtSharePointPassword.Text == "StoredCredentials")
                         {                            
@@ -128,14 +128,14 @@ namespace ExternalConnector
                         }
                         else
                         {                            
-                            if (iQYILZ.Text.Trim().Contains("\\"))
+                            if (cmbSharePointUserName.Text.Trim().Contains("\\"))
                             {
-                                string[] strArray = iQYILZ.Text.Trim().Split('\\');
+                                string[] strArray = cmbSharePointUserName.Text.Trim().Split('\\');
                                 clientContext.Credentials = new NetworkCredential(strArray[1], txtSharePointPassword.Text.Trim(), strArray[0]);
                             } 
                             else
                             {
-                                clientContext.Credentials = new NetworkCredential(iQYILZ.Text.Trim(), txtSharePointPassword.Text.Trim());
+                                clientContext.Credentials = new NetworkCredential(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                             }                            
                             ServicePointManager.ServerCertificateValidationCallback = RemoteCertificateValidate;
                             try
@@ -451,13 +451,13 @@ namespace ExternalConnector
             string selectStatement = string.Empty;
             if (rdbManualQuery.Checked == true)
             {
-                selectStatement = hFj3oZ.Text.Trim();
+                selectStatement = txt_query.Text.Trim();
             }
             else
             {
-                selectStatement = Bz5b4Z.Text.Trim();
+                selectStatement = txt_stp.Text.Trim();
             }
-            PreviewDialog preview = new PreviewDialog(connString, selectStatement, this.LdOQr.SelectedIndex);
+            PreviewDialog preview = new PreviewDialog(connString, selectStatement, this.cboSourceType.SelectedIndex);
             preview.StartPosition = FormStartPosition.CenterScreen;
             preview.ShowDialog();
             this.Cursor = Cursors.Default;
@@ -470,7 +470,7 @@ namespace ExternalConnector
             lblDatabaseName.Text = "Select or enter a database name";
             cmbDatabaseName.DataSource = null;
             txtServerName.Text = string.Empty;
-            if (this.LdOQr.SelectedIndex == 4)
+            if (this.cboSourceType.SelectedIndex == 4)
             {
                 pnlSharePointSource.Visible = true;
                 pnlSharePointSource.Dock = DockStyle.Fill;
@@ -482,7 +482,7 @@ namespace ExternalConnector
             }                   
             lblOdbcDriver.Visible = false;
             cboODBCDriver.Visible = false;
-            if (this.LdOQr.SelectedIndex == 5)
+            if (this.cboSourceType.SelectedIndex == 5)
             {
                 btnBrowseFile.Visible = false;
                 if (isEditMode == false)
@@ -501,7 +501,7 @@ namespace ExternalConnector
                     cboODBCDriver.SelectedIndex = 0;
                 }
             }
-            if (this.LdOQr.SelectedIndex == 0 || this.LdOQr.SelectedIndex == 1)
+            if (this.cboSourceType.SelectedIndex == 0 || this.cboSourceType.SelectedIndex == 1)
             {
                 btnBrowseFile.Visible = false;
                 lblServerName.Text = "Server name:";
@@ -509,13 +509,13 @@ namespace ExternalConnector
                 grpDatabase.Visible = true;
                 lblServerName.Visible = true;
                 txtServerName.Visible = true;
-                if (this.LdOQr.SelectedIndex == 1)
+                if (this.cboSourceType.SelectedIndex == 1)
                 {
                     grpDatabase.Text = "Connect to a schema";
                     lblDatabaseName.Text = "Select or enter a schema name";
                 }                            
             }
-            else if (this.LdOQr.SelectedIndex == 4)
+            else if (this.cboSourceType.SelectedIndex == 4)
             {
                 btnBrowseFile.Visible = false;
                 lblServerName.Text = "Server name:";
@@ -524,7 +524,7 @@ namespace ExternalConnector
                 lblServerName.Visible = false;
                 txtServerName.Visible = false;
             }
-            else if (this.LdOQr.SelectedIndex == 2 || this.LdOQr.SelectedIndex == 3 || this.LdOQr.SelectedIndex == 6)
+            else if (this.cboSourceType.SelectedIndex == 2 || this.cboSourceType.SelectedIndex == 3 || this.cboSourceType.SelectedIndex == 6)
             {
                 btnBrowseFile.Visible = true;
                 lblServerName.Text = "Browse:";
@@ -536,38 +536,38 @@ namespace ExternalConnector
         }
         private void btnFileNamePath_Click(object sender, EventArgs e)
         {
-            nY1ZQ.FileName = "";
-            if (LdOQr.Text.ToLower().Contains(".xlsx"))
+            openFileDialog1.FileName = "";
+            if (cboSourceType.Text.ToLower().Contains(".xlsx"))
             {
-                nY1ZQ.Filter = ".xlsx files |*.xlsx";
+                openFileDialog1.Filter = ".xlsx files |*.xlsx";
             }
-            if (LdOQr.Text.ToLower().Contains(".csv"))
+            if (cboSourceType.Text.ToLower().Contains(".csv"))
             {
-                nY1ZQ.Filter = ".csv files |*.csv";
+                openFileDialog1.Filter = ".csv files |*.csv";
             }
-            if (LdOQr.Text.ToLower().Contains(".pst"))
+            if (cboSourceType.Text.ToLower().Contains(".pst"))
             {
-                nY1ZQ.Filter = ".pst files |*.pst";
+                openFileDialog1.Filter = ".pst files |*.pst";
             }
-            if (LdOQr.SelectedIndex == 5)
+            if (cboSourceType.SelectedIndex == 5)
             {
                 if (cboODBCDriver.Text.ToLower().Contains("*.xlsx") || cboODBCDriver.Text.ToLower().Contains("*.xls"))
                 {
-                    nY1ZQ.Filter = "Excel Files|*.xls;*.xlsx;*.xlsm";
+                    openFileDialog1.Filter = "Excel Files|*.xls;*.xlsx;*.xlsm";
                 }
                 if (cboODBCDriver.Text.ToLower().Contains("*.mdb") || cboODBCDriver.Text.ToLower().Contains("*.accdb") || cboODBCDriver.Text.ToLower().Contains("*.db") || cboODBCDriver.Text.ToLower().Contains("*.dbf"))
                 {
-                    nY1ZQ.Filter = "Access Files|*.mdb;*.accdb;*.db;*.dbf";
+                    openFileDialog1.Filter = "Access Files|*.mdb;*.accdb;*.db;*.dbf";
                 }
                 if (cboODBCDriver.Text.ToLower().Contains("*.csv"))
                 {
-                    nY1ZQ.Filter = ".csv files |*.csv";
+                    openFileDialog1.Filter = ".csv files |*.csv";
                 }
             }
-            DialogResult dr = nY1ZQ.ShowDialog();
+            DialogResult dr = openFileDialog1.ShowDialog();
             if (dr == DialogResult.OK)
             {
-                txtServerName.Text = nY1ZQ.FileName;
+                txtServerName.Text = openFileDialog1.FileName;
             }            
         }
     }

@@ -16,7 +16,7 @@ namespace ExternalConnector
     {
         private void RadioOnDay_CheckedChanged(object sender, EventArgs e)
         {
-            ov.Enabled = rdbDayOfWeek.Checked;
+            cmbWeekPart.Enabled = rdbDayOfWeek.Checked;
             cmbWeekDay.Enabled = rdbDayOfWeek.Checked;
             lblOfTheMonth.Enabled = rdbDayOfWeek.Checked;
         }
@@ -62,7 +62,7 @@ namespace ExternalConnector
                 ScheduleSettingObj.Password = Password;
                 ScheduleSettingObj.EnableSchedule = true;
 
-                switch (pc.Text)
+                switch (cboScheduleType.Text)
                 {
                     case "Daily":
                         ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.Daily;
@@ -91,15 +91,15 @@ namespace ExternalConnector
                         else
                         {
                             ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.MonthlyDayOfWeek;
-                            ScheduleSettingObj.WeekPart = (ScheduleTaskWeekPart)ov.SelectedIndex;
+                            ScheduleSettingObj.WeekPart = (ScheduleTaskWeekPart)cmbWeekPart.SelectedIndex;
                             ScheduleSettingObj.WeekDays = (ScheduleTaskWeekDays)cmbWeekDay.SelectedIndex;
                         }
                         ScheduleSettingObj.SelectedMonths = SelectedSchedulerMonths;
                         break;
                     case "Once":
                         ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.Once;
-                        ScheduleSettingObj.StartDate = flb9MZ.Value.ToString();
-                        ScheduleSettingObj.StartTime = T0rKR.Value.ToString("HH:mm");
+                        ScheduleSettingObj.StartDate = DateTextBox.Value.ToString();
+                        ScheduleSettingObj.StartTime = TimeTextBox.Value.ToString("HH:mm");
                         break;
                     case "At System startup":
                         ScheduleSettingObj.ScheduleRunType = ScheduleTaskRunType.AtSystemStartup;
@@ -114,16 +114,16 @@ namespace ExternalConnector
 
                 }
 
-                switch (pc.SelectedIndex)
+                switch (cboScheduleType.SelectedIndex)
                 {
                     case 0:
                     case 1:
                     case 2:
-                        ScheduleSettingObj.StartTime = T0rKR.Value.ToString("HH:mm");
+                        ScheduleSettingObj.StartTime = TimeTextBox.Value.ToString("HH:mm");
                         break;
                     case 3:
 
-                        ScheduleSettingObj.StartTime = T0rKR.Value.ToString("HH:mm");
+                        ScheduleSettingObj.StartTime = TimeTextBox.Value.ToString("HH:mm");
                         break;
                 }
 
@@ -151,14 +151,14 @@ namespace ExternalConnector
             {
                 ManagedProfiles frm = new ManagedProfiles();
                 frm.ShowDialog();
-                iQYILZ.Items.Clear();
-                su3w1.Items.Clear();
-                rb.Items.Clear();
+                cmbSharePointUserName.Items.Clear();
+                cmbDatabaseUserName.Items.Clear();
+                cmbSourceUserName.Items.Clear();
                 ProfileManager ObjProfile = new ProfileManager();
                 string[] Profiles = ObjProfile.GetProfiles();
-                iQYILZ.Items.AddRange(Profiles);
-                su3w1.Items.AddRange(Profiles);
-                rb.Items.AddRange(Profiles);
+                cmbSharePointUserName.Items.AddRange(Profiles);
+                cmbDatabaseUserName.Items.AddRange(Profiles);
+                cmbSourceUserName.Items.AddRange(Profiles);
                 this.Refresh();
             }
             catch (Exception ex)
@@ -173,10 +173,10 @@ namespace ExternalConnector
             {
 
                 ProfileManager ObjProfile = new ProfileManager();
-                if (!string.IsNullOrEmpty(iQYILZ.Text))
+                if (!string.IsNullOrEmpty(cmbSharePointUserName.Text))
                 {
-                    NetworkCredential objCredential = (NetworkCredential)ObjProfile.GetNetworkCredential(iQYILZ.Text);
-                    iQYILZ.Text = objCredential.UserName;
+                    NetworkCredential objCredential = (NetworkCredential)ObjProfile.GetNetworkCredential(cmbSharePointUserName.Text);
+                    cmbSharePointUserName.Text = objCredential.UserName;
                     txtSharePointPassword.Text = objCredential.Password;
                 }
             }
@@ -192,14 +192,14 @@ namespace ExternalConnector
             {
                 ManagedProfiles frm = new ManagedProfiles();
                 frm.ShowDialog();
-                iQYILZ.Items.Clear();
-                su3w1.Items.Clear();
-                rb.Items.Clear();
+                cmbSharePointUserName.Items.Clear();
+                cmbDatabaseUserName.Items.Clear();
+                cmbSourceUserName.Items.Clear();
                 ProfileManager ObjProfile = new ProfileManager();
                 string[] Profiles = ObjProfile.GetProfiles();
-                iQYILZ.Items.AddRange(Profiles);
-                su3w1.Items.AddRange(Profiles);
-                rb.Items.AddRange(Profiles);
+                cmbSharePointUserName.Items.AddRange(Profiles);
+                cmbDatabaseUserName.Items.AddRange(Profiles);
+                cmbSourceUserName.Items.AddRange(Profiles);
             }
             catch (Exception ex)
             {
@@ -212,10 +212,10 @@ namespace ExternalConnector
              try
              {
                  ProfileManager ObjProfile = new ProfileManager();
-                 if (!string.IsNullOrEmpty(su3w1.Text))
+                 if (!string.IsNullOrEmpty(cmbDatabaseUserName.Text))
                  {
-                     NetworkCredential objCredential = (NetworkCredential)ObjProfile.GetNetworkCredential(su3w1.Text);
-                     su3w1.Text = objCredential.UserName;
+                     NetworkCredential objCredential = (NetworkCredential)ObjProfile.GetNetworkCredential(cmbDatabaseUserName.Text);
+                     cmbDatabaseUserName.Text = objCredential.UserName;
                      txtDatabasePassword.Text = objCredential.Password;
                  }
             }
@@ -228,10 +228,10 @@ namespace ExternalConnector
         private void drpOracleUserName_SelectedIndexChanged(object sender, EventArgs e)
         {
             ProfileManager ObjProfile = new ProfileManager();
-            if (!string.IsNullOrEmpty(rb.Text))
+            if (!string.IsNullOrEmpty(cmbSourceUserName.Text))
             {
-                NetworkCredential objCredential = (NetworkCredential)ObjProfile.GetNetworkCredential(rb.Text);
-                rb.Text = objCredential.UserName;
+                NetworkCredential objCredential = (NetworkCredential)ObjProfile.GetNetworkCredential(cmbSourceUserName.Text);
+                cmbSourceUserName.Text = objCredential.UserName;
                 txtSourcePassword.Text = objCredential.Password;
             }
         }
@@ -242,14 +242,14 @@ namespace ExternalConnector
             {
                 ManagedProfiles frm = new ManagedProfiles();
                 frm.ShowDialog();
-                iQYILZ.Items.Clear();
-                su3w1.Items.Clear();
-                rb.Items.Clear();
+                cmbSharePointUserName.Items.Clear();
+                cmbDatabaseUserName.Items.Clear();
+                cmbSourceUserName.Items.Clear();
                 ProfileManager ObjProfile = new ProfileManager();
                 string[] Profiles = ObjProfile.GetProfiles();
-                iQYILZ.Items.AddRange(Profiles);
-                su3w1.Items.AddRange(Profiles);
-                rb.Items.AddRange(Profiles);
+                cmbSharePointUserName.Items.AddRange(Profiles);
+                cmbDatabaseUserName.Items.AddRange(Profiles);
+                cmbSourceUserName.Items.AddRange(Profiles);
             }
             catch (Exception ex)
             {
@@ -345,11 +345,11 @@ namespace ExternalConnector
                 dr["WeekPart"] = ObjSchule.WeekPart;
                 dr["SelectedMonths"] = ObjSchule.SelectedMonths;
                 dr["OptDayChecked"] = rdbDayOfMonth.Checked;
-                dr["ScheduleType"] = pc.Text;
+                dr["ScheduleType"] = cboScheduleType.Text;
 
                 dtSchedueProps.Rows.Add(dr);
 
-                dtSchedueProps.WriteXml(InstalledFolder + "\\" + pg.Text.Trim() + "\\ScheduleDetails.xml");
+                dtSchedueProps.WriteXml(InstalledFolder + "\\" + txtTaskName.Text.Trim() + "\\ScheduleDetails.xml");
             }
             catch (Exception ex)
             {

@@ -68,13 +68,13 @@ namespace ExternalConnector
                         Directory.CreateDirectory(rootFolderLocation);
                     }
 
-                    if (pg.Text.Trim() == string.Empty)
+                    if (txtTaskName.Text.Trim() == string.Empty)
                     {
                         MessageBox.Show("Connection name cannot be empty", "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                     }
                     else
                     {
-                        if (taskExists(string.Format("{0}\\{1}", rootFolderLocation, pg.Text.Trim())) && !isEditMode)
+                        if (taskExists(string.Format("{0}\\{1}", rootFolderLocation, txtTaskName.Text.Trim())) && !isEditMode)
                         {
                             MessageBox.Show("Connection with the same name already exists. Create a connection with an unique name", "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                             return;
@@ -152,7 +152,7 @@ namespace ExternalConnector
 
                             try
                             {
-                                if ((LdOQr.SelectedIndex == 5 && cboODBCDriver.Text.ToLower().Contains("sql anywhere")))
+                                if ((cboSourceType.SelectedIndex == 5 && cboODBCDriver.Text.ToLower().Contains("sql anywhere")))
                                 {
                                     row["SAPHost"] = txtSAPHost.Text.Trim();
                                 }
@@ -200,8 +200,8 @@ namespace ExternalConnector
                                 row["PublishUrl"] = txtPublishUrl.Text.Trim();
                                 row["PublishListName"] = cmbPublishLibrary.Text;
                                 row["PublishFileName"] = txtPublishFileName.Text.Trim();
-                                row["PublishFileFormat"] = pw.Text;
-                                row["PublishOverwriteConditions"] = pv.Text;
+                                row["PublishFileFormat"] = cmbPublishFileFormat.Text;
+                                row["PublishOverwriteConditions"] = cmbPublishOverwriteCondition.Text;
                                 row["PublishAuthType"] = authSettings.AuthType;
                                 row["PublishWndCredType"] = authSettings.PublishWndCredType;
                                 if (authSettings.AuthType == 3)
@@ -229,10 +229,10 @@ namespace ExternalConnector
 
                             row["DestinationUrl"] = txtSharePointSiteUrl.Text.Trim();
 
-                            if (qp.SelectedIndex == 0)
+                            if (cmbSharePointAuthentication.SelectedIndex == 0)
                             {
                                 row["DestSpAuthenticationType"] = "WindowsAuthentication";
-                                row["DestWndUserName"] = iQYILZ.Text.Trim();
+                                row["DestWndUserName"] = cmbSharePointUserName.Text.Trim();
 
                                 if (txtSharePointPassword.Text.ToLower() == "storedcredentials")
                                 {
@@ -245,11 +245,11 @@ namespace ExternalConnector
                                     //start of profile section
                                     ProfileManager p = new ProfileManager();
                                     string[] profiles = p.GetProfiles();
-                                    if (p.IsProfileExists(iQYILZ.Text.Trim()) == false)
+                                    if (p.IsProfileExists(cmbSharePointUserName.Text.Trim()) == false)
                                     {
                                         try
                                         {
-                                            p.AddProfile(iQYILZ.Text.Trim(), txtSharePointPassword.Text.Trim());
+                                            p.AddProfile(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                                         }
                                         catch (Exception ex)
                                         {
@@ -258,13 +258,13 @@ namespace ExternalConnector
                                     }
                                 }
                                 row["FedAuthUrl"] = string.Empty;
-                                txtDestinationUser.Text = iQYILZ.Text.Trim();
+                                txtDestinationUser.Text = cmbSharePointUserName.Text.Trim();
                             }
 
-                            if (qp.SelectedIndex == 1)
+                            if (cmbSharePointAuthentication.SelectedIndex == 1)
                             {
                                 row["DestSpAuthenticationType"] = "FormsAuthentication";
-                                row["DestWndUserName"] = iQYILZ.Text.Trim();
+                                row["DestWndUserName"] = cmbSharePointUserName.Text.Trim();
                                 if (txtSharePointPassword.Text.ToLower() == "storedcredentials")
                                 {
                                     row["WndCredType"] = "Default";
@@ -276,11 +276,11 @@ namespace ExternalConnector
                                     //start of profile section
                                     ProfileManager p = new ProfileManager();
                                     string[] profiles = p.GetProfiles();
-                                    if (p.IsProfileExists(iQYILZ.Text.Trim()) == false)
+                                    if (p.IsProfileExists(cmbSharePointUserName.Text.Trim()) == false)
                                     {
                                         try
                                         {
-                                            p.AddProfile(iQYILZ.Text.Trim(), txtSharePointPassword.Text.Trim());
+                                            p.AddProfile(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                                         }
                                         catch (Exception ex)
                                         {
@@ -289,13 +289,13 @@ namespace ExternalConnector
                                     }
                                 }
                                 row["FedAuthUrl"] = string.Empty;
-                                txtDestinationUser.Text = iQYILZ.Text.Trim();
+                                txtDestinationUser.Text = cmbSharePointUserName.Text.Trim();
                             }
 
-                            if (qp.SelectedIndex == 2)
+                            if (cmbSharePointAuthentication.SelectedIndex == 2)
                             {
                                 row["DestSpAuthenticationType"] = "CloudAuthentication";
-                                row["DestWndUserName"] = iQYILZ.Text.Trim();
+                                row["DestWndUserName"] = cmbSharePointUserName.Text.Trim();
                                 if (txtSharePointPassword.Text.ToLower() == "storedcredentials")
                                 {
                                     row["WndCredType"] = "Default";
@@ -307,11 +307,11 @@ namespace ExternalConnector
                                     //start of profile section
                                     ProfileManager p = new ProfileManager();
                                     string[] profiles = p.GetProfiles();
-                                    if (p.IsProfileExists(iQYILZ.Text.Trim()) == false)
+                                    if (p.IsProfileExists(cmbSharePointUserName.Text.Trim()) == false)
                                     {
                                         try
                                         {
-                                            p.AddProfile(iQYILZ.Text.Trim(), txtSharePointPassword.Text.Trim());
+                                            p.AddProfile(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                                         }
                                         catch (Exception ex)
                                         {
@@ -320,10 +320,10 @@ namespace ExternalConnector
                                     }
                                 }
                                 row["FedAuthUrl"] = string.Empty;
-                                txtDestinationUser.Text = iQYILZ.Text.Trim();
+                                txtDestinationUser.Text = cmbSharePointUserName.Text.Trim();
                             }
 
-                            if (qp.SelectedIndex == 3)
+                            if (cmbSharePointAuthentication.SelectedIndex == 3)
                             {
                                 row["DestSpAuthenticationType"] = "FederatedAuthentication";
                                 row["DestWndUserName"] = string.Empty;
@@ -332,11 +332,11 @@ namespace ExternalConnector
                                 row["WndCredType"] = string.Empty;
                             }
 
-                            row["DataSourceProvider"] = LdOQr.SelectedIndex;
-                            if (LdOQr.SelectedIndex != 4)
+                            row["DataSourceProvider"] = cboSourceType.SelectedIndex;
+                            if (cboSourceType.SelectedIndex != 4)
                             {
                                 row["DataSource"] = txtServerName.Text.Trim();
-                                if (LdOQr.SelectedIndex == 5)
+                                if (cboSourceType.SelectedIndex == 5)
                                 {
                                     row["OdbcDriver"] = cboODBCDriver.SelectedItem;
                                 }
@@ -351,17 +351,17 @@ namespace ExternalConnector
                                 row["OdbcDriver"] = string.Empty;
                             }
 
-                            if (LdOQr.SelectedIndex != 4 && rdbWindowsAuthentication.Checked == true)
+                            if (cboSourceType.SelectedIndex != 4 && rdbWindowsAuthentication.Checked == true)
                             {
                                 row["DbAuthType"] = "WindowsAuthentication";
                                 row["DbUserName"] = Environment.UserDomainName + "\\" + Environment.UserName;
                                 txtSourceUser.Text = Environment.UserDomainName + "\\" + Environment.UserName;
                             }
-                            else if (LdOQr.SelectedIndex != 4 && rdbSqlAuthentication.Checked == true)
+                            else if (cboSourceType.SelectedIndex != 4 && rdbSqlAuthentication.Checked == true)
                             {
                                 row["DbAuthType"] = "SqlAuthentication";
-                                row["DbUserName"] = su3w1.Text.Trim();
-                                txtSourceUser.Text = su3w1.Text.Trim();
+                                row["DbUserName"] = cmbDatabaseUserName.Text.Trim();
+                                txtSourceUser.Text = cmbDatabaseUserName.Text.Trim();
                             }
                             else
                             {
@@ -371,7 +371,7 @@ namespace ExternalConnector
 
                             row["DataBaseName"] = cmbDatabaseName.Text.Trim();
 
-                            if (LdOQr.SelectedIndex == 4 || LdOQr.SelectedIndex == 2 || LdOQr.SelectedIndex == 3 || LdOQr.SelectedIndex == 6)
+                            if (cboSourceType.SelectedIndex == 4 || cboSourceType.SelectedIndex == 2 || cboSourceType.SelectedIndex == 3 || cboSourceType.SelectedIndex == 6)
                             { row["DataBaseName"] = string.Empty; }
 
                             if (cmbDatabaseName.Text.Trim() == "")
@@ -381,13 +381,13 @@ namespace ExternalConnector
 
                             row["SrcSPUrl"] = txtSourceSiteUrl.Text.Trim();
 
-                            if (LdOQr.SelectedIndex == 4)
+                            if (cboSourceType.SelectedIndex == 4)
                             {
-                                if (qz.SelectedIndex == 0)
+                                if (cmbSourceAuthentication.SelectedIndex == 0)
                                 {
                                     row["SrcSpAuthType"] = "WindowsAuthentication";
-                                    row["SrcWndUserName"] = rb.Text.Trim();
-                                    txtSourceUser.Text = rb.Text.Trim();
+                                    row["SrcWndUserName"] = cmbSourceUserName.Text.Trim();
+                                    txtSourceUser.Text = cmbSourceUserName.Text.Trim();
                                     row["SrcList"] = cmbSourceList.SelectedItem.ToString();
                                     if (txtSourcePassword.Text.ToLower() == "storedcredentials")
                                     {
@@ -400,11 +400,11 @@ namespace ExternalConnector
                                         //start of profile section
                                         ProfileManager p = new ProfileManager();
                                         string[] profiles = p.GetProfiles();
-                                        if (p.IsProfileExists(rb.Text.Trim()) == false)
+                                        if (p.IsProfileExists(cmbSourceUserName.Text.Trim()) == false)
                                         {
                                             try
                                             {
-                                                p.AddProfile(rb.Text.Trim(), txtSourcePassword.Text.Trim());
+                                                p.AddProfile(cmbSourceUserName.Text.Trim(), txtSourcePassword.Text.Trim());
                                             }
                                             catch (Exception ex)
                                             {
@@ -414,11 +414,11 @@ namespace ExternalConnector
                                     }
                                 }
 
-                                if (qz.SelectedIndex == 1)
+                                if (cmbSourceAuthentication.SelectedIndex == 1)
                                 {
                                     row["SrcSpAuthType"] = "FormsAuthentication";
-                                    row["SrcWndUserName"] = rb.Text.Trim();
-                                    txtSourceUser.Text = rb.Text.Trim();
+                                    row["SrcWndUserName"] = cmbSourceUserName.Text.Trim();
+                                    txtSourceUser.Text = cmbSourceUserName.Text.Trim();
                                     row["SrcList"] = cmbSourceList.SelectedItem.ToString();
                                     if (txtSourcePassword.Text.ToLower() == "storedcredentials")
                                     {
@@ -431,11 +431,11 @@ namespace ExternalConnector
                                         //start of profile section
                                         ProfileManager p = new ProfileManager();
                                         string[] profiles = p.GetProfiles();
-                                        if (p.IsProfileExists(rb.Text.Trim()) == false)
+                                        if (p.IsProfileExists(cmbSourceUserName.Text.Trim()) == false)
                                         {
                                             try
                                             {
-                                                p.AddProfile(rb.Text.Trim(), txtSourcePassword.Text.Trim());
+                                                p.AddProfile(cmbSourceUserName.Text.Trim(), txtSourcePassword.Text.Trim());
                                             }
                                             catch (Exception ex)
                                             {
@@ -444,11 +444,11 @@ namespace ExternalConnector
                                         }
                                     }
                                 }
-                                if (qz.SelectedIndex == 2)
+                                if (cmbSourceAuthentication.SelectedIndex == 2)
                                 {
                                     row["SrcSpAuthType"] = "CloudAuthentication";
-                                    row["SrcWndUserName"] = rb.Text.Trim();
-                                    txtSourceUser.Text = rb.Text.Trim();
+                                    row["SrcWndUserName"] = cmbSourceUserName.Text.Trim();
+                                    txtSourceUser.Text = cmbSourceUserName.Text.Trim();
                                     row["SrcList"] = cmbSourceList.SelectedItem.ToString();
                                     if (txtSourcePassword.Text.ToLower() == "storedcredentials")
                                     {
@@ -461,11 +461,11 @@ namespace ExternalConnector
                                         //start of profile section
                                         ProfileManager p = new ProfileManager();
                                         string[] profiles = p.GetProfiles();
-                                        if (p.IsProfileExists(rb.Text.Trim()) == false)
+                                        if (p.IsProfileExists(cmbSourceUserName.Text.Trim()) == false)
                                         {
                                             try
                                             {
-                                                p.AddProfile(rb.Text.Trim(), txtSourcePassword.Text.Trim());
+                                                p.AddProfile(cmbSourceUserName.Text.Trim(), txtSourcePassword.Text.Trim());
                                             }
                                             catch (Exception ex)
                                             {
@@ -475,7 +475,7 @@ namespace ExternalConnector
                                     }
                                 }
 
-                                if (qz.SelectedIndex == 3)
+                                if (cmbSourceAuthentication.SelectedIndex == 3)
                                 {
                                     row["SrcSpAuthType"] = "FederatedAuthentication";
                                     row["SrcFedAuthUrl"] = txtSourceSiteUrl.Text.Trim();
@@ -503,28 +503,28 @@ namespace ExternalConnector
                                 ValidateListName(txtNewListName.Text.Trim());
                                 row["DestList"] = txtNewListName.Text.Trim();
                                 row["ListCreated"] = "true";
-                                row["ListTemplateType"] = qc.Text;
+                                row["ListTemplateType"] = cmbListTemplate.Text;
                             }
 
                             if (rdbManualQuery.Checked == true)
                             {
                                 row["QueryType"] = "Manual";
-                                row["SelectStatement"] = hFj3oZ.Text.Trim();
+                                row["SelectStatement"] = txt_query.Text.Trim();
                             }
-                            if (ro.Checked == true)
+                            if (optstoreproc.Checked == true)
                             {
                                 row["QueryType"] = "QueryBuilder";
-                                row["SelectStatement"] = Bz5b4Z.Text.Trim();
+                                row["SelectStatement"] = txt_stp.Text.Trim();
                             }
 
-                            row["OverWriteConditions"] = V1If3.Text;
+                            row["OverWriteConditions"] = cmbOverwriteCondition.Text;
 
 
                             if (chkDestination.Checked == true)
                             {
                                 //List Mapping model while mapping columns manually
                                 ColumnMappingList mappingList = new ColumnMappingList();
-                                for (int i = 0; i <= ti0Mn.Rows.Count - 1; i++)
+                                for (int i = 0; i <= gridColumnMapping.Rows.Count - 1; i++)
                                 {
                                     ColumnMapping mapObj = new ColumnMapping();
 
@@ -537,13 +537,13 @@ namespace ExternalConnector
                                         if (rdbNewList.Checked == true)
                                         {
                                             DataGridViewTextBoxCell listCell =
-                                                ti0Mn.Rows[i].Cells[0] as DataGridViewTextBoxCell;
+                                                gridColumnMapping.Rows[i].Cells[0] as DataGridViewTextBoxCell;
                                             DataGridViewComboBoxCell componentTypeCell =
-                                                ti0Mn.Rows[i].Cells[1] as DataGridViewComboBoxCell;
+                                                gridColumnMapping.Rows[i].Cells[1] as DataGridViewComboBoxCell;
                                             DataGridViewComboBoxCell dbCell =
-                                                ti0Mn.Rows[i].Cells[2] as DataGridViewComboBoxCell;
+                                                gridColumnMapping.Rows[i].Cells[2] as DataGridViewComboBoxCell;
                                             DataGridViewCheckBoxCell refCell =
-                                                ti0Mn.Rows[i].Cells[3] as DataGridViewCheckBoxCell;
+                                                gridColumnMapping.Rows[i].Cells[3] as DataGridViewCheckBoxCell;
 
                                             if (listCell.Value != null && dbCell.Value != null)
                                             {
@@ -570,11 +570,11 @@ namespace ExternalConnector
                                         else
                                         {
                                             DataGridViewComboBoxCell comboCell =
-                                                ti0Mn.Rows[i].Cells[0] as DataGridViewComboBoxCell;
+                                                gridColumnMapping.Rows[i].Cells[0] as DataGridViewComboBoxCell;
                                             DataGridViewComboBoxCell dbCell =
-                                                ti0Mn.Rows[i].Cells[1] as DataGridViewComboBoxCell;
+                                                gridColumnMapping.Rows[i].Cells[1] as DataGridViewComboBoxCell;
                                             DataGridViewCheckBoxCell refCell =
-                                                ti0Mn.Rows[i].Cells[2] as DataGridViewCheckBoxCell;
+                                                gridColumnMapping.Rows[i].Cells[2] as DataGridViewCheckBoxCell;
 
                                             if (comboCell.Value != null && dbCell.Value != null)
                                             {
@@ -616,9 +616,9 @@ namespace ExternalConnector
                                     }
                                 }
 
-                                Directory.CreateDirectory(string.Format("{0}\\{1}", rootFolderLocation, pg.Text.Trim()));
+                                Directory.CreateDirectory(string.Format("{0}\\{1}", rootFolderLocation, txtTaskName.Text.Trim()));
                                 XmlSerializer xserial = new XmlSerializer(typeof(ColumnMappingList));
-                                StreamWriter wr = new StreamWriter(rootFolderLocation + "\\" + pg.Text.Trim() + "\\" + "Mappings.xml");
+                                StreamWriter wr = new StreamWriter(rootFolderLocation + "\\" + txtTaskName.Text.Trim() + "\\" + "Mappings.xml");
                                 xserial.Serialize(wr, mappingList);
                                 wr.Close();
                             }
@@ -628,9 +628,9 @@ namespace ExternalConnector
                             {
                                 try
                                 {
-                                    Directory.CreateDirectory(string.Format("{0}\\{1}", rootFolderLocation, pg.Text.Trim()));
+                                    Directory.CreateDirectory(string.Format("{0}\\{1}", rootFolderLocation, txtTaskName.Text.Trim()));
                                     XmlSerializer xSerial = new XmlSerializer(typeof(JoinMappingList));
-                                    System.IO.StreamWriter wr = new StreamWriter(rootFolderLocation + "\\" + pg.Text.Trim() + "\\" + "JoinMappings.xml");
+                                    System.IO.StreamWriter wr = new StreamWriter(rootFolderLocation + "\\" + txtTaskName.Text.Trim() + "\\" + "JoinMappings.xml");
                                     JoinMappingList list = new JoinMappingList();
                                     foreach (JoinMapping jm in joinPreviewDetails)
                                     {
@@ -713,7 +713,7 @@ namespace ExternalConnector
                                     }
                                     joinRow["FinalQuery"] = FinalQuery;
                                     dtable.Rows.Add(joinRow);
-                                    dtable.WriteXml(rootFolderLocation + "\\" + pg.Text.Trim() + "\\" + "JoinProperties.xml");
+                                    dtable.WriteXml(rootFolderLocation + "\\" + txtTaskName.Text.Trim() + "\\" + "JoinProperties.xml");
                                 }
                                 catch (Exception ex)
                                 {
@@ -721,16 +721,16 @@ namespace ExternalConnector
                                 }
                             }
 
-                            Pelvera.Windows.Application.Schedule.ScheduleTaskSettings ts = Schedule_Task(pg.Text.Trim(), taskCredentialsForm.taskUser, taskCredentialsForm.taskPass);
+                            Pelvera.Windows.Application.Schedule.ScheduleTaskSettings ts = Schedule_Task(txtTaskName.Text.Trim(), taskCredentialsForm.taskUser, taskCredentialsForm.taskPass);
                             dt.Rows.Add(row);
-                            if (!Directory.Exists(string.Format("{0}\\{1}", rootFolderLocation, pg.Text.Trim())))
+                            if (!Directory.Exists(string.Format("{0}\\{1}", rootFolderLocation, txtTaskName.Text.Trim())))
                             {
-                                Directory.CreateDirectory(string.Format("{0}\\{1}", rootFolderLocation, pg.Text.Trim()));
+                                Directory.CreateDirectory(string.Format("{0}\\{1}", rootFolderLocation, txtTaskName.Text.Trim()));
                             }
 
-                            dt.WriteXml(rootFolderLocation + "\\" + pg.Text.Trim() + "\\" + pg.Text.Trim() + ".xml");
+                            dt.WriteXml(rootFolderLocation + "\\" + txtTaskName.Text.Trim() + "\\" + txtTaskName.Text.Trim() + ".xml");
                             Schedule_TaskM(ts);
-                            clsExceptionLog.GetInstance().WriteToLog("TaskSchedule", "TaskScheduler()", "Task " + pg.Text + " is scheduled");
+                            clsExceptionLog.GetInstance().WriteToLog("TaskSchedule", "TaskScheduler()", "Task " + txtTaskName.Text + " is scheduled");
                         }
                         Close();
                     }

@@ -105,7 +105,7 @@ namespace ExternalConnector.Tests
         /// </summary>
         private static void MapSameNamesAndTickFirstReference(Form form, int referenceColumn)
         {
-            DataGridView grid = Get<DataGridView>(form, "ti0Mn");
+            DataGridView grid = Get<DataGridView>(form, "gridColumnMapping");
             CheckBox sameNames = Get<CheckBox>(form, "chkMapSameNameColumns");
             Tick(sameNames);
             sameNames.Checked = false;
@@ -403,7 +403,7 @@ namespace ExternalConnector.Tests
                 Next(form);
                 Next(form);
                 Assert.Equal(5, Page(form));
-                DataGridView grid = Get<DataGridView>(form, "ti0Mn");
+                DataGridView grid = Get<DataGridView>(form, "gridColumnMapping");
                 Assert.Equal("Customer_id (Number)", grid[0, 0].Value);
                 Assert.Equal(true, grid[2, 0].Value);
                 Assert.Equal("City (Text)", grid[0, 2].Value);
