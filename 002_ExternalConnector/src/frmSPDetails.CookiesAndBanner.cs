@@ -80,17 +80,17 @@ namespace ExternalConnector
             {
                 if (parentWindow == null)
                 {
-                    nr = wnd.Show(isSecondAttempt);
+                    claimsCookies = wnd.Show(isSecondAttempt);
                 }
 
                 else
                 {
-                    nr = wnd.Show(parentWindow, isSecondAttempt);
+                    claimsCookies = wnd.Show(parentWindow, isSecondAttempt);
                 }
 
-                oUKutZ = wnd.CookieString;
+                cookieString = wnd.CookieString;
             }
-            return nr;
+            return claimsCookies;
         }
 
         /// <summary>
@@ -102,7 +102,7 @@ namespace ExternalConnector
         /// <returns>An authencated ClientContext instance</returns>
         public static ClientContext GetAuthenticatedContext(string targetSiteUrl)
         {
-            if (nr == null)
+            if (claimsCookies == null)
                 return null;
             ClientContext ctx = new ClientContext(targetSiteUrl);
             try
@@ -112,7 +112,7 @@ namespace ExternalConnector
                     e.WebRequestExecutor.WebRequest.CookieContainer = new CookieContainer();
                     e.WebRequestExecutor.WebRequest.Proxy.Credentials = CredentialCache.DefaultNetworkCredentials;
 
-                    foreach (Cookie cookie in nr)
+                    foreach (Cookie cookie in claimsCookies)
                     {
                         e.WebRequestExecutor.WebRequest.CookieContainer.Add(cookie);
                     }
@@ -133,16 +133,16 @@ namespace ExternalConnector
         {
             using (ClaimsWebAuth wnd = new ClaimsWebAuth())
             {
-                nr = wnd.ExtractAuthCookiesFromUrl(url);
-                oUKutZ = wnd.CookieString;
+                claimsCookies = wnd.ExtractAuthCookiesFromUrl(url);
+                cookieString = wnd.CookieString;
             }
 
-            return nr;
+            return claimsCookies;
         }
 
         public static string CookieString
         {
-            get { return oUKutZ; }
+            get { return cookieString; }
         }
         public void bannerText(int tabindex)
         {

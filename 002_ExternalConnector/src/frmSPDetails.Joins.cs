@@ -25,8 +25,8 @@ namespace ExternalConnector
 
     public partial class frmSPDetails
     {
-        private static CookieCollection nr;
-        private static string oUKutZ;
+        private static CookieCollection claimsCookies;
+        private static string cookieString;
 
         // The months of a monthly schedule: one value, read and written under these names too.
         private string taskmonths { get { return monthNames; } set { monthNames = value; } }
