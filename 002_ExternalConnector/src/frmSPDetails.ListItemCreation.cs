@@ -569,7 +569,7 @@ namespace ExternalConnector
 
                                             try
                                             {
-                                                string TNKNCItemData = dtSource.Rows[rows][obj1.dbColumn].ToString();
+                                                string sourceValue = dtSource.Rows[rows][obj1.dbColumn].ToString();
 
                                                 #region Taxonomy Column
                                                 if (obj1.fldType == "TaxonomyFieldType")
@@ -595,7 +595,7 @@ namespace ExternalConnector
                                                                     taxClient.Credentials = new System.Net.NetworkCredential(cred.UserName, cbCredentials.Text.Trim());
                                                                 }
 
-                                                                string getVal = taxClient.GetTermsByLabel(TNKNCItemData, 1033, ExternalConnector.TaxonomyWebClient.StringMatchOption.ExactMatch, 100, "", false);
+                                                                string getVal = taxClient.GetTermsByLabel(sourceValue, 1033, ExternalConnector.TaxonomyWebClient.StringMatchOption.ExactMatch, 100, "", false);
 
                                                                 //// Xml transformation
                                                                 System.Xml.Linq.XDocument xDoc = System.Xml.Linq.XDocument.Parse(getVal);
@@ -605,7 +605,7 @@ namespace ExternalConnector
                                                                     System.Xml.Linq.XElement termValue = xElement.Descendants("T").FirstOrDefault();
                                                                     string getValue = termValue.Attribute("a9").Value;
 
-                                                                    existingItem[obj1.listColumn] = TNKNCItemData + "|" + getValue;
+                                                                    existingItem[obj1.listColumn] = sourceValue + "|" + getValue;
                                                                 }
                                                             }
                                                             catch (Exception ex)
@@ -617,7 +617,7 @@ namespace ExternalConnector
                                                             //// SharePoint 2013
                                                         else
                                                         {
-                                                            TaxonomyFieldValue taxonomy = GetTaxonomyFieldValueSingle(oList.Id, obj1.listColumn, TNKNCItemData);
+                                                            TaxonomyFieldValue taxonomy = GetTaxonomyFieldValueSingle(oList.Id, obj1.listColumn, sourceValue);
                                                             TaxonomyField taxfield = context.CastTo<TaxonomyField>(oList.Fields.GetByInternalNameOrTitle(obj1.listColumn));
                                                             taxfield.SetFieldValueByValue(existingItem, taxonomy);
                                                         }
@@ -651,7 +651,7 @@ namespace ExternalConnector
                                                                 taxClient.Credentials = new System.Net.NetworkCredential(cred.UserName, cbCredentials.Text.Trim());
                                                             }
 
-                                                            string[] vals = TNKNCItemData.Split(';');
+                                                            string[] vals = sourceValue.Split(';');
                                                             string getArr = string.Empty;
                                                             List<string> newArr = new List<string>();
 
@@ -690,7 +690,7 @@ namespace ExternalConnector
                                                     {
                                                         try
                                                         {
-                                                            System.Collections.ObjectModel.Collection<Term> taxonomyColl = GetTaxonomyFieldValueMulti(oList.Id, obj1.listColumn, TNKNCItemData);
+                                                            System.Collections.ObjectModel.Collection<Term> taxonomyColl = GetTaxonomyFieldValueMulti(oList.Id, obj1.listColumn, sourceValue);
                                                             TaxonomyField taxfield = context.CastTo<TaxonomyField>(oList.Fields.GetByInternalNameOrTitle(obj1.listColumn));
                                                             context.Load(taxfield, sspId => sspId.SspId, sspId => sspId.TermSetId);
                                                             context.ExecuteQuery();
@@ -714,7 +714,7 @@ namespace ExternalConnector
                                                 {
                                                     try
                                                     {
-                                                        existingItem[obj1.listColumn] = ConvertValueToFieldType(oList.Title, obj1.listColumn, TNKNCItemData, existingItem);
+                                                        existingItem[obj1.listColumn] = ConvertValueToFieldType(oList.Title, obj1.listColumn, sourceValue, existingItem);
                                                     }
                                                     catch (Exception ex)
                                                     {
@@ -755,7 +755,7 @@ namespace ExternalConnector
 
                                     try
                                     {
-                                        string TNKNCItemData = dtSource.Rows[rows][obj1.dbColumn].ToString();
+                                        string sourceValue = dtSource.Rows[rows][obj1.dbColumn].ToString();
 
                                         #region Taxonomy type
                                         if (obj1.fldType == "TaxonomyFieldType")
@@ -780,7 +780,7 @@ namespace ExternalConnector
                                                         {
                                                             taxClient.Credentials = new System.Net.NetworkCredential(cred.UserName, cbCredentials.Text.Trim());
                                                         }
-                                                        string getVal = taxClient.GetTermsByLabel(TNKNCItemData, 1033, ExternalConnector.TaxonomyWebClient.StringMatchOption.ExactMatch, 100, "", false);
+                                                        string getVal = taxClient.GetTermsByLabel(sourceValue, 1033, ExternalConnector.TaxonomyWebClient.StringMatchOption.ExactMatch, 100, "", false);
 
                                                         //// Xml transformation
                                                         System.Xml.Linq.XDocument xDoc = System.Xml.Linq.XDocument.Parse(getVal);
@@ -789,7 +789,7 @@ namespace ExternalConnector
                                                         {
                                                             System.Xml.Linq.XElement termValue = xElement.Descendants("T").FirstOrDefault();
                                                             string getValue = termValue.Attribute("a9").Value;
-                                                            oListItemNew[obj1.listColumn] = TNKNCItemData + "|" + getValue;
+                                                            oListItemNew[obj1.listColumn] = sourceValue + "|" + getValue;
                                                         }
                                                     }
                                                     catch (Exception ex)
@@ -800,7 +800,7 @@ namespace ExternalConnector
                                                 //// SharePoint 2013
                                                 else
                                                 {
-                                                    TaxonomyFieldValue taxonomy = GetTaxonomyFieldValueSingle(oList.Id, obj1.listColumn, TNKNCItemData);
+                                                    TaxonomyFieldValue taxonomy = GetTaxonomyFieldValueSingle(oList.Id, obj1.listColumn, sourceValue);
                                                     TaxonomyField taxfield = context.CastTo<TaxonomyField>(oList.Fields.GetByInternalNameOrTitle(obj1.listColumn));
                                                     taxfield.SetFieldValueByValue(oListItemNew, taxonomy);
                                                 }
@@ -834,7 +834,7 @@ namespace ExternalConnector
                                                         taxClient.Credentials = new System.Net.NetworkCredential(cred.UserName, cbCredentials.Text.Trim());
                                                     }
 
-                                                    string[] vals = TNKNCItemData.Split(';');
+                                                    string[] vals = sourceValue.Split(';');
                                                     string getArr = string.Empty;
                                                     List<string> newArr = new List<string>();
 
@@ -866,7 +866,7 @@ namespace ExternalConnector
                                                 //// SharePoint 2013
                                                 else
                                                 {
-                                                    System.Collections.ObjectModel.Collection<Term> taxonomyColl = GetTaxonomyFieldValueMulti(oList.Id, obj1.listColumn, TNKNCItemData);
+                                                    System.Collections.ObjectModel.Collection<Term> taxonomyColl = GetTaxonomyFieldValueMulti(oList.Id, obj1.listColumn, sourceValue);
                                                     TaxonomyField taxfield = context.CastTo<TaxonomyField>(oList.Fields.GetByInternalNameOrTitle(obj1.listColumn));
                                                     context.Load(taxfield, sspId => sspId.SspId, sspId => sspId.TermSetId);
                                                     context.ExecuteQuery();
@@ -887,7 +887,7 @@ namespace ExternalConnector
                                         #region Not Taxonomy type
                                         else
                                         {
-                                            oListItemNew[obj1.listColumn] = ConvertValueToFieldType(oList.Title, obj1.listColumn, TNKNCItemData, oListItemNew);
+                                            oListItemNew[obj1.listColumn] = ConvertValueToFieldType(oList.Title, obj1.listColumn, sourceValue, oListItemNew);
                                         }
                                         #endregion Not Taxonomy type
                                     }
@@ -1049,7 +1049,7 @@ namespace ExternalConnector
                                                 srcContext.Load(field, fldIntName => fldIntName.InternalName);
                                                 srcContext.ExecuteQuery();
 
-                                                string TNKNCItemData = item.FieldValuesAsText[field.InternalName];
+                                                string sourceValue = item.FieldValuesAsText[field.InternalName];
 
                                                 #region Taxonomy type
                                                 if (obj1.fldType == "TaxonomyFieldType")
@@ -1072,7 +1072,7 @@ namespace ExternalConnector
                                                             {
                                                                 taxClient.Credentials = new System.Net.NetworkCredential(cred.UserName, cred.Password);
                                                             }
-                                                            string getVal = taxClient.GetTermsByLabel(TNKNCItemData, 1033, ExternalConnector.TaxonomyWebClient.StringMatchOption.ExactMatch, 100, "", false);
+                                                            string getVal = taxClient.GetTermsByLabel(sourceValue, 1033, ExternalConnector.TaxonomyWebClient.StringMatchOption.ExactMatch, 100, "", false);
 
                                                             //// Xml transformation
                                                             System.Xml.Linq.XDocument xDoc = System.Xml.Linq.XDocument.Parse(getVal);
@@ -1082,13 +1082,13 @@ namespace ExternalConnector
                                                                 System.Xml.Linq.XElement termValue = xElement.Descendants("T").FirstOrDefault();
                                                                 string getValue = termValue.Attribute("a9").Value;
 
-                                                                existingItem[obj1.listColumn] = TNKNCItemData + "|" + getValue;
+                                                                existingItem[obj1.listColumn] = sourceValue + "|" + getValue;
                                                             }
                                                         }
                                                         //// SharePoint 2013
                                                         else
                                                         {
-                                                            TaxonomyFieldValue taxonomy = GetTaxonomyFieldValueSingle(oList.Id, obj1.listColumn, TNKNCItemData);
+                                                            TaxonomyFieldValue taxonomy = GetTaxonomyFieldValueSingle(oList.Id, obj1.listColumn, sourceValue);
                                                             TaxonomyField taxfield = context.CastTo<TaxonomyField>(oList.Fields.GetByInternalNameOrTitle(obj1.listColumn));
                                                             taxfield.SetFieldValueByValue(existingItem, taxonomy);
                                                         }
@@ -1122,7 +1122,7 @@ namespace ExternalConnector
                                                                 taxClient.Credentials = new System.Net.NetworkCredential(cred.UserName, cred.Password);
                                                             }
 
-                                                            string[] vals = TNKNCItemData.Split(';');
+                                                            string[] vals = sourceValue.Split(';');
                                                             string getArr = string.Empty;
                                                             List<string> newArr = new List<string>();
 
@@ -1155,7 +1155,7 @@ namespace ExternalConnector
                                                         else
                                                         {
 
-                                                            System.Collections.ObjectModel.Collection<Term> taxonomyColl = GetTaxonomyFieldValueMulti(oList.Id, obj1.listColumn, TNKNCItemData);
+                                                            System.Collections.ObjectModel.Collection<Term> taxonomyColl = GetTaxonomyFieldValueMulti(oList.Id, obj1.listColumn, sourceValue);
                                                             TaxonomyField taxfield = context.CastTo<TaxonomyField>(oList.Fields.GetByInternalNameOrTitle(obj1.listColumn));
                                                             context.Load(taxfield, sspId => sspId.SspId, sspId => sspId.TermSetId);
                                                             context.ExecuteQuery();
@@ -1176,7 +1176,7 @@ namespace ExternalConnector
                                                 #region Not Taxonomy type
                                                 else
                                                 {
-                                                    existingItem[obj1.listColumn] = ConvertValueToFieldType(oList.Title, obj1.listColumn, TNKNCItemData, existingItem);
+                                                    existingItem[obj1.listColumn] = ConvertValueToFieldType(oList.Title, obj1.listColumn, sourceValue, existingItem);
                                                 }
                                                 #endregion Not Taxonomy type
                                             }
@@ -1223,7 +1223,7 @@ namespace ExternalConnector
                                             srcContext.Load(field, fldIntName => fldIntName.InternalName);
                                             srcContext.ExecuteQuery();
 
-                                            string TNKNCItemData = item.FieldValuesAsText[field.InternalName];
+                                            string sourceValue = item.FieldValuesAsText[field.InternalName];
 
                                             #region Taxonomy type
                                             if (obj1.fldType == "TaxonomyFieldType")
@@ -1246,7 +1246,7 @@ namespace ExternalConnector
                                                         {
                                                             taxClient.Credentials = new System.Net.NetworkCredential(cred.UserName, cred.Password);
                                                         }
-                                                        string getVal = taxClient.GetTermsByLabel(TNKNCItemData, 1033, ExternalConnector.TaxonomyWebClient.StringMatchOption.ExactMatch, 100, "", false);
+                                                        string getVal = taxClient.GetTermsByLabel(sourceValue, 1033, ExternalConnector.TaxonomyWebClient.StringMatchOption.ExactMatch, 100, "", false);
 
                                                         //// Xml transformation
                                                         System.Xml.Linq.XDocument xDoc = System.Xml.Linq.XDocument.Parse(getVal);
@@ -1255,13 +1255,13 @@ namespace ExternalConnector
                                                         {
                                                             System.Xml.Linq.XElement termValue = xElement.Descendants("T").FirstOrDefault();
                                                             string getValue = termValue.Attribute("a9").Value;
-                                                            oListItemNew[obj1.listColumn] = TNKNCItemData + "|" + getValue;
+                                                            oListItemNew[obj1.listColumn] = sourceValue + "|" + getValue;
                                                         }
                                                     }
                                                     //// SharePoint 2013
                                                     else
                                                     {
-                                                        TaxonomyFieldValue taxonomy = GetTaxonomyFieldValueSingle(oList.Id, obj1.listColumn, TNKNCItemData);
+                                                        TaxonomyFieldValue taxonomy = GetTaxonomyFieldValueSingle(oList.Id, obj1.listColumn, sourceValue);
                                                         TaxonomyField taxfield = context.CastTo<TaxonomyField>(oList.Fields.GetByInternalNameOrTitle(obj1.listColumn));
                                                         taxfield.SetFieldValueByValue(oListItemNew, taxonomy);
                                                     }
@@ -1295,7 +1295,7 @@ namespace ExternalConnector
                                                             taxClient.Credentials = new System.Net.NetworkCredential(txtUserName.Text.Trim(), cred.Password);
                                                         }
 
-                                                        string[] vals = TNKNCItemData.Split(';');
+                                                        string[] vals = sourceValue.Split(';');
                                                         string getArr = string.Empty;
                                                         List<string> newArr = new List<string>();
 
@@ -1327,7 +1327,7 @@ namespace ExternalConnector
                                                     //// SharePoint 2013
                                                     else
                                                     {
-                                                        System.Collections.ObjectModel.Collection<Term> taxonomyColl = GetTaxonomyFieldValueMulti(oList.Id, obj1.listColumn, TNKNCItemData);
+                                                        System.Collections.ObjectModel.Collection<Term> taxonomyColl = GetTaxonomyFieldValueMulti(oList.Id, obj1.listColumn, sourceValue);
                                                         TaxonomyField taxfield = context.CastTo<TaxonomyField>(oList.Fields.GetByInternalNameOrTitle(obj1.listColumn));
                                                         context.Load(taxfield, sspId => sspId.SspId, sspId => sspId.TermSetId);
                                                         context.ExecuteQuery();
@@ -1350,7 +1350,7 @@ namespace ExternalConnector
                                             #region Not Taxonomy type
                                             else
                                             {
-                                                oListItemNew[obj1.listColumn] = ConvertValueToFieldType(oList.Title, obj1.listColumn, TNKNCItemData, oListItemNew);
+                                                oListItemNew[obj1.listColumn] = ConvertValueToFieldType(oList.Title, obj1.listColumn, sourceValue, oListItemNew);
                                             }
                                             #endregion Not Taxonomy type
                                         }
