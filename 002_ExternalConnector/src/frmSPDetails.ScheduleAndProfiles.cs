@@ -55,7 +55,7 @@ namespace ExternalConnector
             try
             {
                 ScheduleTaskSettings.SetScheduleTaskSettings(System.Windows.Forms.Application.StartupPath + "\\EDCTaskRunner.exe");
-                ScheduleTaskSettings.EnableDefaultScheduleParameter = @"EDCSCHEDULEMGR.JobScheduler".ToString().Equals(StartupSettings.CommandLineOption.Value, StringComparison.OrdinalIgnoreCase) ? false : true;
+                ScheduleTaskSettings.EnableDefaultScheduleParameter = @"EDCSCHEDULEMGR.JobScheduler".Equals(StartupSettings.CommandLineOption.Value, StringComparison.OrdinalIgnoreCase) ? false : true;
                 ScheduleSettingObj.ScheduleTaskName = TaskName;
 
                 ScheduleSettingObj.UserName = UserName;

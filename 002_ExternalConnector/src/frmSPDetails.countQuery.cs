@@ -1,6 +1,6 @@
 /*
  * The count query of the wizard's source query: the query builder (MainForm) writes it, the
- * wizard's query check reads it. The rest of frmSPDetails is not in the build yet.
+ * wizard's query check reads it.
  */
 namespace ExternalConnector
 {
