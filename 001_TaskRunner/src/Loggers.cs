@@ -2,7 +2,7 @@
  * The names under which the pieces of the runner reach the one logger,
  * Pelvera.Common.Logger.LogManager: the static spellings forward ErrorLogPath and WriteToLog to it,
  * the factories return it (the file type goes to LogManager.SetLogFileType). ErrorLogger is the
- * runner's own (8.cs and 12.cs call it statically, 9.cs through GetInstance()); it is declared in
+ * runner's own (ListToDatabase and OutlookMetadata call it statically, DatabaseWrite through GetInstance()); it is declared in
  * TaskRunner so it is found before ExternalConnector.ErrorLogger.
  */
 using Pelvera.Common.Logger;

@@ -2,7 +2,7 @@
  * The names the pieces of the runner use for what another piece holds: the task settings and
  * lists the constructor loads (objTaskXmlDetails, arFolderValuesTocollection, arrMapping,
  * sharedfolderIds, arRecipients) under the names the jobs read; the run's fields; the field-limit
- * classes of 5.cs and 6.cs as the ones 13.cs declares; the loggers the form itself carries; and the
+ * classes of DataSourceToList and FieldValuesAndEvents as the ones FieldInfo declares; the loggers the form itself carries; and the
  * methods called under other names, each forwarding to the one written.
  */
 using System.Collections;
@@ -73,7 +73,7 @@ namespace TaskRunner
         private List<Item> fz { get { return itemList; } }
         #endregion
 
-        #region Field limits: 5.cs fills them, 6.cs reads them (the classes of 13.cs)
+        #region Field limits: DataSourceToList fills them, FieldValuesAndEvents reads them (the classes of FieldInfo)
         private class FieldDetails : NumberField { }
         private class FldMinMax : FieldDetails { }
         private class CurrencyFieldDetails : CurrencyField { }
@@ -96,11 +96,11 @@ namespace TaskRunner
             return xmlDetails.TaskType.ToLower() == "dbtosp" ? 5 : 4;
         }
 
-        /// <summary>Source providers (10.cs compares with Oracle).</summary>
+        /// <summary>Source providers (Helpers compares with Oracle).</summary>
         private enum DataSourceProvider { Oracle = 1 }
         #endregion
 
-        #region The loggers the form carries (5.cs, 6.cs, 7.cs)
+        #region The loggers the form carries (DataSourceToList, FieldValuesAndEvents, HistoryAndConnectionString)
         private string ErrorLogPath { get { return LogManager.GetInstance().ErrorLogPath; } set { LogManager.GetInstance().ErrorLogPath = value; } }
         private void WriteToLog(string module, string method, string message) { LogManager.GetInstance().WriteToLog(module, method, message); }
         private LogManager eDivision { get { return LogManager.GetInstance(); } }

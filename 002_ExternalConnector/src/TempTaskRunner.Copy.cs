@@ -1,6 +1,6 @@
 /*
  * The parts of the runner the other pieces call and nothing else holds: the DB-to-list run (the
- * import of .4), the columns a new list or library gets from the mapping, the lookup and managed
+ * import of DataSourceToList), the columns a new list or library gets from the mapping, the lookup and managed
  * metadata values of a row, the copy of one Exchange folder's items into a list (item conditions,
  * mapped metadata, attachments, target folder), the same for one folder of a PST file, and the
  * summary of a run.

@@ -1,5 +1,5 @@
 /*
- * The controls InitializeComponent (.14) creates, declared once under the names it assigns, and the
+ * The controls InitializeComponent (CopyHelpersAndLayout) creates, declared once under the names it assigns, and the
  * names the other pieces of TempTaskRunner use for the same controls, fields and methods: each
  * forwards to the one thing it stands for (the designer control, the field the constructor fills,
  * the method under its written name).
@@ -24,7 +24,7 @@ namespace ExternalConnector
 {
     public partial class TempTaskRunner
     {
-        #region Designer controls (.14 InitializeComponent)
+        #region Designer controls (CopyHelpersAndLayout's InitializeComponent)
         private IContainer yvjqFZ;
         private Timer cik;
         private ProgressBar cil;
