@@ -113,7 +113,7 @@ namespace TaskRunner
                     }
                     current++;
                     int shown = current;
-                    fl.Invoke(new MethodInvoker(() => fl.Text = string.Format("Copying item {0} of {1} from '{2}'...", shown, itemList.Count, folder.DisplayName)));
+                    lblStatus.Invoke(new MethodInvoker(() => lblStatus.Text = string.Format("Copying item {0} of {1} from '{2}'...", shown, itemList.Count, folder.DisplayName)));
                     try
                     {
                         item.Load();

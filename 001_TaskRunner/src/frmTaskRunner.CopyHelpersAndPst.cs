@@ -112,19 +112,19 @@ namespace TaskRunner
 
         private void btnDetails_Click(object sender, EventArgs e)
         {
-            if (RCVZFZ.Visible)
+            if (pnlDetails.Visible)
             {
-                RCVZFZ.Visible = false;
-                fh.Height = 96;
+                pnlDetails.Visible = false;
+                grpScheduleDesc.Height = 96;
                 this.Height = 255;
-                fv.Text = "&Details >>";
+                btnDetails.Text = "&Details >>";
             }
             else
             {
-                RCVZFZ.Visible = true;
-                fh.Height = 203;
+                pnlDetails.Visible = true;
+                grpScheduleDesc.Height = 203;
                 this.Height = 359;
-                fv.Text = "<< &Details";
+                btnDetails.Text = "<< &Details";
             }
         }
         /// <summary>
@@ -296,26 +296,26 @@ namespace TaskRunner
                 RecordsTobeAdded = 0;
                 AddedRecords = 0;
                 OverWrittenRecords = 0;
-                if (fi.InvokeRequired)
+                if (progressBar1.InvokeRequired)
                 {
-                    fi.Invoke(new MethodInvoker(delegate()
+                    progressBar1.Invoke(new MethodInvoker(delegate()
                     {
-                        fi.Style = ProgressBarStyle.Marquee;
+                        progressBar1.Style = ProgressBarStyle.Marquee;
                     }));
-                    fi.Invoke(new MethodInvoker(delegate()
+                    progressBar1.Invoke(new MethodInvoker(delegate()
                     {
-                        fi.MarqueeAnimationSpeed = 30;
+                        progressBar1.MarqueeAnimationSpeed = 30;
                     }));
-                    fl.Invoke(new MethodInvoker(delegate()
+                    lblStatus.Invoke(new MethodInvoker(delegate()
                     {
-                        fl.Text = "Fetching Folder and Item collection...";
+                        lblStatus.Text = "Fetching Folder and Item collection...";
                     }));
                 }
                 else
                 {
-                    fi.Style = ProgressBarStyle.Marquee;
-                    fi.MarqueeAnimationSpeed = 30;
-                    fl.Text = "Fetching Folder and Item collection...";
+                    progressBar1.Style = ProgressBarStyle.Marquee;
+                    progressBar1.MarqueeAnimationSpeed = 30;
+                    lblStatus.Text = "Fetching Folder and Item collection...";
                 }
 
 
@@ -387,16 +387,16 @@ namespace TaskRunner
                                 LogCreator.WriteToLog(ModuleName, "runpstimport", ex.Message);
                             }
                         }
-                        if (ft.InvokeRequired)
+                        if (lblFolderCount.InvokeRequired)
                         {
-                            ft.Invoke(new MethodInvoker(delegate()
+                            lblFolderCount.Invoke(new MethodInvoker(delegate()
                             {
-                                ft.Text = folderCollection.Count.ToString();
+                                lblFolderCount.Text = folderCollection.Count.ToString();
                             }));
                         }
                         else
                         {
-                            ft.Text = folderCollection.Count.ToString();
+                            lblFolderCount.Text = folderCollection.Count.ToString();
                         }
 
                         int currentCOunt = 0;
@@ -405,40 +405,40 @@ namespace TaskRunner
                             try
                             {
                                 currentCOunt += 1;
-                                if (fs.InvokeRequired)
+                                if (lblFoldersProcessed.InvokeRequired)
                                 {
-                                    fs.Invoke(new MethodInvoker(delegate()
+                                    lblFoldersProcessed.Invoke(new MethodInvoker(delegate()
                                     {
-                                        fs.Text = currentCOunt.ToString();
+                                        lblFoldersProcessed.Text = currentCOunt.ToString();
                                     }));
                                 }
                                 else
                                 {
-                                    fs.Text = currentCOunt.ToString();
+                                    lblFoldersProcessed.Text = currentCOunt.ToString();
                                 }
 
 
-                                if (hVqGk.InvokeRequired)
+                                if (lblCurFolder.InvokeRequired)
                                 {
-                                    hVqGk.Invoke(new MethodInvoker(delegate()
+                                    lblCurFolder.Invoke(new MethodInvoker(delegate()
                                     {
-                                        hVqGk.Text = Path.GetFileName(taskDetails.DataSource) + " : " + folder1.Name;
+                                        lblCurFolder.Text = Path.GetFileName(taskDetails.DataSource) + " : " + folder1.Name;
                                     }));
                                 }
                                 else
                                 {
-                                    hVqGk.Text = Path.GetFileName(taskDetails.DataSource) + " : " + folder1.Name;
+                                    lblCurFolder.Text = Path.GetFileName(taskDetails.DataSource) + " : " + folder1.Name;
                                 }
-                                if (pn5LMZ.InvokeRequired)
+                                if (lblCurMb.InvokeRequired)
                                 {
-                                    pn5LMZ.Invoke(new MethodInvoker(delegate()
+                                    lblCurMb.Invoke(new MethodInvoker(delegate()
                                     {
-                                        pn5LMZ.Text = string.Format(" from Mailbox: '{0}' Folder: '{1}'", Path.GetFileName(taskDetails.DataSource), folder1.Name);
+                                        lblCurMb.Text = string.Format(" from Mailbox: '{0}' Folder: '{1}'", Path.GetFileName(taskDetails.DataSource), folder1.Name);
                                     }));
                                 }
                                 else
                                 {
-                                    pn5LMZ.Text = string.Format(" from Mailbox: '{0}' Folder: '{1}'", Path.GetFileName(taskDetails.DataSource), folder1.Name);
+                                    lblCurMb.Text = string.Format(" from Mailbox: '{0}' Folder: '{1}'", Path.GetFileName(taskDetails.DataSource), folder1.Name);
                                 }
                                 ProcessFolder(folder1, taskDetails, taskDetails.DestList, Path.GetFileNameWithoutExtension(taskDetails.DataSource));
 

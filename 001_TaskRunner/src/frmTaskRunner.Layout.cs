@@ -17,14 +17,14 @@ namespace TaskRunner
         private Label lblTaskCaption;
         private Label lblscheduledesc;
         private Label lblStart;
-        private GroupBox fh;
+        private GroupBox grpScheduleDesc;
         private Label lblSrcCaption;
         private Label lblsrc;
         private Label lblDestCaption;
         private Label lblDest;
-        private ProgressBar fi;
-        private Label fl;
-        private Panel RCVZFZ;
+        private ProgressBar progressBar1;
+        private Label lblStatus;
+        private Panel pnlDetails;
         private Label lblFolderCountCaption;
         private Label lblFolderCount;
         private Label lblFoldersProcessedCaption;
@@ -35,31 +35,25 @@ namespace TaskRunner
         private Label lblElapsedCaption;
         private Label elapsedTimer;
         private CheckBox chkkeepchange;
-        private Button fv;
+        private Button btnDetails;
         private Button btnEndTask;
         private Timer timercnt;
         private BackgroundWorker bgWorker;
 
         #region Other names of the same controls
-        private ProgressBar bar { get { return fi; } }
-        private ProgressBar pbMain { get { return fi; } }
-        private ProgressBar pbTaskRunner { get { return fi; } }
-        private ProgressBar progressBar { get { return fi; } }
-        private ProgressBar progBar_Update { get { return fi; } }
-        private Label lbProgressText { get { return fl; } }
-        private Label lblControl { get { return fl; } }
-        private Label lblProcesssing { get { return fl; } }
-        private Label lblStatus { get { return fl; } }
-        private Label lblProgressBar_Update { get { return fl; } }
+        private ProgressBar bar { get { return progressBar1; } }
+        private ProgressBar pbMain { get { return progressBar1; } }
+        private ProgressBar pbTaskRunner { get { return progressBar1; } }
+        private ProgressBar progressBar { get { return progressBar1; } }
+        private ProgressBar progBar_Update { get { return progressBar1; } }
+        private Label lbProgressText { get { return lblStatus; } }
+        private Label lblControl { get { return lblStatus; } }
+        private Label lblProcesssing { get { return lblStatus; } }
+        private Label lblProgressBar_Update { get { return lblStatus; } }
         private BackgroundWorker backgroundWorker1 { get { return bgWorker; } }
         private BackgroundWorker bgw_Update_Import { get { return bgWorker; } }
         private Timer timer1 { get { return timercnt; } }
-        private Panel pinkBox { get { return RCVZFZ; } }
-        private GroupBox grpScheduleDesc { get { return fh; } }
-        private Label ft { get { return lblFolderCount; } }
-        private Label fs { get { return lblFoldersProcessed; } }
-        private Label hVqGk { get { return lblCurFolder; } }
-        private Label pn5LMZ { get { return lblCurMb; } }
+        private Panel pinkBox { get { return pnlDetails; } }
         #endregion
 
         private void InitializeComponent()
@@ -68,14 +62,14 @@ namespace TaskRunner
             this.lblTaskCaption = new Label();
             this.lblscheduledesc = new Label();
             this.lblStart = new Label();
-            this.fh = new GroupBox();
+            this.grpScheduleDesc = new GroupBox();
             this.lblSrcCaption = new Label();
             this.lblsrc = new Label();
             this.lblDestCaption = new Label();
             this.lblDest = new Label();
-            this.fi = new ProgressBar();
-            this.fl = new Label();
-            this.RCVZFZ = new Panel();
+            this.progressBar1 = new ProgressBar();
+            this.lblStatus = new Label();
+            this.pnlDetails = new Panel();
             this.lblFolderCountCaption = new Label();
             this.lblFolderCount = new Label();
             this.lblFoldersProcessedCaption = new Label();
@@ -86,12 +80,12 @@ namespace TaskRunner
             this.lblElapsedCaption = new Label();
             this.elapsedTimer = new Label();
             this.chkkeepchange = new CheckBox();
-            this.fv = new Button();
+            this.btnDetails = new Button();
             this.btnEndTask = new Button();
             this.timercnt = new Timer(this.components);
             this.bgWorker = new BackgroundWorker();
-            this.fh.SuspendLayout();
-            this.RCVZFZ.SuspendLayout();
+            this.grpScheduleDesc.SuspendLayout();
+            this.pnlDetails.SuspendLayout();
             this.SuspendLayout();
 
             SetLabel(this.lblTaskCaption, "lblTaskCaption", "Connection:", 10, 9, true);
@@ -100,27 +94,27 @@ namespace TaskRunner
 
             // The group: source, destination, progress and status; the folder counters below them
             // show when Details opens it to 203 pixels (closed: 96).
-            this.fh.Name = "grpScheduleDesc";
-            this.fh.Text = "Copy";
-            this.fh.Location = new Point(8, 48);
-            this.fh.Size = new Size(576, 96);
-            this.fh.Anchor = AnchorStyles.Top | AnchorStyles.Left | AnchorStyles.Right;
+            this.grpScheduleDesc.Name = "grpScheduleDesc";
+            this.grpScheduleDesc.Text = "Copy";
+            this.grpScheduleDesc.Location = new Point(8, 48);
+            this.grpScheduleDesc.Size = new Size(576, 96);
+            this.grpScheduleDesc.Anchor = AnchorStyles.Top | AnchorStyles.Left | AnchorStyles.Right;
             SetLabel(this.lblSrcCaption, "lblSrcCaption", "Source:", 8, 18, true);
             SetLabel(this.lblsrc, "lblsrc", "", 100, 18, false);
             SetLabel(this.lblDestCaption, "lblDestCaption", "Destination:", 8, 36, true);
             SetLabel(this.lblDest, "lblDest", "", 100, 36, false);
-            this.fi.Name = "progressBar1";
-            this.fi.Location = new Point(8, 55);
-            this.fi.Size = new Size(558, 18);
-            this.fi.Style = ProgressBarStyle.Marquee;
-            this.fi.MarqueeAnimationSpeed = 30;
-            SetLabel(this.fl, "lblStatus", "Processing...", 8, 76, false);
-            this.fh.Controls.AddRange(new Control[] { this.lblSrcCaption, this.lblsrc, this.lblDestCaption, this.lblDest, this.fi, this.fl, this.RCVZFZ });
+            this.progressBar1.Name = "progressBar1";
+            this.progressBar1.Location = new Point(8, 55);
+            this.progressBar1.Size = new Size(558, 18);
+            this.progressBar1.Style = ProgressBarStyle.Marquee;
+            this.progressBar1.MarqueeAnimationSpeed = 30;
+            SetLabel(this.lblStatus, "lblStatus", "Processing...", 8, 76, false);
+            this.grpScheduleDesc.Controls.AddRange(new Control[] { this.lblSrcCaption, this.lblsrc, this.lblDestCaption, this.lblDest, this.progressBar1, this.lblStatus, this.pnlDetails });
 
-            this.RCVZFZ.Name = "pnlDetails";
-            this.RCVZFZ.Location = new Point(8, 96);
-            this.RCVZFZ.Size = new Size(558, 100);
-            this.RCVZFZ.Visible = false;
+            this.pnlDetails.Name = "pnlDetails";
+            this.pnlDetails.Location = new Point(8, 96);
+            this.pnlDetails.Size = new Size(558, 100);
+            this.pnlDetails.Visible = false;
             SetLabel(this.lblFolderCountCaption, "lblFolderCountCaption", "Folders to process:", 0, 6, false);
             SetLabel(this.lblFolderCount, "lblToProcessValue", "0", 200, 6, false);
             SetLabel(this.lblFoldersProcessedCaption, "lblFoldersProcessedCaption", "Folders processed:", 0, 26, false);
@@ -128,7 +122,7 @@ namespace TaskRunner
             SetLabel(this.lblCurFolderCaption, "lblCurFolderCaption", "Current folder:", 0, 46, false);
             SetLabel(this.lblCurFolder, "lblCurrentFolder", "", 200, 46, false);
             SetLabel(this.lblCurMb, "lblCOpyCurrentProgress", "", 0, 70, false);
-            this.RCVZFZ.Controls.AddRange(new Control[] { this.lblFolderCountCaption, this.lblFolderCount, this.lblFoldersProcessedCaption, this.lblFoldersProcessed, this.lblCurFolderCaption, this.lblCurFolder, this.lblCurMb });
+            this.pnlDetails.Controls.AddRange(new Control[] { this.lblFolderCountCaption, this.lblFolderCount, this.lblFoldersProcessedCaption, this.lblFoldersProcessed, this.lblCurFolderCaption, this.lblCurFolder, this.lblCurMb });
 
             // Below the group, kept at the window's bottom edge when it grows.
             SetLabel(this.lblElapsedCaption, "ElapsedTimeLabel", "Elapsed Time:", 10, 156, true);
@@ -140,12 +134,12 @@ namespace TaskRunner
             this.chkkeepchange.Location = new Point(10, 178);
             this.chkkeepchange.Size = new Size(200, 20);
             this.chkkeepchange.Anchor = AnchorStyles.Bottom | AnchorStyles.Left;
-            this.fv.Name = "btnDetails";
-            this.fv.Text = "&Details >>";
-            this.fv.Location = new Point(418, 152);
-            this.fv.Size = new Size(80, 24);
-            this.fv.Anchor = AnchorStyles.Bottom | AnchorStyles.Right;
-            this.fv.Click += new System.EventHandler(this.btnDetails_Click);
+            this.btnDetails.Name = "btnDetails";
+            this.btnDetails.Text = "&Details >>";
+            this.btnDetails.Location = new Point(418, 152);
+            this.btnDetails.Size = new Size(80, 24);
+            this.btnDetails.Anchor = AnchorStyles.Bottom | AnchorStyles.Right;
+            this.btnDetails.Click += new System.EventHandler(this.btnDetails_Click);
             this.btnEndTask.Name = "btnEndTask";
             this.btnEndTask.Text = "&Stop";
             this.btnEndTask.Location = new Point(504, 152);
@@ -162,15 +156,15 @@ namespace TaskRunner
             this.bgWorker.RunWorkerCompleted += new RunWorkerCompletedEventHandler(this.bgWorker_RunWorkerCompleted);
 
             this.ClientSize = new Size(592, 215);
-            this.Controls.AddRange(new Control[] { this.lblTaskCaption, this.lblscheduledesc, this.lblStart, this.fh, this.lblElapsedCaption, this.elapsedTimer, this.chkkeepchange, this.fv, this.btnEndTask });
+            this.Controls.AddRange(new Control[] { this.lblTaskCaption, this.lblscheduledesc, this.lblStart, this.grpScheduleDesc, this.lblElapsedCaption, this.elapsedTimer, this.chkkeepchange, this.btnDetails, this.btnEndTask });
             this.Font = new Font("Tahoma", 8.25F);
             this.FormBorderStyle = FormBorderStyle.FixedDialog;
             this.MaximizeBox = false;
             this.Name = "frmTaskRunner";
             this.StartPosition = FormStartPosition.CenterScreen;
             this.Text = "External Data Connector - Copy Operation";
-            this.RCVZFZ.ResumeLayout(false);
-            this.fh.ResumeLayout(false);
+            this.pnlDetails.ResumeLayout(false);
+            this.grpScheduleDesc.ResumeLayout(false);
             this.ResumeLayout(false);
         }
 

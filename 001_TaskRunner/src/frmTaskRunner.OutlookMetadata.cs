@@ -531,7 +531,7 @@ namespace TaskRunner
 
         private void SetProgrssBarToDefaultValues()
         {
-            this.fi.Style = ProgressBarStyle.Blocks;
+            this.progressBar1.Style = ProgressBarStyle.Blocks;
         }
 
         private void webRequest13_BeginGetRequestStreamEx(object objsender, WebRequestEventArgs obje)
@@ -583,77 +583,77 @@ namespace TaskRunner
 
         private void SetProgressBarToNormalStatus()
         {
-            fi.Style = ProgressBarStyle.Marquee;
+            progressBar1.Style = ProgressBarStyle.Marquee;
         }
 
         private void UpdateProgressBar()
         {
-            fi.MarqueeAnimationSpeed = 30;
+            progressBar1.MarqueeAnimationSpeed = 30;
         }
 
         private void UpdateLabelSync()
         {
-            fl.Text = "Synchronizing...";
+            lblStatus.Text = "Synchronizing...";
         }
 
         private void SetProgressBarToNormalStatus2010()
         {
-            fi.Style = ProgressBarStyle.Marquee;
+            progressBar1.Style = ProgressBarStyle.Marquee;
         }
 
         private void UpdateProgressBar2010()
         {
-            fi.MarqueeAnimationSpeed = 30;
+            progressBar1.MarqueeAnimationSpeed = 30;
         }
 
         private void UpdateLabelPublish()
         {
-            fl.Text = "Publishing...";
+            lblStatus.Text = "Publishing...";
         }
 
         private void SetProgressBarToNormalStatus2010Export()
         {
-            fi.Style = ProgressBarStyle.Marquee;
+            progressBar1.Style = ProgressBarStyle.Marquee;
         }
 
         private void UpdateProgressBar2010Export()
         {
-            fi.MarqueeAnimationSpeed = 30;
+            progressBar1.MarqueeAnimationSpeed = 30;
         }
 
         private void UpdateLabelExport()
         {
-            fl.Text = "Exporting...";
+            lblStatus.Text = "Exporting...";
         }
 
         private void SetProgressBarToNormalStatusFolderFetch()
         {
-            fi.Style = ProgressBarStyle.Marquee;
+            progressBar1.Style = ProgressBarStyle.Marquee;
         }
 
         private void UpdateProgressBarFolderFetch()
         {
-            fi.MarqueeAnimationSpeed = 30;
+            progressBar1.MarqueeAnimationSpeed = 30;
         }
 
         private void UpdateLabelFolderFetch()
         {
-            fl.Text = "Fetching Folder and Item collection...";
+            lblStatus.Text = "Fetching Folder and Item collection...";
         }
 
         private void UpdateFolderCountLabel()
         {
-            ft.Text = fy.Count.ToString();
+            lblFolderCount.Text = fy.Count.ToString();
         }
 
         private void UpdateItemCountLabel()
         {
-            ft.Text = fz.Count.ToString();
+            lblFolderCount.Text = fz.Count.ToString();
         }
 
         private void SetProgressBarToDefaultAfterFetch()
         {
-            fi.Style = ProgressBarStyle.Blocks;
+            progressBar1.Style = ProgressBarStyle.Blocks;
         }
 
         private void clientContext2010_ExecutingWebRequestExport(object senderWebRequest, WebRequestEventArgs eWebRequest)
@@ -687,47 +687,47 @@ namespace TaskRunner
 
         private void SetProgressBarToStatus2010Sync()
         {
-            fi.Style = ProgressBarStyle.Marquee;
+            progressBar1.Style = ProgressBarStyle.Marquee;
         }
 
         private void UpdateProgressBar2010Sync()
         {
-            fi.MarqueeAnimationSpeed = 30;
+            progressBar1.MarqueeAnimationSpeed = 30;
         }
 
         private void UpdateLabelSync2010Sync()
         {
-            fl.Text = "Synchronizing...";
+            lblStatus.Text = "Synchronizing...";
         }
 
         private void SetProgressBarToNormalStatus2010Publish()
         {
-            fi.Style = ProgressBarStyle.Marquee;
+            progressBar1.Style = ProgressBarStyle.Marquee;
         }
 
         private void UpdateProgressBar2010Publish()
         {
-            fi.MarqueeAnimationSpeed = 30;
+            progressBar1.MarqueeAnimationSpeed = 30;
         }
 
         private void UpdateLabelSync2010Publish()
         {
-            fl.Text = "Publishing...";
+            lblStatus.Text = "Publishing...";
         }
 
         private void SetProgressBarToNormalStatus2010Export15()
         {
-            fi.Style = ProgressBarStyle.Marquee;
+            progressBar1.Style = ProgressBarStyle.Marquee;
         }
 
         private void UpdateProgressBar2010Export15()
         {
-            fi.MarqueeAnimationSpeed = 30;
+            progressBar1.MarqueeAnimationSpeed = 30;
         }
 
         private void UpdateLabelExport15()
         {
-            fl.Text = "Exporting...";
+            lblStatus.Text = "Exporting...";
         }
 
         private void clientContext15_ExecutingWebRequestPublish(object senderWebRequest, WebRequestEventArgs eWebRequest)
@@ -768,17 +768,17 @@ namespace TaskRunner
 
         private void FinishCopyCancel()
         {
-            fl.Text = "Copy terminated.";
+            lblStatus.Text = "Copy terminated.";
         }
 
         private void FinishCopyError()
         {
-            fl.Text = "Error while performing background operation.";
+            lblStatus.Text = "Error while performing background operation.";
         }
 
         private void FinishCopy()
         {
-            fl.Text = "Copy Complete...";
+            lblStatus.Text = "Copy Complete...";
         }
 
         private void BtnDone_Click()
@@ -788,7 +788,7 @@ namespace TaskRunner
 
         private void FinishSharepointSync()
         {
-            fl.Text = "Connection terminated. Finishing Process.. Please Wait..";
+            lblStatus.Text = "Connection terminated. Finishing Process.. Please Wait..";
         }
 
         private void FinishSharepointSync2()
@@ -798,17 +798,17 @@ namespace TaskRunner
 
         private void SetProgressBarToNormalStatusFetch()
         {
-            fi.Style = ProgressBarStyle.Marquee;
+            progressBar1.Style = ProgressBarStyle.Marquee;
         }
 
         private void UpdateProgressBarFetch()
         {
-            fi.MarqueeAnimationSpeed = 30;
+            progressBar1.MarqueeAnimationSpeed = 30;
         }
 
         private void UpdateLabel()
         {
-            fl.Text = "Fetching records...";
+            lblStatus.Text = "Fetching records...";
         }
 
         private void Client_ExecutingWebRequest13(object srcsender, WebRequestEventArgs eSrc)
@@ -833,7 +833,7 @@ namespace TaskRunner
 
         private void SetProgressBarToDefaultLookup()
         {
-            fi.Style = ProgressBarStyle.Blocks;
+            progressBar1.Style = ProgressBarStyle.Blocks;
         }
 
         private static bool GetLookupMapping1(ColumnMapping mappingColumn)
@@ -873,22 +873,22 @@ namespace TaskRunner
 
         private void SetProgressBarToNormalStatus13()
         {
-            fi.Style = ProgressBarStyle.Blocks;
+            progressBar1.Style = ProgressBarStyle.Blocks;
         }
 
         private void SetProgressBarToNormalStatus13_Export()
         {
-            fi.Style = ProgressBarStyle.Marquee;
+            progressBar1.Style = ProgressBarStyle.Marquee;
         }
 
         private void UpdateProgressBar13_Export()
         {
-            fi.MarqueeAnimationSpeed = 30;
+            progressBar1.MarqueeAnimationSpeed = 30;
         }
 
         private void UpdateLabel13_Export()
         {
-            fl.Text = "Exporting...";
+            lblStatus.Text = "Exporting...";
         }
 
         private static XAttribute GetAttribute(XElement t)
@@ -898,17 +898,17 @@ namespace TaskRunner
 
         private void ProgressBarSetToNormal13()
         {
-            fi.Style = ProgressBarStyle.Marquee;
+            progressBar1.Style = ProgressBarStyle.Marquee;
         }
 
         private void ProgressBarUpdate13()
         {
-            fi.MarqueeAnimationSpeed = 30;
+            progressBar1.MarqueeAnimationSpeed = 30;
         }
 
         private void UpdateLabel13()
         {
-            fl.Text = "Fetching Folder and Item collection...";
+            lblStatus.Text = "Fetching Folder and Item collection...";
         }
 
         private void clientContext13_ExecutingWebRequestExport(object senderWebRequest, WebRequestEventArgs eWebRequest)
@@ -928,7 +928,7 @@ namespace TaskRunner
 
         private void SetProgressBarToNormalStatus13Export()
         {
-            fi.Style = ProgressBarStyle.Blocks;
+            progressBar1.Style = ProgressBarStyle.Blocks;
         }
     }
 }

@@ -93,8 +93,8 @@ namespace ExternalConnector
                 {
                     ErrorLogging.ErrorLogger.Instance().WriteToLog(@"temptaskrunner", @"TempTaskRunner", ex.Message);
                 }
-                pnlWindows.Visible = false;
-                logWorkerStatus.Height = 96;
+                pnlDetails.Visible = false;
+                pnlProgress.Height = 96;
                 this.Height = 255;
                 try
                 {
@@ -105,7 +105,7 @@ namespace ExternalConnector
                 }
 
                 _TaskName = taskName;
-                lblTitle.Text = taskName;
+                txtTaskValue.Text = taskName;
 
                 string strTaskPath = string.Format(@"{0}\{1}\{2}\{3}\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
                 if (!Directory.Exists(strTaskPath))
@@ -299,7 +299,7 @@ namespace ExternalConnector
                                 GetInputXmlDetails.SAPHost = tmpTaskDetails.Element("SAPHost").Value;
                             }
                             catch { }
-                            pnlOffice365Mailbox.Visible = false;
+                            btnDetails.Visible = false;
                             if (GetInputXmlDetails.TaskType.ToLower() == "sptodb")
                             {
                                 try
@@ -324,7 +324,7 @@ namespace ExternalConnector
                                 GetInputXmlDetails.MailItemSettings = tmpTaskDetails.Element("MailItemSettings").Value;
                                 GetInputXmlDetails.MailBoxType = tmpTaskDetails.Element("MailBoxType").Value;
 
-                                pnlOffice365Mailbox.Visible = true;
+                                btnDetails.Visible = true;
 
                             }
                             if (GetInputXmlDetails.TaskType == "msgtosp")
@@ -336,7 +336,7 @@ namespace ExternalConnector
                                 GetInputXmlDetails.MailItemSettings = tmpTaskDetails.Element("MailItemSettings").Value;
                                 GetInputXmlDetails.MailBoxType = tmpTaskDetails.Element("MailBoxType").Value;
 
-                                pnlOffice365Mailbox.Visible = true;
+                                btnDetails.Visible = true;
                             }
                             if (GetInputXmlDetails.DestSPAuthenticationType.ToLower() == "federatedauthentication")
                             {

@@ -272,13 +272,13 @@ namespace ExternalConnector
                 int current = 0;
                 foreach (Ews.Item item in itemList)
                 {
-                    if (ciu.CancellationPending || taskCancelled)
+                    if (bgWorker.CancellationPending || taskCancelled)
                     {
                         break;
                     }
                     current++;
                     int shown = current;
-                    cin.Invoke(new MethodInvoker(() => cin.Text = string.Format("Copying item {0} of {1} from '{2}'...", shown, itemList.Count, folder.DisplayName)));
+                    lblStatus.Invoke(new MethodInvoker(() => lblStatus.Text = string.Format("Copying item {0} of {1} from '{2}'...", shown, itemList.Count, folder.DisplayName)));
                     try
                     {
                         item.Load();
@@ -395,7 +395,7 @@ namespace ExternalConnector
                         ErrorLogger.GetInstance().ErrorLogPath = logFolder + "\\ErrorLog";
                         ErrorLogger.GetInstance().WriteToLog("TempTaskRunner", "RunExchangetoSPOnFolders_item", ex.Message + " Mailbox: " + mailbox + " Folder: " + folder.DisplayName);
                     }
-                    ciu.ReportProgress(current * 100 / itemList.Count);
+                    bgWorker.ReportProgress(current * 100 / itemList.Count);
                 }
             }
             catch (Exception ex)
@@ -527,7 +527,7 @@ namespace ExternalConnector
                 ctx.ExecuteQuery();
                 foreach (object entry in folder.Items)
                 {
-                    if (ciu.CancellationPending || taskCancelled)
+                    if (bgWorker.CancellationPending || taskCancelled)
                     {
                         break;
                     }
@@ -584,13 +584,13 @@ namespace ExternalConnector
                     FoldersProcessed, totalRecords, AddedRecords, ModifiedRecords, OverWrittenRecords, SkippedRecords);
                 ErrorLogger.GetInstance().ErrorLogPath = logFolder + "\\ErrorLog";
                 ErrorLogger.GetInstance().WriteToLog("TempTaskRunner", "Summary", summary);
-                if (pn5LMZ.InvokeRequired)
+                if (lblCurMb.InvokeRequired)
                 {
-                    pn5LMZ.Invoke(new MethodInvoker(() => pn5LMZ.Text = summary));
+                    lblCurMb.Invoke(new MethodInvoker(() => lblCurMb.Text = summary));
                 }
                 else
                 {
-                    pn5LMZ.Text = summary;
+                    lblCurMb.Text = summary;
                 }
             }
             catch (Exception ex)

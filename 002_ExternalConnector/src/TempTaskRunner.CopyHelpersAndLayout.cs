@@ -134,19 +134,19 @@ namespace ExternalConnector
 
         private void btnDetails_Click(object sender, EventArgs e)
         {
-            if (RCVZFZ.Visible)
+            if (pnlDetails.Visible)
             {
-                RCVZFZ.Visible = false;
-                cis.Height = 96;
+                pnlDetails.Visible = false;
+                pnlProgress.Height = 96;
                 this.Height = 255;
-                cje.Text = "&Details >>";
+                btnDetails.Text = "&Details >>";
             }
             else
             {
-                RCVZFZ.Visible = true;
-                cis.Height = 203;
+                pnlDetails.Visible = true;
+                pnlProgress.Height = 203;
                 this.Height = 359;
-                cje.Text = "<< &Details";
+                btnDetails.Text = "<< &Details";
             }
         }
 
@@ -278,358 +278,358 @@ namespace ExternalConnector
 
         protected override void Dispose(bool disposing)
         {
-            if (disposing && yvjqFZ != null)
+            if (disposing && designerComponents != null)
             {
-                yvjqFZ.Dispose();
+                designerComponents.Dispose();
             }
             base.Dispose(disposing);
         }
 
         private void InitializeComponent()
         {
-            this.yvjqFZ = new System.ComponentModel.Container();
+            this.designerComponents = new System.ComponentModel.Container();
             System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(TempTaskRunner));
-            this.cik = new System.Windows.Forms.Timer(this.yvjqFZ);
-            this.cil = new System.Windows.Forms.ProgressBar();
-            this.cim = new System.Windows.Forms.Label();
-            this.cin = new System.Windows.Forms.Label();
-            this.rNEoT = new System.Windows.Forms.Label();
-            this.cio = new System.Windows.Forms.Label();
-            this.hGgd3 = new System.Windows.Forms.Label();
-            this.cip = new System.Windows.Forms.Label();
-            this.ciq = new System.Windows.Forms.Label();
-            this.haAhY = new System.Windows.Forms.Button();
-            this.cir = new System.Windows.Forms.Label();
-            this.cis = new System.Windows.Forms.Panel();
-            this.pn5LMZ = new System.Windows.Forms.Label();
-            this.cje = new System.Windows.Forms.Button();
-            this.RCVZFZ = new System.Windows.Forms.Panel();
-            this.cjd = new System.Windows.Forms.Panel();
-            this.hVqGk = new System.Windows.Forms.Label();
-            this.cjb = new System.Windows.Forms.Label();
-            this.cjc = new System.Windows.Forms.Label();
-            this.H4ILlZ = new System.Windows.Forms.Label();
-            this.H5dqoZ = new System.Windows.Forms.Label();
-            this.cja = new System.Windows.Forms.Label();
-            this.cit = new System.Windows.Forms.Label();
-            this.ciu = new System.ComponentModel.BackgroundWorker();
-            this.civ = new System.Windows.Forms.Panel();
-            this.ciw = new System.Windows.Forms.Label();
-            this.cix = new System.Windows.Forms.Panel();
-            this.ciz = new System.Windows.Forms.TextBox();
-            this.ciy = new System.Windows.Forms.Label();
-            this.cis.SuspendLayout();
-            this.RCVZFZ.SuspendLayout();
-            this.civ.SuspendLayout();
-            this.cix.SuspendLayout();
+            this.timer1 = new System.Windows.Forms.Timer(this.designerComponents);
+            this.progressBar1 = new System.Windows.Forms.ProgressBar();
+            this.lblOverallProgress = new System.Windows.Forms.Label();
+            this.lblStatus = new System.Windows.Forms.Label();
+            this.lblAction = new System.Windows.Forms.Label();
+            this.lblDestProvider = new System.Windows.Forms.Label();
+            this.lblTaskDestination = new System.Windows.Forms.Label();
+            this.lblSrcProvider = new System.Windows.Forms.Label();
+            this.TimeLabel = new System.Windows.Forms.Label();
+            this.btnEndTask = new System.Windows.Forms.Button();
+            this.lblTaskSrc = new System.Windows.Forms.Label();
+            this.pnlProgress = new System.Windows.Forms.Panel();
+            this.lblCurMb = new System.Windows.Forms.Label();
+            this.btnDetails = new System.Windows.Forms.Button();
+            this.pnlDetails = new System.Windows.Forms.Panel();
+            this.pnlDetailsSeparator = new System.Windows.Forms.Panel();
+            this.lblCurFolder = new System.Windows.Forms.Label();
+            this.lblProcessedValue = new System.Windows.Forms.Label();
+            this.lblToProcessValue = new System.Windows.Forms.Label();
+            this.lblCurFolderCaption = new System.Windows.Forms.Label();
+            this.lblFoldersProcessedCaption = new System.Windows.Forms.Label();
+            this.lblTotalFolders = new System.Windows.Forms.Label();
+            this.ElapsedTimeLabel = new System.Windows.Forms.Label();
+            this.bgWorker = new System.ComponentModel.BackgroundWorker();
+            this.pnlTaskInfo = new System.Windows.Forms.Panel();
+            this.lblDateTime = new System.Windows.Forms.Label();
+            this.pnlHeader = new System.Windows.Forms.Panel();
+            this.txtTaskValue = new System.Windows.Forms.TextBox();
+            this.lblTaskName = new System.Windows.Forms.Label();
+            this.pnlProgress.SuspendLayout();
+            this.pnlDetails.SuspendLayout();
+            this.pnlTaskInfo.SuspendLayout();
+            this.pnlHeader.SuspendLayout();
             this.SuspendLayout();
             // 
-            // cik
+            // timer1
             // 
-            this.cik.Tick += new System.EventHandler(this.ElapsedTimer_Tick);
+            this.timer1.Tick += new System.EventHandler(this.ElapsedTimer_Tick);
             // 
             // progressBar1
             // 
-            this.cil.Location = new System.Drawing.Point(14, 28);
-            this.cil.Name = "progressBar1";
-            this.cil.Size = new System.Drawing.Size(643, 23);
-            this.cil.TabIndex = 1;
+            this.progressBar1.Location = new System.Drawing.Point(14, 28);
+            this.progressBar1.Name = "progressBar1";
+            this.progressBar1.Size = new System.Drawing.Size(643, 23);
+            this.progressBar1.TabIndex = 1;
             // 
             // lblOverallProgress
             // 
-            this.cim.AutoSize = true;
-            this.cim.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.cim.Location = new System.Drawing.Point(12, 9);
-            this.cim.Name = "lblOverallProgress";
-            this.cim.Size = new System.Drawing.Size(85, 13);
-            this.cim.TabIndex = 0;
-            this.cim.Text = "Copying Data:";
+            this.lblOverallProgress.AutoSize = true;
+            this.lblOverallProgress.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.lblOverallProgress.Location = new System.Drawing.Point(12, 9);
+            this.lblOverallProgress.Name = "lblOverallProgress";
+            this.lblOverallProgress.Size = new System.Drawing.Size(85, 13);
+            this.lblOverallProgress.TabIndex = 0;
+            this.lblOverallProgress.Text = "Copying Data:";
             // 
             // lblStatus
             // 
-            this.cin.AutoSize = true;
-            this.cin.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.cin.Location = new System.Drawing.Point(93, 58);
-            this.cin.Name = "lblStatus";
-            this.cin.Size = new System.Drawing.Size(70, 13);
-            this.cin.TabIndex = 9;
-            this.cin.Text = "Processing...";
+            this.lblStatus.AutoSize = true;
+            this.lblStatus.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.lblStatus.Location = new System.Drawing.Point(93, 58);
+            this.lblStatus.Name = "lblStatus";
+            this.lblStatus.Size = new System.Drawing.Size(70, 13);
+            this.lblStatus.TabIndex = 9;
+            this.lblStatus.Text = "Processing...";
             // 
             // lblAction
             // 
-            this.rNEoT.AutoSize = true;
-            this.rNEoT.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.rNEoT.Location = new System.Drawing.Point(12, 58);
-            this.rNEoT.Name = "lblAction";
-            this.rNEoT.Size = new System.Drawing.Size(46, 13);
-            this.rNEoT.TabIndex = 2;
-            this.rNEoT.Text = "Action:";
+            this.lblAction.AutoSize = true;
+            this.lblAction.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.lblAction.Location = new System.Drawing.Point(12, 58);
+            this.lblAction.Name = "lblAction";
+            this.lblAction.Size = new System.Drawing.Size(46, 13);
+            this.lblAction.TabIndex = 2;
+            this.lblAction.Text = "Action:";
             // 
             // lblDestProvider
             // 
-            this.cio.AutoSize = true;
-            this.cio.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.cio.Location = new System.Drawing.Point(93, 33);
-            this.cio.Name = "lblDestProvider";
-            this.cio.Size = new System.Drawing.Size(104, 13);
-            this.cio.TabIndex = 8;
-            this.cio.Text = "Destination Provider";
+            this.lblDestProvider.AutoSize = true;
+            this.lblDestProvider.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.lblDestProvider.Location = new System.Drawing.Point(93, 33);
+            this.lblDestProvider.Name = "lblDestProvider";
+            this.lblDestProvider.Size = new System.Drawing.Size(104, 13);
+            this.lblDestProvider.TabIndex = 8;
+            this.lblDestProvider.Text = "Destination Provider";
             // 
             // lblTaskDestination
             // 
-            this.hGgd3.AutoSize = true;
-            this.hGgd3.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.hGgd3.Location = new System.Drawing.Point(11, 33);
-            this.hGgd3.Name = "lblTaskDestination";
-            this.hGgd3.Size = new System.Drawing.Size(75, 13);
-            this.hGgd3.TabIndex = 7;
-            this.hGgd3.Text = "Destination:";
+            this.lblTaskDestination.AutoSize = true;
+            this.lblTaskDestination.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.lblTaskDestination.Location = new System.Drawing.Point(11, 33);
+            this.lblTaskDestination.Name = "lblTaskDestination";
+            this.lblTaskDestination.Size = new System.Drawing.Size(75, 13);
+            this.lblTaskDestination.TabIndex = 7;
+            this.lblTaskDestination.Text = "Destination:";
             // 
             // lblSrcProvider
             // 
-            this.cip.AutoEllipsis = true;
-            this.cip.AutoSize = true;
-            this.cip.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.cip.Location = new System.Drawing.Point(92, 9);
-            this.cip.Name = "lblSrcProvider";
-            this.cip.Size = new System.Drawing.Size(83, 13);
-            this.cip.TabIndex = 6;
-            this.cip.Text = "Source Provider";
+            this.lblSrcProvider.AutoEllipsis = true;
+            this.lblSrcProvider.AutoSize = true;
+            this.lblSrcProvider.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.lblSrcProvider.Location = new System.Drawing.Point(92, 9);
+            this.lblSrcProvider.Name = "lblSrcProvider";
+            this.lblSrcProvider.Size = new System.Drawing.Size(83, 13);
+            this.lblSrcProvider.TabIndex = 6;
+            this.lblSrcProvider.Text = "Source Provider";
             // 
             // TimeLabel
             // 
-            this.ciq.AutoSize = true;
-            this.ciq.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.ciq.Location = new System.Drawing.Point(103, 62);
-            this.ciq.Name = "TimeLabel";
-            this.ciq.Size = new System.Drawing.Size(67, 13);
-            this.ciq.TabIndex = 21;
-            this.ciq.Text = "00.00:00:00";
+            this.TimeLabel.AutoSize = true;
+            this.TimeLabel.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.TimeLabel.Location = new System.Drawing.Point(103, 62);
+            this.TimeLabel.Name = "TimeLabel";
+            this.TimeLabel.Size = new System.Drawing.Size(67, 13);
+            this.TimeLabel.TabIndex = 21;
+            this.TimeLabel.Text = "00.00:00:00";
             // 
             // btnEndTask
             // 
-            this.haAhY.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.haAhY.Location = new System.Drawing.Point(582, 57);
-            this.haAhY.Name = "btnEndTask";
-            this.haAhY.Size = new System.Drawing.Size(75, 23);
-            this.haAhY.TabIndex = 2;
-            this.haAhY.Text = "&Stop";
-            this.haAhY.UseVisualStyleBackColor = true;
-            this.haAhY.Click += new System.EventHandler(this.BtnEndTask_Click);
+            this.btnEndTask.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.btnEndTask.Location = new System.Drawing.Point(582, 57);
+            this.btnEndTask.Name = "btnEndTask";
+            this.btnEndTask.Size = new System.Drawing.Size(75, 23);
+            this.btnEndTask.TabIndex = 2;
+            this.btnEndTask.Text = "&Stop";
+            this.btnEndTask.UseVisualStyleBackColor = true;
+            this.btnEndTask.Click += new System.EventHandler(this.BtnEndTask_Click);
             // 
             // lblTaskSrc
             // 
-            this.cir.AutoSize = true;
-            this.cir.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.cir.Location = new System.Drawing.Point(11, 9);
-            this.cir.Name = "lblTaskSrc";
-            this.cir.Size = new System.Drawing.Size(49, 13);
-            this.cir.TabIndex = 5;
-            this.cir.Text = "Source:";
+            this.lblTaskSrc.AutoSize = true;
+            this.lblTaskSrc.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.lblTaskSrc.Location = new System.Drawing.Point(11, 9);
+            this.lblTaskSrc.Name = "lblTaskSrc";
+            this.lblTaskSrc.Size = new System.Drawing.Size(49, 13);
+            this.lblTaskSrc.TabIndex = 5;
+            this.lblTaskSrc.Text = "Source:";
             // 
             // panel3
             // 
-            this.cis.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
-            this.cis.Controls.Add(this.pn5LMZ);
-            this.cis.Controls.Add(this.cje);
-            this.cis.Controls.Add(this.RCVZFZ);
-            this.cis.Controls.Add(this.cit);
-            this.cis.Controls.Add(this.ciq);
-            this.cis.Controls.Add(this.haAhY);
-            this.cis.Controls.Add(this.cil);
-            this.cis.Controls.Add(this.cim);
-            this.cis.Dock = System.Windows.Forms.DockStyle.Bottom;
-            this.cis.Location = new System.Drawing.Point(0, 108);
-            this.cis.Name = "panel3";
-            this.cis.Size = new System.Drawing.Size(669, 187);
-            this.cis.TabIndex = 4;
+            this.pnlProgress.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
+            this.pnlProgress.Controls.Add(this.lblCurMb);
+            this.pnlProgress.Controls.Add(this.btnDetails);
+            this.pnlProgress.Controls.Add(this.pnlDetails);
+            this.pnlProgress.Controls.Add(this.ElapsedTimeLabel);
+            this.pnlProgress.Controls.Add(this.TimeLabel);
+            this.pnlProgress.Controls.Add(this.btnEndTask);
+            this.pnlProgress.Controls.Add(this.progressBar1);
+            this.pnlProgress.Controls.Add(this.lblOverallProgress);
+            this.pnlProgress.Dock = System.Windows.Forms.DockStyle.Bottom;
+            this.pnlProgress.Location = new System.Drawing.Point(0, 108);
+            this.pnlProgress.Name = "panel3";
+            this.pnlProgress.Size = new System.Drawing.Size(669, 187);
+            this.pnlProgress.TabIndex = 4;
             // 
             // lblCOpyCurrentProgress
             // 
-            this.pn5LMZ.AutoSize = true;
-            this.pn5LMZ.Location = new System.Drawing.Point(103, 9);
-            this.pn5LMZ.Name = "lblCOpyCurrentProgress";
-            this.pn5LMZ.Size = new System.Drawing.Size(0, 13);
-            this.pn5LMZ.TabIndex = 25;
+            this.lblCurMb.AutoSize = true;
+            this.lblCurMb.Location = new System.Drawing.Point(103, 9);
+            this.lblCurMb.Name = "lblCOpyCurrentProgress";
+            this.lblCurMb.Size = new System.Drawing.Size(0, 13);
+            this.lblCurMb.TabIndex = 25;
             // 
             // btnDetails
             // 
-            this.cje.Location = new System.Drawing.Point(501, 57);
-            this.cje.Name = "btnDetails";
-            this.cje.Size = new System.Drawing.Size(75, 23);
-            this.cje.TabIndex = 24;
-            this.cje.Text = "&Details >>";
-            this.cje.UseVisualStyleBackColor = true;
-            this.cje.Visible = false;
-            this.cje.Click += new System.EventHandler(this.btnDetails_Click);
+            this.btnDetails.Location = new System.Drawing.Point(501, 57);
+            this.btnDetails.Name = "btnDetails";
+            this.btnDetails.Size = new System.Drawing.Size(75, 23);
+            this.btnDetails.TabIndex = 24;
+            this.btnDetails.Text = "&Details >>";
+            this.btnDetails.UseVisualStyleBackColor = true;
+            this.btnDetails.Visible = false;
+            this.btnDetails.Click += new System.EventHandler(this.btnDetails_Click);
             // 
             // pnlDetails
             // 
-            this.RCVZFZ.Controls.Add(this.cjd);
-            this.RCVZFZ.Controls.Add(this.hVqGk);
-            this.RCVZFZ.Controls.Add(this.cjb);
-            this.RCVZFZ.Controls.Add(this.cjc);
-            this.RCVZFZ.Controls.Add(this.H4ILlZ);
-            this.RCVZFZ.Controls.Add(this.H5dqoZ);
-            this.RCVZFZ.Controls.Add(this.cja);
-            this.RCVZFZ.Dock = System.Windows.Forms.DockStyle.Bottom;
-            this.RCVZFZ.Location = new System.Drawing.Point(0, 85);
-            this.RCVZFZ.Name = "pnlDetails";
-            this.RCVZFZ.Size = new System.Drawing.Size(667, 100);
-            this.RCVZFZ.TabIndex = 23;
-            this.RCVZFZ.Visible = false;
+            this.pnlDetails.Controls.Add(this.pnlDetailsSeparator);
+            this.pnlDetails.Controls.Add(this.lblCurFolder);
+            this.pnlDetails.Controls.Add(this.lblProcessedValue);
+            this.pnlDetails.Controls.Add(this.lblToProcessValue);
+            this.pnlDetails.Controls.Add(this.lblCurFolderCaption);
+            this.pnlDetails.Controls.Add(this.lblFoldersProcessedCaption);
+            this.pnlDetails.Controls.Add(this.lblTotalFolders);
+            this.pnlDetails.Dock = System.Windows.Forms.DockStyle.Bottom;
+            this.pnlDetails.Location = new System.Drawing.Point(0, 85);
+            this.pnlDetails.Name = "pnlDetails";
+            this.pnlDetails.Size = new System.Drawing.Size(667, 100);
+            this.pnlDetails.TabIndex = 23;
+            this.pnlDetails.Visible = false;
             // 
             // panel4
             // 
-            this.cjd.BackColor = System.Drawing.SystemColors.ActiveCaptionText;
-            this.cjd.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D;
-            this.cjd.Dock = System.Windows.Forms.DockStyle.Top;
-            this.cjd.Location = new System.Drawing.Point(0, 0);
-            this.cjd.Name = "panel4";
-            this.cjd.Size = new System.Drawing.Size(667, 1);
-            this.cjd.TabIndex = 7;
+            this.pnlDetailsSeparator.BackColor = System.Drawing.SystemColors.ActiveCaptionText;
+            this.pnlDetailsSeparator.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D;
+            this.pnlDetailsSeparator.Dock = System.Windows.Forms.DockStyle.Top;
+            this.pnlDetailsSeparator.Location = new System.Drawing.Point(0, 0);
+            this.pnlDetailsSeparator.Name = "panel4";
+            this.pnlDetailsSeparator.Size = new System.Drawing.Size(667, 1);
+            this.pnlDetailsSeparator.TabIndex = 7;
             // 
             // lblCurrentFolder
             // 
-            this.hVqGk.AutoSize = true;
-            this.hVqGk.Location = new System.Drawing.Point(325, 66);
-            this.hVqGk.Name = "lblCurrentFolder";
-            this.hVqGk.Size = new System.Drawing.Size(56, 13);
-            this.hVqGk.TabIndex = 6;
-            this.hVqGk.Text = "Loading...";
+            this.lblCurFolder.AutoSize = true;
+            this.lblCurFolder.Location = new System.Drawing.Point(325, 66);
+            this.lblCurFolder.Name = "lblCurrentFolder";
+            this.lblCurFolder.Size = new System.Drawing.Size(56, 13);
+            this.lblCurFolder.TabIndex = 6;
+            this.lblCurFolder.Text = "Loading...";
             // 
             // lblProcessedValue
             // 
-            this.cjb.AutoSize = true;
-            this.cjb.Location = new System.Drawing.Point(325, 44);
-            this.cjb.Name = "lblProcessedValue";
-            this.cjb.Size = new System.Drawing.Size(13, 13);
-            this.cjb.TabIndex = 5;
-            this.cjb.Text = "0";
+            this.lblProcessedValue.AutoSize = true;
+            this.lblProcessedValue.Location = new System.Drawing.Point(325, 44);
+            this.lblProcessedValue.Name = "lblProcessedValue";
+            this.lblProcessedValue.Size = new System.Drawing.Size(13, 13);
+            this.lblProcessedValue.TabIndex = 5;
+            this.lblProcessedValue.Text = "0";
             // 
             // lblToProcessValue
             // 
-            this.cjc.AutoSize = true;
-            this.cjc.Location = new System.Drawing.Point(325, 21);
-            this.cjc.Name = "lblToProcessValue";
-            this.cjc.Size = new System.Drawing.Size(13, 13);
-            this.cjc.TabIndex = 4;
-            this.cjc.Text = "0";
+            this.lblToProcessValue.AutoSize = true;
+            this.lblToProcessValue.Location = new System.Drawing.Point(325, 21);
+            this.lblToProcessValue.Name = "lblToProcessValue";
+            this.lblToProcessValue.Size = new System.Drawing.Size(13, 13);
+            this.lblToProcessValue.TabIndex = 4;
+            this.lblToProcessValue.Text = "0";
             // 
             // label2
             // 
-            this.H4ILlZ.AutoSize = true;
-            this.H4ILlZ.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.H4ILlZ.Location = new System.Drawing.Point(15, 66);
-            this.H4ILlZ.Name = "label2";
-            this.H4ILlZ.Size = new System.Drawing.Size(198, 13);
-            this.H4ILlZ.TabIndex = 3;
-            this.H4ILlZ.Text = "Current folder / folder types in process:";
+            this.lblCurFolderCaption.AutoSize = true;
+            this.lblCurFolderCaption.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.lblCurFolderCaption.Location = new System.Drawing.Point(15, 66);
+            this.lblCurFolderCaption.Name = "label2";
+            this.lblCurFolderCaption.Size = new System.Drawing.Size(198, 13);
+            this.lblCurFolderCaption.TabIndex = 3;
+            this.lblCurFolderCaption.Text = "Current folder / folder types in process:";
             // 
             // label1
             // 
-            this.H5dqoZ.AutoSize = true;
-            this.H5dqoZ.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.H5dqoZ.Location = new System.Drawing.Point(15, 44);
-            this.H5dqoZ.Name = "label1";
-            this.H5dqoZ.Size = new System.Drawing.Size(292, 13);
-            this.H5dqoZ.TabIndex = 2;
-            this.H5dqoZ.Text = "Number of folders in current folder / folder type processed:";
+            this.lblFoldersProcessedCaption.AutoSize = true;
+            this.lblFoldersProcessedCaption.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.lblFoldersProcessedCaption.Location = new System.Drawing.Point(15, 44);
+            this.lblFoldersProcessedCaption.Name = "label1";
+            this.lblFoldersProcessedCaption.Size = new System.Drawing.Size(292, 13);
+            this.lblFoldersProcessedCaption.TabIndex = 2;
+            this.lblFoldersProcessedCaption.Text = "Number of folders in current folder / folder type processed:";
             // 
             // lblTotalFolders
             // 
-            this.cja.AutoSize = true;
-            this.cja.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.cja.Location = new System.Drawing.Point(15, 21);
-            this.cja.Name = "lblTotalFolders";
-            this.cja.Size = new System.Drawing.Size(293, 13);
-            this.cja.TabIndex = 1;
-            this.cja.Text = "Number of folders in current folder / folder type to process:";
+            this.lblTotalFolders.AutoSize = true;
+            this.lblTotalFolders.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.lblTotalFolders.Location = new System.Drawing.Point(15, 21);
+            this.lblTotalFolders.Name = "lblTotalFolders";
+            this.lblTotalFolders.Size = new System.Drawing.Size(293, 13);
+            this.lblTotalFolders.TabIndex = 1;
+            this.lblTotalFolders.Text = "Number of folders in current folder / folder type to process:";
             // 
             // ElapsedTimeLabel
             // 
-            this.cit.AutoSize = true;
-            this.cit.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.cit.Location = new System.Drawing.Point(15, 62);
-            this.cit.Name = "ElapsedTimeLabel";
-            this.cit.Size = new System.Drawing.Size(84, 13);
-            this.cit.TabIndex = 22;
-            this.cit.Text = "Elapsed Time:";
+            this.ElapsedTimeLabel.AutoSize = true;
+            this.ElapsedTimeLabel.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.ElapsedTimeLabel.Location = new System.Drawing.Point(15, 62);
+            this.ElapsedTimeLabel.Name = "ElapsedTimeLabel";
+            this.ElapsedTimeLabel.Size = new System.Drawing.Size(84, 13);
+            this.ElapsedTimeLabel.TabIndex = 22;
+            this.ElapsedTimeLabel.Text = "Elapsed Time:";
             // 
-            // ciu
+            // bgWorker
             // 
-            this.ciu.WorkerReportsProgress = true;
-            this.ciu.WorkerSupportsCancellation = true;
-            this.ciu.DoWork += new System.ComponentModel.DoWorkEventHandler(this.bgWorker_DoWork);
-            this.ciu.ProgressChanged += new System.ComponentModel.ProgressChangedEventHandler(this.BgWorker_ProgressChanged);
-            this.ciu.RunWorkerCompleted += new System.ComponentModel.RunWorkerCompletedEventHandler(this.BgWorker_RunWorkerCompleted);
+            this.bgWorker.WorkerReportsProgress = true;
+            this.bgWorker.WorkerSupportsCancellation = true;
+            this.bgWorker.DoWork += new System.ComponentModel.DoWorkEventHandler(this.bgWorker_DoWork);
+            this.bgWorker.ProgressChanged += new System.ComponentModel.ProgressChangedEventHandler(this.BgWorker_ProgressChanged);
+            this.bgWorker.RunWorkerCompleted += new System.ComponentModel.RunWorkerCompletedEventHandler(this.BgWorker_RunWorkerCompleted);
             // 
             // panel2
             // 
-            this.civ.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
-            this.civ.Controls.Add(this.cin);
-            this.civ.Controls.Add(this.rNEoT);
-            this.civ.Controls.Add(this.cio);
-            this.civ.Controls.Add(this.hGgd3);
-            this.civ.Controls.Add(this.cip);
-            this.civ.Controls.Add(this.cir);
-            this.civ.Dock = System.Windows.Forms.DockStyle.Fill;
-            this.civ.Location = new System.Drawing.Point(0, 28);
-            this.civ.Name = "panel2";
-            this.civ.Size = new System.Drawing.Size(669, 267);
-            this.civ.TabIndex = 2;
+            this.pnlTaskInfo.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
+            this.pnlTaskInfo.Controls.Add(this.lblStatus);
+            this.pnlTaskInfo.Controls.Add(this.lblAction);
+            this.pnlTaskInfo.Controls.Add(this.lblDestProvider);
+            this.pnlTaskInfo.Controls.Add(this.lblTaskDestination);
+            this.pnlTaskInfo.Controls.Add(this.lblSrcProvider);
+            this.pnlTaskInfo.Controls.Add(this.lblTaskSrc);
+            this.pnlTaskInfo.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.pnlTaskInfo.Location = new System.Drawing.Point(0, 28);
+            this.pnlTaskInfo.Name = "panel2";
+            this.pnlTaskInfo.Size = new System.Drawing.Size(669, 267);
+            this.pnlTaskInfo.TabIndex = 2;
             // 
             // lblDateTime
             // 
-            this.ciw.AutoSize = true;
-            this.ciw.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.ciw.Location = new System.Drawing.Point(11, 9);
-            this.ciw.Name = "lblDateTime";
-            this.ciw.Size = new System.Drawing.Size(89, 13);
-            this.ciw.TabIndex = 1;
-            this.ciw.Text = "Date and Time";
+            this.lblDateTime.AutoSize = true;
+            this.lblDateTime.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.lblDateTime.Location = new System.Drawing.Point(11, 9);
+            this.lblDateTime.Name = "lblDateTime";
+            this.lblDateTime.Size = new System.Drawing.Size(89, 13);
+            this.lblDateTime.TabIndex = 1;
+            this.lblDateTime.Text = "Date and Time";
             // 
             // panel1
             // 
-            this.cix.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
-            this.cix.Controls.Add(this.ciz);
-            this.cix.Controls.Add(this.ciy);
-            this.cix.Controls.Add(this.ciw);
-            this.cix.Dock = System.Windows.Forms.DockStyle.Top;
-            this.cix.Location = new System.Drawing.Point(0, 0);
-            this.cix.Name = "panel1";
-            this.cix.Size = new System.Drawing.Size(669, 28);
-            this.cix.TabIndex = 3;
+            this.pnlHeader.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle;
+            this.pnlHeader.Controls.Add(this.txtTaskValue);
+            this.pnlHeader.Controls.Add(this.lblTaskName);
+            this.pnlHeader.Controls.Add(this.lblDateTime);
+            this.pnlHeader.Dock = System.Windows.Forms.DockStyle.Top;
+            this.pnlHeader.Location = new System.Drawing.Point(0, 0);
+            this.pnlHeader.Name = "panel1";
+            this.pnlHeader.Size = new System.Drawing.Size(669, 28);
+            this.pnlHeader.TabIndex = 3;
             // 
             // txtTaskValue
             // 
-            this.ciz.BorderStyle = System.Windows.Forms.BorderStyle.None;
-            this.ciz.Cursor = System.Windows.Forms.Cursors.Default;
-            this.ciz.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.ciz.Location = new System.Drawing.Point(556, 7);
-            this.ciz.Name = "txtTaskValue";
-            this.ciz.ReadOnly = true;
-            this.ciz.Size = new System.Drawing.Size(100, 14);
-            this.ciz.TabIndex = 5;
+            this.txtTaskValue.BorderStyle = System.Windows.Forms.BorderStyle.None;
+            this.txtTaskValue.Cursor = System.Windows.Forms.Cursors.Default;
+            this.txtTaskValue.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.txtTaskValue.Location = new System.Drawing.Point(556, 7);
+            this.txtTaskValue.Name = "txtTaskValue";
+            this.txtTaskValue.ReadOnly = true;
+            this.txtTaskValue.Size = new System.Drawing.Size(100, 14);
+            this.txtTaskValue.TabIndex = 5;
             // 
             // lblTaskName
             // 
-            this.ciy.AutoSize = true;
-            this.ciy.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.ciy.Location = new System.Drawing.Point(442, 7);
-            this.ciy.Name = "lblTaskName";
-            this.ciy.Size = new System.Drawing.Size(108, 13);
-            this.ciy.TabIndex = 4;
-            this.ciy.Text = "Connection Name:";
+            this.lblTaskName.AutoSize = true;
+            this.lblTaskName.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.lblTaskName.Location = new System.Drawing.Point(442, 7);
+            this.lblTaskName.Name = "lblTaskName";
+            this.lblTaskName.Size = new System.Drawing.Size(108, 13);
+            this.lblTaskName.TabIndex = 4;
+            this.lblTaskName.Text = "Connection Name:";
             // 
             // TempTaskRunner
             // 
             this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 13F);
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
             this.ClientSize = new System.Drawing.Size(669, 295);
-            this.Controls.Add(this.cis);
-            this.Controls.Add(this.civ);
-            this.Controls.Add(this.cix);
+            this.Controls.Add(this.pnlProgress);
+            this.Controls.Add(this.pnlTaskInfo);
+            this.Controls.Add(this.pnlHeader);
             this.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog;
             this.Icon = ((System.Drawing.Icon)(resources.GetObject("$this.Icon")));
@@ -637,20 +637,20 @@ namespace ExternalConnector
             this.Name = "TempTaskRunner";
             this.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen;
             this.Text = "External Data Connector - Copy Operation";
-            this.cis.ResumeLayout(false);
-            this.cis.PerformLayout();
-            this.RCVZFZ.ResumeLayout(false);
-            this.RCVZFZ.PerformLayout();
-            this.civ.ResumeLayout(false);
-            this.civ.PerformLayout();
-            this.cix.ResumeLayout(false);
-            this.cix.PerformLayout();
+            this.pnlProgress.ResumeLayout(false);
+            this.pnlProgress.PerformLayout();
+            this.pnlDetails.ResumeLayout(false);
+            this.pnlDetails.PerformLayout();
+            this.pnlTaskInfo.ResumeLayout(false);
+            this.pnlTaskInfo.PerformLayout();
+            this.pnlHeader.ResumeLayout(false);
+            this.pnlHeader.PerformLayout();
             this.ResumeLayout(false);
         }
 
         private void SetProgressBarBlocks()
         {
-            cil.Style = ProgressBarStyle.Blocks;
+            progressBar1.Style = ProgressBarStyle.Blocks;
         }
 
         private void SourceContext_ExecutingWebRequest(object srcsender, SP.WebRequestEventArgs eSrc)

@@ -581,7 +581,7 @@ namespace ExternalConnector
                         // runs and all counters stay at zero.
                         while (!(rowIndex > filteredTable.Rows.Count - 1))
                         {
-                            if (ciu.CancellationPending) break;
+                            if (bgWorker.CancellationPending) break;
                             // dictVals collects converted values for plain fields so they can be
                             // assigned after all mappings are read. Assigning each key separately
                             // means one rejected value does not stop the others.
@@ -1415,7 +1415,7 @@ namespace ExternalConnector
                         // every counter at zero.
                         while (readsqlData.Read())
                         {
-                            if (ciu.CancellationPending) break;
+                            if (bgWorker.CancellationPending) break;
                             Dictionary<string, Object> dictVals = new Dictionary<string, Object>();
                             try
                             {
@@ -2147,7 +2147,7 @@ namespace ExternalConnector
                         // The loop ends when the Oracle reader has no more rows.
                         while (readoraclesqlData.Read())
                         {
-                            if (ciu.CancellationPending) break;
+                            if (bgWorker.CancellationPending) break;
                             Dictionary<string, Object> dictVals = new Dictionary<string, Object>();
                             try
                             {
@@ -2860,7 +2860,7 @@ namespace ExternalConnector
                         // The loop ends when the ODBC reader is exhausted.
                         while (readodbcData.Read())
                         {
-                            if (ciu.CancellationPending) break;
+                            if (bgWorker.CancellationPending) break;
                             Dictionary<string, Object> dictVals = new Dictionary<string, Object>();
                             try
                             {
@@ -3539,7 +3539,7 @@ namespace ExternalConnector
                         // AutoSync removes list items that no row of this run matched. It depends
                         // on the queries list filled by the row loops, so it only makes sense
                         // after them.
-                        if (readerSetting.AutoSync == true && !ciu.CancellationPending)
+                        if (readerSetting.AutoSync == true && !bgWorker.CancellationPending)
                         {
                             // Deletion counters are zeroed here so they cover this sync only.
                             RecordstobeDeleted = 0;

@@ -73,7 +73,7 @@ namespace ExternalConnector
                         var result = columnsMappingCollection.Cast<ColumnMapping>().Where(mappingColumn => mappingColumn.refColumn.ToLower() == "true");
                         for (cnt1 = 0; cnt1 <= dtDataSource.Rows.Count - 1; cnt1++)
                         {
-                            if (ciu.CancellationPending) break;
+                            if (bgWorker.CancellationPending) break;
                             try
                             {
                                 currentCount++;
@@ -326,7 +326,7 @@ namespace ExternalConnector
                         }
                         for (cnt1 = 0; cnt1 <= dtDataSource1.Rows.Count - 1; cnt1++)
                         {
-                            if (ciu.CancellationPending) break;
+                            if (bgWorker.CancellationPending) break;
                             try
                             {
                                 currentCount++;
@@ -634,7 +634,7 @@ namespace ExternalConnector
                         string query = string.Empty;
                         for (cnt1 = 0; cnt1 <= deleteTable.Rows.Count - 1; cnt1++)
                         {
-                            if (ciu.CancellationPending) break;
+                            if (bgWorker.CancellationPending) break;
                             try
                             {
                                 currentCount++;

@@ -208,7 +208,7 @@ namespace ExternalConnector
                         {
                             foreach (string folder in selectedfoldertypes)
                             {
-                                if (ciu.CancellationPending) break;
+                                if (bgWorker.CancellationPending) break;
                                 try
                                 {
                                     int _offset = 0;
@@ -271,7 +271,7 @@ namespace ExternalConnector
                                             {
                                                 while (enumerator2.MoveNext())
                                                 {
-                                                    if (ciu.CancellationPending) break;
+                                                    if (bgWorker.CancellationPending) break;
                                                     var folder3 = enumerator2.Current;
                                                     try
                                                     {
@@ -323,7 +323,7 @@ namespace ExternalConnector
 
                                             foreach (RecipientDetails recipient in RecipientCollection)
                                             {
-                                                if (ciu.CancellationPending) break;
+                                                if (bgWorker.CancellationPending) break;
                                                 try
                                                 {
                                                     bool isValidMailid = DoesEmailExist(Service, recipient.smtpAddress);
@@ -418,7 +418,7 @@ namespace ExternalConnector
                                                     {
                                                         while (enumerator2.MoveNext())
                                                         {
-                                                            if (ciu.CancellationPending) break;
+                                                            if (bgWorker.CancellationPending) break;
                                                             var folder3 = enumerator2.Current;
                                                             try
                                                             {
@@ -488,7 +488,7 @@ namespace ExternalConnector
                         {
                             foreach (ColumnMappingDetails MapDetails in ColumnMappingDetailsCollection2)
                             {
-                                if (ciu.CancellationPending) break;
+                                if (bgWorker.CancellationPending) break;
                                 
                                 try
                                 {
@@ -557,7 +557,7 @@ namespace ExternalConnector
                                             {
                                                 while (enumerator2.MoveNext())
                                                 {
-                                                    if (ciu.CancellationPending) break;
+                                                    if (bgWorker.CancellationPending) break;
                                                     var folder3 = enumerator2.Current;
                                                     try
                                                     {
@@ -609,7 +609,7 @@ namespace ExternalConnector
 
                                             foreach (RecipientDetails recipient in RecipientCollection)
                                             {
-                                                if (ciu.CancellationPending) break;
+                                                if (bgWorker.CancellationPending) break;
                                                 try
                                                 {
                                                     bool isValidMailid = DoesEmailExist(Service, recipient.smtpAddress);
@@ -692,7 +692,7 @@ namespace ExternalConnector
                                                     {
                                                         while (enumerator2.MoveNext())
                                                         {
-                                                            if (ciu.CancellationPending) break;
+                                                            if (bgWorker.CancellationPending) break;
                                                             var folder3 = enumerator2.Current;
                                                             try
                                                             {
@@ -782,7 +782,7 @@ namespace ExternalConnector
                                 int currentCOunt = 0;
                                 foreach (string folder in selectedfoldertypes)
                                 {
-                                    if (ciu.CancellationPending) break;
+                                    if (bgWorker.CancellationPending) break;
                                     try
                                     {
                                         
@@ -857,7 +857,7 @@ namespace ExternalConnector
                                 int currentCOunt = 0;
                                 foreach (ColumnMappingDetails MapDetails in ColumnMappingDetailsCollection2)
                                 {
-                                    if (ciu.CancellationPending) break;
+                                    if (bgWorker.CancellationPending) break;
                                     try
                                     {
                                         

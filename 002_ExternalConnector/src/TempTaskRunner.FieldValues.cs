@@ -21,16 +21,16 @@ namespace ExternalConnector
             DataTable dTable = new DataTable();
             try
             {
-                if (cil.InvokeRequired)
+                if (progressBar1.InvokeRequired)
                 {
-                    cil.Invoke((MethodInvoker)delegate
+                    progressBar1.Invoke((MethodInvoker)delegate
                     {
-                        cil.Style = ProgressBarStyle.Blocks;
+                        progressBar1.Style = ProgressBarStyle.Blocks;
                     });
                 }
                 else
                 {
-                    cil.Style = ProgressBarStyle.Blocks;
+                    progressBar1.Style = ProgressBarStyle.Blocks;
                 }
 
                 if (xmlDetails.DataSourceProvider == 0)
@@ -551,7 +551,7 @@ namespace ExternalConnector
         {
             try
             {
-                if (ciu.CancellationPending)
+                if (bgWorker.CancellationPending)
                 {
                     e.Cancel = true;
                     return;
@@ -562,28 +562,28 @@ namespace ExternalConnector
                     if (chz.DataSourceProvider != 6)
                     {
                         RunScheduledOperation(DO8RC, chz);
-                        ciu.ReportProgress(100);
+                        bgWorker.ReportProgress(100);
                     }
                     else
                     {
                         UwVs(DO8RC, chz);
-                        ciu.ReportProgress(100);
+                        bgWorker.ReportProgress(100);
                     }
                 }
                 else if (chz.TaskType.ToLower() == "sptodb")
                 {
                     RunSPtoDB(DO8RC, chz);
-                    ciu.ReportProgress(100);
+                    bgWorker.ReportProgress(100);
                 }
                 else if (chz.TaskType.ToLower() == "dbtosplibrary")
                 {
                     RunScheduledLibraryOperation(DO8RC, chz);
-                    ciu.ReportProgress(100);
+                    bgWorker.ReportProgress(100);
                 }
                 else if (chz.TaskType.ToLower() == "extosp" || chz.TaskType.ToLower() == "msgtosp")
                 {
                     RunExchangetoSP(DO8RC, chz);
-                    ciu.ReportProgress(100);
+                    bgWorker.ReportProgress(100);
                 }
 
             }

@@ -25,59 +25,52 @@ namespace ExternalConnector
     public partial class TempTaskRunner
     {
         #region Designer controls (CopyHelpersAndLayout's InitializeComponent)
-        private IContainer yvjqFZ;
-        private Timer cik;
-        private ProgressBar cil;
-        private Label cim;
-        private Label cin;
-        private Label rNEoT;
-        private Label cio;
-        private Label hGgd3;
-        private Label cip;
-        private Label ciq;
-        private Button haAhY;
-        private Label cir;
-        private Panel cis;
-        private Label pn5LMZ;
-        private Button cje;
-        private Panel RCVZFZ;
-        private Panel cjd;
-        private Label hVqGk;
-        private Label cjb;
-        private Label cjc;
-        private Label H4ILlZ;
-        private Label H5dqoZ;
-        private Label cja;
-        private Label cit;
-        private BackgroundWorker ciu;
-        private Panel civ;
-        private Label ciw;
-        private Panel cix;
-        private TextBox ciz;
-        private Label ciy;
+        private IContainer designerComponents;
+        private Timer timer1;
+        private ProgressBar progressBar1;
+        private Label lblOverallProgress;
+        private Label lblStatus;
+        private Label lblAction;
+        private Label lblDestProvider;
+        private Label lblTaskDestination;
+        private Label lblSrcProvider;
+        private Label TimeLabel;
+        private Button btnEndTask;
+        private Label lblTaskSrc;
+        private Panel pnlProgress;
+        private Label lblCurMb;
+        private Button btnDetails;
+        private Panel pnlDetails;
+        private Panel pnlDetailsSeparator;
+        private Label lblCurFolder;
+        private Label lblProcessedValue;
+        private Label lblToProcessValue;
+        private Label lblCurFolderCaption;
+        private Label lblFoldersProcessedCaption;
+        private Label lblTotalFolders;
+        private Label ElapsedTimeLabel;
+        private BackgroundWorker bgWorker;
+        private Panel pnlTaskInfo;
+        private Label lblDateTime;
+        private Panel pnlHeader;
+        private TextBox txtTaskValue;
+        private Label lblTaskName;
         #endregion
 
         #region Other names of the same controls
-        private ProgressBar progMain { get { return cil; } }
-        private ProgressBar progressBar { get { return cil; } }
-        private ProgressBar progressBarStatus { get { return cil; } }
-        private ProgressBar progressBar1 { get { return cil; } }
-        private Label lblStatusText { get { return cin; } }
-        private BackgroundWorker bgWorker { get { return ciu; } }
-        private BackgroundWorker workerLoad { get { return ciu; } }
-        private Timer timer1 { get { return cik; } }
-        private Timer elapsedTimer { get { return cik; } }
-        private Label lblTotalCount { get { return cjc; } }
-        private Label lblCurrentCount { get { return cjb; } }
-        private Label lblFolderName { get { return hVqGk; } }
-        private Label lblProgressDetails { get { return pn5LMZ; } }
-        private Panel pnlWindows { get { return RCVZFZ; } }
-        private Panel logWorkerStatus { get { return cis; } }
-        private TextBox lblTitle { get { return ciz; } }
-        private Label lblStartTime1 { get { return ciw; } }
-        private Label lblsource { get { return cip; } }
-        private Label lblDestination { get { return cio; } }
-        private Button pnlOffice365Mailbox { get { return cje; } }
+        private ProgressBar progMain { get { return progressBar1; } }
+        private ProgressBar progressBar { get { return progressBar1; } }
+        private ProgressBar progressBarStatus { get { return progressBar1; } }
+        private Label lblStatusText { get { return lblStatus; } }
+        private BackgroundWorker workerLoad { get { return bgWorker; } }
+        private Timer elapsedTimer { get { return timer1; } }
+        private Label lblTotalCount { get { return lblToProcessValue; } }
+        private Label lblCurrentCount { get { return lblProcessedValue; } }
+        private Label lblFolderName { get { return lblCurFolder; } }
+        private Label lblProgressDetails { get { return lblCurMb; } }
+        private Label lblStartTime1 { get { return lblDateTime; } }
+        private Label lblsource { get { return lblSrcProvider; } }
+        private Label lblDestination { get { return lblDestProvider; } }
         #endregion
 
         #region Other names of the task settings and the lists the constructor fills

@@ -385,7 +385,7 @@ namespace ExternalConnector
 
                         foreach (ListItem listItem in listItemCollection)
                         {
-                            if (ciu.CancellationPending) break;
+                            if (bgWorker.CancellationPending) break;
 
                             try
                             {
@@ -657,7 +657,7 @@ namespace ExternalConnector
                     }
                     for (int rowIndex = 0; rowIndex <= dtCompare.Rows.Count - 1; rowIndex++)
                     {
-                        if (ciu.CancellationPending) break;
+                        if (bgWorker.CancellationPending) break;
                         try
                         {
                             string refItemValue = dtCompare.Rows[rowIndex][refColumnName.ToList()[0].dbColumn].ToString();
@@ -763,7 +763,7 @@ namespace ExternalConnector
 
                             foreach (ListItem listitems in ll1)
                             {
-                                if (ciu.CancellationPending) break;
+                                if (bgWorker.CancellationPending) break;
                                 cc.Load(listitems, fldValueasText => fldValueasText.FieldValuesAsText);
                                 cc.Load(l.Fields);
                                 cc.ExecuteQuery();

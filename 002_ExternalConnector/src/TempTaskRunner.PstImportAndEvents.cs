@@ -31,17 +31,17 @@ namespace ExternalConnector
                 AddedRecords = 0;
                 OverWrittenRecords = 0;
 
-                if (cil.InvokeRequired)
+                if (progressBar1.InvokeRequired)
                 {
-                    cil.Invoke(new MethodInvoker(() => cil.Style = ProgressBarStyle.Marquee));
-                    cil.Invoke(new MethodInvoker(() => cil.MarqueeAnimationSpeed = 30));
-                    cin.Invoke(new MethodInvoker(() => cin.Text = "Fetching Folder and Item collection..."));
+                    progressBar1.Invoke(new MethodInvoker(() => progressBar1.Style = ProgressBarStyle.Marquee));
+                    progressBar1.Invoke(new MethodInvoker(() => progressBar1.MarqueeAnimationSpeed = 30));
+                    lblStatus.Invoke(new MethodInvoker(() => lblStatus.Text = "Fetching Folder and Item collection..."));
                 }
                 else
                 {
-                    cil.Style = ProgressBarStyle.Marquee;
-                    cil.MarqueeAnimationSpeed = 30;
-                    cin.Text = "Fetching Folder and Item collection...";
+                    progressBar1.Style = ProgressBarStyle.Marquee;
+                    progressBar1.MarqueeAnimationSpeed = 30;
+                    lblStatus.Text = "Fetching Folder and Item collection...";
                 }
 
                 Outlook.NameSpace mapiNamespace = null;
@@ -108,13 +108,13 @@ namespace ExternalConnector
                             }
                         }
 
-                        if (cjc.InvokeRequired)
+                        if (lblToProcessValue.InvokeRequired)
                         {
-                            cjc.Invoke(new MethodInvoker(() => cjc.Text = folderCollection.Count.ToString()));
+                            lblToProcessValue.Invoke(new MethodInvoker(() => lblToProcessValue.Text = folderCollection.Count.ToString()));
                         }
                         else
                         {
-                            cjc.Text = folderCollection.Count.ToString();
+                            lblToProcessValue.Text = folderCollection.Count.ToString();
                         }
 
                         int currentCount = 0;
@@ -124,31 +124,31 @@ namespace ExternalConnector
                             try
                             {
                                 currentCount++;
-                                if (cjb.InvokeRequired)
+                                if (lblProcessedValue.InvokeRequired)
                                 {
-                                    cjb.Invoke(new MethodInvoker(() => cjb.Text = currentCount.ToString()));
+                                    lblProcessedValue.Invoke(new MethodInvoker(() => lblProcessedValue.Text = currentCount.ToString()));
                                 }
                                 else
                                 {
-                                    cjb.Text = currentCount.ToString();
+                                    lblProcessedValue.Text = currentCount.ToString();
                                 }
 
-                                if (hVqGk.InvokeRequired)
+                                if (lblCurFolder.InvokeRequired)
                                 {
-                                    hVqGk.Invoke(new MethodInvoker(() => hVqGk.Text = Path.GetFileName(taskDetails.DataSource) + " : " + currentFolder.Name));
+                                    lblCurFolder.Invoke(new MethodInvoker(() => lblCurFolder.Text = Path.GetFileName(taskDetails.DataSource) + " : " + currentFolder.Name));
                                 }
                                 else
                                 {
-                                    hVqGk.Text = Path.GetFileName(taskDetails.DataSource) + " : " + currentFolder.Name;
+                                    lblCurFolder.Text = Path.GetFileName(taskDetails.DataSource) + " : " + currentFolder.Name;
                                 }
 
-                                if (pn5LMZ.InvokeRequired)
+                                if (lblCurMb.InvokeRequired)
                                 {
-                                    pn5LMZ.Invoke(new MethodInvoker(() => pn5LMZ.Text = string.Format(" from Mailbox: '{0}' Folder: '{1}'", Path.GetFileName(taskDetails.DataSource), currentFolder.Name)));
+                                    lblCurMb.Invoke(new MethodInvoker(() => lblCurMb.Text = string.Format(" from Mailbox: '{0}' Folder: '{1}'", Path.GetFileName(taskDetails.DataSource), currentFolder.Name)));
                                 }
                                 else
                                 {
-                                    pn5LMZ.Text = string.Format(" from Mailbox: '{0}' Folder: '{1}'", Path.GetFileName(taskDetails.DataSource), currentFolder.Name);
+                                    lblCurMb.Text = string.Format(" from Mailbox: '{0}' Folder: '{1}'", Path.GetFileName(taskDetails.DataSource), currentFolder.Name);
                                 }
 
                                 if (currentFolder.DefaultItemType == Outlook.OlItemType.olMailItem)
@@ -232,13 +232,13 @@ namespace ExternalConnector
         {
             try
             {
-                if (cil.InvokeRequired)
+                if (progressBar1.InvokeRequired)
                 {
-                    cil.Invoke(new MethodInvoker(() => cil.Value = e.ProgressPercentage));
+                    progressBar1.Invoke(new MethodInvoker(() => progressBar1.Value = e.ProgressPercentage));
                 }
                 else
                 {
-                    cil.Value = e.ProgressPercentage;
+                    progressBar1.Value = e.ProgressPercentage;
                 }
             }
             catch (Exception ex)
@@ -255,13 +255,13 @@ namespace ExternalConnector
             {
                 if (taskCancelled)
                 {
-                    if (cin.InvokeRequired)
+                    if (lblStatus.InvokeRequired)
                     {
-                        cin.Invoke(new MethodInvoker(() => cin.Text = "Connection terminated."));
+                        lblStatus.Invoke(new MethodInvoker(() => lblStatus.Text = "Connection terminated."));
                     }
                     else
                     {
-                        cin.Text = "Connection terminated.";
+                        lblStatus.Text = "Connection terminated.";
                     }
                     taskResult = "Copy Canceled";
                     ErrorLogger.GetInstance().ErrorLogPath = logFolder + "\\ErrorLog";
@@ -269,13 +269,13 @@ namespace ExternalConnector
                 }
                 else if (e.Error != null)
                 {
-                    if (cin.InvokeRequired)
+                    if (lblStatus.InvokeRequired)
                     {
-                        cin.Invoke(new MethodInvoker(() => cin.Text = "Error while performing background operation."));
+                        lblStatus.Invoke(new MethodInvoker(() => lblStatus.Text = "Error while performing background operation."));
                     }
                     else
                     {
-                        cin.Text = "Error while performing background operation.";
+                        lblStatus.Text = "Error while performing background operation.";
                     }
                     taskResult = "Error while performing background operation";
                     ErrorLogger.GetInstance().ErrorLogPath = logFolder + "\\ErrorLog";
@@ -283,13 +283,13 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    if (cin.InvokeRequired)
+                    if (lblStatus.InvokeRequired)
                     {
-                        cin.Invoke(new MethodInvoker(() => cin.Text = "Copy Completed..."));
+                        lblStatus.Invoke(new MethodInvoker(() => lblStatus.Text = "Copy Completed..."));
                     }
                     else
                     {
-                        cin.Text = "Copy Completed...";
+                        lblStatus.Text = "Copy Completed...";
                     }
                     taskResult = "Copy Completed";
                     ErrorLogger.GetInstance().ErrorLogPath = logFolder + "\\ErrorLog";
@@ -354,18 +354,18 @@ namespace ExternalConnector
                 if (MessageBox.Show(message, "End Copy", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) == DialogResult.Yes)
                 {
                     taskCancelled = true;
-                    ciu.CancelAsync();
+                    bgWorker.CancelAsync();
                     string taskResult = "Copy Canceled";
                     LiuubZ = DateTime.Now.ToString("MM/dd/yyyy HH:mm:ss", CultureInfo.InvariantCulture);
                     WriteTaskSettings(taskResult);
 
-                    if (cin.InvokeRequired)
+                    if (lblStatus.InvokeRequired)
                     {
-                        cin.Invoke(new MethodInvoker(() => cin.Text = "Connection terminated by user. Finishing Process.. Please Wait.."));
+                        lblStatus.Invoke(new MethodInvoker(() => lblStatus.Text = "Connection terminated by user. Finishing Process.. Please Wait.."));
                     }
                     else
                     {
-                        cin.Text = "Connection terminated by user. Finishing Process.. Please Wait..";
+                        lblStatus.Text = "Connection terminated by user. Finishing Process.. Please Wait..";
                     }
 
                     if (InvokeRequired)
@@ -392,12 +392,12 @@ namespace ExternalConnector
                 if (cia.IsRunning)
                 {
                     TimeSpan elapsed = cia.Elapsed;
-                    ciq.Text = string.Format("{0:00}.{1:00}:{2:00}:{3:00}", elapsed.Days, elapsed.Hours, elapsed.Minutes, elapsed.Seconds);
+                    TimeLabel.Text = string.Format("{0:00}.{1:00}:{2:00}:{3:00}", elapsed.Days, elapsed.Hours, elapsed.Minutes, elapsed.Seconds);
                 }
             }
             catch (Exception ex)
             {
-                ciq.Text = string.Empty;
+                TimeLabel.Text = string.Empty;
                 ErrorLogger.GetInstance().ErrorLogPath = logFolder + "\\ErrorLog";
                 ErrorLogger.GetInstance().WriteToLog("TempTaskRunner", "ElapsedTimer_Tick()", ex.Message);
             }

@@ -26,7 +26,6 @@ namespace ExternalConnector
         private Button buffer_btnCancel;
         private Label label2;
         private Panel pnlinfo;
-        internal Label lblStatus { get { return cin; } }
         private System.ComponentModel.BackgroundWorker _dbsyncWorker;
         private Panel panelWait;
         private Label statusInfo;

@@ -82,8 +82,8 @@ namespace ExternalConnector.Tests
             Assert.Equal("4", (string)history.Element("AddedRecords"));
             Assert.Equal("1", (string)history.Element("ModifiedRecords"));
             Assert.Equal("1", (string)history.Element("DeletedRecords"));
-            Assert.Equal("localhost", Ui.Get<Label>(runner, "cip").Text);
-            Assert.Equal(SiteUrl, Ui.Get<Label>(runner, "cio").Text);
+            Assert.Equal("localhost", Ui.Get<Label>(runner, "lblSrcProvider").Text);
+            Assert.Equal(SiteUrl, Ui.Get<Label>(runner, "lblDestProvider").Text);
         }
 
         [Fact]
@@ -479,7 +479,7 @@ namespace ExternalConnector.Tests
                         whileRunning(runner);
                     }
                 }
-                while (!runner.IsDisposed || Ui.Get<System.ComponentModel.BackgroundWorker>(runner, "ciu").IsBusy)
+                while (!runner.IsDisposed || Ui.Get<System.ComponentModel.BackgroundWorker>(runner, "bgWorker").IsBusy)
                 {
                     Application.DoEvents();
                     System.Threading.Thread.Sleep(10);
@@ -500,7 +500,7 @@ namespace ExternalConnector.Tests
         private static int Row(TempTaskRunner runner)
         {
             int row;
-            return int.TryParse(Ui.Get<Label>(runner, "cin").Text, out row) ? row : 0;
+            return int.TryParse(Ui.Get<Label>(runner, "lblStatus").Text, out row) ? row : 0;
         }
 
         /// <summary>Presses a button of the message box with the given caption once it is shown.</summary>
