@@ -69,8 +69,6 @@ namespace TaskRunner
         /// <summary>The folders and items of the Exchange folder being copied (CommonCope).</summary>
         private Collection<Folder> folderList = new Collection<Folder>();
         private List<Item> itemList = new List<Item>();
-        private Collection<Folder> fy { get { return folderList; } }
-        private List<Item> fz { get { return itemList; } }
         #endregion
 
         #region Field limits: DataSourceToList fills them, FieldValuesAndEvents reads them (the classes of FieldInfo)

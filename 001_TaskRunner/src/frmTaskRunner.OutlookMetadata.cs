@@ -643,12 +643,12 @@ namespace TaskRunner
 
         private void UpdateFolderCountLabel()
         {
-            lblFolderCount.Text = fy.Count.ToString();
+            lblFolderCount.Text = folderList.Count.ToString();
         }
 
         private void UpdateItemCountLabel()
         {
-            lblFolderCount.Text = fz.Count.ToString();
+            lblFolderCount.Text = itemList.Count.ToString();
         }
 
         private void SetProgressBarToDefaultAfterFetch()

@@ -47,7 +47,7 @@ namespace ExternalConnector
                     list.Update();
                 }
 
-                if (chz.TargetFolderPath == "root" || chz.TargetFolderPath == string.Empty)
+                if (GetInputXmlDetails.TargetFolderPath == "root" || GetInputXmlDetails.TargetFolderPath == string.Empty)
                 {
                     try
                     {
@@ -69,12 +69,12 @@ namespace ExternalConnector
                 }
                 else
                 {
-                    targetFolder = chz.TargetFolderPath;
+                    targetFolder = GetInputXmlDetails.TargetFolderPath;
                 }
 
                 SP.ListItemCreationInformation folderInfo = new SP.ListItemCreationInformation();
                 folderInfo.UnderlyingObjectType = SP.FileSystemObjectType.Folder;
-                if (chz.TargetFolderPath == "root" || chz.TargetFolderPath == string.Empty)
+                if (GetInputXmlDetails.TargetFolderPath == "root" || GetInputXmlDetails.TargetFolderPath == string.Empty)
                 {
                     folderUrl = string.Format("{0}/{1}{2}", list.RootFolder.ServerRelativeUrl, rootFolderName, relativePath.Replace("\\", "/"));
                 }

@@ -195,7 +195,7 @@ namespace ExternalConnector
                 {
                     Microsoft.Exchange.WebServices.Data.FindFoldersResults fresults = null;
 
-                    if (m_cboFolders.SelectedFolderOption == "foldertypes")
+                    if (GetInputXmlDetails.SelectedFolderOption == "foldertypes")
                     {
                         List<string> selectedfoldertypes = new List<string>();
                         selectedfoldertypes = selectedFolderSelectedTypes;
@@ -761,7 +761,7 @@ namespace ExternalConnector
                         }
                         
                     }
-                    else if(m_cboFolders.SelectedFolderOption == "availablefolders")
+                    else if(GetInputXmlDetails.SelectedFolderOption == "availablefolders")
                     {
                         try
                         {

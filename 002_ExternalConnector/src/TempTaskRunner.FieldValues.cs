@@ -236,7 +236,7 @@ namespace ExternalConnector
             try
             {
 
-                var curr = from SiteNumFld x in Xk4wWZ
+                var curr = from SiteNumFld x in siteNumFldArr
                            where x.FldInternalName == fieldInternalName
                            select x;
                 if (curr.ToList().Count > 0)
@@ -317,7 +317,7 @@ namespace ExternalConnector
             try
             {
 
-                var number = from NumFld x in eyhsmZ
+                var number = from NumFld x in numFldArr
                              where x.FldInternalName == fieldInternalName
                              select x;
                 if (number.ToList().Count > 0)
@@ -363,22 +363,22 @@ namespace ExternalConnector
             {
                 if (parentWindow == null)
                 {
-                    cij = claimsWebAuth.Show(isSecondAttempt);
+                    cookies = claimsWebAuth.Show(isSecondAttempt);
                 }
                 else
                 {
-                    cij = claimsWebAuth.Show(parentWindow, isSecondAttempt);
+                    cookies = claimsWebAuth.Show(parentWindow, isSecondAttempt);
                 }
-                oUKutZ = claimsWebAuth.CookieString;
+                cookieString = claimsWebAuth.CookieString;
             }
 
-            return cij;
+            return cookies;
             #endregion
         }
 
         public static Microsoft.SharePoint.Client.ClientContext GetAuthenticatedContext(string targetSiteUrl)
         {
-            if (cij == null)
+            if (cookies == null)
                 return null;
 
             Microsoft.SharePoint.Client.ClientContext ctx = new Microsoft.SharePoint.Client.ClientContext(targetSiteUrl);
@@ -388,7 +388,7 @@ namespace ExternalConnector
                 {
                     e.WebRequestExecutor.WebRequest.CookieContainer = new System.Net.CookieContainer();
                     e.WebRequestExecutor.WebRequest.Proxy.Credentials = System.Net.CredentialCache.DefaultNetworkCredentials;
-                    foreach (Cookie cookie in cij)
+                    foreach (Cookie cookie in cookies)
                     {
                         e.WebRequestExecutor.WebRequest.CookieContainer.Add(cookie);
                     }
@@ -410,15 +410,15 @@ namespace ExternalConnector
         {
             using (var claimsWebAuth = new ClaimsWebAuth())
             {
-                cij = claimsWebAuth.ExtractAuthCookiesFromUrl(url);
-                oUKutZ = claimsWebAuth.CookieString;
+                cookies = claimsWebAuth.ExtractAuthCookiesFromUrl(url);
+                cookieString = claimsWebAuth.CookieString;
             }
-            return cij;
+            return cookies;
         }
 
         public static String CookieString
         {
-            get { return oUKutZ; }
+            get { return cookieString; }
         }
 
         private String GetUserObject(String userNames, Microsoft.SharePoint.Client.ClientContext context)
@@ -457,7 +457,7 @@ namespace ExternalConnector
             try
             {
                 List<String> choices = new List<String>();
-                var choice = from Fld x in K3wTr
+                var choice = from Fld x in fldArr
                              where x.FldInternamName == fieldInternalName
                              select x;
                 if (choice.ToList().Count > 0)
@@ -504,7 +504,7 @@ namespace ExternalConnector
                     attrValueSplit = attrValue.Split(',');
                 }
                 List<String> choices = new List<String>();
-                var choice = from Fld x in K3wTr
+                var choice = from Fld x in fldArr
                              where x.FldInternamName == fieldInternalName
                              select x;
                 if (choice.ToList().Count > 0)
@@ -557,32 +557,32 @@ namespace ExternalConnector
                     return;
                 }
 
-                if (chz.TaskType.ToLower() == "dbtosp")
+                if (GetInputXmlDetails.TaskType.ToLower() == "dbtosp")
                 {
-                    if (chz.DataSourceProvider != 6)
+                    if (GetInputXmlDetails.DataSourceProvider != 6)
                     {
-                        RunScheduledOperation(DO8RC, chz);
+                        RunScheduledOperation(columnMap, GetInputXmlDetails);
                         bgWorker.ReportProgress(100);
                     }
                     else
                     {
-                        UwVs(DO8RC, chz);
+                        UwVs(columnMap, GetInputXmlDetails);
                         bgWorker.ReportProgress(100);
                     }
                 }
-                else if (chz.TaskType.ToLower() == "sptodb")
+                else if (GetInputXmlDetails.TaskType.ToLower() == "sptodb")
                 {
-                    RunSPtoDB(DO8RC, chz);
+                    RunSPtoDB(columnMap, GetInputXmlDetails);
                     bgWorker.ReportProgress(100);
                 }
-                else if (chz.TaskType.ToLower() == "dbtosplibrary")
+                else if (GetInputXmlDetails.TaskType.ToLower() == "dbtosplibrary")
                 {
-                    RunScheduledLibraryOperation(DO8RC, chz);
+                    RunScheduledLibraryOperation(columnMap, GetInputXmlDetails);
                     bgWorker.ReportProgress(100);
                 }
-                else if (chz.TaskType.ToLower() == "extosp" || chz.TaskType.ToLower() == "msgtosp")
+                else if (GetInputXmlDetails.TaskType.ToLower() == "extosp" || GetInputXmlDetails.TaskType.ToLower() == "msgtosp")
                 {
-                    RunExchangetoSP(DO8RC, chz);
+                    RunExchangetoSP(columnMap, GetInputXmlDetails);
                     bgWorker.ReportProgress(100);
                 }
 

@@ -74,41 +74,31 @@ namespace ExternalConnector
         #endregion
 
         #region Other names of the task settings and the lists the constructor fills
-        private GetXmlDetails chz { get { return GetInputXmlDetails; } }
         private GetXmlDetails readerSetting { get { return GetInputXmlDetails; } }
         private GetXmlDetails ckRunImport { get { return GetInputXmlDetails; } }
         private GetXmlDetails dataSourceSettings { get { return GetInputXmlDetails; } }
-        private GetXmlDetails m_cboFolders { get { return GetInputXmlDetails; } }
-        private List<ColumnMapping> DO8RC { get { return columnMap; } }
         private List<ColumnMappingDetails> ColumnMappingDetailsCollection2 { get { return mappingDetail; } }
         private List<RecipientDetails> RecipientCollection { get { return recipients; } }
         private List<string> selectedFolderSelectedTypes { get { return folderIds; } }
         #endregion
 
         #region Other names of the run's fields
-        private Stopwatch cia { get { return stopwatch; } }
         private Stopwatch activeTimer { get { return stopwatch; } }
-        private string cic { get { return currentTime; } }
-        private string j7Uoq { get { return currentTimestamp; } }
         private SqlConnection sqlConn { get { return sqlServerConn; } set { sqlServerConn = value; } }
         private OracleConnection oraclesqlConn { get { return oracleConn; } set { oracleConn = value; } }
         private SqlDataReader readsqlData { get { return sqlReader; } set { sqlReader = value; } }
         private OracleDataReader readoraclesqlData { get { return oraReader; } set { oraReader = value; } }
         private OdbcDataReader readodbcData { get { return odbcReader; } set { odbcReader = value; } }
-        private static CookieCollection cij { get { return cookies; } set { cookies = value; } }
-        private static string oUKutZ;
+        private static string cookieString;
         private List<NumFld> numberFields { get { return numFldArr; } set { numFldArr = value; } }
-        private List<NumFld> eyhsmZ { get { return numFldArr; } }
         private List<SiteNumFld> currencyFields { get { return siteNumFldArr; } set { siteNumFldArr = value; } }
-        private List<SiteNumFld> Xk4wWZ { get { return siteNumFldArr; } }
         private List<Fld> choiceFields { get { return fldArr; } set { fldArr = value; } }
-        private List<Fld> K3wTr { get { return fldArr; } }
         private List<Lookup_Info> lookupFields { get { return lookUpInfo; } }
         #endregion
 
         #region Fields only some pieces declare
         /// <summary>End time of the run, written to the history as EndTime.</summary>
-        private string LiuubZ = string.Empty;
+        private string taskEndTime = string.Empty;
         private List<string> bugNosCollection = new List<string>();
         private List<string> bugNosDeleted = new List<string>();
         private List<string> bugNosUpdated = new List<string>();

@@ -296,14 +296,14 @@ namespace ExternalConnector
                     ErrorLogger.GetInstance().WriteToLog("ScheduledTask", "RunWorkerCompletedEventArgs()", "Task Completed");
                 }
 
-                LiuubZ = DateTime.Now.ToString("MM/dd/yyyy HH:mm:ss", CultureInfo.InvariantCulture);
+                taskEndTime = DateTime.Now.ToString("MM/dd/yyyy HH:mm:ss", CultureInfo.InvariantCulture);
                 WriteTaskSettings(taskResult);
 
                 try
                 {
-                    if (chz.CompleteAction != string.Empty && chz.CompleteAction != null)
+                    if (GetInputXmlDetails.CompleteAction != string.Empty && GetInputXmlDetails.CompleteAction != null)
                     {
-                        Process.Start(chz.CompleteAction);
+                        Process.Start(GetInputXmlDetails.CompleteAction);
                     }
                 }
                 catch (Exception ex)
@@ -321,17 +321,17 @@ namespace ExternalConnector
                     Close();
                 }
 
-                if (chz.TaskType == "dbtosp" && chz.RdbDestination.ToLower() == "true")
+                if (GetInputXmlDetails.TaskType == "dbtosp" && GetInputXmlDetails.RdbDestination.ToLower() == "true")
                 {
-                    ckp(chz);
+                    ckp(GetInputXmlDetails);
                 }
-                if (chz.TaskType == "extosp" && chz.RdbDestination.ToLower() == "true" && !chz.MultipleList)
+                if (GetInputXmlDetails.TaskType == "extosp" && GetInputXmlDetails.RdbDestination.ToLower() == "true" && !GetInputXmlDetails.MultipleList)
                 {
-                    ckp(chz);
+                    ckp(GetInputXmlDetails);
                 }
-                if (chz.TaskType == "msgtosp" && chz.RdbDestination.ToLower() == "true" && !chz.MultipleList)
+                if (GetInputXmlDetails.TaskType == "msgtosp" && GetInputXmlDetails.RdbDestination.ToLower() == "true" && !GetInputXmlDetails.MultipleList)
                 {
-                    ckp(chz);
+                    ckp(GetInputXmlDetails);
                 }
 
                 taskCancelled = false;
@@ -356,7 +356,7 @@ namespace ExternalConnector
                     taskCancelled = true;
                     bgWorker.CancelAsync();
                     string taskResult = "Copy Canceled";
-                    LiuubZ = DateTime.Now.ToString("MM/dd/yyyy HH:mm:ss", CultureInfo.InvariantCulture);
+                    taskEndTime = DateTime.Now.ToString("MM/dd/yyyy HH:mm:ss", CultureInfo.InvariantCulture);
                     WriteTaskSettings(taskResult);
 
                     if (lblStatus.InvokeRequired)
@@ -389,9 +389,9 @@ namespace ExternalConnector
         {
             try
             {
-                if (cia.IsRunning)
+                if (stopwatch.IsRunning)
                 {
-                    TimeSpan elapsed = cia.Elapsed;
+                    TimeSpan elapsed = stopwatch.Elapsed;
                     TimeLabel.Text = string.Format("{0:00}.{1:00}:{2:00}:{3:00}", elapsed.Days, elapsed.Hours, elapsed.Minutes, elapsed.Seconds);
                 }
             }
@@ -512,8 +512,8 @@ namespace ExternalConnector
                 row["OverWrittenRecords"] = OverWrittenRecords;
                 row["FoldersProcessed"] = FoldersProcessed;
                 row["TaskName"] = _TaskName;
-                row["StartTime"] = cic;
-                row["EndTime"] = LiuubZ;
+                row["StartTime"] = currentTime;
+                row["EndTime"] = taskEndTime;
                 row["TaskResult"] = taskResult;
                 historyTable.Rows.Add(row);
                 historyTable.AcceptChanges();
@@ -531,7 +531,7 @@ namespace ExternalConnector
                 {
                     historyTable.WriteXml(string.Format("{0}\\{1}\\{2}\\{3}\\{4}\\{5}\\{6}",
                         Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments),
-                        "ExternalDataConnector2x", "RunnowTasks", _TaskName, "TaskHistory", j7Uoq, "TaskHistory.xml"));
+                        "ExternalDataConnector2x", "RunnowTasks", _TaskName, "TaskHistory", currentTimestamp, "TaskHistory.xml"));
                 }
                 else
                 {
@@ -542,7 +542,7 @@ namespace ExternalConnector
                         {
                             historyTable.WriteXml(string.Format("{0}\\{1}\\{2}\\{3}\\{4}\\{5}",
                                 appDataFolder.Element("Location").Value,
-                                "RunnowTasks", _TaskName, "TaskHistory", j7Uoq, "TaskHistory.xml"));
+                                "RunnowTasks", _TaskName, "TaskHistory", currentTimestamp, "TaskHistory.xml"));
                         }
                         catch (Exception ex)
                         {
