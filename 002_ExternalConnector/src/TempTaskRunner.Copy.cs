@@ -72,7 +72,7 @@ namespace ExternalConnector
         }
 
         /// <summary>The lookup value for a source value: the item of the lookup list whose lookup column holds it (null when none does).</summary>
-        private object ckd(Field field, Guid listId, ClientContext context, string fieldInternalName, string value)
+        private object GetLookupValue(Field field, Guid listId, ClientContext context, string fieldInternalName, string value)
         {
             try
             {
@@ -515,7 +515,7 @@ namespace ExternalConnector
         #endregion
 
         /// <summary>Copies the mail items of one PST folder into the list, their mapped properties read from Outlook.</summary>
-        private void ckz(Outlook.MAPIFolder folder, GetXmlDetails xmlDetails, string destList, string pstName)
+        private void ProcessFolder(Outlook.MAPIFolder folder, GetXmlDetails xmlDetails, string destList, string pstName)
         {
             try
             {

@@ -257,12 +257,12 @@ namespace ExternalConnector
         public string FindTermGuid(XElement termSetElement, string term)
         {
             string guid = string.Empty;
-            ew matcher = new ew();
+            TermNameMatcher matcher = new TermNameMatcher();
             matcher.term = term;
             try
             {
                 IEnumerable<XElement> terms = termSetElement.Descendants("T");
-                IEnumerable<XAttribute> ids = terms.Where(matcher.dgh).Select(t => t.Attribute("a9"));
+                IEnumerable<XAttribute> ids = terms.Where(matcher.HasTermName).Select(t => t.Attribute("a9"));
                 if (ids != null && ids.Count() > 0)
                 {
                     guid = ids.First().Value.ToString();

@@ -602,7 +602,7 @@ namespace ExternalConnector
                                 itemDeleted = false;
                                 // A new generator and element list for each row keep one row's key
                                 // values from leaking into the next row's query.
-                                CamlQueryGenerator cQG = new CamlQueryGenerator();
+                                CamlQueryGenerator camlQueryGenerator = new CamlQueryGenerator();
                                 List<CamlQueryElements> camlqueryfinal = new List<CamlQueryElements>();
                                 foreach (ColumnMapping item in maplist)
                                 {
@@ -619,9 +619,9 @@ namespace ExternalConnector
                                             // column is left out of the row's query.
                                             string ValueColumn = filteredTable.Rows[rowIndex][item.dbColumn].ToString();
                                             camlQuery = new CamlQuery();
-                                            CamlQueryElements camlqueryreturn = cQG.GetDynamicQuery(item, ValueColumn);
+                                            CamlQueryElements camlqueryreturn = camlQueryGenerator.GetDynamicQuery(item, ValueColumn);
                                             camlqueryfinal.Add(camlqueryreturn);
-                                            string generatequery = cQG.GenerateQuery(camlqueryfinal);
+                                            string generatequery = camlQueryGenerator.GenerateQuery(camlqueryfinal);
                                             camlQuery.ViewXml = generatequery;
                                         }
                                     }
@@ -1423,7 +1423,7 @@ namespace ExternalConnector
                                 lblStatus.Invoke(eachRowIndex);
                                 bool itemCreate = true;
                                 itemDeleted = false;
-								CamlQueryGenerator cQG = new CamlQueryGenerator();
+								CamlQueryGenerator camlQueryGenerator = new CamlQueryGenerator();
                                 List<CamlQueryElements> camlqueryfinal = new List<CamlQueryElements>();
                                 // Key columns build the row's CAML query incrementally, as in the
                                 // file-source branch.
@@ -1438,9 +1438,9 @@ namespace ExternalConnector
                                             // left out of the query.
                                             ValueColumn = readsqlData[item.dbColumn].ToString();
                                             camlQuery = new CamlQuery();
-                                            CamlQueryElements camlqueryreturn = cQG.GetDynamicQuery(item, ValueColumn);
+                                            CamlQueryElements camlqueryreturn = camlQueryGenerator.GetDynamicQuery(item, ValueColumn);
                                             camlqueryfinal.Add(camlqueryreturn);
-                                            string generatequery = cQG.GenerateQuery(camlqueryfinal);
+                                            string generatequery = camlQueryGenerator.GenerateQuery(camlqueryfinal);
                                             camlQuery.ViewXml = generatequery;
                                         }
                                     }
@@ -2155,7 +2155,7 @@ namespace ExternalConnector
                                 lblStatus.Invoke(eachRowIndex);
                                 bool itemCreate = true;
                                 itemDeleted = false;
-                                CamlQueryGenerator cQG = new CamlQueryGenerator();
+                                CamlQueryGenerator camlQueryGenerator = new CamlQueryGenerator();
                                 List<CamlQueryElements> camlqueryfinal = new List<CamlQueryElements>();
                                 foreach (ColumnMapping item in maplist)
                                 {
@@ -2170,9 +2170,9 @@ namespace ExternalConnector
                                             // query.
                                             ValueColumn = readoraclesqlData[item.dbColumn].ToString();
                                             camlQuery = new CamlQuery();
-                                            CamlQueryElements camlqueryreturn = cQG.GetDynamicQuery(item, ValueColumn);
+                                            CamlQueryElements camlqueryreturn = camlQueryGenerator.GetDynamicQuery(item, ValueColumn);
                                             camlqueryfinal.Add(camlqueryreturn);
-                                            string generatequery = cQG.GenerateQuery(camlqueryfinal);
+                                            string generatequery = camlQueryGenerator.GenerateQuery(camlqueryfinal);
                                             camlQuery.ViewXml = generatequery;
                                         }
                                     }
@@ -2868,7 +2868,7 @@ namespace ExternalConnector
                                 lblStatus.Invoke(eachRowIndex);
                                 bool itemCreate = true;
                                 itemDeleted = false;
-                                CamlQueryGenerator cQG = new CamlQueryGenerator();
+                                CamlQueryGenerator camlQueryGenerator = new CamlQueryGenerator();
                                 List<CamlQueryElements> camlqueryfinal = new List<CamlQueryElements>();
                                 foreach (ColumnMapping item in maplist)
                                 {
@@ -2881,9 +2881,9 @@ namespace ExternalConnector
                                             // column; the catch leaves that key out of the query.
                                             ValueColumn = readodbcData[item.dbColumn].ToString();
                                             camlQuery = new CamlQuery();
-                                            CamlQueryElements camlqueryreturn = cQG.GetDynamicQuery(item, ValueColumn);
+                                            CamlQueryElements camlqueryreturn = camlQueryGenerator.GetDynamicQuery(item, ValueColumn);
                                             camlqueryfinal.Add(camlqueryreturn);
-                                            string generatequery = cQG.GenerateQuery(camlqueryfinal);
+                                            string generatequery = camlQueryGenerator.GenerateQuery(camlqueryfinal);
                                             camlQuery.ViewXml = generatequery;
                                         }
                                     }

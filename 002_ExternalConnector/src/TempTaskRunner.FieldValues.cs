@@ -13,7 +13,7 @@ namespace ExternalConnector
     {
         public void RunSPtoDB(List<ColumnMapping> mappingDetails, GetXmlDetails xmlDetails)
         {
-            ckm(mappingDetails, xmlDetails);
+            fetchItemCollection(mappingDetails, xmlDetails);
         }
 
         public DataTable PullData(string connString, string selectStatement, GetXmlDetails xmlDetails)
@@ -206,7 +206,7 @@ namespace ExternalConnector
                         break;
 
                     case Microsoft.SharePoint.Client.FieldType.Lookup:
-                        data = ckd(field, lst.Id, context, field.InternalName, fieldValue.Trim());
+                        data = GetLookupValue(field, lst.Id, context, field.InternalName, fieldValue.Trim());
                         break;
 
                     case Microsoft.SharePoint.Client.FieldType.URL:
@@ -566,7 +566,7 @@ namespace ExternalConnector
                     }
                     else
                     {
-                        UwVs(columnMap, GetInputXmlDetails);
+                        RunPstImport(columnMap, GetInputXmlDetails);
                         bgWorker.ReportProgress(100);
                     }
                 }

@@ -116,11 +116,11 @@ namespace ExternalConnector
         private enum DataSource { MSSql = 0, Oracle = 1, Intranet = 2, SNOW = 3, ODBC = 4 }
 
         /// <summary>Matches a term element of a term set by its name (FindTermGuid).</summary>
-        private class ew
+        private class TermNameMatcher
         {
             public string term;
 
-            public bool dgh(XElement t)
+            public bool HasTermName(XElement t)
             {
                 return t.Descendants("Name").First().Value == term;
             }
@@ -138,11 +138,7 @@ namespace ExternalConnector
         private int GetPublishFormat(string extension) { return GetExportFormat(extension); }
         private string BuildOdbcConnectionString(string driverName, GetXmlDetails taskDetails) { return GetConnectionString(driverName, taskDetails); }
         private string ModifiedODBC(string driverName, GetXmlDetails taskDetails) { return GetConnectionString(driverName, taskDetails); }
-        private void ckm(List<ColumnMapping> columnMappings, GetXmlDetails taskDetails) { fetchItemCollection(columnMappings, taskDetails); }
         private void updateRecords(DataTable modified, DataTable added, DataTable deleted, List<ColumnMapping> mappings, string connectionString, GetXmlDetails taskDetails) { PerformSelectedOperation(modified, added, deleted, mappings, connectionString, taskDetails); }
-        private void ckp(GetXmlDetails taskDetails) { TempTaskCreation(taskDetails); }
-        private void UwVs(List<ColumnMapping> columnMappings, GetXmlDetails taskDetails) { RunPstImport(columnMappings, taskDetails); }
-        private void OoTRW() { GetSummaryReportDetails(); }
         private static bool ValidateServerCertificate(object sender, X509Certificate certificate, X509Chain chain, SslPolicyErrors errors) { return ValidateServerCertificate(sender as string); }
         #endregion
     }

@@ -153,7 +153,7 @@ namespace ExternalConnector
 
                                 if (currentFolder.DefaultItemType == Outlook.OlItemType.olMailItem)
                                 {
-                                    ckz(currentFolder, taskDetails, taskDetails.DestList, Path.GetFileNameWithoutExtension(taskDetails.DataSource));
+                                    ProcessFolder(currentFolder, taskDetails, taskDetails.DestList, Path.GetFileNameWithoutExtension(taskDetails.DataSource));
                                 }
                             }
                             catch (Exception ex)
@@ -190,7 +190,7 @@ namespace ExternalConnector
                     }
                 }
 
-                OoTRW();
+                GetSummaryReportDetails();
             }
             catch (Exception ex)
             {
@@ -323,15 +323,15 @@ namespace ExternalConnector
 
                 if (GetInputXmlDetails.TaskType == "dbtosp" && GetInputXmlDetails.RdbDestination.ToLower() == "true")
                 {
-                    ckp(GetInputXmlDetails);
+                    TempTaskCreation(GetInputXmlDetails);
                 }
                 if (GetInputXmlDetails.TaskType == "extosp" && GetInputXmlDetails.RdbDestination.ToLower() == "true" && !GetInputXmlDetails.MultipleList)
                 {
-                    ckp(GetInputXmlDetails);
+                    TempTaskCreation(GetInputXmlDetails);
                 }
                 if (GetInputXmlDetails.TaskType == "msgtosp" && GetInputXmlDetails.RdbDestination.ToLower() == "true" && !GetInputXmlDetails.MultipleList)
                 {
-                    ckp(GetInputXmlDetails);
+                    TempTaskCreation(GetInputXmlDetails);
                 }
 
                 taskCancelled = false;
