@@ -62,8 +62,8 @@ namespace ExternalConnector
                     }
                     catch (Exception ex)
                     {
-                        __na20a411797ef57c2117596ae.__n0f2a9dcd9667be9004505617.eWkNW().ErrorLogPath = string.Concat(logFolder, "\\ErrorLog");
-                        __na20a411797ef57c2117596ae.__n0f2a9dcd9667be9004505617.eWkNW().WriteToLog("temptaskrunner", "folderCreationUrl_rootfolder", ex.Message);
+                        Pelvera.Common.Logger.LogManager.GetInstance().ErrorLogPath = string.Concat(logFolder, "\\ErrorLog");
+                        Pelvera.Common.Logger.LogManager.GetInstance().WriteToLog("temptaskrunner", "folderCreationUrl_rootfolder", ex.Message);
                     }
                     targetFolder = string.Format("{0}/{1}", list.RootFolder.ServerRelativeUrl, rootFolderName);
                 }
@@ -108,8 +108,8 @@ namespace ExternalConnector
                         }
                         catch (Exception ex)
                         {
-                            __na20a411797ef57c2117596ae.__n0f2a9dcd9667be9004505617.eWkNW().ErrorLogPath = string.Concat(logFolder, "\\ErrorLog");
-                            __na20a411797ef57c2117596ae.__n0f2a9dcd9667be9004505617.eWkNW().WriteToLog("temptaskrunner", "folderCreationUrl_recursivefoldercreation", ex.Message);
+                            Pelvera.Common.Logger.LogManager.GetInstance().ErrorLogPath = string.Concat(logFolder, "\\ErrorLog");
+                            Pelvera.Common.Logger.LogManager.GetInstance().WriteToLog("temptaskrunner", "folderCreationUrl_recursivefoldercreation", ex.Message);
                         }
                     }
                     int lastSlash = folderUrl.LastIndexOf('/');
@@ -126,8 +126,8 @@ namespace ExternalConnector
             }
             catch (Exception ex)
             {
-                __na20a411797ef57c2117596ae.__n0f2a9dcd9667be9004505617.eWkNW().ErrorLogPath = string.Concat(logFolder, "\\ErrorLog");
-                __na20a411797ef57c2117596ae.__n0f2a9dcd9667be9004505617.eWkNW().WriteToLog("temptaskrunner", "folderCreationUrl", ex.Message);
+                Pelvera.Common.Logger.LogManager.GetInstance().ErrorLogPath = string.Concat(logFolder, "\\ErrorLog");
+                Pelvera.Common.Logger.LogManager.GetInstance().WriteToLog("temptaskrunner", "folderCreationUrl", ex.Message);
             }
             return folderUrl;
         }
@@ -207,8 +207,8 @@ namespace ExternalConnector
             }
             catch (Exception ex)
             {
-                __na20a411797ef57c2117596ae.__n0f2a9dcd9667be9004505617.eWkNW().ErrorLogPath = string.Concat(logFolder, "\\ErrorLog");
-                __na20a411797ef57c2117596ae.__n0f2a9dcd9667be9004505617.eWkNW().WriteToLog("temptaskrunner", "GetDateRange", ex.Message);
+                Pelvera.Common.Logger.LogManager.GetInstance().ErrorLogPath = string.Concat(logFolder, "\\ErrorLog");
+                Pelvera.Common.Logger.LogManager.GetInstance().WriteToLog("temptaskrunner", "GetDateRange", ex.Message);
             }
             return range;
         }
@@ -243,8 +243,8 @@ namespace ExternalConnector
             }
             catch (Exception ex)
             {
-                __na20a411797ef57c2117596ae.__n0f2a9dcd9667be9004505617.eWkNW().ErrorLogPath = string.Concat(logFolder, "\\ErrorLog");
-                __na20a411797ef57c2117596ae.__n0f2a9dcd9667be9004505617.eWkNW().WriteToLog("temptaskrunner", "GetTerms", ex.Message);
+                Pelvera.Common.Logger.LogManager.GetInstance().ErrorLogPath = string.Concat(logFolder, "\\ErrorLog");
+                Pelvera.Common.Logger.LogManager.GetInstance().WriteToLog("temptaskrunner", "GetTerms", ex.Message);
             }
             return termSets;
         }
@@ -270,8 +270,8 @@ namespace ExternalConnector
             }
             catch (Exception ex)
             {
-                __na20a411797ef57c2117596ae.__n0f2a9dcd9667be9004505617.eWkNW().ErrorLogPath = string.Concat(logFolder, "\\ErrorLog");
-                __na20a411797ef57c2117596ae.__n0f2a9dcd9667be9004505617.eWkNW().WriteToLog("temptaskrunner", "FindTermGuid", ex.Message);
+                Pelvera.Common.Logger.LogManager.GetInstance().ErrorLogPath = string.Concat(logFolder, "\\ErrorLog");
+                Pelvera.Common.Logger.LogManager.GetInstance().WriteToLog("temptaskrunner", "FindTermGuid", ex.Message);
             }
             return guid;
         }

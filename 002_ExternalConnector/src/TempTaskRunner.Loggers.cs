@@ -65,8 +65,3 @@ namespace Pelvera.Common.Logger
         public static void WriteToLog(string module, string method, string message) { LogManager.GetInstance().WriteToLog(module, method, message); }
     }
 }
-
-namespace __na20a411797ef57c2117596ae
-{
-    public static class __n0f2a9dcd9667be9004505617 { public static LogManager eWkNW() { return LogManager.GetInstance(); } }
-}
