@@ -24,7 +24,7 @@ namespace TaskRunner
 {
     public partial class frmTaskRunner : Form
     {
-        //Push Exchange 2 SharePoint  Ref:DSS-6585_DSS-7087
+        //Push Exchange 2 SharePoint
         public void RunExchangetoSP(List<ColumnMapping> mappingDetails, TaskXmlDetails xmlDetails)
         {
             try
