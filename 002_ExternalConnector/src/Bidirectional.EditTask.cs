@@ -41,7 +41,7 @@ namespace ExternalConnector
 			GetXmlDetails details = new GetXmlDetails();
 			
 			aaf.Text = taskName;
-			bannerText(JbBUqZ.SelectedIndex);
+			bannerText(tabControlWizard.SelectedIndex);
 			string list = string.Empty, theColumns = string.Empty, viewString = string.Empty, viewFields = string.Empty, joinMappingsPath = string.Empty, settingsPath = string.Empty;
 			string configFolder, settingsFile;
 			if (nodeIndex == 0)
@@ -130,13 +130,13 @@ namespace ExternalConnector
 			}
 			ProfileManager profileLocal = new ProfileManager();
 			string[] classObject = profileLocal.GetProfiles();
-			iQYILZ.Items.Clear();
-			su3w1.Items.Clear();
+			cmbSharePointUserName.Items.Clear();
+			cmbDatabaseUserName.Items.Clear();
 			xh.Items.Clear();
 			foreach (string profile in classObject)
 			{
-				iQYILZ.Items.Add(profile);
-				su3w1.Items.Add(profile);
+				cmbSharePointUserName.Items.Add(profile);
+				cmbDatabaseUserName.Items.Add(profile);
 				xh.Items.Add(profile);
 			}
 			
@@ -329,7 +329,7 @@ namespace ExternalConnector
 			
 			if (details.RdbPublish.ToLower() == "true")
 			{
-				tVjtMZ.Checked = true;
+				chkPublish.Checked = true;
 				xx.Enabled = true;
 				ye.Text = details.PublishUrl;
 				yb.Text = details.PublishFileName;
@@ -341,7 +341,7 @@ namespace ExternalConnector
 			if (details.RdbPublish.ToLower() == "false")
 			{
 				xx.Enabled = false;
-				tVjtMZ.Checked = false;
+				chkPublish.Checked = false;
 			}
 			
 
@@ -392,19 +392,19 @@ namespace ExternalConnector
 
 			int drpDestProvider = int.Parse(details.DataSourceProvider.ToString());
 
-			tltru.Text = details.DestinationUrl;
-			Bz5b4Z.Text = details.SelectStatement;
+			txtSharePointSiteUrl.Text = details.DestinationUrl;
+			txtBuiltQuery.Text = details.SelectStatement;
 
 			if (details.DbAuthType.ToLower() == "sqlauthentication")
 			{
-				SGg0YZ.Checked = true;
-				su3w1.Enabled = true;
+				rdbSqlAuthentication.Checked = true;
+				cmbDatabaseUserName.Enabled = true;
 				xl.Enabled = true;
 			}
 			else
 			{
 				xo.Checked = true;
-				su3w1.Enabled = false;
+				cmbDatabaseUserName.Enabled = false;
 				xl.Enabled = false;
 			}
 
@@ -413,13 +413,13 @@ namespace ExternalConnector
 				ws.SelectedIndex = 0;
 				if (details.DestWndUserName.ToLower() == (Environment.UserDomainName + "\\" + Environment.UserName).ToLower())
 				{
-					iQYILZ.Text = details.DestWndUserName;
+					cmbSharePointUserName.Text = details.DestWndUserName;
 					wv.Text = "StoredCredentials";
 				}
 				else
 				{
 					var oGetDetails = (NetworkCredential)profileLocal.GetNetworkCredential(details.DestWndUserName);
-					iQYILZ.Text = oGetDetails.UserName;
+					cmbSharePointUserName.Text = oGetDetails.UserName;
 					wv.Text = oGetDetails.Password;
 				}
 
@@ -429,14 +429,14 @@ namespace ExternalConnector
 				ws.SelectedIndex = 1;
 				if (details.DestWndUserName.ToLower() == (Environment.UserDomainName + "\\" + Environment.UserName).ToLower())
 				{
-					iQYILZ.Text = details.DestWndUserName;
+					cmbSharePointUserName.Text = details.DestWndUserName;
 					wv.Text = "StoredCredentials";
 				}
 				else
 				{
 
 					var oGetDetails = (NetworkCredential)profileLocal.GetNetworkCredential(details.DestWndUserName);
-					iQYILZ.Text = oGetDetails.UserName;
+					cmbSharePointUserName.Text = oGetDetails.UserName;
 					wv.Text = oGetDetails.Password;
 				}
 
@@ -446,14 +446,14 @@ namespace ExternalConnector
 				ws.SelectedIndex = 2;
 				if (details.DestWndUserName.ToLower() == (Environment.UserDomainName + "\\" + Environment.UserName).ToLower())
 				{
-					iQYILZ.Text = details.DestWndUserName;
+					cmbSharePointUserName.Text = details.DestWndUserName;
 					wv.Text = "StoredCredentials";
 				}
 				else
 				{
 
 					var oGetDetails = (NetworkCredential)profileLocal.GetNetworkCredential(details.DestWndUserName);
-					iQYILZ.Text = oGetDetails.UserName;
+					cmbSharePointUserName.Text = oGetDetails.UserName;
 					wv.Text = oGetDetails.Password;
 				}
 
@@ -463,8 +463,8 @@ namespace ExternalConnector
 				ws.SelectedIndex = 3;
 			}
 
-			LdOQr.SelectedIndex = details.DataSourceProvider;
-			if (LdOQr.SelectedIndex == 5)
+			cmbDatabaseType.SelectedIndex = details.DataSourceProvider;
+			if (cmbDatabaseType.SelectedIndex == 5)
 			{
 				var drivers = wz.Items.IndexOf(details.OdbcDriver);
 				wz.SelectedIndex = drivers;
@@ -473,7 +473,7 @@ namespace ExternalConnector
 
 			if (drpDestProvider <= 1)
 			{
-				aan4YZ.Text = displayConnString;
+				txtConnectionString.Text = displayConnString;
 				if (details.DbAuthType.ToLower() == "windowsauthentication")
 				{
 					xo.Checked = true;
@@ -481,14 +481,14 @@ namespace ExternalConnector
 				else
 				{
 					var oGetDetails = (NetworkCredential)profileLocal.GetNetworkCredential(details.DbUserName);
-					su3w1.Text = oGetDetails.UserName;
+					cmbDatabaseUserName.Text = oGetDetails.UserName;
 					xl.Text = oGetDetails.Password;
 				}
-				yq.Text = LdOQr.SelectedItem.ToString();
-				W90IGZ.Text = details.DataBaseName;
+				yq.Text = cmbDatabaseType.SelectedItem.ToString();
+				cmbDatabaseName.Text = details.DataBaseName;
 				if (details.DbAuthType.ToLower() == "windowsauthentication")
 				{
-					connString = string.Format("Data Source={0}; Initial Catalog={1}; Integrated Security=True;", xp.Text, W90IGZ.Text.Trim());
+					connString = string.Format("Data Source={0}; Initial Catalog={1}; Integrated Security=True;", xp.Text, cmbDatabaseName.Text.Trim());
 					if (drpDestProvider == 1)
 					{
 						connString = string.Format("Data Source={0}; Integrated Security=True;", xp.Text);
@@ -497,12 +497,12 @@ namespace ExternalConnector
 				}
 				else
 				{
-					connString = new SqlConnectionStringBuilder { DataSource = xp.Text.Trim(), InitialCatalog = W90IGZ.Text.Trim(), UserID = su3w1.Text, Password = xl.Text }.ConnectionString;
-					displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", xp.Text.Trim(), W90IGZ.Text.Trim(), su3w1.Text);
+					connString = new SqlConnectionStringBuilder { DataSource = xp.Text.Trim(), InitialCatalog = cmbDatabaseName.Text.Trim(), UserID = cmbDatabaseUserName.Text, Password = xl.Text }.ConnectionString;
+					displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", xp.Text.Trim(), cmbDatabaseName.Text.Trim(), cmbDatabaseUserName.Text);
 					if (drpDestProvider == 1)
 					{
-						connString = new OracleConnectionStringBuilder { DataSource = xp.Text.Trim(), UserID = su3w1.Text, Password = xl.Text }.ConnectionString;
-						displayConnString = string.Format("Data Source={0}; User ID={1}; ", xp.Text.Trim(), su3w1.Text);
+						connString = new OracleConnectionStringBuilder { DataSource = xp.Text.Trim(), UserID = cmbDatabaseUserName.Text, Password = xl.Text }.ConnectionString;
+						displayConnString = string.Format("Data Source={0}; User ID={1}; ", xp.Text.Trim(), cmbDatabaseUserName.Text);
 					}
 				}
 				if (xp.Text == "")
@@ -510,7 +510,7 @@ namespace ExternalConnector
 					MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
 				}
 
-				else if (SGg0YZ.Checked && su3w1.Text == "")
+				else if (rdbSqlAuthentication.Checked && cmbDatabaseUserName.Text == "")
 				{
 					MessageBox.Show("User name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
 				}
@@ -521,17 +521,17 @@ namespace ExternalConnector
 					{
 						var databaseNames = new List<string>();
 
-						if (!xo.Checked && SGg0YZ.Checked)
+						if (!xo.Checked && rdbSqlAuthentication.Checked)
 						{
 							var profileStore = new ProfileManager();
 							string[] someProfiles = profileStore.GetProfiles();
 
-							if (!profileStore.IsProfileExists(su3w1.Text.Trim()))
+							if (!profileStore.IsProfileExists(cmbDatabaseUserName.Text.Trim()))
 							{
 								try
 								{
-									profileStore.AddProfile(su3w1.Text.Trim(), xl.Text.Trim());
-									GetLog.WriteToLog("AddProfile", "combobox2_Dropdown", su3w1.Text.Trim() + " added to credential manager");
+									profileStore.AddProfile(cmbDatabaseUserName.Text.Trim(), xl.Text.Trim());
+									GetLog.WriteToLog("AddProfile", "combobox2_Dropdown", cmbDatabaseUserName.Text.Trim() + " added to credential manager");
 								}
 								catch (Exception ex)
 								{
@@ -573,9 +573,9 @@ namespace ExternalConnector
 								}
 							}
 
-							W90IGZ.DataSource = databaseNames;
-							var databaseIndex = W90IGZ.Items.IndexOf(details.DataBaseName);
-							W90IGZ.SelectedIndex = databaseIndex;
+							cmbDatabaseName.DataSource = databaseNames;
+							var databaseIndex = cmbDatabaseName.Items.IndexOf(details.DataBaseName);
+							cmbDatabaseName.SelectedIndex = databaseIndex;
 							GetLog.WriteToLog("DbNamesAdd", "drpDatabaseName_Add", "Database names added");
 						}
 
@@ -593,7 +593,7 @@ namespace ExternalConnector
 			}
 			else if (drpDestProvider == 5)
 			{
-				aan4YZ.Text = displayConnString;
+				txtConnectionString.Text = displayConnString;
 				if (details.DbAuthType.ToLower() == "windowsauthentication")
 				{
 					xo.Checked = true;
@@ -601,11 +601,11 @@ namespace ExternalConnector
 				else
 				{
 					var oGetDetails = (NetworkCredential)profileLocal.GetNetworkCredential(details.DbUserName);
-					su3w1.Text = oGetDetails.UserName;
+					cmbDatabaseUserName.Text = oGetDetails.UserName;
 					xl.Text = oGetDetails.Password;
 				}
-				yq.Text = LdOQr.SelectedItem.ToString();
-				W90IGZ.Text = details.DataBaseName;
+				yq.Text = cmbDatabaseType.SelectedItem.ToString();
+				cmbDatabaseName.Text = details.DataBaseName;
 				var constring=string.Empty;
 				constring = GetOdbcDriverConnectionString(wz.Text);
 				if (xp.Text == "")
@@ -613,7 +613,7 @@ namespace ExternalConnector
 					MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
 				}
 
-				else if (SGg0YZ.Checked && su3w1.Text == "")
+				else if (rdbSqlAuthentication.Checked && cmbDatabaseUserName.Text == "")
 				{
 					MessageBox.Show("User name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
 				}
@@ -629,18 +629,18 @@ namespace ExternalConnector
 						{
 							odbcConnString = GetOdbcDriverConnectionString(details.OdbcDriver);
 						}
-						else if (SGg0YZ.Checked)
+						else if (rdbSqlAuthentication.Checked)
 						{
 							odbcConnString = GetOdbcDriverConnectionString(details.OdbcDriver);
 							var profileStore = new ProfileManager();
 							string[] someProfiles = profileStore.GetProfiles();
 
-							if (!profileStore.IsProfileExists(su3w1.Text.Trim()))
+							if (!profileStore.IsProfileExists(cmbDatabaseUserName.Text.Trim()))
 							{
 								try
 								{
-									profileStore.AddProfile(su3w1.Text.Trim(), xl.Text.Trim());
-									GetLog.WriteToLog("AddProfile", "combobox2_Dropdown", su3w1.Text.Trim() + " added to credential manager");
+									profileStore.AddProfile(cmbDatabaseUserName.Text.Trim(), xl.Text.Trim());
+									GetLog.WriteToLog("AddProfile", "combobox2_Dropdown", cmbDatabaseUserName.Text.Trim() + " added to credential manager");
 								}
 								catch (Exception ex)
 								{
@@ -664,9 +664,9 @@ namespace ExternalConnector
 								}
 							}
 
-							W90IGZ.DataSource = databaseNames;
-							var databaseIndex = W90IGZ.Items.IndexOf(details.DataBaseName);
-							W90IGZ.SelectedIndex = databaseIndex;
+							cmbDatabaseName.DataSource = databaseNames;
+							var databaseIndex = cmbDatabaseName.Items.IndexOf(details.DataBaseName);
+							cmbDatabaseName.SelectedIndex = databaseIndex;
 							GetLog.WriteToLog("DbNamesAdd", "drpDatabaseName_Add", "Database names added");
 						}
 
@@ -690,7 +690,7 @@ namespace ExternalConnector
 			}
 			else if (drpDestProvider == 4)
 			{
-				AX6cAZ.Text = details.SrcSPUrl;
+				txtSourceSiteUrl.Text = details.SrcSPUrl;
 				if (details.SrcSpAuthType.ToLower() == "windowsauthentication")
 				{
 					xf.SelectedIndex = 0;

@@ -15,19 +15,19 @@ namespace ExternalConnector
             switch (sampleText.ToLower())
             {
                 case "skip the list item if already exists":
-                    V1If3.SelectedIndex = 0;
+                    cmbOverwriteCondition.SelectedIndex = 0;
                     break;
                 case "overwrite the existing list item":
-                    V1If3.SelectedIndex = 1;
+                    cmbOverwriteCondition.SelectedIndex = 1;
                     break;
                 case "update the existing list item":
-                    V1If3.SelectedIndex = 2;
+                    cmbOverwriteCondition.SelectedIndex = 2;
                     break;
                 case "add as new list item":
-                    V1If3.SelectedIndex = 3;
+                    cmbOverwriteCondition.SelectedIndex = 3;
                     break;
                 default:
-                    V1If3.SelectedIndex = 4;
+                    cmbOverwriteCondition.SelectedIndex = 4;
                     break;
             }
 
@@ -240,7 +240,7 @@ namespace ExternalConnector
                         taskRow = taskTable.NewRow();
                         taskRow["TaskType"] = "bidirectional";
                         taskRow["RdbDestination"] = xw.Checked;
-                        taskRow["RdbPublish"] = tVjtMZ.Checked;
+                        taskRow["RdbPublish"] = chkPublish.Checked;
                         taskRow["AutoSync"] = yg.Checked;
                         taskRow["TableName"] = string.Empty;
                         taskRow["ExportChecked"] = xv.Checked;
@@ -276,7 +276,7 @@ namespace ExternalConnector
                             taskRow["ExportPath"] = string.Empty;
                         }
 
-                        if (tVjtMZ.Checked)
+                        if (chkPublish.Checked)
                         {
                             taskRow["PublishUrl"] = ye.Text.Trim();
                             taskRow["PublishListName"] = yc.Text;
@@ -306,11 +306,11 @@ namespace ExternalConnector
                             taskRow["PublishWndCredType"] = string.Empty;
                         }
 
-                        taskRow["DestinationUrl"] = tltru.Text.Trim();
+                        taskRow["DestinationUrl"] = txtSharePointSiteUrl.Text.Trim();
                         if (ws.SelectedIndex == 0)
                         {
                             taskRow["DestSpAuthenticationType"] = "WindowsAuthentication";
-                            taskRow["DestWndUserName"] = iQYILZ.Text.Trim();
+                            taskRow["DestWndUserName"] = cmbSharePointUserName.Text.Trim();
                             if (wv.Text.ToLower() == "storedcredentials")
                             {
                                 taskRow["WndCredType"] = "Default";
@@ -320,11 +320,11 @@ namespace ExternalConnector
                                 taskRow["WndCredType"] = "Entered";
                                 ProfileManager profileManager = new ProfileManager();
                                 Users = profileManager.GetProfiles();
-                                if (!(profileManager.IsProfileExists(iQYILZ.Text.Trim())))
+                                if (!(profileManager.IsProfileExists(cmbSharePointUserName.Text.Trim())))
                                 {
                                     try
                                     {
-                                        profileManager.AddProfile(iQYILZ.Text.Trim(), wv.Text.Trim());
+                                        profileManager.AddProfile(cmbSharePointUserName.Text.Trim(), wv.Text.Trim());
                                     }
                                     catch (Exception ex)
                                     {
@@ -334,12 +334,12 @@ namespace ExternalConnector
                                 }
                             }
                             taskRow["FedAuthUrl"] = string.Empty;
-                            aad.Text = iQYILZ.Text.Trim();
+                            aad.Text = cmbSharePointUserName.Text.Trim();
                         }
                         if (ws.SelectedIndex == 1)
                         {
                             taskRow["DestSpAuthenticationType"] = "FormsAuthentication";
-                            taskRow["DestWndUserName"] = iQYILZ.Text.Trim();
+                            taskRow["DestWndUserName"] = cmbSharePointUserName.Text.Trim();
                             if (wv.Text.ToLower() == "storedcredentials")
                             {
                                 taskRow["WndCredType"] = "Default";
@@ -349,11 +349,11 @@ namespace ExternalConnector
                                 taskRow["WndCredType"] = "Entered";
                                 ProfileManager profileManager = new ProfileManager();
                                 Users = profileManager.GetProfiles();
-                                if (!(profileManager.IsProfileExists(iQYILZ.Text.Trim())))
+                                if (!(profileManager.IsProfileExists(cmbSharePointUserName.Text.Trim())))
                                 {
                                     try
                                     {
-                                        profileManager.AddProfile(iQYILZ.Text.Trim(), wv.Text.Trim());
+                                        profileManager.AddProfile(cmbSharePointUserName.Text.Trim(), wv.Text.Trim());
                                     }
                                     catch (Exception ex)
                                     {
@@ -363,12 +363,12 @@ namespace ExternalConnector
                                 }
                             }
                             taskRow["FedAuthUrl"] = string.Empty;
-                            aad.Text = iQYILZ.Text.Trim();
+                            aad.Text = cmbSharePointUserName.Text.Trim();
                         }
                         if (ws.SelectedIndex == 2)
                         {
                             taskRow["DestSpAuthenticationType"] = "CloudAuthentication";
-                            taskRow["DestWndUserName"] = iQYILZ.Text.Trim();
+                            taskRow["DestWndUserName"] = cmbSharePointUserName.Text.Trim();
                             if (wv.Text.ToLower() == "storedcredentials")
                             {
                                 taskRow["WndCredType"] = "Default";
@@ -378,11 +378,11 @@ namespace ExternalConnector
                                 taskRow["WndCredType"] = "Entered";
                                 ProfileManager profileManager = new ProfileManager();
                                 Users = profileManager.GetProfiles();
-                                if (!(profileManager.IsProfileExists(iQYILZ.Text.Trim())))
+                                if (!(profileManager.IsProfileExists(cmbSharePointUserName.Text.Trim())))
                                 {
                                     try
                                     {
-                                        profileManager.AddProfile(iQYILZ.Text.Trim(), wv.Text.Trim());
+                                        profileManager.AddProfile(cmbSharePointUserName.Text.Trim(), wv.Text.Trim());
                                     }
                                     catch (Exception ex)
                                     {
@@ -392,24 +392,24 @@ namespace ExternalConnector
                                 }
                             }
                             taskRow["FedAuthUrl"] = string.Empty;
-                            aad.Text = iQYILZ.Text.Trim();
+                            aad.Text = cmbSharePointUserName.Text.Trim();
                         }
                         if (ws.SelectedIndex == 3)
                         {
                             taskRow["DestSpAuthenticationType"] = "FederatedAuthentication";
                             taskRow["DestWndUserName"] = string.Empty;
-                            taskRow["FedAuthUrl"] = tltru.Text.Trim();
+                            taskRow["FedAuthUrl"] = txtSharePointSiteUrl.Text.Trim();
                             aad.Text = "Use Federated Authentication";
                             taskRow["WndCredType"] = string.Empty;
                         }
 
 
-                        taskRow["DataSourceProvider"] = LdOQr.SelectedIndex;
+                        taskRow["DataSourceProvider"] = cmbDatabaseType.SelectedIndex;
 
-                        if (LdOQr.SelectedIndex != 4)
+                        if (cmbDatabaseType.SelectedIndex != 4)
                         {
                             taskRow["DataSource"] = xp.Text.Trim();
-                            if (LdOQr.SelectedIndex == 5)
+                            if (cmbDatabaseType.SelectedIndex == 5)
                             {
                                 taskRow["OdbcDriver"] = wz.SelectedItem;
                             }
@@ -424,7 +424,7 @@ namespace ExternalConnector
                             taskRow["OdbcDriver"] = string.Empty;
                         }
 
-                        if ((LdOQr.SelectedIndex != 4))
+                        if ((cmbDatabaseType.SelectedIndex != 4))
                         {
                             if (xo.Checked)
                             {
@@ -432,11 +432,11 @@ namespace ExternalConnector
                                 taskRow["DbUserName"] = Environment.UserDomainName + "\\" + Environment.UserName;
                                 aae.Text = Environment.UserDomainName + "\\" + Environment.UserName;
                             }
-                            else if ((SGg0YZ.Checked))
+                            else if ((rdbSqlAuthentication.Checked))
                             {
                                 taskRow["DbAuthType"] = "SqlAuthentication";
-                                taskRow["DbUserName"] = su3w1.Text.Trim();
-                                aae.Text = su3w1.Text.Trim();
+                                taskRow["DbUserName"] = cmbDatabaseUserName.Text.Trim();
+                                aae.Text = cmbDatabaseUserName.Text.Trim();
                             }
                             else
                             {
@@ -450,20 +450,20 @@ namespace ExternalConnector
                             taskRow["DbUserName"] = string.Empty;
                         }
 
-                        taskRow["DataBaseName"] = W90IGZ.Text.Trim();
+                        taskRow["DataBaseName"] = cmbDatabaseName.Text.Trim();
 
-                        if ((LdOQr.SelectedIndex == 4 || LdOQr.SelectedIndex == 2 || LdOQr.SelectedIndex == 3))
+                        if ((cmbDatabaseType.SelectedIndex == 4 || cmbDatabaseType.SelectedIndex == 2 || cmbDatabaseType.SelectedIndex == 3))
                         {
                             taskRow["DataBaseName"] = string.Empty;
                         }
-                        if (W90IGZ.Text.Trim() == "")
+                        if (cmbDatabaseName.Text.Trim() == "")
                         {
                             taskRow["DataBaseName"] = string.Empty;
                         }
 
-                        taskRow["SrcSPUrl"] = AX6cAZ.Text.Trim();
+                        taskRow["SrcSPUrl"] = txtSourceSiteUrl.Text.Trim();
 
-                        if ((LdOQr.SelectedIndex == 4))
+                        if ((cmbDatabaseType.SelectedIndex == 4))
                         {
                             if (xf.SelectedIndex == 0)
                             {
@@ -555,7 +555,7 @@ namespace ExternalConnector
                             if (xf.SelectedIndex == 3)
                             {
                                 taskRow["SrcSpAuthType"] = "FederatedAuthentication";
-                                taskRow["SrcFedAuthUrl"] = AX6cAZ.Text.Trim();
+                                taskRow["SrcFedAuthUrl"] = txtSourceSiteUrl.Text.Trim();
                                 taskRow["SrcWndUserName"] = string.Empty;
                                 aae.Text = "Use Federated Authentication";
                                 taskRow["SrcList"] = xc.SelectedItem.ToString();
@@ -585,8 +585,8 @@ namespace ExternalConnector
                         }
 
                         taskRow["QueryType"] = "QueryBuilder";
-                        taskRow["SelectStatement"] = Bz5b4Z.Text.Trim();
-                        taskRow["OverWriteConditions"] = V1If3.Text;
+                        taskRow["SelectStatement"] = txtBuiltQuery.Text.Trim();
+                        taskRow["OverWriteConditions"] = cmbOverwriteCondition.Text;
 
 
                         if ((xw.Checked))
@@ -594,7 +594,7 @@ namespace ExternalConnector
                             mappings = new ColumnMappingList();
 
 
-                            for (i = 0; i <= (ti0Mn.Rows.Count - 1); i++)
+                            for (i = 0; i <= (gridColumnMapping.Rows.Count - 1); i++)
                             {
                                 mapObj = new ColumnMapping();
                                 try
@@ -604,10 +604,10 @@ namespace ExternalConnector
                                     string referenceFlag;
                                     if (yl.Checked)
                                     {
-                                        DataGridViewTextBoxCell listBox = ti0Mn.Rows[i].Cells[0] as DataGridViewTextBoxCell;
-                                        DataGridViewComboBoxCell listBox1 = ti0Mn.Rows[i].Cells[1] as DataGridViewComboBoxCell;
-                                        DataGridViewComboBoxCell flyout = ti0Mn.Rows[i].Cells[2] as DataGridViewComboBoxCell;
-                                        DataGridViewCheckBoxCell token = ti0Mn.Rows[i].Cells[3] as DataGridViewCheckBoxCell;
+                                        DataGridViewTextBoxCell listBox = gridColumnMapping.Rows[i].Cells[0] as DataGridViewTextBoxCell;
+                                        DataGridViewComboBoxCell listBox1 = gridColumnMapping.Rows[i].Cells[1] as DataGridViewComboBoxCell;
+                                        DataGridViewComboBoxCell flyout = gridColumnMapping.Rows[i].Cells[2] as DataGridViewComboBoxCell;
+                                        DataGridViewCheckBoxCell token = gridColumnMapping.Rows[i].Cells[3] as DataGridViewCheckBoxCell;
                                         if (listBox.Value != null && flyout.Value != null)
                                         {
                                             ListColumn = String.Format("{0 } ({1})", listBox.Value.ToString(), dataTypeToSend(listBox1.Value.ToString()));
@@ -630,9 +630,9 @@ namespace ExternalConnector
                                     }
                                     else
                                     {
-                                        DataGridViewComboBoxCell AutoCompleteCombo = ti0Mn.Rows[i].Cells[0] as DataGridViewComboBoxCell;
-                                        DataGridViewComboBoxCell flyout = ti0Mn.Rows[i].Cells[1] as DataGridViewComboBoxCell;
-                                        DataGridViewCheckBoxCell token = ti0Mn.Rows[i].Cells[2] as DataGridViewCheckBoxCell;
+                                        DataGridViewComboBoxCell AutoCompleteCombo = gridColumnMapping.Rows[i].Cells[0] as DataGridViewComboBoxCell;
+                                        DataGridViewComboBoxCell flyout = gridColumnMapping.Rows[i].Cells[1] as DataGridViewComboBoxCell;
+                                        DataGridViewCheckBoxCell token = gridColumnMapping.Rows[i].Cells[2] as DataGridViewCheckBoxCell;
                                         if (AutoCompleteCombo.Value != null && flyout.Value != null)
                                         {
                                             ListColumn = AutoCompleteCombo.Value.ToString();
