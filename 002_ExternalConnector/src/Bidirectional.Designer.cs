@@ -46,7 +46,7 @@ namespace ExternalConnector
                                 if (text2 == "Once")
                                 {
                                     schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.Once;
-                                    schedule_TaskSettings.StartDate = this.flb9MZ.Value.ToString();
+                                    schedule_TaskSettings.StartDate = this.dtpStartDate.Value.ToString();
                                 }
                                 else if (text2 == "At System startup")
                                 {
@@ -59,7 +59,7 @@ namespace ExternalConnector
                                 else if (text2 == "When idle")
                                 {
                                     schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.WhenIdle;
-                                    schedule_TaskSettings.IdleInterval = int.Parse(this.Bki0lZ.Value.ToString());
+                                    schedule_TaskSettings.IdleInterval = int.Parse(this.numIdleMinutes.Value.ToString());
                                 }
                             }
                             else
@@ -83,13 +83,13 @@ namespace ExternalConnector
                             schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.Weekly;
                             schedule_TaskSettings.WeeksInterval = int.Parse(this.zn.Value.ToString());
                             text = string.Empty;
-                            text += this.UlUCKZ.Checked ? "Sunday" : "";
-                            text += this.zq.Checked ? ((text != string.Empty) ? " | " : "") + "Monday" : "";
-                            text += this.ArHZx.Checked ? ((text != string.Empty) ? " | " : "") + "Tuesday" : "";
-                            text += this.zo.Checked ? ((text != string.Empty) ? " | " : "") + "Wednesday" : "";
-                            text += this.yXepuZ.Checked ? ((text != string.Empty) ? " | " : "") + "Thursday" : "";
-                            text += this.zp.Checked ? ((text != string.Empty) ? " | " : "") + "Friday" : "";
-                            text += this.vWG0nZ.Checked ? ((text != string.Empty) ? " | " : "") + "Saturday" : "";
+                            text += this.chkSunday.Checked ? "Sunday" : "";
+                            text += this.chkMonday.Checked ? ((text != string.Empty) ? " | " : "") + "Monday" : "";
+                            text += this.chkTuesday.Checked ? ((text != string.Empty) ? " | " : "") + "Tuesday" : "";
+                            text += this.chkWednesday.Checked ? ((text != string.Empty) ? " | " : "") + "Wednesday" : "";
+                            text += this.chkThursday.Checked ? ((text != string.Empty) ? " | " : "") + "Thursday" : "";
+                            text += this.chkFriday.Checked ? ((text != string.Empty) ? " | " : "") + "Friday" : "";
+                            text += this.chkSaturday.Checked ? ((text != string.Empty) ? " | " : "") + "Saturday" : "";
                             schedule_TaskSettings.SelectedWeekDays = text.ToUpper();
                         }
                     }
@@ -105,7 +105,7 @@ namespace ExternalConnector
                     case 1:
                     case 2:
                     case 3:
-                        schedule_TaskSettings.StartTime = this.T0rKR.Value.ToString("HH:mm");
+                        schedule_TaskSettings.StartTime = this.dtpStartTime.Value.ToString("HH:mm");
                         break;
                 }
                 if (this.isEditMode)

@@ -754,7 +754,7 @@ namespace ExternalConnector
 			}
 			else
 			{
-				NkoNRZ.Checked = true;
+				rdbRunNow.Checked = true;
 			}
 			return details;
 			

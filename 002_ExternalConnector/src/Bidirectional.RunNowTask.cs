@@ -41,12 +41,12 @@ namespace ExternalConnector
             zm.Visible = false;
             zr.Visible = false;
             zk.Visible = false;
-            AiZokZ.Visible = false;
+            idleSettings.Visible = false;
             aaf.Text = obj.TaskName;
             zf.Checked = true;
-            aRtfPZ.Enabled = true;
+            pnlScheduleSettings.Enabled = true;
             zg.Enabled = true;
-            T0rKR.Value = DateTime.Parse(obj.StartTime);
+            dtpStartTime.Value = DateTime.Parse(obj.StartTime);
 
             switch (obj.ScheduleType)
             {
@@ -57,13 +57,13 @@ namespace ExternalConnector
                     zy.Value = decimal.Parse(obj.DaysInterval);
                     break;
                 case "Weekly":
-                    zq.Checked = false;
-                    ArHZx.Checked = false;
-                    zo.Checked = false;
-                    yXepuZ.Checked = false;
-                    zp.Checked = false;
-                    vWG0nZ.Checked = false;
-                    UlUCKZ.Checked = false;
+                    chkMonday.Checked = false;
+                    chkTuesday.Checked = false;
+                    chkWednesday.Checked = false;
+                    chkThursday.Checked = false;
+                    chkFriday.Checked = false;
+                    chkSaturday.Checked = false;
+                    chkSunday.Checked = false;
                     string[] SelectedValues = null;
                     SelectedValues = Strings.Split(obj.SelectedWeekDays, " | ", -1, CompareMethod.Binary);
                     for (int dayIndex = 0; dayIndex <= Information.UBound(SelectedValues, 1); dayIndex++)
@@ -71,25 +71,25 @@ namespace ExternalConnector
                         switch (SelectedValues[dayIndex])
                         {
                             case "MONDAY":
-                                zq.Checked = true;
+                                chkMonday.Checked = true;
                                 break;
                             case "TUESDAY":
-                                ArHZx.Checked = true;
+                                chkTuesday.Checked = true;
                                 break;
                             case "WEDNESDAY":
-                                zo.Checked = true;
+                                chkWednesday.Checked = true;
                                 break;
                             case "THURSDAY":
-                                yXepuZ.Checked = true;
+                                chkThursday.Checked = true;
                                 break;
                             case "FRIDAY":
-                                zp.Checked = true;
+                                chkFriday.Checked = true;
                                 break;
                             case "SATURDAY":
-                                vWG0nZ.Checked = true;
+                                chkSaturday.Checked = true;
                                 break;
                             case "SUNDAY":
-                                UlUCKZ.Checked = true;
+                                chkSunday.Checked = true;
                                 break;
                         }
 
@@ -119,12 +119,12 @@ namespace ExternalConnector
                     zk.Visible = true;
                     zk.Dock = DockStyle.Fill;
                     zk.BringToFront();
-                    flb9MZ.Value = DateTime.Parse(obj.StartDate);
+                    dtpStartDate.Value = DateTime.Parse(obj.StartDate);
                     break;
                 case "When idle":
-                    AiZokZ.Visible = true;
-                    AiZokZ.Dock = DockStyle.Fill;
-                    AiZokZ.BringToFront();
+                    idleSettings.Visible = true;
+                    idleSettings.Dock = DockStyle.Fill;
+                    idleSettings.BringToFront();
                     break;
                 case "At System startup":
                     break;
