@@ -399,13 +399,13 @@ namespace ExternalConnector
 			{
 				rdbSqlAuthentication.Checked = true;
 				cmbDatabaseUserName.Enabled = true;
-				xl.Enabled = true;
+				txtDatabasePassword.Enabled = true;
 			}
 			else
 			{
-				xo.Checked = true;
+				rdbWindowsAuthentication.Checked = true;
 				cmbDatabaseUserName.Enabled = false;
-				xl.Enabled = false;
+				txtDatabasePassword.Enabled = false;
 			}
 
 			if (details.DestSPAuthenticationType.ToLower() == "windowsauthentication")
@@ -466,46 +466,46 @@ namespace ExternalConnector
 			cmbDatabaseType.SelectedIndex = details.DataSourceProvider;
 			if (cmbDatabaseType.SelectedIndex == 5)
 			{
-				var drivers = wz.Items.IndexOf(details.OdbcDriver);
-				wz.SelectedIndex = drivers;
+				var drivers = cboODBCDriver.Items.IndexOf(details.OdbcDriver);
+				cboODBCDriver.SelectedIndex = drivers;
 			}
-			xp.Text = details.DataSource;
+			txtDataSource.Text = details.DataSource;
 
 			if (drpDestProvider <= 1)
 			{
 				txtConnectionString.Text = displayConnString;
 				if (details.DbAuthType.ToLower() == "windowsauthentication")
 				{
-					xo.Checked = true;
+					rdbWindowsAuthentication.Checked = true;
 				}
 				else
 				{
 					var oGetDetails = (NetworkCredential)profileLocal.GetNetworkCredential(details.DbUserName);
 					cmbDatabaseUserName.Text = oGetDetails.UserName;
-					xl.Text = oGetDetails.Password;
+					txtDatabasePassword.Text = oGetDetails.Password;
 				}
-				yq.Text = cmbDatabaseType.SelectedItem.ToString();
+				txtdbtype.Text = cmbDatabaseType.SelectedItem.ToString();
 				cmbDatabaseName.Text = details.DataBaseName;
 				if (details.DbAuthType.ToLower() == "windowsauthentication")
 				{
-					connString = string.Format("Data Source={0}; Initial Catalog={1}; Integrated Security=True;", xp.Text, cmbDatabaseName.Text.Trim());
+					connString = string.Format("Data Source={0}; Initial Catalog={1}; Integrated Security=True;", txtDataSource.Text, cmbDatabaseName.Text.Trim());
 					if (drpDestProvider == 1)
 					{
-						connString = string.Format("Data Source={0}; Integrated Security=True;", xp.Text);
+						connString = string.Format("Data Source={0}; Integrated Security=True;", txtDataSource.Text);
 					}
 					displayConnString = connString;
 				}
 				else
 				{
-					connString = new SqlConnectionStringBuilder { DataSource = xp.Text.Trim(), InitialCatalog = cmbDatabaseName.Text.Trim(), UserID = cmbDatabaseUserName.Text, Password = xl.Text }.ConnectionString;
-					displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", xp.Text.Trim(), cmbDatabaseName.Text.Trim(), cmbDatabaseUserName.Text);
+					connString = new SqlConnectionStringBuilder { DataSource = txtDataSource.Text.Trim(), InitialCatalog = cmbDatabaseName.Text.Trim(), UserID = cmbDatabaseUserName.Text, Password = txtDatabasePassword.Text }.ConnectionString;
+					displayConnString = string.Format("Data Source={0}; Initial Catalog={1}; User ID={2};", txtDataSource.Text.Trim(), cmbDatabaseName.Text.Trim(), cmbDatabaseUserName.Text);
 					if (drpDestProvider == 1)
 					{
-						connString = new OracleConnectionStringBuilder { DataSource = xp.Text.Trim(), UserID = cmbDatabaseUserName.Text, Password = xl.Text }.ConnectionString;
-						displayConnString = string.Format("Data Source={0}; User ID={1}; ", xp.Text.Trim(), cmbDatabaseUserName.Text);
+						connString = new OracleConnectionStringBuilder { DataSource = txtDataSource.Text.Trim(), UserID = cmbDatabaseUserName.Text, Password = txtDatabasePassword.Text }.ConnectionString;
+						displayConnString = string.Format("Data Source={0}; User ID={1}; ", txtDataSource.Text.Trim(), cmbDatabaseUserName.Text);
 					}
 				}
-				if (xp.Text == "")
+				if (txtDataSource.Text == "")
 				{
 					MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
 				}
@@ -521,7 +521,7 @@ namespace ExternalConnector
 					{
 						var databaseNames = new List<string>();
 
-						if (!xo.Checked && rdbSqlAuthentication.Checked)
+						if (!rdbWindowsAuthentication.Checked && rdbSqlAuthentication.Checked)
 						{
 							var profileStore = new ProfileManager();
 							string[] someProfiles = profileStore.GetProfiles();
@@ -530,7 +530,7 @@ namespace ExternalConnector
 							{
 								try
 								{
-									profileStore.AddProfile(cmbDatabaseUserName.Text.Trim(), xl.Text.Trim());
+									profileStore.AddProfile(cmbDatabaseUserName.Text.Trim(), txtDatabasePassword.Text.Trim());
 									GetLog.WriteToLog("AddProfile", "combobox2_Dropdown", cmbDatabaseUserName.Text.Trim() + " added to credential manager");
 								}
 								catch (Exception ex)
@@ -596,19 +596,19 @@ namespace ExternalConnector
 				txtConnectionString.Text = displayConnString;
 				if (details.DbAuthType.ToLower() == "windowsauthentication")
 				{
-					xo.Checked = true;
+					rdbWindowsAuthentication.Checked = true;
 				}
 				else
 				{
 					var oGetDetails = (NetworkCredential)profileLocal.GetNetworkCredential(details.DbUserName);
 					cmbDatabaseUserName.Text = oGetDetails.UserName;
-					xl.Text = oGetDetails.Password;
+					txtDatabasePassword.Text = oGetDetails.Password;
 				}
-				yq.Text = cmbDatabaseType.SelectedItem.ToString();
+				txtdbtype.Text = cmbDatabaseType.SelectedItem.ToString();
 				cmbDatabaseName.Text = details.DataBaseName;
 				var constring=string.Empty;
-				constring = GetOdbcDriverConnectionString(wz.Text);
-				if (xp.Text == "")
+				constring = GetOdbcDriverConnectionString(cboODBCDriver.Text);
+				if (txtDataSource.Text == "")
 				{
 					MessageBox.Show("Database server name cannot be null", "Connection Wizard", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
 				}
@@ -625,7 +625,7 @@ namespace ExternalConnector
 						var databaseNames = new List<string>();
 						string odbcConnString = string.Empty;
 						
-						if (xo.Checked)
+						if (rdbWindowsAuthentication.Checked)
 						{
 							odbcConnString = GetOdbcDriverConnectionString(details.OdbcDriver);
 						}
@@ -639,7 +639,7 @@ namespace ExternalConnector
 							{
 								try
 								{
-									profileStore.AddProfile(cmbDatabaseUserName.Text.Trim(), xl.Text.Trim());
+									profileStore.AddProfile(cmbDatabaseUserName.Text.Trim(), txtDatabasePassword.Text.Trim());
 									GetLog.WriteToLog("AddProfile", "combobox2_Dropdown", cmbDatabaseUserName.Text.Trim() + " added to credential manager");
 								}
 								catch (Exception ex)
@@ -685,8 +685,8 @@ namespace ExternalConnector
 			}
 			else if (drpDestProvider == 2 || drpDestProvider == 3)
 			{
-				HUnUx.Enabled = false;
-				HUnUX.Enabled = false;
+				grpDatabaseAuthentication.Enabled = false;
+				grpDatabase.Enabled = false;
 			}
 			else if (drpDestProvider == 4)
 			{

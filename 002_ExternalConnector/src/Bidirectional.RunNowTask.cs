@@ -408,10 +408,10 @@ namespace ExternalConnector
 
                         if (cmbDatabaseType.SelectedIndex != 4)
                         {
-                            taskRow["DataSource"] = xp.Text.Trim();
+                            taskRow["DataSource"] = txtDataSource.Text.Trim();
                             if (cmbDatabaseType.SelectedIndex == 5)
                             {
-                                taskRow["OdbcDriver"] = wz.SelectedItem;
+                                taskRow["OdbcDriver"] = cboODBCDriver.SelectedItem;
                             }
                             else
                             {
@@ -426,7 +426,7 @@ namespace ExternalConnector
 
                         if ((cmbDatabaseType.SelectedIndex != 4))
                         {
-                            if (xo.Checked)
+                            if (rdbWindowsAuthentication.Checked)
                             {
                                 taskRow["DbAuthType"] = "WindowsAuthentication";
                                 taskRow["DbUserName"] = Environment.UserDomainName + "\\" + Environment.UserName;
