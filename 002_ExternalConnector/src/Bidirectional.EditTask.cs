@@ -132,12 +132,12 @@ namespace ExternalConnector
 			string[] classObject = profileLocal.GetProfiles();
 			cmbSharePointUserName.Items.Clear();
 			cmbDatabaseUserName.Items.Clear();
-			xh.Items.Clear();
+			cmbSourceUserName.Items.Clear();
 			foreach (string profile in classObject)
 			{
 				cmbSharePointUserName.Items.Add(profile);
 				cmbDatabaseUserName.Items.Add(profile);
-				xh.Items.Add(profile);
+				cmbSourceUserName.Items.Add(profile);
 			}
 			
 			var taskDoc = XDocument.Load(theColumns);
@@ -410,57 +410,57 @@ namespace ExternalConnector
 
 			if (details.DestSPAuthenticationType.ToLower() == "windowsauthentication")
 			{
-				ws.SelectedIndex = 0;
+				cmbSharePointAuthentication.SelectedIndex = 0;
 				if (details.DestWndUserName.ToLower() == (Environment.UserDomainName + "\\" + Environment.UserName).ToLower())
 				{
 					cmbSharePointUserName.Text = details.DestWndUserName;
-					wv.Text = "StoredCredentials";
+					txtSharePointPassword.Text = "StoredCredentials";
 				}
 				else
 				{
 					var oGetDetails = (NetworkCredential)profileLocal.GetNetworkCredential(details.DestWndUserName);
 					cmbSharePointUserName.Text = oGetDetails.UserName;
-					wv.Text = oGetDetails.Password;
+					txtSharePointPassword.Text = oGetDetails.Password;
 				}
 
 			}
 			else if (details.DestSPAuthenticationType.ToLower() == "formsauthentication")
 			{
-				ws.SelectedIndex = 1;
+				cmbSharePointAuthentication.SelectedIndex = 1;
 				if (details.DestWndUserName.ToLower() == (Environment.UserDomainName + "\\" + Environment.UserName).ToLower())
 				{
 					cmbSharePointUserName.Text = details.DestWndUserName;
-					wv.Text = "StoredCredentials";
+					txtSharePointPassword.Text = "StoredCredentials";
 				}
 				else
 				{
 
 					var oGetDetails = (NetworkCredential)profileLocal.GetNetworkCredential(details.DestWndUserName);
 					cmbSharePointUserName.Text = oGetDetails.UserName;
-					wv.Text = oGetDetails.Password;
+					txtSharePointPassword.Text = oGetDetails.Password;
 				}
 
 			}
 			else if (details.DestSPAuthenticationType.ToLower() == "cloudauthentication")
 			{
-				ws.SelectedIndex = 2;
+				cmbSharePointAuthentication.SelectedIndex = 2;
 				if (details.DestWndUserName.ToLower() == (Environment.UserDomainName + "\\" + Environment.UserName).ToLower())
 				{
 					cmbSharePointUserName.Text = details.DestWndUserName;
-					wv.Text = "StoredCredentials";
+					txtSharePointPassword.Text = "StoredCredentials";
 				}
 				else
 				{
 
 					var oGetDetails = (NetworkCredential)profileLocal.GetNetworkCredential(details.DestWndUserName);
 					cmbSharePointUserName.Text = oGetDetails.UserName;
-					wv.Text = oGetDetails.Password;
+					txtSharePointPassword.Text = oGetDetails.Password;
 				}
 
 			}
 			else if (details.DestSPAuthenticationType.ToLower() == "federatedauthentication")
 			{
-				ws.SelectedIndex = 3;
+				cmbSharePointAuthentication.SelectedIndex = 3;
 			}
 
 			cmbDatabaseType.SelectedIndex = details.DataSourceProvider;
@@ -693,54 +693,54 @@ namespace ExternalConnector
 				txtSourceSiteUrl.Text = details.SrcSPUrl;
 				if (details.SrcSpAuthType.ToLower() == "windowsauthentication")
 				{
-					xf.SelectedIndex = 0;
+					cmbSourceAuthentication.SelectedIndex = 0;
 					if (details.SrcWndUserName.ToLower() == (Environment.UserDomainName + "\\" + Environment.UserName).ToLower())
 					{
-						xh.Text = details.SrcWndUserName;
-						xi.Text = "StoredCredentials";
+						cmbSourceUserName.Text = details.SrcWndUserName;
+						txtSourcePassword.Text = "StoredCredentials";
 					}
 					else
 					{
 						var oGetDetails = (NetworkCredential)profileLocal.GetNetworkCredential(details.SrcWndUserName);
-						xh.Text = oGetDetails.UserName;
-						xi.Text = oGetDetails.Password;
+						cmbSourceUserName.Text = oGetDetails.UserName;
+						txtSourcePassword.Text = oGetDetails.Password;
 					}
 				}
 
 				else if (details.SrcSpAuthType.ToLower() == "formsauthentication")
 				{
-					xf.SelectedIndex = 1;
+					cmbSourceAuthentication.SelectedIndex = 1;
 					if (details.SrcWndUserName.ToLower() == (Environment.UserDomainName + "\\" + Environment.UserName).ToLower())
 					{
-						xh.Text = details.SrcWndUserName;
-						xi.Text = "StoredCredentials";
+						cmbSourceUserName.Text = details.SrcWndUserName;
+						txtSourcePassword.Text = "StoredCredentials";
 					}
 					else
 					{
 						var oGetDetails = (NetworkCredential)profileLocal.GetNetworkCredential(details.SrcWndUserName);
-						xh.Text = oGetDetails.UserName;
-						xi.Text = oGetDetails.Password;
+						cmbSourceUserName.Text = oGetDetails.UserName;
+						txtSourcePassword.Text = oGetDetails.Password;
 					}
 				}
 				if (details.SrcSpAuthType.ToLower() == "cloudauthentication")
 				{
-					xf.SelectedIndex = 2;
+					cmbSourceAuthentication.SelectedIndex = 2;
 					if (details.SrcWndUserName.ToLower() == (Environment.UserDomainName + "\\" + Environment.UserName).ToLower())
 					{
-						xh.Text = details.SrcWndUserName;
-						xi.Text = "StoredCredentials";
+						cmbSourceUserName.Text = details.SrcWndUserName;
+						txtSourcePassword.Text = "StoredCredentials";
 					}
 					else
 					{
 						var oGetDetails = (NetworkCredential)profileLocal.GetNetworkCredential(details.SrcWndUserName);
-						xh.Text = oGetDetails.UserName;
-						xi.Text = oGetDetails.Password;
+						cmbSourceUserName.Text = oGetDetails.UserName;
+						txtSourcePassword.Text = oGetDetails.Password;
 					}
 				}
 
 				else if (details.SrcSpAuthType.ToLower() == "federatedauthentication")
 				{
-					xf.SelectedIndex = 3;
+					cmbSourceAuthentication.SelectedIndex = 3;
 				}
 				abz(details.SrcList);
 				

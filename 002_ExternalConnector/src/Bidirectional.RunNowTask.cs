@@ -307,11 +307,11 @@ namespace ExternalConnector
                         }
 
                         taskRow["DestinationUrl"] = txtSharePointSiteUrl.Text.Trim();
-                        if (ws.SelectedIndex == 0)
+                        if (cmbSharePointAuthentication.SelectedIndex == 0)
                         {
                             taskRow["DestSpAuthenticationType"] = "WindowsAuthentication";
                             taskRow["DestWndUserName"] = cmbSharePointUserName.Text.Trim();
-                            if (wv.Text.ToLower() == "storedcredentials")
+                            if (txtSharePointPassword.Text.ToLower() == "storedcredentials")
                             {
                                 taskRow["WndCredType"] = "Default";
                             }
@@ -324,7 +324,7 @@ namespace ExternalConnector
                                 {
                                     try
                                     {
-                                        profileManager.AddProfile(cmbSharePointUserName.Text.Trim(), wv.Text.Trim());
+                                        profileManager.AddProfile(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                                     }
                                     catch (Exception ex)
                                     {
@@ -336,11 +336,11 @@ namespace ExternalConnector
                             taskRow["FedAuthUrl"] = string.Empty;
                             aad.Text = cmbSharePointUserName.Text.Trim();
                         }
-                        if (ws.SelectedIndex == 1)
+                        if (cmbSharePointAuthentication.SelectedIndex == 1)
                         {
                             taskRow["DestSpAuthenticationType"] = "FormsAuthentication";
                             taskRow["DestWndUserName"] = cmbSharePointUserName.Text.Trim();
-                            if (wv.Text.ToLower() == "storedcredentials")
+                            if (txtSharePointPassword.Text.ToLower() == "storedcredentials")
                             {
                                 taskRow["WndCredType"] = "Default";
                             }
@@ -353,7 +353,7 @@ namespace ExternalConnector
                                 {
                                     try
                                     {
-                                        profileManager.AddProfile(cmbSharePointUserName.Text.Trim(), wv.Text.Trim());
+                                        profileManager.AddProfile(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                                     }
                                     catch (Exception ex)
                                     {
@@ -365,11 +365,11 @@ namespace ExternalConnector
                             taskRow["FedAuthUrl"] = string.Empty;
                             aad.Text = cmbSharePointUserName.Text.Trim();
                         }
-                        if (ws.SelectedIndex == 2)
+                        if (cmbSharePointAuthentication.SelectedIndex == 2)
                         {
                             taskRow["DestSpAuthenticationType"] = "CloudAuthentication";
                             taskRow["DestWndUserName"] = cmbSharePointUserName.Text.Trim();
-                            if (wv.Text.ToLower() == "storedcredentials")
+                            if (txtSharePointPassword.Text.ToLower() == "storedcredentials")
                             {
                                 taskRow["WndCredType"] = "Default";
                             }
@@ -382,7 +382,7 @@ namespace ExternalConnector
                                 {
                                     try
                                     {
-                                        profileManager.AddProfile(cmbSharePointUserName.Text.Trim(), wv.Text.Trim());
+                                        profileManager.AddProfile(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                                     }
                                     catch (Exception ex)
                                     {
@@ -394,7 +394,7 @@ namespace ExternalConnector
                             taskRow["FedAuthUrl"] = string.Empty;
                             aad.Text = cmbSharePointUserName.Text.Trim();
                         }
-                        if (ws.SelectedIndex == 3)
+                        if (cmbSharePointAuthentication.SelectedIndex == 3)
                         {
                             taskRow["DestSpAuthenticationType"] = "FederatedAuthentication";
                             taskRow["DestWndUserName"] = string.Empty;
@@ -465,13 +465,13 @@ namespace ExternalConnector
 
                         if ((cmbDatabaseType.SelectedIndex == 4))
                         {
-                            if (xf.SelectedIndex == 0)
+                            if (cmbSourceAuthentication.SelectedIndex == 0)
                             {
                                 taskRow["SrcSpAuthType"] = "WindowsAuthentication";
-                                taskRow["SrcWndUserName"] = xh.Text.Trim();
-                                aae.Text = xh.Text.Trim();
-                                taskRow["SrcList"] = xc.SelectedItem.ToString();
-                                if (xi.Text.ToLower() == "storedcredentials")
+                                taskRow["SrcWndUserName"] = cmbSourceUserName.Text.Trim();
+                                aae.Text = cmbSourceUserName.Text.Trim();
+                                taskRow["SrcList"] = cmbSourceList.SelectedItem.ToString();
+                                if (txtSourcePassword.Text.ToLower() == "storedcredentials")
                                 {
                                     taskRow["SrcWndCredType"] = "Default";
                                 }
@@ -480,11 +480,11 @@ namespace ExternalConnector
                                     taskRow["SrcWndCredType"] = "Entered";
                                     ProfileManager profileManager = new ProfileManager();
                                     Users = profileManager.GetProfiles();
-                                    if (!(profileManager.IsProfileExists(xh.Text.Trim())))
+                                    if (!(profileManager.IsProfileExists(cmbSourceUserName.Text.Trim())))
                                     {
                                         try
                                         {
-                                            profileManager.AddProfile(xh.Text.Trim(), xi.Text.Trim());
+                                            profileManager.AddProfile(cmbSourceUserName.Text.Trim(), txtSourcePassword.Text.Trim());
                                         }
                                         catch (Exception ex)
                                         {
@@ -494,13 +494,13 @@ namespace ExternalConnector
                                     }
                                 }
                             }
-                            if (xf.SelectedIndex == 1)
+                            if (cmbSourceAuthentication.SelectedIndex == 1)
                             {
                                 taskRow["SrcSpAuthType"] = "FormsAuthentication";
-                                taskRow["SrcWndUserName"] = xh.Text.Trim();
-                                aae.Text = xh.Text.Trim();
-                                taskRow["SrcList"] = xc.SelectedItem.ToString();
-                                if (xi.Text.ToLower() == "storedcredentials")
+                                taskRow["SrcWndUserName"] = cmbSourceUserName.Text.Trim();
+                                aae.Text = cmbSourceUserName.Text.Trim();
+                                taskRow["SrcList"] = cmbSourceList.SelectedItem.ToString();
+                                if (txtSourcePassword.Text.ToLower() == "storedcredentials")
                                 {
                                     taskRow["SrcWndCredType"] = "Default";
                                 }
@@ -509,11 +509,11 @@ namespace ExternalConnector
                                     taskRow["SrcWndCredType"] = "Entered";
                                     ProfileManager profileManager = new ProfileManager();
                                     Users = profileManager.GetProfiles();
-                                    if (!(profileManager.IsProfileExists(xh.Text.Trim())))
+                                    if (!(profileManager.IsProfileExists(cmbSourceUserName.Text.Trim())))
                                     {
                                         try
                                         {
-                                            profileManager.AddProfile(xh.Text.Trim(), xi.Text.Trim());
+                                            profileManager.AddProfile(cmbSourceUserName.Text.Trim(), txtSourcePassword.Text.Trim());
                                         }
                                         catch (Exception ex)
                                         {
@@ -523,13 +523,13 @@ namespace ExternalConnector
                                     }
                                 }
                             }
-                            if (xf.SelectedIndex == 2)
+                            if (cmbSourceAuthentication.SelectedIndex == 2)
                             {
                                 taskRow["SrcSpAuthType"] = "CloudAuthentication";
-                                taskRow["SrcWndUserName"] = xh.Text.Trim();
-                                aae.Text = xh.Text.Trim();
-                                taskRow["SrcList"] = xc.SelectedItem.ToString();
-                                if (xi.Text.ToLower() == "storedcredentials")
+                                taskRow["SrcWndUserName"] = cmbSourceUserName.Text.Trim();
+                                aae.Text = cmbSourceUserName.Text.Trim();
+                                taskRow["SrcList"] = cmbSourceList.SelectedItem.ToString();
+                                if (txtSourcePassword.Text.ToLower() == "storedcredentials")
                                 {
                                     taskRow["SrcWndCredType"] = "Default";
                                 }
@@ -538,11 +538,11 @@ namespace ExternalConnector
                                     taskRow["SrcWndCredType"] = "Entered";
                                     ProfileManager profileManager = new ProfileManager();
                                     Users = profileManager.GetProfiles();
-                                    if (!(profileManager.IsProfileExists(xh.Text.Trim())))
+                                    if (!(profileManager.IsProfileExists(cmbSourceUserName.Text.Trim())))
                                     {
                                         try
                                         {
-                                            profileManager.AddProfile(xh.Text.Trim(), xi.Text.Trim());
+                                            profileManager.AddProfile(cmbSourceUserName.Text.Trim(), txtSourcePassword.Text.Trim());
                                         }
                                         catch (Exception ex)
                                         {
@@ -552,13 +552,13 @@ namespace ExternalConnector
                                     }
                                 }
                             }
-                            if (xf.SelectedIndex == 3)
+                            if (cmbSourceAuthentication.SelectedIndex == 3)
                             {
                                 taskRow["SrcSpAuthType"] = "FederatedAuthentication";
                                 taskRow["SrcFedAuthUrl"] = txtSourceSiteUrl.Text.Trim();
                                 taskRow["SrcWndUserName"] = string.Empty;
                                 aae.Text = "Use Federated Authentication";
-                                taskRow["SrcList"] = xc.SelectedItem.ToString();
+                                taskRow["SrcList"] = cmbSourceList.SelectedItem.ToString();
                                 taskRow["SrcWndCredType"] = string.Empty;
                             }
                         }
