@@ -283,8 +283,8 @@ namespace ExternalConnector
 					GetLog.WriteToLog("frmSPDetails", "EditTaskLOadProperties_joinMappings",ex.Message);
 				}
 			}
-			yg.Checked = details.AutoSync;
-			xv.Checked = details.ExportChecked;
+			chkAutoSync.Checked = details.AutoSync;
+			chkExportOldData.Checked = details.ExportChecked;
 			if (details.CompleteAction != string.Empty)
 			{
 				
@@ -294,7 +294,7 @@ namespace ExternalConnector
 			
 			if (details.ExportChecked)
 			{
-				xu.Text = details.ExportPath;
+				txtExportPath.Text = details.ExportPath;
 			}
 		
 			
@@ -317,30 +317,30 @@ namespace ExternalConnector
 			}
 			if (details.RdbDestination.ToLower() == "true")
 			{
-				yf.Enabled = true;
-				xw.Checked = true;
+				grpDestinationList.Enabled = true;
+				chkDestination.Checked = true;
 			}
 
 			if (details.RdbDestination.ToLower() == "false")
 			{
-				yf.Enabled = false;
-				xw.Checked = false;
+				grpDestinationList.Enabled = false;
+				chkDestination.Checked = false;
 			}
 			
 			if (details.RdbPublish.ToLower() == "true")
 			{
 				chkPublish.Checked = true;
-				xx.Enabled = true;
-				ye.Text = details.PublishUrl;
-				yb.Text = details.PublishFileName;
-				ya.Text = details.PublishFileFormat;
-				xz.Text = details.PublishOverwriteConditions;
-				yc.Text = details.PublishListName;
+				pnlPublish.Enabled = true;
+				txtPublishSiteUrl.Text = details.PublishUrl;
+				txtPublishDocName.Text = details.PublishFileName;
+				cmbPublishFileFormat.Text = details.PublishFileFormat;
+				cmbPublishOverwriteCondition.Text = details.PublishOverwriteConditions;
+				cmbPublishLibrary.Text = details.PublishListName;
 				acd();
 			}
 			if (details.RdbPublish.ToLower() == "false")
 			{
-				xx.Enabled = false;
+				pnlPublish.Enabled = false;
 				chkPublish.Checked = false;
 			}
 			
@@ -746,7 +746,7 @@ namespace ExternalConnector
 				
 			}
 
-			ym.Checked = true;
+			rdbExistingList.Checked = true;
 			acq(details.OverWriteConditions);
 			if (nodeIndex == 0)
 			{

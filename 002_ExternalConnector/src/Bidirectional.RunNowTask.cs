@@ -239,11 +239,11 @@ namespace ExternalConnector
 
                         taskRow = taskTable.NewRow();
                         taskRow["TaskType"] = "bidirectional";
-                        taskRow["RdbDestination"] = xw.Checked;
+                        taskRow["RdbDestination"] = chkDestination.Checked;
                         taskRow["RdbPublish"] = chkPublish.Checked;
-                        taskRow["AutoSync"] = yg.Checked;
+                        taskRow["AutoSync"] = chkAutoSync.Checked;
                         taskRow["TableName"] = string.Empty;
-                        taskRow["ExportChecked"] = xv.Checked;
+                        taskRow["ExportChecked"] = chkExportOldData.Checked;
 
                         if (ze.Text.Trim() == string.Empty)
                         {
@@ -266,23 +266,23 @@ namespace ExternalConnector
                             new ProcessEvents().WriteToLog("frmSPDetails", "CompleteAction", ex.Message);
                         }
 
-                        if (xv.Checked)
+                        if (chkExportOldData.Checked)
                         {
-                            taskRow["ExportPath"] = xu.Text.Trim();
+                            taskRow["ExportPath"] = txtExportPath.Text.Trim();
                         }
 
-                        if (!(xv.Checked))
+                        if (!(chkExportOldData.Checked))
                         {
                             taskRow["ExportPath"] = string.Empty;
                         }
 
                         if (chkPublish.Checked)
                         {
-                            taskRow["PublishUrl"] = ye.Text.Trim();
-                            taskRow["PublishListName"] = yc.Text;
-                            taskRow["PublishFileName"] = yb.Text.Trim();
-                            taskRow["PublishFileFormat"] = ya.Text;
-                            taskRow["PublishOverwriteConditions"] = xz.Text;
+                            taskRow["PublishUrl"] = txtPublishSiteUrl.Text.Trim();
+                            taskRow["PublishListName"] = cmbPublishLibrary.Text;
+                            taskRow["PublishFileName"] = txtPublishDocName.Text.Trim();
+                            taskRow["PublishFileFormat"] = cmbPublishFileFormat.Text;
+                            taskRow["PublishOverwriteConditions"] = cmbPublishOverwriteCondition.Text;
                             taskRow["PublishAuthType"] = authSettings.AuthType;
                             taskRow["PublishWndCredType"] = authSettings.PublishWndCredType;
                             if (authSettings.AuthType == AuthenticationMode.WndCookieAuth)
@@ -570,18 +570,18 @@ namespace ExternalConnector
                             taskRow["SrcWndCredType"] = string.Empty;
                         }
 
-                        if (ym.Checked)
+                        if (rdbExistingList.Checked)
                         {
-                            taskRow["DestList"] = yj.SelectedItem.ToString();
+                            taskRow["DestList"] = cmbExistingList.SelectedItem.ToString();
                             taskRow["ListCreated"] = "false";
                             taskRow["ListTemplateType"] = string.Empty;
                         }
-                        if (yl.Checked)
+                        if (rdbNewList.Checked)
                         {
-                            checkforSuffix(yk.Text.Trim());
-                            taskRow["DestList"] = yk.Text.Trim();
+                            checkforSuffix(txtNewListName.Text.Trim());
+                            taskRow["DestList"] = txtNewListName.Text.Trim();
                             taskRow["ListCreated"] = "true";
-                            taskRow["ListTemplateType"] = yh.Text;
+                            taskRow["ListTemplateType"] = cmbListTemplate.Text;
                         }
 
                         taskRow["QueryType"] = "QueryBuilder";
@@ -589,7 +589,7 @@ namespace ExternalConnector
                         taskRow["OverWriteConditions"] = cmbOverwriteCondition.Text;
 
 
-                        if ((xw.Checked))
+                        if ((chkDestination.Checked))
                         {
                             mappings = new ColumnMappingList();
 
@@ -602,7 +602,7 @@ namespace ExternalConnector
                                     string ListColumn;
                                     string TaskColumn;
                                     string referenceFlag;
-                                    if (yl.Checked)
+                                    if (rdbNewList.Checked)
                                     {
                                         DataGridViewTextBoxCell listBox = gridColumnMapping.Rows[i].Cells[0] as DataGridViewTextBoxCell;
                                         DataGridViewComboBoxCell listBox1 = gridColumnMapping.Rows[i].Cells[1] as DataGridViewComboBoxCell;
