@@ -34,7 +34,7 @@ namespace ExternalConnector
                 schedule_TaskSettings.UserName = userName;
                 schedule_TaskSettings.Password = password;
                 schedule_TaskSettings.EnableSchedule = true;
-                string text2 = this.aab.Text;
+                string text2 = this.cboScheduleType.Text;
                 if (text2 != null)
                 {
                     if (!(text2 == "Daily"))
@@ -64,16 +64,16 @@ namespace ExternalConnector
                             }
                             else
                             {
-                                if (this.zs.Checked)
+                                if (this.rdbDayOfMonth.Checked)
                                 {
                                     schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.OnDayOfMonth;
-                                    schedule_TaskSettings.DayOfMonth = int.Parse(this.zv.Value.ToString());
+                                    schedule_TaskSettings.DayOfMonth = int.Parse(this.numDayOfMonth.Value.ToString());
                                 }
                                 else
                                 {
                                     schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.OnSelectedDayOfMonth;
-                                    schedule_TaskSettings.WeekPart = (Pelvera.Windows.Application.Schedule.ScheduleTaskWeekPart)this.zu.SelectedIndex;
-                                    schedule_TaskSettings.WeekDays = (Pelvera.Windows.Application.Schedule.ScheduleTaskWeekDays)this.zw.SelectedIndex;
+                                    schedule_TaskSettings.WeekPart = (Pelvera.Windows.Application.Schedule.ScheduleTaskWeekPart)this.cmbWeekPart.SelectedIndex;
+                                    schedule_TaskSettings.WeekDays = (Pelvera.Windows.Application.Schedule.ScheduleTaskWeekDays)this.cmbWeekDay.SelectedIndex;
                                 }
                                 schedule_TaskSettings.SelectedMonths = this.selectedMonths;
                             }
@@ -81,7 +81,7 @@ namespace ExternalConnector
                         else
                         {
                             schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.Weekly;
-                            schedule_TaskSettings.WeeksInterval = int.Parse(this.zn.Value.ToString());
+                            schedule_TaskSettings.WeeksInterval = int.Parse(this.numWeeksInterval.Value.ToString());
                             text = string.Empty;
                             text += this.chkSunday.Checked ? "Sunday" : "";
                             text += this.chkMonday.Checked ? ((text != string.Empty) ? " | " : "") + "Monday" : "";
@@ -96,10 +96,10 @@ namespace ExternalConnector
                     else
                     {
                         schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.Daily;
-                        schedule_TaskSettings.DaysInterval = int.Parse(this.zy.Value.ToString());
+                        schedule_TaskSettings.DaysInterval = int.Parse(this.numDaysInterval.Value.ToString());
                     }
                 }
-                switch (this.aab.SelectedIndex)
+                switch (this.cboScheduleType.SelectedIndex)
                 {
                     case 0:
                     case 1:
@@ -214,10 +214,10 @@ namespace ExternalConnector
                 dataRow["WeekDays"] = settings.WeekDays;
                 dataRow["WeekPart"] = settings.WeekPart;
                 dataRow["SelectedMonths"] = settings.SelectedMonths;
-                dataRow["OptDayChecked"] = this.zs.Checked;
-                dataRow["ScheduleType"] = this.aab.Text;
+                dataRow["OptDayChecked"] = this.rdbDayOfMonth.Checked;
+                dataRow["ScheduleType"] = this.cboScheduleType.Text;
                 dataTable.Rows.Add(dataRow);
-                dataTable.WriteXml(text + "\\" + this.aaf.Text.Trim() + "\\ScheduleDetails.xml");
+                dataTable.WriteXml(text + "\\" + this.txtConnectionName.Text.Trim() + "\\ScheduleDetails.xml");
             }
             catch (Exception ex3)
             {

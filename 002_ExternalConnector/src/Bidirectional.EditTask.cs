@@ -40,7 +40,7 @@ namespace ExternalConnector
 		{
 			GetXmlDetails details = new GetXmlDetails();
 			
-			aaf.Text = taskName;
+			txtConnectionName.Text = taskName;
 			bannerText(tabControlWizard.SelectedIndex);
 			string list = string.Empty, theColumns = string.Empty, viewString = string.Empty, viewFields = string.Empty, joinMappingsPath = string.Empty, settingsPath = string.Empty;
 			string configFolder, settingsFile;
@@ -288,7 +288,7 @@ namespace ExternalConnector
 			if (details.CompleteAction != string.Empty)
 			{
 				
-				ze.Text = details.CompleteAction;
+				txtCompleteAction.Text = details.CompleteAction;
 			}
 
 			

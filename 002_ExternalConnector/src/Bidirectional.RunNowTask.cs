@@ -35,26 +35,26 @@ namespace ExternalConnector
 
         private void ShowScheduleDetails(GetScheduleDetails obj)
         {
-            int scheduleIndex = aab.Items.IndexOf(obj.ScheduleType);
-            aab.SelectedIndex = scheduleIndex;
-            zx.Visible = false;
-            zm.Visible = false;
-            zr.Visible = false;
-            zk.Visible = false;
+            int scheduleIndex = cboScheduleType.Items.IndexOf(obj.ScheduleType);
+            cboScheduleType.SelectedIndex = scheduleIndex;
+            pnlTaskDaily.Visible = false;
+            pnlTaskWeekly.Visible = false;
+            pnlTaskMonthly.Visible = false;
+            pnlTaskOnce.Visible = false;
             idleSettings.Visible = false;
-            aaf.Text = obj.TaskName;
-            zf.Checked = true;
+            txtConnectionName.Text = obj.TaskName;
+            rdbSchedule.Checked = true;
             pnlScheduleSettings.Enabled = true;
-            zg.Enabled = true;
+            grpSchedule.Enabled = true;
             dtpStartTime.Value = DateTime.Parse(obj.StartTime);
 
             switch (obj.ScheduleType)
             {
                 case "Daily":
-                    zx.Visible = true;
-                    zx.Dock = DockStyle.Fill;
-                    zx.BringToFront();
-                    zy.Value = decimal.Parse(obj.DaysInterval);
+                    pnlTaskDaily.Visible = true;
+                    pnlTaskDaily.Dock = DockStyle.Fill;
+                    pnlTaskDaily.BringToFront();
+                    numDaysInterval.Value = decimal.Parse(obj.DaysInterval);
                     break;
                 case "Weekly":
                     chkMonday.Checked = false;
@@ -94,31 +94,31 @@ namespace ExternalConnector
                         }
 
                     }
-                    zm.Visible = true;
-                    zm.Dock = DockStyle.Fill;
-                    zm.BringToFront();
-                    zn.Value = decimal.Parse(obj.WeeksInterval);
+                    pnlTaskWeekly.Visible = true;
+                    pnlTaskWeekly.Dock = DockStyle.Fill;
+                    pnlTaskWeekly.BringToFront();
+                    numWeeksInterval.Value = decimal.Parse(obj.WeeksInterval);
                     break;
                 case "Monthly":
-                    zr.Visible = true;
-                    zr.Dock = DockStyle.Fill;
-                    zr.BringToFront();
+                    pnlTaskMonthly.Visible = true;
+                    pnlTaskMonthly.Dock = DockStyle.Fill;
+                    pnlTaskMonthly.BringToFront();
                     if (obj.ScheduleType.ToLower() == "runmonthlydayofweek")
                     {
-                        zt.Checked = true;
-                        zu.Text = obj.WeekPart;
-                        zw.Text = obj.WeekDays;
+                        rdbDayOfWeek.Checked = true;
+                        cmbWeekPart.Text = obj.WeekPart;
+                        cmbWeekDay.Text = obj.WeekDays;
                         SelectMonths selectMonths = new SelectMonths(obj.SelectedMonths);
                     }
                     else
                     {
-                        zy.Value = decimal.Parse(obj.DayOfMonth);
+                        numDaysInterval.Value = decimal.Parse(obj.DayOfMonth);
                     }
                     break;
                 case "Once":
-                    zk.Visible = true;
-                    zk.Dock = DockStyle.Fill;
-                    zk.BringToFront();
+                    pnlTaskOnce.Visible = true;
+                    pnlTaskOnce.Dock = DockStyle.Fill;
+                    pnlTaskOnce.BringToFront();
                     dtpStartDate.Value = DateTime.Parse(obj.StartDate);
                     break;
                 case "When idle":
@@ -131,10 +131,10 @@ namespace ExternalConnector
                 case "At Logon":
                     break;
                 default:
-                    zx.Visible = true;
-                    zx.Dock = DockStyle.Fill;
-                    zx.BringToFront();
-                    zy.Value = decimal.Parse(obj.DaysInterval);
+                    pnlTaskDaily.Visible = true;
+                    pnlTaskDaily.Dock = DockStyle.Fill;
+                    pnlTaskDaily.BringToFront();
+                    numDaysInterval.Value = decimal.Parse(obj.DaysInterval);
                     break;
             }
         }
@@ -178,19 +178,19 @@ namespace ExternalConnector
                 int i;
                 ColumnMapping mapObj;
 
-                if (aaf.Text.Trim() == string.Empty)
+                if (txtConnectionName.Text.Trim() == string.Empty)
                 {
                     MessageBox.Show("Connection name cannot be empty", "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                 }
                 else
                 {
-                    if (taskExists(string.Format("{0}\\{1}", serviceLocation, aaf.Text.Trim())) && !(isEditMode))
+                    if (taskExists(string.Format("{0}\\{1}", serviceLocation, txtConnectionName.Text.Trim())) && !(isEditMode))
                     {
                         MessageBox.Show("Connection with the same name already exists. Create a Connection with an unique name", "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                     }
                     else
                     {
-                        string taskNameToCreate = aaf.Text.Trim();
+                        string taskNameToCreate = txtConnectionName.Text.Trim();
                         if (!Directory.Exists(serviceLocation))
                         {
                             Directory.CreateDirectory(serviceLocation);
@@ -245,16 +245,16 @@ namespace ExternalConnector
                         taskRow["TableName"] = string.Empty;
                         taskRow["ExportChecked"] = chkExportOldData.Checked;
 
-                        if (ze.Text.Trim() == string.Empty)
+                        if (txtCompleteAction.Text.Trim() == string.Empty)
                         {
                             taskRow["CompleteAction"] = string.Empty;
                         }
 
                         try
                         {
-                            if (File.Exists(ze.Text.Trim()))
+                            if (File.Exists(txtCompleteAction.Text.Trim()))
                             {
-                                taskRow["CompleteAction"] = ze.Text.Trim();
+                                taskRow["CompleteAction"] = txtCompleteAction.Text.Trim();
                             }
                             else
                             {
@@ -334,7 +334,7 @@ namespace ExternalConnector
                                 }
                             }
                             taskRow["FedAuthUrl"] = string.Empty;
-                            aad.Text = cmbSharePointUserName.Text.Trim();
+                            txtDestinationUser.Text = cmbSharePointUserName.Text.Trim();
                         }
                         if (cmbSharePointAuthentication.SelectedIndex == 1)
                         {
@@ -363,7 +363,7 @@ namespace ExternalConnector
                                 }
                             }
                             taskRow["FedAuthUrl"] = string.Empty;
-                            aad.Text = cmbSharePointUserName.Text.Trim();
+                            txtDestinationUser.Text = cmbSharePointUserName.Text.Trim();
                         }
                         if (cmbSharePointAuthentication.SelectedIndex == 2)
                         {
@@ -392,14 +392,14 @@ namespace ExternalConnector
                                 }
                             }
                             taskRow["FedAuthUrl"] = string.Empty;
-                            aad.Text = cmbSharePointUserName.Text.Trim();
+                            txtDestinationUser.Text = cmbSharePointUserName.Text.Trim();
                         }
                         if (cmbSharePointAuthentication.SelectedIndex == 3)
                         {
                             taskRow["DestSpAuthenticationType"] = "FederatedAuthentication";
                             taskRow["DestWndUserName"] = string.Empty;
                             taskRow["FedAuthUrl"] = txtSharePointSiteUrl.Text.Trim();
-                            aad.Text = "Use Federated Authentication";
+                            txtDestinationUser.Text = "Use Federated Authentication";
                             taskRow["WndCredType"] = string.Empty;
                         }
 
@@ -430,13 +430,13 @@ namespace ExternalConnector
                             {
                                 taskRow["DbAuthType"] = "WindowsAuthentication";
                                 taskRow["DbUserName"] = Environment.UserDomainName + "\\" + Environment.UserName;
-                                aae.Text = Environment.UserDomainName + "\\" + Environment.UserName;
+                                txtSourceUser.Text = Environment.UserDomainName + "\\" + Environment.UserName;
                             }
                             else if ((rdbSqlAuthentication.Checked))
                             {
                                 taskRow["DbAuthType"] = "SqlAuthentication";
                                 taskRow["DbUserName"] = cmbDatabaseUserName.Text.Trim();
-                                aae.Text = cmbDatabaseUserName.Text.Trim();
+                                txtSourceUser.Text = cmbDatabaseUserName.Text.Trim();
                             }
                             else
                             {
@@ -469,7 +469,7 @@ namespace ExternalConnector
                             {
                                 taskRow["SrcSpAuthType"] = "WindowsAuthentication";
                                 taskRow["SrcWndUserName"] = cmbSourceUserName.Text.Trim();
-                                aae.Text = cmbSourceUserName.Text.Trim();
+                                txtSourceUser.Text = cmbSourceUserName.Text.Trim();
                                 taskRow["SrcList"] = cmbSourceList.SelectedItem.ToString();
                                 if (txtSourcePassword.Text.ToLower() == "storedcredentials")
                                 {
@@ -498,7 +498,7 @@ namespace ExternalConnector
                             {
                                 taskRow["SrcSpAuthType"] = "FormsAuthentication";
                                 taskRow["SrcWndUserName"] = cmbSourceUserName.Text.Trim();
-                                aae.Text = cmbSourceUserName.Text.Trim();
+                                txtSourceUser.Text = cmbSourceUserName.Text.Trim();
                                 taskRow["SrcList"] = cmbSourceList.SelectedItem.ToString();
                                 if (txtSourcePassword.Text.ToLower() == "storedcredentials")
                                 {
@@ -527,7 +527,7 @@ namespace ExternalConnector
                             {
                                 taskRow["SrcSpAuthType"] = "CloudAuthentication";
                                 taskRow["SrcWndUserName"] = cmbSourceUserName.Text.Trim();
-                                aae.Text = cmbSourceUserName.Text.Trim();
+                                txtSourceUser.Text = cmbSourceUserName.Text.Trim();
                                 taskRow["SrcList"] = cmbSourceList.SelectedItem.ToString();
                                 if (txtSourcePassword.Text.ToLower() == "storedcredentials")
                                 {
@@ -557,7 +557,7 @@ namespace ExternalConnector
                                 taskRow["SrcSpAuthType"] = "FederatedAuthentication";
                                 taskRow["SrcFedAuthUrl"] = txtSourceSiteUrl.Text.Trim();
                                 taskRow["SrcWndUserName"] = string.Empty;
-                                aae.Text = "Use Federated Authentication";
+                                txtSourceUser.Text = "Use Federated Authentication";
                                 taskRow["SrcList"] = cmbSourceList.SelectedItem.ToString();
                                 taskRow["SrcWndCredType"] = string.Empty;
                             }
@@ -785,7 +785,7 @@ namespace ExternalConnector
 
                         new ProcessEvents().WriteToLog("frmSPDetails", "TempTaskCreation()", "Task " + taskNameToCreate + " is scheduled");
 
-                        TempTaskRunner startConnector = new TempTaskRunner(aaf.Text.Trim());
+                        TempTaskRunner startConnector = new TempTaskRunner(txtConnectionName.Text.Trim());
                         startConnector.Show();
                         this.Close();
                     }
