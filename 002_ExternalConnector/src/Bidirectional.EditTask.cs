@@ -36,7 +36,7 @@ namespace ExternalConnector
 	public partial class Bidirectional : Form
 	{
 
-		private GetXmlDetails acp(string taskName)
+		private GetXmlDetails getTaskdetails(string taskName)
 		{
 			GetXmlDetails details = new GetXmlDetails();
 			
@@ -336,7 +336,7 @@ namespace ExternalConnector
 				cmbPublishFileFormat.Text = details.PublishFileFormat;
 				cmbPublishOverwriteCondition.Text = details.PublishOverwriteConditions;
 				cmbPublishLibrary.Text = details.PublishListName;
-				acd();
+				PublishDestinationList();
 			}
 			if (details.RdbPublish.ToLower() == "false")
 			{
@@ -742,15 +742,15 @@ namespace ExternalConnector
 				{
 					cmbSourceAuthentication.SelectedIndex = 3;
 				}
-				abz(details.SrcList);
+				LoadSPLists(details.SrcList);
 				
 			}
 
 			rdbExistingList.Checked = true;
-			acq(details.OverWriteConditions);
+			SetDataOption(details.OverWriteConditions);
 			if (nodeIndex == 0)
 			{
-				xA51mZ(scheduleDetails);
+				ShowScheduleDetails(scheduleDetails);
 			}
 			else
 			{
