@@ -26,7 +26,7 @@ namespace ExternalConnector
             Pelvera.Windows.Application.Schedule.ScheduleTaskSettings schedule_TaskSettings = new Pelvera.Windows.Application.Schedule.ScheduleTaskSettings();
             try
             {
-                string text = null;
+                string selectedWeekDays = null;
                 string applicationPath = Application.StartupPath + "\\EDCTaskRunner.exe";
                 schedule_TaskSettings.SpecifyTaskExecutable(applicationPath);
                 schedule_TaskSettings.SpecifyTaskExecutableArguments("EDCSCHEDULEMGR.JobScheduler", "EDCScheduleMgrLIB_1286");
@@ -34,29 +34,29 @@ namespace ExternalConnector
                 schedule_TaskSettings.UserName = userName;
                 schedule_TaskSettings.Password = password;
                 schedule_TaskSettings.EnableSchedule = true;
-                string text2 = this.cboScheduleType.Text;
-                if (text2 != null)
+                string scheduleType = this.cboScheduleType.Text;
+                if (scheduleType != null)
                 {
-                    if (!(text2 == "Daily"))
+                    if (!(scheduleType == "Daily"))
                     {
-                        if (!(text2 == "Weekly"))
+                        if (!(scheduleType == "Weekly"))
                         {
-                            if (!(text2 == "Monthly"))
+                            if (!(scheduleType == "Monthly"))
                             {
-                                if (text2 == "Once")
+                                if (scheduleType == "Once")
                                 {
                                     schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.Once;
                                     schedule_TaskSettings.StartDate = this.dtpStartDate.Value.ToString();
                                 }
-                                else if (text2 == "At System startup")
+                                else if (scheduleType == "At System startup")
                                 {
                                     schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.AtSystemStartup;
                                 }
-                                else if (text2 == "At Logon")
+                                else if (scheduleType == "At Logon")
                                 {
                                     schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.AtLogon;
                                 }
-                                else if (text2 == "When idle")
+                                else if (scheduleType == "When idle")
                                 {
                                     schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.WhenIdle;
                                     schedule_TaskSettings.IdleInterval = int.Parse(this.numIdleMinutes.Value.ToString());
@@ -82,15 +82,15 @@ namespace ExternalConnector
                         {
                             schedule_TaskSettings.ScheduleRunType = Pelvera.Windows.Application.Schedule.ScheduleTaskRunType.Weekly;
                             schedule_TaskSettings.WeeksInterval = int.Parse(this.numWeeksInterval.Value.ToString());
-                            text = string.Empty;
-                            text += this.chkSunday.Checked ? "Sunday" : "";
-                            text += this.chkMonday.Checked ? ((text != string.Empty) ? " | " : "") + "Monday" : "";
-                            text += this.chkTuesday.Checked ? ((text != string.Empty) ? " | " : "") + "Tuesday" : "";
-                            text += this.chkWednesday.Checked ? ((text != string.Empty) ? " | " : "") + "Wednesday" : "";
-                            text += this.chkThursday.Checked ? ((text != string.Empty) ? " | " : "") + "Thursday" : "";
-                            text += this.chkFriday.Checked ? ((text != string.Empty) ? " | " : "") + "Friday" : "";
-                            text += this.chkSaturday.Checked ? ((text != string.Empty) ? " | " : "") + "Saturday" : "";
-                            schedule_TaskSettings.SelectedWeekDays = text.ToUpper();
+                            selectedWeekDays = string.Empty;
+                            selectedWeekDays += this.chkSunday.Checked ? "Sunday" : "";
+                            selectedWeekDays += this.chkMonday.Checked ? ((selectedWeekDays != string.Empty) ? " | " : "") + "Monday" : "";
+                            selectedWeekDays += this.chkTuesday.Checked ? ((selectedWeekDays != string.Empty) ? " | " : "") + "Tuesday" : "";
+                            selectedWeekDays += this.chkWednesday.Checked ? ((selectedWeekDays != string.Empty) ? " | " : "") + "Wednesday" : "";
+                            selectedWeekDays += this.chkThursday.Checked ? ((selectedWeekDays != string.Empty) ? " | " : "") + "Thursday" : "";
+                            selectedWeekDays += this.chkFriday.Checked ? ((selectedWeekDays != string.Empty) ? " | " : "") + "Friday" : "";
+                            selectedWeekDays += this.chkSaturday.Checked ? ((selectedWeekDays != string.Empty) ? " | " : "") + "Saturday" : "";
+                            schedule_TaskSettings.SelectedWeekDays = selectedWeekDays.ToUpper();
                         }
                     }
                     else
@@ -126,8 +126,8 @@ namespace ExternalConnector
         {
             try
             {
-                string text = string.Empty;
-                string text3 = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", new object[]
+                string taskSettingsFolder = string.Empty;
+                string configFolder = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", new object[]
                 {
                     Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData),
                     "SampleVendor",
@@ -135,18 +135,18 @@ namespace ExternalConnector
                     "2x",
                     "Config"
                 });
-                if (!Directory.Exists(text3))
+                if (!Directory.Exists(configFolder))
                 {
-                    Directory.CreateDirectory(text3);
+                    Directory.CreateDirectory(configFolder);
                 }
-                string text4 = string.Format("{0}\\settings.xml", text3);
-                if (!File.Exists(text4))
+                string settingsFile = string.Format("{0}\\settings.xml", configFolder);
+                if (!File.Exists(settingsFile))
                 {
-                    text = string.Format("{0}\\{1}\\{2}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x", "TaskSettings");
+                    taskSettingsFolder = string.Format("{0}\\{1}\\{2}", Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "ExternalDataConnector2x", "TaskSettings");
                 }
                 else
                 {
-                    XDocument xdocument = XDocument.Load(text4);
+                    XDocument xdocument = XDocument.Load(settingsFile);
                     IEnumerable<XElement> enumerable = xdocument.Descendants("AppdataFolder");
                     using (IEnumerator<XElement> enumerator = enumerable.GetEnumerator())
                     {
@@ -155,7 +155,7 @@ namespace ExternalConnector
                             XElement xelement = enumerator.Current;
                             try
                             {
-                                text = string.Format("{0}\\{1}", xelement.Element("Location").Value, "TaskSettings");
+                                taskSettingsFolder = string.Format("{0}\\{1}", xelement.Element("Location").Value, "TaskSettings");
                             }
                             catch (Exception ex2)
                             {
@@ -217,7 +217,7 @@ namespace ExternalConnector
                 dataRow["OptDayChecked"] = this.rdbDayOfMonth.Checked;
                 dataRow["ScheduleType"] = this.cboScheduleType.Text;
                 dataTable.Rows.Add(dataRow);
-                dataTable.WriteXml(text + "\\" + this.txtConnectionName.Text.Trim() + "\\ScheduleDetails.xml");
+                dataTable.WriteXml(taskSettingsFolder + "\\" + this.txtConnectionName.Text.Trim() + "\\ScheduleDetails.xml");
             }
             catch (Exception ex3)
             {
