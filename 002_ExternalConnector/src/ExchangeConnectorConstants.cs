@@ -1,5 +1,5 @@
 /*
- * Names the Exchange connection wizard reads its saved task files with (ExchangeConnector.7.cs):
+ * Names the Exchange connection wizard reads its saved task files with (ExchangeConnector.PopulateTaskDetails.cs):
  * folder and file names, XML element names (each equal to its own name) and stored values.
  */
 namespace ExternalConnector
