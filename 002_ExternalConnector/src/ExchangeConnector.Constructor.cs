@@ -140,8 +140,8 @@ namespace ExternalConnector
                     if (isEditMode)
                     {
                         auc.SelectedIndex = 0;
-                        AbDta.Enabled = false;
-                        kGm06.Enabled = false;
+                        btnBack.Enabled = false;
+                        btnFinish.Enabled = false;
                         arm.SelectedIndex = 0;
                         flb9MZ.Value = DateTime.Now;
                         T0rKR.Value = DateTime.Now.AddMinutes(5);
@@ -154,23 +154,23 @@ namespace ExternalConnector
                         ari.Dock = DockStyle.Fill;
                         flb9MZ.Value = DateTime.Now;
                         T0rKR.Value = DateTime.Now.AddMinutes(5);
-                        bannertext(JbBUqZ.SelectedIndex);
+                        bannertext(tabControlWizard.SelectedIndex);
                         iQYILZ.Text = Environment.UserDomainName + "\\" + Environment.UserName;
-                        if (JbBUqZ.SelectedIndex == JbBUqZ.TabCount - 1)
+                        if (tabControlWizard.SelectedIndex == tabControlWizard.TabCount - 1)
                         {
-                            auo.Enabled = false;
-                            kGm06.Enabled = true;
-                            AbDta.Enabled = true;
+                            btnNext.Enabled = false;
+                            btnFinish.Enabled = true;
+                            btnBack.Enabled = true;
                         }
-                        else if (JbBUqZ.SelectedIndex == 0)
+                        else if (tabControlWizard.SelectedIndex == 0)
                         {
-                            kGm06.Enabled = false;
-                            AbDta.Enabled = false;
+                            btnFinish.Enabled = false;
+                            btnBack.Enabled = false;
                         }
                         else
                         {
-                            kGm06.Enabled = false;
-                            AbDta.Enabled = true;
+                            btnFinish.Enabled = false;
+                            btnBack.Enabled = true;
                         }
                         aqn.Text = Environment.UserDomainName + "\\" + Environment.UserName;
                         awj.Text = Environment.UserDomainName + "\\" + Environment.UserName;
@@ -184,21 +184,21 @@ namespace ExternalConnector
                     System.Windows.Forms.MessageBox.Show("You have reached Day 30 in this 30-day evaluation version. Please purchase and register the product for further use", "External Data Connector license expired", MessageBoxButtons.OK, MessageBoxIcon.Error);
                     this.Load += (closeSender, closeArgs) => this.Close();
                 }
-                if (JbBUqZ.SelectedIndex == JbBUqZ.TabCount - 1)
+                if (tabControlWizard.SelectedIndex == tabControlWizard.TabCount - 1)
                 {
-                    auo.Enabled = false;
-                    kGm06.Enabled = true;
-                    AbDta.Enabled = true;
+                    btnNext.Enabled = false;
+                    btnFinish.Enabled = true;
+                    btnBack.Enabled = true;
                 }
-                else if (JbBUqZ.SelectedIndex == 0)
+                else if (tabControlWizard.SelectedIndex == 0)
                 {
-                    kGm06.Enabled = false;
-                    AbDta.Enabled = false;
+                    btnFinish.Enabled = false;
+                    btnBack.Enabled = false;
                 }
                 else
                 {
-                    kGm06.Enabled = false;
-                    AbDta.Enabled = true;
+                    btnFinish.Enabled = false;
+                    btnBack.Enabled = true;
                 }
             }
             catch (Exception ex)
@@ -234,63 +234,63 @@ namespace ExternalConnector
             {
                 if (tabid == 0)
                 {
-                    aqe.Text = "Exchange / Office 365 credentials";
-                    aqd.Text = "Specify Exchange server and directory server details like server name, version and credentials to fetch user and mailbox details";
+                    lblBannerTitle.Text = "Exchange / Office 365 credentials";
+                    lblBannerDescription.Text = "Specify Exchange server and directory server details like server name, version and credentials to fetch user and mailbox details";
                 }
                 else if (tabid == 1)
                 {
-                    aqe.Text = "Recipient Mailboxes";
-                    aqd.Text = "Select the recipient mail boxes to fetch mail items";
+                    lblBannerTitle.Text = "Recipient Mailboxes";
+                    lblBannerDescription.Text = "Select the recipient mail boxes to fetch mail items";
                 }
                 else if (tabid == 2)
                 {
-                    aqe.Text = "Folder Search";
-                    aqd.Text = "Select folder based on folder types, folder properties or from list of available folders";
+                    lblBannerTitle.Text = "Folder Search";
+                    lblBannerDescription.Text = "Select folder based on folder types, folder properties or from list of available folders";
                 }
                 else if (tabid == 3)
                 {
-                    aqe.Text = "Item Attributes";
-                    aqd.Text = "Select the attributes or properties of items which should be fetched from Exchange server";
+                    lblBannerTitle.Text = "Item Attributes";
+                    lblBannerDescription.Text = "Select the attributes or properties of items which should be fetched from Exchange server";
                 }
                 else if (tabid == 4)
                 {
-                    aqe.Text = "Item Search (Optional)";
-                    aqd.Text = "Specify optional criteria to search mail items. You may load a criteria from a saved search query or specify a new criteria";
+                    lblBannerTitle.Text = "Item Search (Optional)";
+                    lblBannerDescription.Text = "Specify optional criteria to search mail items. You may load a criteria from a saved search query or specify a new criteria";
                 }
                 else if (tabid == 5)
                 {
-                    aqe.Text = "Mail Item settings";
-                    aqd.Text = "Specify mail item settings to move data and attachments to the list";
+                    lblBannerTitle.Text = "Mail Item settings";
+                    lblBannerDescription.Text = "Specify mail item settings to move data and attachments to the list";
                 }
                 else if (tabid == 6)
                 {
-                    aqe.Text = "Select destination SharePoint location";
-                    aqd.Text = "Specify the URL of a SharePoint site to create list items from Exchange server";
+                    lblBannerTitle.Text = "Select destination SharePoint location";
+                    lblBannerDescription.Text = "Specify the URL of a SharePoint site to create list items from Exchange server";
                 }
                 else if (tabid == 7)
                 {
-                    aqe.Text = "Specify the list details to add items";
-                    aqd.Text = "Select a list to add list items or specify a list name to add items from Exchange server";
+                    lblBannerTitle.Text = "Specify the list details to add items";
+                    lblBannerDescription.Text = "Select a list to add list items or specify a list name to add items from Exchange server";
                 }
                 else if (tabid == 8)
                 {
-                    aqe.Text = "Select a folder in the list to add items";
-                    aqd.Text = "Select a folder in the list to add items. You can select to add items in the root folder or a particular folder in the list";
+                    lblBannerTitle.Text = "Select a folder in the list to add items";
+                    lblBannerDescription.Text = "Select a folder in the list to add items. You can select to add items in the root folder or a particular folder in the list";
                 }
                 else if (tabid == 9)
                 {
-                    aqe.Text = "Specify the list details to add items";
-                    aqd.Text = "Select lists to add list items from the filtered folders in Exchange server";
+                    lblBannerTitle.Text = "Specify the list details to add items";
+                    lblBannerDescription.Text = "Select lists to add list items from the filtered folders in Exchange server";
                 }
                 else if (tabid == 10)
                 {
-                    aqe.Text = "Column mapping";
-                    aqd.Text = "Select column from SharePoint list to match with a column in Exchange server";
+                    lblBannerTitle.Text = "Column mapping";
+                    lblBannerDescription.Text = "Select column from SharePoint list to match with a column in Exchange server";
                 }
                 else if (tabid == 11)
                 {
-                    aqe.Text = "Configure Connection startup";
-                    aqd.Text = "Enter an unique name for the Connection and specify trigger settings.";
+                    lblBannerTitle.Text = "Configure Connection startup";
+                    lblBannerDescription.Text = "Enter an unique name for the Connection and specify trigger settings.";
                 }
 
             }

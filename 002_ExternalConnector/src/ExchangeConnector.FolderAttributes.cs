@@ -480,7 +480,7 @@ namespace ExternalConnector
                         GetXmlDetails gxd = new GetXmlDetails();
                         string srchName = treeSelectedNode;
                         txt_ConnectorName.Text = srchName;
-                        CHTzeF_SelectedIndexChanged(JbBUqZ.SelectedIndex);
+                        bannertext(tabControlWizard.SelectedIndex);
                         List<ColumnMapping> lstCM = new List<ColumnMapping>();
 
                         var getScheduleDetails = new GetScheduleDetails();

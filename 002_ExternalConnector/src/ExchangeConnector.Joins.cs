@@ -80,7 +80,6 @@ namespace ExternalConnector
         private void fndLsts(SP.ListCollection lists) { LoadFolderMappings(lists); }
         private void OverWritePopulateTaskDetails(string overwrite) { DuplicateSetting(overwrite); }
         private void LoadSchduleCheckBoxForEdit(GetScheduleDetails schedule) { ScheduleDetailsEdit(schedule); }
-        private void CHTzeF_SelectedIndexChanged(int tabIndex) { bannertext(tabIndex); }
         private void GetAllFolders() { LoadTreeViewNew(); }
         private EventHandler chkSelectAll_CheckedChanged { get { return xGHAM; } }
 

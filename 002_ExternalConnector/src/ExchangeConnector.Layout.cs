@@ -17,9 +17,9 @@ namespace ExternalConnector
     public partial class ExchangeConnector
     {
         #region Controls
-        private Label aqe, aqd, aqp, aqj, MKsMZ, H6gwsZ, H65UrZ, lblDestUserSummary;
-        private WizardTabControl JbBUqZ;
-        private Button auo, AbDta, kGm06, btnCancel, axb, aym;
+        private Label lblBannerTitle, lblBannerDescription, aqp, aqj, MKsMZ, H6gwsZ, H65UrZ, lblDestUserSummary;
+        private WizardTabControl tabControlWizard;
+        private Button btnNext, btnBack, btnFinish, btnCancel, axb, aym;
         private RadioButton awy, awx, rdbAllMailboxes, rdbSelectedRecipients, SMQS3, NKbSK, G0r0h, xsd1K, rdbGetAllWithoutFilter, TYRoJZ, rdItm_Or;
         private RadioButton rdbData, rdbAttachments, rdbDataAndAttachments, rdSingleMappingForFolderOption, rdDifferentMappingForFolderOption;
         private RadioButton avh, avi, kcrOwZ, rdbExistingList, rdbNewList, aug, auh, rdbColumnsHavingDifferentNames, NkoNRZ, aqr, ard, are;
@@ -52,20 +52,20 @@ namespace ExternalConnector
             SuspendLayout();
 
             Panel banner = new Panel { Dock = DockStyle.Top, Height = 56, BackColor = Color.White };
-            aqe = Put(banner, new Label { Font = new Font(Font, FontStyle.Bold), AutoSize = true }, 12, 8, 0, "");
-            aqd = Put(banner, new Label { AutoSize = false, Height = 28 }, 12, 26, 740, "");
+            lblBannerTitle = Put(banner, new Label { Font = new Font(Font, FontStyle.Bold), AutoSize = true }, 12, 8, 0, "");
+            lblBannerDescription = Put(banner, new Label { AutoSize = false, Height = 28 }, 12, 26, 740, "");
             Panel buttons = new Panel { Dock = DockStyle.Bottom, Height = 44 };
-            AbDta = Put(buttons, new Button(), 428, 10, 75, "< &Back");
-            auo = Put(buttons, new Button(), 509, 10, 75, "&Next >");
-            kGm06 = Put(buttons, new Button(), 590, 10, 75, "&Finish");
+            btnBack = Put(buttons, new Button(), 428, 10, 75, "< &Back");
+            btnNext = Put(buttons, new Button(), 509, 10, 75, "&Next >");
+            btnFinish = Put(buttons, new Button(), 590, 10, 75, "&Finish");
             btnCancel = Put(buttons, new Button(), 671, 10, 75, "&Cancel");
-            JbBUqZ = new WizardTabControl { Dock = DockStyle.Fill };
+            tabControlWizard = new WizardTabControl { Dock = DockStyle.Fill };
             TabPage[] tabs = new TabPage[12];
             string[] tabNames = { "Credentials", "Recipients", "Folders", "Attributes", "Item search", "Mail items", "Site", "List", "Folder in list", "Folders to lists", "Column mapping", "Connection" };
             for (int i = 0; i < tabs.Length; i++)
             {
                 tabs[i] = new TabPage(tabNames[i]) { Padding = new Padding(8) };
-                JbBUqZ.TabPages.Add(tabs[i]);
+                tabControlWizard.TabPages.Add(tabs[i]);
             }
 
             // 0 credentials
@@ -272,7 +272,7 @@ namespace ExternalConnector
             Put(AiZokZ, new Label { AutoSize = true }, 236, 8, 0, "minutes");
             Bki0lZ = Put(AiZokZ, new NumericUpDown { Minimum = 1, Maximum = 999, Value = 10 }, 180, 5, 50, null);
 
-            Controls.Add(JbBUqZ);
+            Controls.Add(tabControlWizard);
             Controls.Add(buttons);
             Controls.Add(banner);
             ClientSize = new Size(760, 520);
@@ -284,9 +284,9 @@ namespace ExternalConnector
             AcceptButton = null;
 
             // handlers
-            auo.Click += btnNext_Click;
-            AbDta.Click += btnBack_Click;
-            kGm06.Click += lnkFinish_Click;
+            btnNext.Click += btnNext_Click;
+            btnBack.Click += btnBack_Click;
+            btnFinish.Click += lnkFinish_Click;
             btnCancel.Click += btnCancel_Click;
             awy.CheckedChanged += rdbServer_CheckedChanged;
             awx.CheckedChanged += rdbServer_CheckedChanged;

@@ -233,61 +233,61 @@ namespace ExternalConnector
 			{
 				bool i = false;
 				axi.Visible = false;
-				if (JbBUqZ.SelectedIndex == 5)
+				if (tabControlWizard.SelectedIndex == 5)
 				{
 					axi.Visible = true;
 				}
-				if (!awy.Checked && JbBUqZ.SelectedIndex == 2 && !i)
+				if (!awy.Checked && tabControlWizard.SelectedIndex == 2 && !i)
 				{
-					JbBUqZ.SelectedIndex = 0;
+					tabControlWizard.SelectedIndex = 0;
 					i = true;
 				}
-				if (JbBUqZ.SelectedIndex == 11 && multipleList && !i)
+				if (tabControlWizard.SelectedIndex == 11 && multipleList && !i)
 				{
-					JbBUqZ.SelectedIndex = 9;
+					tabControlWizard.SelectedIndex = 9;
 					i = true;
 				}
-				if (JbBUqZ.SelectedIndex == 10 && !multipleList && auh.Checked && !i)
+				if (tabControlWizard.SelectedIndex == 10 && !multipleList && auh.Checked && !i)
 				{
-					JbBUqZ.SelectedIndex = 8;
+					tabControlWizard.SelectedIndex = 8;
 					i = true;
 				}
-				if (JbBUqZ.SelectedIndex == 10 && !multipleList && aug.Checked && !i)
+				if (tabControlWizard.SelectedIndex == 10 && !multipleList && aug.Checked && !i)
 				{
-					JbBUqZ.SelectedIndex = 7;
+					tabControlWizard.SelectedIndex = 7;
 					i = true;
 				}
-				if (JbBUqZ.SelectedIndex == 9 && !i)
+				if (tabControlWizard.SelectedIndex == 9 && !i)
 				{
-					JbBUqZ.SelectedIndex = 6;
+					tabControlWizard.SelectedIndex = 6;
 					i = true;
 				}
-				if (JbBUqZ.SelectedIndex == 2 && exchgConnType == "publicfolders" && !i)
+				if (tabControlWizard.SelectedIndex == 2 && exchgConnType == "publicfolders" && !i)
 				{
 					i = true;
-					JbBUqZ.SelectedIndex = 0;
+					tabControlWizard.SelectedIndex = 0;
 				}
 				if (!i)
 				{
-					JbBUqZ.SelectedIndex -= 1;
+					tabControlWizard.SelectedIndex -= 1;
 				}
-				ShowTab(JbBUqZ.SelectedIndex);
-				if (JbBUqZ.SelectedIndex == JbBUqZ.TabCount - 1)
+				ShowTab(tabControlWizard.SelectedIndex);
+				if (tabControlWizard.SelectedIndex == tabControlWizard.TabCount - 1)
 				{
-					auo.Enabled = false;
-					kGm06.Enabled = true;
-					AbDta.Enabled = true;
+					btnNext.Enabled = false;
+					btnFinish.Enabled = true;
+					btnBack.Enabled = true;
 				}
-				else if (JbBUqZ.SelectedIndex == 0)
+				else if (tabControlWizard.SelectedIndex == 0)
 				{
-					kGm06.Enabled = false;
-					AbDta.Enabled = false;
+					btnFinish.Enabled = false;
+					btnBack.Enabled = false;
 				}
 				else
 				{
-					kGm06.Enabled = false;
-					AbDta.Enabled = true;
-					auo.Enabled = true;
+					btnFinish.Enabled = false;
+					btnBack.Enabled = true;
+					btnNext.Enabled = true;
 				}
 			}
 			catch (System.Exception m)
@@ -301,60 +301,60 @@ namespace ExternalConnector
 			try
 			{
 				Cursor = Cursors.WaitCursor;
-				bool i = ValidateTab(JbBUqZ.SelectedIndex);
+				bool i = ValidateTab(tabControlWizard.SelectedIndex);
 				bool m = false;
 				if (i)
 				{
-					if (JbBUqZ.SelectedIndex == 6 && multipleList)
+					if (tabControlWizard.SelectedIndex == 6 && multipleList)
 					{
-						JbBUqZ.SelectedIndex = 9;
+						tabControlWizard.SelectedIndex = 9;
 						m = true;
 					}
-					if (JbBUqZ.SelectedIndex == 7 && !multipleList && auh.Checked)
+					if (tabControlWizard.SelectedIndex == 7 && !multipleList && auh.Checked)
 					{
-						JbBUqZ.SelectedIndex = 8;
+						tabControlWizard.SelectedIndex = 8;
 						m = true;
 					}
-					if (JbBUqZ.SelectedIndex == 7 && !multipleList && aug.Checked)
+					if (tabControlWizard.SelectedIndex == 7 && !multipleList && aug.Checked)
 					{
-						JbBUqZ.SelectedIndex = 10;
+						tabControlWizard.SelectedIndex = 10;
 						m = true;
 					}
-					if (JbBUqZ.SelectedIndex == 8 && !m)
+					if (tabControlWizard.SelectedIndex == 8 && !m)
 					{
-						JbBUqZ.SelectedIndex = 10;
+						tabControlWizard.SelectedIndex = 10;
 						m = true;
 					}
-					if (JbBUqZ.SelectedIndex == 9 && !m)
+					if (tabControlWizard.SelectedIndex == 9 && !m)
 					{
-						JbBUqZ.SelectedIndex = 11;
+						tabControlWizard.SelectedIndex = 11;
 						m = true;
 					}
-					if (JbBUqZ.SelectedIndex == 0 && exchgConnType == "publicfolders")
+					if (tabControlWizard.SelectedIndex == 0 && exchgConnType == "publicfolders")
 					{
 						m = true;
-						JbBUqZ.SelectedIndex = 2;
+						tabControlWizard.SelectedIndex = 2;
 					}
 					if (!m)
 					{
-						JbBUqZ.SelectedIndex += 1;
+						tabControlWizard.SelectedIndex += 1;
 					}
-					ShowTab(JbBUqZ.SelectedIndex);
-					if (JbBUqZ.SelectedIndex == JbBUqZ.TabCount - 1)
+					ShowTab(tabControlWizard.SelectedIndex);
+					if (tabControlWizard.SelectedIndex == tabControlWizard.TabCount - 1)
 					{
-						auo.Enabled = false;
-						kGm06.Enabled = true;
-						AbDta.Enabled = true;
+						btnNext.Enabled = false;
+						btnFinish.Enabled = true;
+						btnBack.Enabled = true;
 					}
-					else if (JbBUqZ.SelectedIndex == 0)
+					else if (tabControlWizard.SelectedIndex == 0)
 					{
-						kGm06.Enabled = false;
-						AbDta.Enabled = false;
+						btnFinish.Enabled = false;
+						btnBack.Enabled = false;
 					}
 					else
 					{
-						kGm06.Enabled = false;
-						AbDta.Enabled = true;
+						btnFinish.Enabled = false;
+						btnBack.Enabled = true;
 					}
 				}
 				Cursor = Cursors.Default;

@@ -458,13 +458,13 @@ namespace ExternalConnector.Tests
 
         private static void Next(ExchangeConnector form)
         {
-            Get<Button>(form, "auo").PerformClick();
+            Get<Button>(form, "btnNext").PerformClick();
             Application.DoEvents();
         }
 
         private static int Tab(ExchangeConnector form)
         {
-            return Get<TabControl>(form, "JbBUqZ").SelectedIndex;
+            return Get<TabControl>(form, "tabControlWizard").SelectedIndex;
         }
 
         private static void WaitWhile(Func<bool> busy)
