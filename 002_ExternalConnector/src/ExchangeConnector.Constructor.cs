@@ -71,7 +71,7 @@ namespace ExternalConnector
             {
                 InitializeComponent();
                 isEditMode = EditMode;
-                aqi.SelectedIndex = 0;
+                cmbExchangeVersion.SelectedIndex = 0;
                 exchgConnType = connType;
                 nodeIndex = treeIndex;
                 treeSelectedNode = taskText;
@@ -81,8 +81,8 @@ namespace ExternalConnector
                 ProfileManager profilemgr = new ProfileManager();
                 string[] profiles = profilemgr.GetProfiles();
                 iQYILZ.Items.AddRange(profiles);
-                aqn.Items.AddRange(profiles);
-                awj.Items.AddRange(profiles);
+                cmbExchangeUserName.Items.AddRange(profiles);
+                drpDirUserName.Items.AddRange(profiles);
                 arm.SelectedIndex = 0;
                 string connConfigFile = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
                 if (!Directory.Exists(connConfigFile))
@@ -172,8 +172,8 @@ namespace ExternalConnector
                             btnFinish.Enabled = false;
                             btnBack.Enabled = true;
                         }
-                        aqn.Text = Environment.UserDomainName + "\\" + Environment.UserName;
-                        awj.Text = Environment.UserDomainName + "\\" + Environment.UserName;
+                        cmbExchangeUserName.Text = Environment.UserDomainName + "\\" + Environment.UserName;
+                        drpDirUserName.Text = Environment.UserDomainName + "\\" + Environment.UserName;
                         auc.SelectedIndex = 0;
                         Pelvera.Windows.Application.Logging.Log.eWkNW().WriteToLog("NewTaskInitialize", "ExchangeConnector()", "Initialized");
                     }
@@ -317,59 +317,59 @@ namespace ExternalConnector
                 string userProfileName = string.Empty;
                 string userProfilePass = string.Empty;
                 string serverName = string.Empty;
-                if (aqi.InvokeRequired)
+                if (cmbExchangeVersion.InvokeRequired)
                 {
-                    aqi.Invoke(new MethodInvoker(delegate
+                    cmbExchangeVersion.Invoke(new MethodInvoker(delegate
                     {
-                        exchangeVersion = aqi.Text.Trim();
+                        exchangeVersion = cmbExchangeVersion.Text.Trim();
                     }));
                 }
                 else
                 {
-                    exchangeVersion = aqi.Text.Trim();
+                    exchangeVersion = cmbExchangeVersion.Text.Trim();
                 }
-                if (awy.Checked)
+                if (rdbExchangeServer.Checked)
                 {
                     Service = new ExchangeService(GetExchangeVersion(exchangeVersion));
                 }
                 else { Service = new ExchangeService(); }
 
-                if (aqn.InvokeRequired)
+                if (cmbExchangeUserName.InvokeRequired)
                 {
-                    aqn.Invoke(new MethodInvoker(delegate
+                    cmbExchangeUserName.Invoke(new MethodInvoker(delegate
                     {
-                        userProfileName = aqn.Text.Trim();
+                        userProfileName = cmbExchangeUserName.Text.Trim();
                     }));
                 }
                 else
                 {
-                    userProfileName = aqn.Text.Trim();
+                    userProfileName = cmbExchangeUserName.Text.Trim();
                 }
-                if (aqk.InvokeRequired)
+                if (txtExchangePassword.InvokeRequired)
                 {
-                    aqk.Invoke(new MethodInvoker(delegate
+                    txtExchangePassword.Invoke(new MethodInvoker(delegate
                     {
-                        userProfilePass = aqk.Text.Trim();
+                        userProfilePass = txtExchangePassword.Text.Trim();
                     }));
                 }
                 else
                 {
-                    userProfilePass = aqk.Text.Trim();
+                    userProfilePass = txtExchangePassword.Text.Trim();
                 }
-                if (aqo.InvokeRequired)
+                if (txtExchangeServerName.InvokeRequired)
                 {
-                    aqo.Invoke(new MethodInvoker(delegate
+                    txtExchangeServerName.Invoke(new MethodInvoker(delegate
                     {
-                        serverName = aqo.Text.Trim();
+                        serverName = txtExchangeServerName.Text.Trim();
                     }));
                 }
                 else
                 {
-                    serverName = aqo.Text.Trim();
+                    serverName = txtExchangeServerName.Text.Trim();
 
                 }
                 ExchangeMail exmail = new ExchangeMail();
-                if (awy.Checked)
+                if (rdbExchangeServer.Checked)
                 {
                     if (userProfileName.Contains('\\'))
                     {

@@ -79,24 +79,24 @@ namespace ExternalConnector
 
         private void rdbServer_CheckedChanged(object sender, EventArgs e)
         {
-            w4cWMZ.Visible = true;
-            aqj.Visible = true;
-            aqi.Visible = true;
-            aqp.Visible = true;
-            aqo.Visible = true;
-            aqn.Text = System.Environment.UserDomainName + "\\" + System.Environment.UserName;
-            aqk.Text = "storedcredentials";
-            MKsMZ.Text = "(contoso\\johndoe)";
-            if (awx.Checked)
+            grpActiveDirectory.Visible = true;
+            lblExchangeVersion.Visible = true;
+            cmbExchangeVersion.Visible = true;
+            lblExchangeServer.Visible = true;
+            txtExchangeServerName.Visible = true;
+            cmbExchangeUserName.Text = System.Environment.UserDomainName + "\\" + System.Environment.UserName;
+            txtExchangePassword.Text = "storedcredentials";
+            lblUserNameHint.Text = "(contoso\\johndoe)";
+            if (rdbExchangeOnline.Checked)
             {
-                w4cWMZ.Visible = false;
-                aqj.Visible = false;
-                aqi.Visible = false;
-                aqp.Visible = false;
-                aqo.Visible = false;
-                aqn.Text = "";
-                aqk.Text = "";
-                MKsMZ.Text = "(user@company.onmicrosoft.com)";
+                grpActiveDirectory.Visible = false;
+                lblExchangeVersion.Visible = false;
+                cmbExchangeVersion.Visible = false;
+                lblExchangeServer.Visible = false;
+                txtExchangeServerName.Visible = false;
+                cmbExchangeUserName.Text = "";
+                txtExchangePassword.Text = "";
+                lblUserNameHint.Text = "(user@company.onmicrosoft.com)";
             }
         }
 

@@ -17,15 +17,15 @@ namespace ExternalConnector
     public partial class ExchangeConnector
     {
         #region Controls
-        private Label lblBannerTitle, lblBannerDescription, aqp, aqj, MKsMZ, H6gwsZ, H65UrZ, lblDestUserSummary;
+        private Label lblBannerTitle, lblBannerDescription, lblExchangeServer, lblExchangeVersion, lblUserNameHint, H6gwsZ, H65UrZ, lblDestUserSummary;
         private WizardTabControl tabControlWizard;
         private Button btnNext, btnBack, btnFinish, btnCancel, axb, aym;
-        private RadioButton awy, awx, rdbAllMailboxes, rdbSelectedRecipients, SMQS3, NKbSK, G0r0h, xsd1K, rdbGetAllWithoutFilter, TYRoJZ, rdItm_Or;
+        private RadioButton rdbExchangeServer, rdbExchangeOnline, rdbAllMailboxes, rdbSelectedRecipients, SMQS3, NKbSK, G0r0h, xsd1K, rdbGetAllWithoutFilter, TYRoJZ, rdItm_Or;
         private RadioButton rdbData, rdbAttachments, rdbDataAndAttachments, rdSingleMappingForFolderOption, rdDifferentMappingForFolderOption;
         private RadioButton avh, avi, kcrOwZ, rdbExistingList, rdbNewList, aug, auh, rdbColumnsHavingDifferentNames, NkoNRZ, aqr, ard, are;
-        private TextBox aqo, aqk, ChildDomainController, txtDomainPwd, txtTemplateName, tltru, atx, Txt_thDstName, arq, txtDescription;
-        private ComboBox aqi, aqn, awj, auv, axc, atu, iQYILZ, Cmb_LName, auc, avo, avq, gRKPA, V1If3, arm, arf, arh;
-        private GroupBox w4cWMZ, aqs;
+        private TextBox txtExchangeServerName, txtExchangePassword, ChildDomainController, txtDomainPwd, txtTemplateName, tltru, atx, Txt_thDstName, arq, txtDescription;
+        private ComboBox cmbExchangeVersion, cmbExchangeUserName, drpDirUserName, auv, axc, atu, iQYILZ, Cmb_LName, auc, avo, avq, gRKPA, V1If3, arm, arf, arh;
+        private GroupBox grpActiveDirectory, aqs;
         private ListView lvRecipient;
         private Panel axj, ZLmbg, w542PZ, axi, pnlDestinationOptions, aRtfPZ, ari, aqx, arc, aqv, AiZokZ;
         private CheckBox B9Tv8Z, avc, HLPls, avb, ava, enUpqZ, avd, auz, auy, ROIMa, XtVWH, ave, aux, axw, axm, chkSaveTemplate, chkDestinationList;
@@ -69,27 +69,27 @@ namespace ExternalConnector
             }
 
             // 0 credentials
-            awy = Put(tabs[0], new RadioButton { Checked = true }, 12, 10, 0, "Exchange Server (on-premises)");
-            awx = Put(tabs[0], new RadioButton(), 260, 10, 0, "Exchange Online (Office 365)");
-            aqp = Put(tabs[0], new Label { AutoSize = true }, 12, 44, 0, "Exchange server:");
-            aqo = Put(tabs[0], new TextBox(), 160, 41, 300, "");
-            aqj = Put(tabs[0], new Label { AutoSize = true }, 12, 72, 0, "Exchange version:");
-            aqi = Put(tabs[0], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 160, 69, 200, null);
-            aqi.Items.AddRange(new object[] { "Exchange 2007", "Exchange 2010", "Exchange 2013" });
+            rdbExchangeServer = Put(tabs[0], new RadioButton { Checked = true }, 12, 10, 0, "Exchange Server (on-premises)");
+            rdbExchangeOnline = Put(tabs[0], new RadioButton(), 260, 10, 0, "Exchange Online (Office 365)");
+            lblExchangeServer = Put(tabs[0], new Label { AutoSize = true }, 12, 44, 0, "Exchange server:");
+            txtExchangeServerName = Put(tabs[0], new TextBox(), 160, 41, 300, "");
+            lblExchangeVersion = Put(tabs[0], new Label { AutoSize = true }, 12, 72, 0, "Exchange version:");
+            cmbExchangeVersion = Put(tabs[0], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 160, 69, 200, null);
+            cmbExchangeVersion.Items.AddRange(new object[] { "Exchange 2007", "Exchange 2010", "Exchange 2013" });
             Put(tabs[0], new Label { AutoSize = true }, 12, 100, 0, "User name:");
-            aqn = Put(tabs[0], new ComboBox(), 160, 97, 300, null);
+            cmbExchangeUserName = Put(tabs[0], new ComboBox(), 160, 97, 300, null);
             Button btnUserProfile = Put(tabs[0], new Button(), 470, 96, 90, "Profiles...");
-            MKsMZ = Put(tabs[0], new Label { AutoSize = true, ForeColor = Color.Gray }, 160, 121, 0, "(contoso\\johndoe)");
+            lblUserNameHint = Put(tabs[0], new Label { AutoSize = true, ForeColor = Color.Gray }, 160, 121, 0, "(contoso\\johndoe)");
             Put(tabs[0], new Label { AutoSize = true }, 12, 144, 0, "Password:");
-            aqk = Put(tabs[0], new TextBox { UseSystemPasswordChar = true }, 160, 141, 300, "");
-            w4cWMZ = Put(tabs[0], new GroupBox { Height = 120 }, 12, 176, 700, "Active Directory (recipient mailboxes)");
-            Put(w4cWMZ, new Label { AutoSize = true }, 12, 24, 0, "Domain controller:");
-            ChildDomainController = Put(w4cWMZ, new TextBox(), 148, 21, 288, "");
-            Put(w4cWMZ, new Label { AutoSize = true }, 12, 52, 0, "User name:");
-            awj = Put(w4cWMZ, new ComboBox(), 148, 49, 288, null);
-            Button btnDirProfile = Put(w4cWMZ, new Button(), 446, 48, 90, "Profiles...");
-            Put(w4cWMZ, new Label { AutoSize = true }, 12, 80, 0, "Password:");
-            txtDomainPwd = Put(w4cWMZ, new TextBox { UseSystemPasswordChar = true }, 148, 77, 288, "");
+            txtExchangePassword = Put(tabs[0], new TextBox { UseSystemPasswordChar = true }, 160, 141, 300, "");
+            grpActiveDirectory = Put(tabs[0], new GroupBox { Height = 120 }, 12, 176, 700, "Active Directory (recipient mailboxes)");
+            Put(grpActiveDirectory, new Label { AutoSize = true }, 12, 24, 0, "Domain controller:");
+            ChildDomainController = Put(grpActiveDirectory, new TextBox(), 148, 21, 288, "");
+            Put(grpActiveDirectory, new Label { AutoSize = true }, 12, 52, 0, "User name:");
+            drpDirUserName = Put(grpActiveDirectory, new ComboBox(), 148, 49, 288, null);
+            Button btnDirProfile = Put(grpActiveDirectory, new Button(), 446, 48, 90, "Profiles...");
+            Put(grpActiveDirectory, new Label { AutoSize = true }, 12, 80, 0, "Password:");
+            txtDomainPwd = Put(grpActiveDirectory, new TextBox { UseSystemPasswordChar = true }, 148, 77, 288, "");
 
             // 1 recipients
             rdbAllMailboxes = Put(tabs[1], new RadioButton(), 12, 10, 0, "All mailboxes");
@@ -288,12 +288,12 @@ namespace ExternalConnector
             btnBack.Click += btnBack_Click;
             btnFinish.Click += lnkFinish_Click;
             btnCancel.Click += btnCancel_Click;
-            awy.CheckedChanged += rdbServer_CheckedChanged;
-            awx.CheckedChanged += rdbServer_CheckedChanged;
-            aqi.SelectedIndexChanged += drpExchangeVersion_SelectedIndexChanged;
-            aqn.SelectedIndexChanged += drpExUserName_SelectedIndexChanged;
+            rdbExchangeServer.CheckedChanged += rdbServer_CheckedChanged;
+            rdbExchangeOnline.CheckedChanged += rdbServer_CheckedChanged;
+            cmbExchangeVersion.SelectedIndexChanged += drpExchangeVersion_SelectedIndexChanged;
+            cmbExchangeUserName.SelectedIndexChanged += drpExUserName_SelectedIndexChanged;
             btnUserProfile.Click += btnUserProfile_Click;
-            awj.SelectedIndexChanged += drpDirUserName_SelectedIndexChanged;
+            drpDirUserName.SelectedIndexChanged += drpDirUserName_SelectedIndexChanged;
             btnDirProfile.Click += btnDirProfile_Click;
             btnRecAdd.Click += btnRecAdd_Click;
             btnRecRemove.Click += btnRecRemove_Click;
@@ -374,30 +374,27 @@ namespace ExternalConnector
         }
 
         #region The other pieces' names for the controls above
-        private RadioButton rdoExchangeOnline { get { return awy; } }
-        private RadioButton rdbExchangeServer { get { return awy; } }
-        private RadioButton rbltOnPremExchange { get { return awy; } }
-        private RadioButton rbltExchangeOnline { get { return awx; } }
-        private TextBox ExchangeServername { get { return aqo; } }
-        private TextBox txtDataSource { get { return aqo; } }
-        private TextBox txtHostName { get { return aqo; } }
-        private TextBox txtExchangeLocation { get { return aqo; } }
-        private ComboBox cmbExchangeVersion { get { return aqi; } }
-        private ComboBox txtExchangeServer { get { return aqi; } }
-        private ComboBox txtDatabaseName { get { return aqi; } }
-        private ComboBox txtExUser { get { return aqn; } }
-        private ComboBox txtDbUserName { get { return aqn; } }
-        private ComboBox txtDBUserName { get { return aqn; } }
-        private TextBox txtExPwd { get { return aqk; } }
-        private TextBox cmbDbCredType { get { return aqk; } }
-        private TextBox txtCurntDBPassword { get { return aqk; } }
+        private RadioButton rdoExchangeOnline { get { return rdbExchangeServer; } }
+        private RadioButton rbltOnPremExchange { get { return rdbExchangeServer; } }
+        private RadioButton rbltExchangeOnline { get { return rdbExchangeOnline; } }
+        private TextBox ExchangeServername { get { return txtExchangeServerName; } }
+        private TextBox txtDataSource { get { return txtExchangeServerName; } }
+        private TextBox txtHostName { get { return txtExchangeServerName; } }
+        private TextBox txtExchangeLocation { get { return txtExchangeServerName; } }
+        private ComboBox txtExchangeServer { get { return cmbExchangeVersion; } }
+        private ComboBox txtDatabaseName { get { return cmbExchangeVersion; } }
+        private ComboBox txtExUser { get { return cmbExchangeUserName; } }
+        private ComboBox txtDbUserName { get { return cmbExchangeUserName; } }
+        private ComboBox txtDBUserName { get { return cmbExchangeUserName; } }
+        private TextBox txtExPwd { get { return txtExchangePassword; } }
+        private TextBox cmbDbCredType { get { return txtExchangePassword; } }
+        private TextBox txtCurntDBPassword { get { return txtExchangePassword; } }
         private TextBox txtDC { get { return ChildDomainController; } }
         private TextBox txtAdName { get { return ChildDomainController; } }
         private TextBox txtSqlDBUserName { get { return ChildDomainController; } }
-        private ComboBox drpDirUserName { get { return awj; } }
-        private ComboBox txtDomainUser { get { return awj; } }
-        private ComboBox txtAdUserName { get { return awj; } }
-        private ComboBox txtWndUserName { get { return awj; } }
+        private ComboBox txtDomainUser { get { return drpDirUserName; } }
+        private ComboBox txtAdUserName { get { return drpDirUserName; } }
+        private ComboBox txtWndUserName { get { return drpDirUserName; } }
         private TextBox txtDirPassword { get { return txtDomainPwd; } }
         private TextBox txtWndPassword { get { return txtDomainPwd; } }
         private RadioButton rdAllMailBox { get { return rdbAllMailboxes; } }

@@ -481,14 +481,14 @@ namespace ExternalConnector
 
             try
             {
-                aqo.Visible = true;
-                aqp.Visible = true;
-                w4cWMZ.Enabled = true;
-                if (!awy.Checked)
+                txtExchangeServerName.Visible = true;
+                lblExchangeServer.Visible = true;
+                grpActiveDirectory.Enabled = true;
+                if (!rdbExchangeServer.Checked)
                 {
-                    aqo.Visible = false;
-                    aqp.Visible = false;
-                    w4cWMZ.Enabled = false;
+                    txtExchangeServerName.Visible = false;
+                    lblExchangeServer.Visible = false;
+                    grpActiveDirectory.Enabled = false;
                 }
             }
             catch (Exception ex)
@@ -529,10 +529,10 @@ namespace ExternalConnector
                 ManagedProfiles profilesform = new ManagedProfiles();
                 profilesform.ShowDialog();
                 profilesform.Dispose();
-                aqn.Items.Clear();
+                cmbExchangeUserName.Items.Clear();
                 ProfileManager profrman = new ProfileManager();
                 string[] users = profrman.GetProfiles();
-                aqn.Items.AddRange(users);
+                cmbExchangeUserName.Items.AddRange(users);
                this.Refresh();
             }
             catch (Exception ex)
@@ -546,11 +546,11 @@ namespace ExternalConnector
             try
             {
                 ProfileManager profman = new ProfileManager();
-                if (aqn.Text != "" && aqn.Text != null)
+                if (cmbExchangeUserName.Text != "" && cmbExchangeUserName.Text != null)
                 {
-                    NetworkCredential objnwcred = (NetworkCredential)profman.GetNetworkCredential(aqn.Text);
-                    aqn.Text = objnwcred.UserName;
-                    aqk.Text = objnwcred.Password;
+                    NetworkCredential objnwcred = (NetworkCredential)profman.GetNetworkCredential(cmbExchangeUserName.Text);
+                    cmbExchangeUserName.Text = objnwcred.UserName;
+                    txtExchangePassword.Text = objnwcred.Password;
                 }
             
             

@@ -237,7 +237,7 @@ namespace ExternalConnector
 				{
 					axi.Visible = true;
 				}
-				if (!awy.Checked && tabControlWizard.SelectedIndex == 2 && !i)
+				if (!rdbExchangeServer.Checked && tabControlWizard.SelectedIndex == 2 && !i)
 				{
 					tabControlWizard.SelectedIndex = 0;
 					i = true;

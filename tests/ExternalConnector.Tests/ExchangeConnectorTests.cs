@@ -353,9 +353,9 @@ namespace ExternalConnector.Tests
             Ui.Run(() =>
             {
                 ExchangeConnector form = Open("messagefolders");
-                Get<TextBox>(form, "aqo").Text = "mail.example.local";
-                Get<ComboBox>(form, "aqn").Text = user;
-                Get<TextBox>(form, "aqk").Text = "wrong";
+                Get<TextBox>(form, "txtExchangeServerName").Text = "mail.example.local";
+                Get<ComboBox>(form, "cmbExchangeUserName").Text = user;
+                Get<TextBox>(form, "txtExchangePassword").Text = "wrong";
                 string message = null;
                 Ui.WhenShown(f => f.GetType().Name.Contains("MessageBox"), f =>
                 {
@@ -439,9 +439,9 @@ namespace ExternalConnector.Tests
         /// <summary>Exchange Online: the recipients come from Get-Mailbox of the remote PowerShell stand-in.</summary>
         private static void SignInOnline(ExchangeConnector form)
         {
-            Get<RadioButton>(form, "awx").Checked = true;
-            Get<ComboBox>(form, "aqn").Text = "admin@example.local";
-            Get<TextBox>(form, "aqk").Text = "P@ss1";
+            Get<RadioButton>(form, "rdbExchangeOnline").Checked = true;
+            Get<ComboBox>(form, "cmbExchangeUserName").Text = "admin@example.local";
+            Get<TextBox>(form, "txtExchangePassword").Text = "P@ss1";
             Next(form);
         }
 
