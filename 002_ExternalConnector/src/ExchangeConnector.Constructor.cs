@@ -208,24 +208,24 @@ namespace ExternalConnector
         }
         private void treatExchangeServer(string connType)
         {
-            axj.Visible = false;
-            ZLmbg.Visible = false;
-            oq8ueZ.Nodes.Clear();
+            pnlPublicFolderTypes.Visible = false;
+            pnlMessageFolderTypes.Visible = false;
+            tvExchangeStructure.Nodes.Clear();
             if (connType == "publicfolders")
             {
                 this.Text = "Public Folders to SharePoint";
-                axj.Visible = true;
-                B9Tv8Z.Checked = true;
-                oq8ueZ.Nodes.Add("Public Folders");
-                NKbSK.Text = "Select specific folders from public folders list";
+                pnlPublicFolderTypes.Visible = true;
+                chkAllPublicFolders.Checked = true;
+                tvExchangeStructure.Nodes.Add("Public Folders");
+                rdbAvailableFolders.Text = "Select specific folders from public folders list";
             }
             else
             {
                 this.Text = "Message Folders to SharePoint";
-                ZLmbg.Visible = true;
-                HLPls.Checked = true;
-                oq8ueZ.Nodes.Add("Message Folders");
-                NKbSK.Text = "Select specific folders from recipient mailboxes";
+                pnlMessageFolderTypes.Visible = true;
+                chkAllItems.Checked = true;
+                tvExchangeStructure.Nodes.Add("Message Folders");
+                rdbAvailableFolders.Text = "Select specific folders from recipient mailboxes";
             }
         }
         private void bannertext(int tabid)
@@ -415,16 +415,16 @@ namespace ExternalConnector
                 exmail.GetInput();
 
                 exmail.Connect(Service);
-                if (H6gwsZ.InvokeRequired)
+                if (lblStatus.InvokeRequired)
                 {
-                    H6gwsZ.Invoke(new MethodInvoker(delegate
+                    lblStatus.Invoke(new MethodInvoker(delegate
                     {
-                        H6gwsZ.Text = "Loading folders...";
+                        lblStatus.Text = "Loading folders...";
                     }));
                 }
                 else
                 {
-                    H6gwsZ.Text = "Loading folders...";
+                    lblStatus.Text = "Loading folders...";
                 }
                 if (exchgConnType == "publicfolders")
                 {
@@ -434,16 +434,16 @@ namespace ExternalConnector
                 {
                     GetMsgFolders(exmail);
                 }
-                if (oq8ueZ.InvokeRequired)
+                if (tvExchangeStructure.InvokeRequired)
                 {
-                    oq8ueZ.Invoke(new MethodInvoker(delegate
+                    tvExchangeStructure.Invoke(new MethodInvoker(delegate
                     {
-                        oq8ueZ.Nodes[0].Expand();
+                        tvExchangeStructure.Nodes[0].Expand();
                     }));
                 }
                 else
                 {
-                    oq8ueZ.Nodes[0].Expand();
+                    tvExchangeStructure.Nodes[0].Expand();
                 }
             }
             catch (Exception ex)
@@ -457,27 +457,27 @@ namespace ExternalConnector
             {
                 List<WellKnownFolderName> specialFolders = new List<WellKnownFolderName>();
                 specialFolders.Add(WellKnownFolderName.MsgFolderRoot);
-                if (oq8ueZ.InvokeRequired)
+                if (tvExchangeStructure.InvokeRequired)
                 {
-                    oq8ueZ.Invoke(new MethodInvoker(delegate
+                    tvExchangeStructure.Invoke(new MethodInvoker(delegate
                     {
-                        oq8ueZ.Nodes[0].Nodes.Clear();
+                        tvExchangeStructure.Nodes[0].Nodes.Clear();
                     }));
                 }
                 else
                 {
-                    oq8ueZ.Nodes[0].Nodes.Clear();
+                    tvExchangeStructure.Nodes[0].Nodes.Clear();
                 }
-                if (H6gwsZ.InvokeRequired)
+                if (lblStatus.InvokeRequired)
                 {
-                    H6gwsZ.Invoke(new MethodInvoker(delegate
+                    lblStatus.Invoke(new MethodInvoker(delegate
                     {
-                        H6gwsZ.Text = "Loading mailbox folders...";
+                        lblStatus.Text = "Loading mailbox folders...";
                     }));
                 }
                 else
                 {
-                    H6gwsZ.Text = "Loading mailbox folders...";
+                    lblStatus.Text = "Loading mailbox folders...";
                 }
                 foreach (KeyValuePair<string, string> recipient in mailboxdict)
                 {
@@ -499,22 +499,22 @@ namespace ExternalConnector
                         List<folderCollection> folderCOll = exmail.FolderCollection;
                         TreeNode mailboxNode = new TreeNode();
                         TreeNode topNode = new TreeNode();
-                        if (oq8ueZ.InvokeRequired)
+                        if (tvExchangeStructure.InvokeRequired)
                         {
-                            oq8ueZ.Invoke(new MethodInvoker(delegate
+                            tvExchangeStructure.Invoke(new MethodInvoker(delegate
                             {
-                                mailboxNode = oq8ueZ.Nodes[0];
+                                mailboxNode = tvExchangeStructure.Nodes[0];
 
                             }));
                         }
                         else
                         {
-                            mailboxNode = oq8ueZ.Nodes[0];
+                            mailboxNode = tvExchangeStructure.Nodes[0];
                         }
 
-                        if (oq8ueZ.InvokeRequired)
+                        if (tvExchangeStructure.InvokeRequired)
                         {
-                            oq8ueZ.Invoke(new MethodInvoker(delegate
+                            tvExchangeStructure.Invoke(new MethodInvoker(delegate
                             {
                                 topNode = mailboxNode.Nodes.Add(displayName);
                             }));
@@ -537,19 +537,19 @@ namespace ExternalConnector
                                     TreeNode folderNode = new TreeNode();
                                     if (topNode.Nodes[folderPath[1]] == null)
                                     {
-                                        if (oq8ueZ.InvokeRequired)
+                                        if (tvExchangeStructure.InvokeRequired)
                                         {
-                                            H6gwsZ.Invoke(new MethodInvoker(delegate
+                                            lblStatus.Invoke(new MethodInvoker(delegate
                                             {
-                                                H6gwsZ.Text = "Loading " + recipient.Key + " " + currentCount + " of " + folderCOll.Count;
+                                                lblStatus.Text = "Loading " + recipient.Key + " " + currentCount + " of " + folderCOll.Count;
 
                                             }));
-                                            oq8ueZ.Invoke(new MethodInvoker(delegate
+                                            tvExchangeStructure.Invoke(new MethodInvoker(delegate
                                             {
                                                 folderNode = topNode.Nodes.Add(folderPath[1], folderPath[1]);
 
                                             }));
-                                            oq8ueZ.Invoke(new MethodInvoker(delegate
+                                            tvExchangeStructure.Invoke(new MethodInvoker(delegate
                                             {
                                                 folderNode.Tag = (folderName.Id + "|" + recipient.Key);
                                             }));
@@ -557,24 +557,24 @@ namespace ExternalConnector
                                         }
                                         else
                                         {
-                                            H6gwsZ.Text = "Loading " + recipient.Key + " " + currentCount + " of " + folderCOll.Count;
+                                            lblStatus.Text = "Loading " + recipient.Key + " " + currentCount + " of " + folderCOll.Count;
                                             folderNode = topNode.Nodes.Add(folderPath[1], folderPath[1]);
                                             folderNode.Tag = (folderName.Id + "|" + recipient.Key);
                                         }
                                     }
                                     else
                                     {
-                                        if (H6gwsZ.InvokeRequired)
+                                        if (lblStatus.InvokeRequired)
                                         {
-                                            H6gwsZ.Invoke(new MethodInvoker(delegate
+                                            lblStatus.Invoke(new MethodInvoker(delegate
                                             {
-                                                H6gwsZ.Text = "Loading " + recipient.Key + " " + currentCount + " of " + folderCOll.Count;
+                                                lblStatus.Text = "Loading " + recipient.Key + " " + currentCount + " of " + folderCOll.Count;
 
                                             }));
                                         }
                                         else
                                         {
-                                            H6gwsZ.Text = "Loading " + recipient.Key + " " + currentCount + " of " + folderCOll.Count;
+                                            lblStatus.Text = "Loading " + recipient.Key + " " + currentCount + " of " + folderCOll.Count;
                                         }
                                         folderNode = topNode.Nodes[folderPath[1]]; // mid folder nodes
                                     }
@@ -596,16 +596,16 @@ namespace ExternalConnector
                         }
                     }
                 }
-                if (H6gwsZ.InvokeRequired)
+                if (lblStatus.InvokeRequired)
                 {
-                    H6gwsZ.Invoke(new MethodInvoker(delegate
+                    lblStatus.Invoke(new MethodInvoker(delegate
                     {
-                        H6gwsZ.Text = "Loading folders...";
+                        lblStatus.Text = "Loading folders...";
                     }));
                 }
                 else
                 {
-                    H6gwsZ.Text = "Loading folders...";
+                    lblStatus.Text = "Loading folders...";
                 }
             }
             catch (Exception ex)

@@ -130,19 +130,19 @@ namespace ExternalConnector
                     {
                         var doc = XDocument.Load(Folder_selectedItemspath);
                         IEnumerable<XElement> TaskFoldersettings = doc.Descendants("FolderIds");
-                        B9Tv8Z.Checked = false;
-                        avc.Checked = false;
-                        HLPls.Checked = false;
-                        avb.Checked = false;
-                        ava.Checked = false;
-                        enUpqZ.Checked = false;
-                        avd.Checked = false;
-                        auz.Checked = false;
-                        auy.Checked = false;
-                        ROIMa.Checked = false;
-                        XtVWH.Checked = false;
-                        ave.Checked = false;
-                        aux.Checked = false;
+                        chkAllPublicFolders.Checked = false;
+                        chkPublicFoldersRecursive.Checked = false;
+                        chkAllItems.Checked = false;
+                        chkMessageFoldersRecursive.Checked = false;
+                        chkInbox.Checked = false;
+                        chkDrafts.Checked = false;
+                        chkSentItems.Checked = false;
+                        chkDeletedItems.Checked = false;
+                        chkContacts.Checked = false;
+                        chkTasks.Checked = false;
+                        chkCalendar.Checked = false;
+                        chkJournal.Checked = false;
+                        chkCustom.Checked = false;
                         foreach (XElement node in TaskFoldersettings)
                         {
                             try
@@ -150,59 +150,59 @@ namespace ExternalConnector
                                 var folderId = node.Element("FolderId").Value;
                                 if (folderId == "publicfolders")
                                 {
-                                    B9Tv8Z.Checked = true;
+                                    chkAllPublicFolders.Checked = true;
                                 }
                                 else if (folderId == "publicfoldersrecursive")
                                 {
-                                    avc.Checked = true;
+                                    chkPublicFoldersRecursive.Checked = true;
                                 }
                                 else if (folderId == "messagefolders")
                                 {
-                                    HLPls.Checked = true;
+                                    chkAllItems.Checked = true;
                                 }
                                 else if (folderId == "messagefoldersrecursive")
                                 {
-                                    avb.Checked = true;
+                                    chkMessageFoldersRecursive.Checked = true;
                                 }
                                 else if (folderId == "inbox")
                                 {
-                                    ava.Checked = true;
+                                    chkInbox.Checked = true;
                                 }
                                 else if (folderId == "drafts")
                                 {
-                                    enUpqZ.Checked = true;
+                                    chkDrafts.Checked = true;
                                 }
                                 else if (folderId == "sentitems")
                                 {
-                                    avd.Checked = true;
+                                    chkSentItems.Checked = true;
                                 }
                                 else if (folderId == "deleteditems")
                                 {
-                                    auz.Checked = true;
+                                    chkDeletedItems.Checked = true;
                                 }
                                 else if (folderId == "contacts")
                                 {
-                                    auy.Checked = true;
+                                    chkContacts.Checked = true;
                                 }
                                 else if (folderId == "tasks")
                                 {
-                                    ROIMa.Checked = true;
+                                    chkTasks.Checked = true;
                                 }
                                 else if (folderId == "calendar")
                                 {
-                                    XtVWH.Checked = true;
+                                    chkCalendar.Checked = true;
                                 }
                                 else if (folderId == "journal")
                                 {
-                                    ave.Checked = true;
+                                    chkJournal.Checked = true;
                                 }
                                 else if (folderId == "custom")
                                 {
-                                    aux.Checked = true;
+                                    chkCustom.Checked = true;
                                 }
                                 else
                                 {
-                                    axw.Checked = true;
+                                    chkOthers.Checked = true;
                                 }
                             }
                             catch (Exception ex)
@@ -294,18 +294,18 @@ namespace ExternalConnector
         /// </summary>
         private void InboxChkbox_CheckdChanged(object sender, EventArgs e)
         {
-            if (!ava.Checked)
+            if (!chkInbox.Checked)
             {
-                HLPls.CheckedChanged -= new EventHandler(xGHAM);
-                HLPls.Checked = false;
-                HLPls.CheckedChanged += new EventHandler(xGHAM);
+                chkAllItems.CheckedChanged -= new EventHandler(chkSelectAll_CheckedChanged);
+                chkAllItems.Checked = false;
+                chkAllItems.CheckedChanged += new EventHandler(chkSelectAll_CheckedChanged);
             }
-            if (ava.Checked && enUpqZ.Checked &&
-                avd.Checked && auz.Checked && auy.Checked
-                && ROIMa.Checked && XtVWH.Checked && ave.Checked && aux.Checked &&
-                axw.Checked)
+            if (chkInbox.Checked && chkDrafts.Checked &&
+                chkSentItems.Checked && chkDeletedItems.Checked && chkContacts.Checked
+                && chkTasks.Checked && chkCalendar.Checked && chkJournal.Checked && chkCustom.Checked &&
+                chkOthers.Checked)
             {
-                HLPls.Checked = true;
+                chkAllItems.Checked = true;
             }
         }
 
@@ -314,18 +314,18 @@ namespace ExternalConnector
         /// </summary>
         private void DraftsChkbox_CheckdChanged(object sender, EventArgs e)
         {
-            if (!enUpqZ.Checked)
+            if (!chkDrafts.Checked)
             {
-                HLPls.CheckedChanged -= new EventHandler(xGHAM);
-                HLPls.Checked = false;
-                HLPls.CheckedChanged += new EventHandler(xGHAM);
+                chkAllItems.CheckedChanged -= new EventHandler(chkSelectAll_CheckedChanged);
+                chkAllItems.Checked = false;
+                chkAllItems.CheckedChanged += new EventHandler(chkSelectAll_CheckedChanged);
             }
-            if (ava.Checked && enUpqZ.Checked &&
-                avd.Checked && auz.Checked && auy.Checked
-                && ROIMa.Checked && XtVWH.Checked && ave.Checked && aux.Checked &&
-                axw.Checked)
+            if (chkInbox.Checked && chkDrafts.Checked &&
+                chkSentItems.Checked && chkDeletedItems.Checked && chkContacts.Checked
+                && chkTasks.Checked && chkCalendar.Checked && chkJournal.Checked && chkCustom.Checked &&
+                chkOthers.Checked)
             {
-                HLPls.Checked = true;
+                chkAllItems.Checked = true;
             }
         }
 
@@ -334,18 +334,18 @@ namespace ExternalConnector
         /// </summary>
         private void SentItemsChkbox_CheckdChanged(object sender, EventArgs e)
         {
-            if (!avd.Checked)
+            if (!chkSentItems.Checked)
             {
-                HLPls.CheckedChanged -= new EventHandler(xGHAM);
-                HLPls.Checked = false;
-                HLPls.CheckedChanged += new EventHandler(xGHAM);
+                chkAllItems.CheckedChanged -= new EventHandler(chkSelectAll_CheckedChanged);
+                chkAllItems.Checked = false;
+                chkAllItems.CheckedChanged += new EventHandler(chkSelectAll_CheckedChanged);
             }
-            if (ava.Checked && enUpqZ.Checked &&
-                avd.Checked && auz.Checked && auy.Checked
-                && ROIMa.Checked && XtVWH.Checked && ave.Checked && aux.Checked &&
-                axw.Checked)
+            if (chkInbox.Checked && chkDrafts.Checked &&
+                chkSentItems.Checked && chkDeletedItems.Checked && chkContacts.Checked
+                && chkTasks.Checked && chkCalendar.Checked && chkJournal.Checked && chkCustom.Checked &&
+                chkOthers.Checked)
             {
-                HLPls.Checked = true;
+                chkAllItems.Checked = true;
             }
         }
 
@@ -354,18 +354,18 @@ namespace ExternalConnector
         /// </summary>
         private void DeletedItemsChkbox_CheckdChanged(object sender, EventArgs e)
         {
-            if (!auz.Checked)
+            if (!chkDeletedItems.Checked)
             {
-                HLPls.CheckedChanged -= new EventHandler(xGHAM);
-                HLPls.Checked = false;
-                HLPls.CheckedChanged += new EventHandler(xGHAM);
+                chkAllItems.CheckedChanged -= new EventHandler(chkSelectAll_CheckedChanged);
+                chkAllItems.Checked = false;
+                chkAllItems.CheckedChanged += new EventHandler(chkSelectAll_CheckedChanged);
             }
-            if (ava.Checked && enUpqZ.Checked &&
-                avd.Checked && auz.Checked && auy.Checked
-                && ROIMa.Checked && XtVWH.Checked && ave.Checked && aux.Checked &&
-                axw.Checked)
+            if (chkInbox.Checked && chkDrafts.Checked &&
+                chkSentItems.Checked && chkDeletedItems.Checked && chkContacts.Checked
+                && chkTasks.Checked && chkCalendar.Checked && chkJournal.Checked && chkCustom.Checked &&
+                chkOthers.Checked)
             {
-                HLPls.Checked = true;
+                chkAllItems.Checked = true;
             }
         }
 
@@ -374,18 +374,18 @@ namespace ExternalConnector
         /// </summary>
         private void ContactsChkbox_CheckdChanged(object sender, EventArgs e)
         {
-            if (!auy.Checked)
+            if (!chkContacts.Checked)
             {
-                HLPls.CheckedChanged -= new EventHandler(xGHAM);
-                HLPls.Checked = false;
-                HLPls.CheckedChanged += new EventHandler(xGHAM);
+                chkAllItems.CheckedChanged -= new EventHandler(chkSelectAll_CheckedChanged);
+                chkAllItems.Checked = false;
+                chkAllItems.CheckedChanged += new EventHandler(chkSelectAll_CheckedChanged);
             }
-            if (ava.Checked && enUpqZ.Checked &&
-                avd.Checked && auz.Checked && auy.Checked
-                && ROIMa.Checked && XtVWH.Checked && ave.Checked && aux.Checked &&
-                axw.Checked)
+            if (chkInbox.Checked && chkDrafts.Checked &&
+                chkSentItems.Checked && chkDeletedItems.Checked && chkContacts.Checked
+                && chkTasks.Checked && chkCalendar.Checked && chkJournal.Checked && chkCustom.Checked &&
+                chkOthers.Checked)
             {
-                HLPls.Checked = true;
+                chkAllItems.Checked = true;
             }
         }
 
@@ -394,18 +394,18 @@ namespace ExternalConnector
         /// </summary>
         private void TasksChkbox_CheckdChanged(object sender, EventArgs e)
         {
-            if (!ROIMa.Checked)
+            if (!chkTasks.Checked)
             {
-                HLPls.CheckedChanged -= new EventHandler(xGHAM);
-                HLPls.Checked = false;
-                HLPls.CheckedChanged += new EventHandler(xGHAM);
+                chkAllItems.CheckedChanged -= new EventHandler(chkSelectAll_CheckedChanged);
+                chkAllItems.Checked = false;
+                chkAllItems.CheckedChanged += new EventHandler(chkSelectAll_CheckedChanged);
             }
-            if (ava.Checked && enUpqZ.Checked &&
-                avd.Checked && auz.Checked && auy.Checked
-                && ROIMa.Checked && XtVWH.Checked && ave.Checked && aux.Checked &&
-                axw.Checked)
+            if (chkInbox.Checked && chkDrafts.Checked &&
+                chkSentItems.Checked && chkDeletedItems.Checked && chkContacts.Checked
+                && chkTasks.Checked && chkCalendar.Checked && chkJournal.Checked && chkCustom.Checked &&
+                chkOthers.Checked)
             {
-                HLPls.Checked = true;
+                chkAllItems.Checked = true;
             }
         }
 
@@ -414,18 +414,18 @@ namespace ExternalConnector
         /// </summary>
         private void CalendarChkbox_CheckdChanged(object sender, EventArgs e)
         {
-            if (!XtVWH.Checked)
+            if (!chkCalendar.Checked)
             {
-                HLPls.CheckedChanged -= new EventHandler(xGHAM);
-                HLPls.Checked = false;
-                HLPls.CheckedChanged += new EventHandler(xGHAM);
+                chkAllItems.CheckedChanged -= new EventHandler(chkSelectAll_CheckedChanged);
+                chkAllItems.Checked = false;
+                chkAllItems.CheckedChanged += new EventHandler(chkSelectAll_CheckedChanged);
             }
-            if (ava.Checked && enUpqZ.Checked &&
-                avd.Checked && auz.Checked && auy.Checked
-                && ROIMa.Checked && XtVWH.Checked && ave.Checked && aux.Checked &&
-                axw.Checked)
+            if (chkInbox.Checked && chkDrafts.Checked &&
+                chkSentItems.Checked && chkDeletedItems.Checked && chkContacts.Checked
+                && chkTasks.Checked && chkCalendar.Checked && chkJournal.Checked && chkCustom.Checked &&
+                chkOthers.Checked)
             {
-                HLPls.Checked = true;
+                chkAllItems.Checked = true;
             }
         }
 
@@ -434,18 +434,18 @@ namespace ExternalConnector
         /// </summary>
         private void JournalChkbox_CheckdChanged(object sender, EventArgs e)
         {
-            if (!ave.Checked)
+            if (!chkJournal.Checked)
             {
-                HLPls.CheckedChanged -= new EventHandler(xGHAM);
-                HLPls.Checked = false;
-                HLPls.CheckedChanged += new EventHandler(xGHAM);
+                chkAllItems.CheckedChanged -= new EventHandler(chkSelectAll_CheckedChanged);
+                chkAllItems.Checked = false;
+                chkAllItems.CheckedChanged += new EventHandler(chkSelectAll_CheckedChanged);
             }
-            if (ava.Checked && enUpqZ.Checked &&
-                avd.Checked && auz.Checked && auy.Checked
-                && ROIMa.Checked && XtVWH.Checked && ave.Checked && aux.Checked &&
-                axw.Checked)
+            if (chkInbox.Checked && chkDrafts.Checked &&
+                chkSentItems.Checked && chkDeletedItems.Checked && chkContacts.Checked
+                && chkTasks.Checked && chkCalendar.Checked && chkJournal.Checked && chkCustom.Checked &&
+                chkOthers.Checked)
             {
-                HLPls.Checked = true;
+                chkAllItems.Checked = true;
             }
         }
 
@@ -454,18 +454,18 @@ namespace ExternalConnector
         /// </summary>
         private void CustomChkbox_CheckdChanged(object sender, EventArgs e)
         {
-            if (!aux.Checked)
+            if (!chkCustom.Checked)
             {
-                HLPls.CheckedChanged -= new EventHandler(xGHAM);
-                HLPls.Checked = false;
-                HLPls.CheckedChanged += new EventHandler(xGHAM);
+                chkAllItems.CheckedChanged -= new EventHandler(chkSelectAll_CheckedChanged);
+                chkAllItems.Checked = false;
+                chkAllItems.CheckedChanged += new EventHandler(chkSelectAll_CheckedChanged);
             }
-            if (ava.Checked && enUpqZ.Checked &&
-                avd.Checked && auz.Checked && auy.Checked
-                && ROIMa.Checked && XtVWH.Checked && ave.Checked && aux.Checked &&
-                axw.Checked)
+            if (chkInbox.Checked && chkDrafts.Checked &&
+                chkSentItems.Checked && chkDeletedItems.Checked && chkContacts.Checked
+                && chkTasks.Checked && chkCalendar.Checked && chkJournal.Checked && chkCustom.Checked &&
+                chkOthers.Checked)
             {
-                HLPls.Checked = true;
+                chkAllItems.Checked = true;
             }
         }
 

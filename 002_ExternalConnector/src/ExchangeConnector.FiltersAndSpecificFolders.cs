@@ -301,20 +301,20 @@ namespace ExternalConnector
 
         private void rdbShowSpecificFolders_CheckedChanged(object sender, EventArgs e)
         {
-            w542PZ.Enabled = false;
-            NKbSK.Visible = true;
+            pnlFolderTree.Enabled = false;
+            rdbAvailableFolders.Visible = true;
 
-            if (axm.Checked)
+            if (chkShowSpecificFolders.Checked)
             {
-                axp.Items.Clear();
-                w542PZ.Enabled = true;
+                lstSpecificFolders.Items.Clear();
+                pnlFolderTree.Enabled = true;
             }
             else
             {
-                axp.Items.Clear();
-                SMQS3.Checked = true;
-                NKbSK.Visible = false;
-                w542PZ.Enabled = false;
+                lstSpecificFolders.Items.Clear();
+                rdbFolderTypes.Checked = true;
+                rdbAvailableFolders.Visible = false;
+                pnlFolderTree.Enabled = false;
             }
         }
 
@@ -323,9 +323,9 @@ namespace ExternalConnector
         /// </summary>
         private void rdbSepcificFolders_Click(object sender, EventArgs e)
         {
-            if (!atq.IsBusy)
+            if (!bwLoadData.IsBusy)
             {
-                atq.RunWorkerAsync();
+                bwLoadData.RunWorkerAsync();
             }
         }
         #endregion
@@ -366,16 +366,16 @@ namespace ExternalConnector
         #endregion
         private void chkAll_CheckedChanged(object sender, EventArgs e)
         {
-            if (!(ava.Checked && enUpqZ.Checked && avd.Checked && auz.Checked && auy.Checked && ROIMa.Checked && XtVWH.Checked &&
-                ave.Checked && aux.Checked && axw.Checked))
+            if (!(chkInbox.Checked && chkDrafts.Checked && chkSentItems.Checked && chkDeletedItems.Checked && chkContacts.Checked && chkTasks.Checked && chkCalendar.Checked &&
+                chkJournal.Checked && chkCustom.Checked && chkOthers.Checked))
             {
-                HLPls.CheckedChanged -= chkSelectAll_CheckedChanged;
-                HLPls.Checked = false;
-                HLPls.CheckedChanged += chkSelectAll_CheckedChanged;
+                chkAllItems.CheckedChanged -= chkSelectAll_CheckedChanged;
+                chkAllItems.Checked = false;
+                chkAllItems.CheckedChanged += chkSelectAll_CheckedChanged;
             }
             else
             {
-                HLPls.Checked = true;
+                chkAllItems.Checked = true;
             }
         }
 

@@ -38,7 +38,7 @@ namespace ExternalConnector
             L0pht.Nodes.Clear(); // CHANGE_WRT/TEMP FIX - fix for Folder expanded/UI refresh not happening
             try
             {
-                if (!SMQS3.Checked) // Query Type is Prefix, the attributes list is static and based on exchgConnType
+                if (!rdbFolderTypes.Checked) // Query Type is Prefix, the attributes list is static and based on exchgConnType
                 {
                     // Add the Other Folder Types to the Attribute Mapping Panel by default
                     if (exchgConnType == "publicfolders")

@@ -82,17 +82,17 @@ namespace ExternalConnector
 
         private void FolderTypesOption_CheckedChanged(object sender, EventArgs e)
         {
-            if (SMQS3.Checked)
+            if (rdbFolderTypes.Checked)
             {
-                auv.SelectedIndex = 0;
+                cmbFolderSelection.SelectedIndex = 0;
             }
         }
 
         private void CheckedFoldersOption_CheckedChanged(object sender, EventArgs e)
         {
-            if (NKbSK.Checked)
+            if (rdbAvailableFolders.Checked)
             {
-                auv.SelectedIndex = 1;
+                cmbFolderSelection.SelectedIndex = 1;
             }
         }
 
@@ -140,7 +140,7 @@ namespace ExternalConnector
                     avo.SelectedIndex = 0;
                 }
 
-                if (auv.SelectedIndex == 0)
+                if (cmbFolderSelection.SelectedIndex == 0)
                 {
                     foreach (string folderType in folderTypesSelected)
                     {
@@ -161,7 +161,7 @@ namespace ExternalConnector
                         avq.SelectedIndex = 0;
                     }
                 }
-                else if (auv.SelectedIndex == 1)
+                else if (cmbFolderSelection.SelectedIndex == 1)
                 {
                     Dictionary<string, string> folderNames = new Dictionary<string, string>();
                     foreach (string checkedNode in checkedNodes)

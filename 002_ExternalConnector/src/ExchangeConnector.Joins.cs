@@ -81,7 +81,6 @@ namespace ExternalConnector
         private void OverWritePopulateTaskDetails(string overwrite) { DuplicateSetting(overwrite); }
         private void LoadSchduleCheckBoxForEdit(GetScheduleDetails schedule) { ScheduleDetailsEdit(schedule); }
         private void GetAllFolders() { LoadTreeViewNew(); }
-        private EventHandler chkSelectAll_CheckedChanged { get { return xGHAM; } }
 
         private static bool ValidateServerCertificate(object sender, X509Certificate certificate, X509Chain chain, SslPolicyErrors errors) { return ValidateServerCertificate(Convert.ToString(sender)); }
         private static bool RemoteCertificateValidationCallback(object sender, X509Certificate certificate, X509Chain chain, SslPolicyErrors errors) { return ValidateServerCertificate(sender, certificate, chain, errors); }
@@ -115,7 +114,7 @@ namespace ExternalConnector
             {
                 if (tabIndex == 3)
                 {
-                    string folders = SMQS3.Checked + "|" + string.Join(",", SMQS3.Checked ? folderTypesSelected ?? new List<string>() : checkedNodes);
+                    string folders = rdbFolderTypes.Checked + "|" + string.Join(",", rdbFolderTypes.Checked ? folderTypesSelected ?? new List<string>() : checkedNodes);
                     if (!Equals(L0pht.Tag, folders))
                     {
                         LoadFolderAttributes();
@@ -141,12 +140,12 @@ namespace ExternalConnector
         /// <summary>Folder tab: folder types from the checked type boxes, or the checked folders of the tree.</summary>
         private bool ValidateMailboxFolders()
         {
-            if (!SMQS3.Checked)
+            if (!rdbFolderTypes.Checked)
             {
                 return RadioBtnChecked();
             }
             folderTypesSelected = new List<string>();
-            foreach (CheckBox folderType in new CheckBox[] { B9Tv8Z, avc, HLPls, avb, ava, enUpqZ, avd, auz, auy, ROIMa, XtVWH, ave, aux, axw })
+            foreach (CheckBox folderType in new CheckBox[] { chkAllPublicFolders, chkPublicFoldersRecursive, chkAllItems, chkMessageFoldersRecursive, chkInbox, chkDrafts, chkSentItems, chkDeletedItems, chkContacts, chkTasks, chkCalendar, chkJournal, chkCustom, chkOthers })
             {
                 if (folderType.Checked)
                 {
@@ -162,11 +161,11 @@ namespace ExternalConnector
         }
 
         /// <summary>"All message folders" checks or clears every message folder type.</summary>
-        private void xGHAM(object sender, EventArgs e)
+        private void chkSelectAll_CheckedChanged(object sender, EventArgs e)
         {
-            foreach (CheckBox folderType in new CheckBox[] { ava, enUpqZ, avd, auz, auy, ROIMa, XtVWH, ave, aux, axw })
+            foreach (CheckBox folderType in new CheckBox[] { chkInbox, chkDrafts, chkSentItems, chkDeletedItems, chkContacts, chkTasks, chkCalendar, chkJournal, chkCustom, chkOthers })
             {
-                folderType.Checked = HLPls.Checked;
+                folderType.Checked = chkAllItems.Checked;
             }
         }
 

@@ -17,23 +17,23 @@ namespace ExternalConnector
     public partial class ExchangeConnector
     {
         #region Controls
-        private Label lblBannerTitle, lblBannerDescription, lblExchangeServer, lblExchangeVersion, lblUserNameHint, H6gwsZ, H65UrZ, lblDestUserSummary;
+        private Label lblBannerTitle, lblBannerDescription, lblExchangeServer, lblExchangeVersion, lblUserNameHint, lblStatus, H65UrZ, lblDestUserSummary;
         private WizardTabControl tabControlWizard;
         private Button btnNext, btnBack, btnFinish, btnCancel, axb, aym;
-        private RadioButton rdbExchangeServer, rdbExchangeOnline, rdbAllMailboxes, rdbSelectedRecipients, SMQS3, NKbSK, G0r0h, xsd1K, rdbGetAllWithoutFilter, TYRoJZ, rdItm_Or;
+        private RadioButton rdbExchangeServer, rdbExchangeOnline, rdbAllMailboxes, rdbSelectedRecipients, rdbFolderTypes, rdbAvailableFolders, G0r0h, xsd1K, rdbGetAllWithoutFilter, TYRoJZ, rdItm_Or;
         private RadioButton rdbData, rdbAttachments, rdbDataAndAttachments, rdSingleMappingForFolderOption, rdDifferentMappingForFolderOption;
         private RadioButton avh, avi, kcrOwZ, rdbExistingList, rdbNewList, aug, auh, rdbColumnsHavingDifferentNames, NkoNRZ, aqr, ard, are;
         private TextBox txtExchangeServerName, txtExchangePassword, ChildDomainController, txtDomainPwd, txtTemplateName, tltru, atx, Txt_thDstName, arq, txtDescription;
-        private ComboBox cmbExchangeVersion, cmbExchangeUserName, drpDirUserName, auv, axc, atu, iQYILZ, Cmb_LName, auc, avo, avq, gRKPA, V1If3, arm, arf, arh;
+        private ComboBox cmbExchangeVersion, cmbExchangeUserName, drpDirUserName, cmbFolderSelection, axc, atu, iQYILZ, Cmb_LName, auc, avo, avq, gRKPA, V1If3, arm, arf, arh;
         private GroupBox grpActiveDirectory, aqs;
         private ListView lvRecipient;
-        private Panel axj, ZLmbg, w542PZ, axi, pnlDestinationOptions, aRtfPZ, ari, aqx, arc, aqv, AiZokZ;
-        private CheckBox B9Tv8Z, avc, HLPls, avb, ava, enUpqZ, avd, auz, auy, ROIMa, XtVWH, ave, aux, axw, axm, chkSaveTemplate, chkDestinationList;
+        private Panel pnlPublicFolderTypes, pnlMessageFolderTypes, pnlFolderTree, axi, pnlDestinationOptions, aRtfPZ, ari, aqx, arc, aqv, AiZokZ;
+        private CheckBox chkAllPublicFolders, chkPublicFoldersRecursive, chkAllItems, chkMessageFoldersRecursive, chkInbox, chkDrafts, chkSentItems, chkDeletedItems, chkContacts, chkTasks, chkCalendar, chkJournal, chkCustom, chkOthers, chkShowSpecificFolders, chkSaveTemplate, chkDestinationList;
         private CheckBox arb, ArHZx, aqz, yXepuZ, ara, vWG0nZ, UlUCKZ;
-        private TreeView oq8ueZ, L0pht, skz1lZ;
-        private ProgressBar avz;
-        private BackgroundWorker atq;
-        private ListBox axp;
+        private TreeView tvExchangeStructure, L0pht, skz1lZ;
+        private ProgressBar progressBarFolders;
+        private BackgroundWorker bwLoadData;
+        private ListBox lstSpecificFolders;
         private DataGridView Nemgf, axg, gnfz9, ZKyqZZ;
         private ImageList auq;
         private TreeGridView tcptO;
@@ -101,35 +101,35 @@ namespace ExternalConnector
             Button btnRecRemove = Put(tabs[1], new Button(), 622, 70, 90, "&Remove");
 
             // 2 folders
-            SMQS3 = Put(tabs[2], new RadioButton { Checked = true }, 12, 10, 0, "Select folders by folder type");
-            NKbSK = Put(tabs[2], new RadioButton(), 300, 10, 0, "Select specific folders");
-            auv = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList };
-            auv.Items.AddRange(new object[] { "Folder types", "Available folders" });
-            auv.SelectedIndex = 0;
-            axm = new CheckBox { Checked = true };
-            axp = new ListBox();
-            axj = Put(tabs[2], new Panel { Height = 60 }, 12, 36, 250, null);
-            B9Tv8Z = Put(axj, new CheckBox { Tag = "publicfolders" }, 0, 4, 0, "Public folders");
-            avc = Put(axj, new CheckBox { Tag = "publicfoldersrecursive" }, 0, 28, 0, "Include subfolders");
-            ZLmbg = Put(tabs[2], new Panel { Height = 290 }, 12, 36, 250, null);
-            HLPls = Put(ZLmbg, new CheckBox { Tag = "messagefolders" }, 0, 4, 0, "All message folders");
-            avb = Put(ZLmbg, new CheckBox { Tag = "messagefoldersrecursive" }, 0, 28, 0, "Include subfolders");
+            rdbFolderTypes = Put(tabs[2], new RadioButton { Checked = true }, 12, 10, 0, "Select folders by folder type");
+            rdbAvailableFolders = Put(tabs[2], new RadioButton(), 300, 10, 0, "Select specific folders");
+            cmbFolderSelection = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList };
+            cmbFolderSelection.Items.AddRange(new object[] { "Folder types", "Available folders" });
+            cmbFolderSelection.SelectedIndex = 0;
+            chkShowSpecificFolders = new CheckBox { Checked = true };
+            lstSpecificFolders = new ListBox();
+            pnlPublicFolderTypes = Put(tabs[2], new Panel { Height = 60 }, 12, 36, 250, null);
+            chkAllPublicFolders = Put(pnlPublicFolderTypes, new CheckBox { Tag = "publicfolders" }, 0, 4, 0, "Public folders");
+            chkPublicFoldersRecursive = Put(pnlPublicFolderTypes, new CheckBox { Tag = "publicfoldersrecursive" }, 0, 28, 0, "Include subfolders");
+            pnlMessageFolderTypes = Put(tabs[2], new Panel { Height = 290 }, 12, 36, 250, null);
+            chkAllItems = Put(pnlMessageFolderTypes, new CheckBox { Tag = "messagefolders" }, 0, 4, 0, "All message folders");
+            chkMessageFoldersRecursive = Put(pnlMessageFolderTypes, new CheckBox { Tag = "messagefoldersrecursive" }, 0, 28, 0, "Include subfolders");
             CheckBox[] types = {
-                ava = new CheckBox { Tag = "inbox", Text = "Inbox" }, enUpqZ = new CheckBox { Tag = "drafts", Text = "Drafts" },
-                avd = new CheckBox { Tag = "sentitems", Text = "Sent Items" }, auz = new CheckBox { Tag = "deleteditems", Text = "Deleted Items" },
-                auy = new CheckBox { Tag = "contacts", Text = "Contacts" }, ROIMa = new CheckBox { Tag = "tasks", Text = "Tasks" },
-                XtVWH = new CheckBox { Tag = "calendar", Text = "Calendar" }, ave = new CheckBox { Tag = "journal", Text = "Journal" },
-                aux = new CheckBox { Tag = "custom", Text = "Custom folders" }, axw = new CheckBox { Tag = "others", Text = "Other folders" } };
+                chkInbox = new CheckBox { Tag = "inbox", Text = "Inbox" }, chkDrafts = new CheckBox { Tag = "drafts", Text = "Drafts" },
+                chkSentItems = new CheckBox { Tag = "sentitems", Text = "Sent Items" }, chkDeletedItems = new CheckBox { Tag = "deleteditems", Text = "Deleted Items" },
+                chkContacts = new CheckBox { Tag = "contacts", Text = "Contacts" }, chkTasks = new CheckBox { Tag = "tasks", Text = "Tasks" },
+                chkCalendar = new CheckBox { Tag = "calendar", Text = "Calendar" }, chkJournal = new CheckBox { Tag = "journal", Text = "Journal" },
+                chkCustom = new CheckBox { Tag = "custom", Text = "Custom folders" }, chkOthers = new CheckBox { Tag = "others", Text = "Other folders" } };
             for (int i = 0; i < types.Length; i++)
             {
-                Put(ZLmbg, types[i], 20, 56 + i * 23, 0, null);
+                Put(pnlMessageFolderTypes, types[i], 20, 56 + i * 23, 0, null);
             }
-            w542PZ = Put(tabs[2], new Panel { Height = 320 }, 280, 36, 440, null);
-            oq8ueZ = Put(w542PZ, new TreeView { CheckBoxes = true, Height = 270 }, 0, 0, 440, null);
-            avz = Put(w542PZ, new ProgressBar { Style = ProgressBarStyle.Marquee, Height = 14, Visible = false }, 0, 276, 150, null);
-            H6gwsZ = Put(w542PZ, new Label { AutoSize = false }, 156, 274, 200, "");
-            Button btnDirCncl = Put(w542PZ, new Button(), 364, 270, 75, "Stop");
-            atq = new BackgroundWorker { WorkerSupportsCancellation = true };
+            pnlFolderTree = Put(tabs[2], new Panel { Height = 320 }, 280, 36, 440, null);
+            tvExchangeStructure = Put(pnlFolderTree, new TreeView { CheckBoxes = true, Height = 270 }, 0, 0, 440, null);
+            progressBarFolders = Put(pnlFolderTree, new ProgressBar { Style = ProgressBarStyle.Marquee, Height = 14, Visible = false }, 0, 276, 150, null);
+            lblStatus = Put(pnlFolderTree, new Label { AutoSize = false }, 156, 274, 200, "");
+            Button btnDirCncl = Put(pnlFolderTree, new Button(), 364, 270, 75, "Stop");
+            bwLoadData = new BackgroundWorker { WorkerSupportsCancellation = true };
 
             // 3 item attributes
             Put(tabs[3], new Label { AutoSize = true }, 12, 10, 0, "Item properties to fetch, by folder:");
@@ -297,24 +297,24 @@ namespace ExternalConnector
             btnDirProfile.Click += btnDirProfile_Click;
             btnRecAdd.Click += btnRecAdd_Click;
             btnRecRemove.Click += btnRecRemove_Click;
-            SMQS3.CheckedChanged += FolderTypesOption_CheckedChanged;
-            NKbSK.CheckedChanged += CheckedFoldersOption_CheckedChanged;
-            NKbSK.Click += rdbSepcificFolders_Click;
-            HLPls.CheckedChanged += xGHAM;
-            ava.CheckedChanged += InboxChkbox_CheckdChanged;
-            enUpqZ.CheckedChanged += DraftsChkbox_CheckdChanged;
-            avd.CheckedChanged += SentItemsChkbox_CheckdChanged;
-            auz.CheckedChanged += DeletedItemsChkbox_CheckdChanged;
-            auy.CheckedChanged += ContactsChkbox_CheckdChanged;
-            ROIMa.CheckedChanged += TasksChkbox_CheckdChanged;
-            XtVWH.CheckedChanged += CalendarChkbox_CheckdChanged;
-            ave.CheckedChanged += JournalChkbox_CheckdChanged;
-            aux.CheckedChanged += CustomChkbox_CheckdChanged;
-            axw.CheckedChanged += chkAll_CheckedChanged;
-            oq8ueZ.AfterCheck += tvexchangestructure_aftercheck;
+            rdbFolderTypes.CheckedChanged += FolderTypesOption_CheckedChanged;
+            rdbAvailableFolders.CheckedChanged += CheckedFoldersOption_CheckedChanged;
+            rdbAvailableFolders.Click += rdbSepcificFolders_Click;
+            chkAllItems.CheckedChanged += chkSelectAll_CheckedChanged;
+            chkInbox.CheckedChanged += InboxChkbox_CheckdChanged;
+            chkDrafts.CheckedChanged += DraftsChkbox_CheckdChanged;
+            chkSentItems.CheckedChanged += SentItemsChkbox_CheckdChanged;
+            chkDeletedItems.CheckedChanged += DeletedItemsChkbox_CheckdChanged;
+            chkContacts.CheckedChanged += ContactsChkbox_CheckdChanged;
+            chkTasks.CheckedChanged += TasksChkbox_CheckdChanged;
+            chkCalendar.CheckedChanged += CalendarChkbox_CheckdChanged;
+            chkJournal.CheckedChanged += JournalChkbox_CheckdChanged;
+            chkCustom.CheckedChanged += CustomChkbox_CheckdChanged;
+            chkOthers.CheckedChanged += chkAll_CheckedChanged;
+            tvExchangeStructure.AfterCheck += tvexchangestructure_aftercheck;
             btnDirCncl.Click += btnDirCncl_Click;
-            atq.DoWork += backgroundWorker1_DoWork;
-            atq.RunWorkerCompleted += backgroundWorker1_Completed;
+            bwLoadData.DoWork += backgroundWorker1_DoWork;
+            bwLoadData.RunWorkerCompleted += backgroundWorker1_Completed;
             L0pht.AfterCheck += treeListAllTypes_AfterCheck;
             rdbGetAllWithoutFilter.CheckedChanged += rdbGetAllWithoutFilter_CheckedChanged;
             G0r0h.CheckedChanged += rdbGetAllWithoutFilter_CheckedChanged;
@@ -403,33 +403,20 @@ namespace ExternalConnector
         private ListView lstRecipientUsers { get { return lvRecipient; } }
         private ListView dgRecipients { get { return lvRecipient; } }
         private ListView lstViewRecipients { get { return lvRecipient; } }
-        private RadioButton rdoSelectedIndexes { get { return SMQS3; } }
-        private RadioButton rdbFolderTypes { get { return SMQS3; } }
-        private RadioButton rdFolderTypes { get { return SMQS3; } }
-        private RadioButton rdoTreeDisp { get { return NKbSK; } }
-        private RadioButton rdbAvailableFolders { get { return NKbSK; } }
-        private RadioButton rdAvailableFolders { get { return NKbSK; } }
-        private ComboBox drpDestination { get { return auv; } }
-        private ComboBox cmbContainerType { get { return auv; } }
-        private ComboBox drpSrcColumn { get { return auv; } }
-        private CheckBox chkAllItems { get { return HLPls; } }
-        private CheckBox chkInbox { get { return ava; } }
-        private CheckBox chkDrafts { get { return enUpqZ; } }
-        private CheckBox chkSentItems { get { return avd; } }
-        private CheckBox chkDeletedItems { get { return auz; } }
-        private CheckBox chkContacts { get { return auy; } }
-        private CheckBox chkTasks { get { return ROIMa; } }
-        private CheckBox chkCalendar { get { return XtVWH; } }
-        private CheckBox chkJournal { get { return ave; } }
-        private CheckBox chkNotes { get { return axw; } }
-        private CheckBox chkOutbox { get { return axw; } }
-        private CheckBox chkRSSFeed { get { return axw; } }
-        private CheckBox chkJunkEmail { get { return axw; } }
-        private CheckBox chkArchive { get { return axw; } }
-        private TreeView mailboxfoldersQtreeview { get { return oq8ueZ; } }
-        private TreeView tvExchangeStructure { get { return oq8ueZ; } }
-        private Control lblProgress { get { return avz; } }
-        private BackgroundWorker bwLoadData { get { return atq; } }
+        private RadioButton rdoSelectedIndexes { get { return rdbFolderTypes; } }
+        private RadioButton rdFolderTypes { get { return rdbFolderTypes; } }
+        private RadioButton rdoTreeDisp { get { return rdbAvailableFolders; } }
+        private RadioButton rdAvailableFolders { get { return rdbAvailableFolders; } }
+        private ComboBox drpDestination { get { return cmbFolderSelection; } }
+        private ComboBox cmbContainerType { get { return cmbFolderSelection; } }
+        private ComboBox drpSrcColumn { get { return cmbFolderSelection; } }
+        private CheckBox chkNotes { get { return chkOthers; } }
+        private CheckBox chkOutbox { get { return chkOthers; } }
+        private CheckBox chkRSSFeed { get { return chkOthers; } }
+        private CheckBox chkJunkEmail { get { return chkOthers; } }
+        private CheckBox chkArchive { get { return chkOthers; } }
+        private TreeView mailboxfoldersQtreeview { get { return tvExchangeStructure; } }
+        private Control lblProgress { get { return progressBarFolders; } }
         private TreeView tvwFolderAttributes { get { return L0pht; } }
         private ComboBox cmbProfile { get { return axc; } }
         private ComboBox cmbItemConditionTemplate { get { return axc; } }

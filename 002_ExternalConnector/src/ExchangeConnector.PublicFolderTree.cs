@@ -36,42 +36,42 @@ namespace ExternalConnector
                
                 var folderCOll = objexchangemail.FolderCollection;
 
-                if (oq8ueZ.InvokeRequired)
+                if (tvExchangeStructure.InvokeRequired)
                 {
-                    oq8ueZ.Invoke((MethodInvoker)(()=>
+                    tvExchangeStructure.Invoke((MethodInvoker)(()=>
                     {
-                        oq8ueZ.Nodes[0].Nodes.Clear();
+                        tvExchangeStructure.Nodes[0].Nodes.Clear();
                     }));
                 }
                 else
                 {
-                    oq8ueZ.Nodes[0].Nodes.Clear();
+                    tvExchangeStructure.Nodes[0].Nodes.Clear();
                 }
 
                 TreeNode parentNode = new TreeNode();
-                if (oq8ueZ.InvokeRequired)
+                if (tvExchangeStructure.InvokeRequired)
                 {
-                    oq8ueZ.Invoke((MethodInvoker)(()=>
+                    tvExchangeStructure.Invoke((MethodInvoker)(()=>
                     {
-                        parentNode = oq8ueZ.Nodes[0];
+                        parentNode = tvExchangeStructure.Nodes[0];
                     }));
                 }
                 else
                 {
-                    parentNode = oq8ueZ.Nodes[0];
+                    parentNode = tvExchangeStructure.Nodes[0];
                 }
 
                 TreeNode topNode = new TreeNode();
-                if (oq8ueZ.InvokeRequired)
+                if (tvExchangeStructure.InvokeRequired)
                 {
-                    oq8ueZ.Invoke((MethodInvoker)(()=>
+                    tvExchangeStructure.Invoke((MethodInvoker)(()=>
                     {
-                        topNode = oq8ueZ.Nodes[0];
+                        topNode = tvExchangeStructure.Nodes[0];
                     }));
                 }
                 else
                 {
-                    topNode = oq8ueZ.Nodes[0];
+                    topNode = tvExchangeStructure.Nodes[0];
                 }
 
                 int currentCOunt = 0;
@@ -90,13 +90,13 @@ namespace ExternalConnector
                             TreeNode folderNode = new TreeNode();
                             if (topNode.Nodes[folderPath[1]] == null)
                             {
-                                if (oq8ueZ.InvokeRequired)
+                                if (tvExchangeStructure.InvokeRequired)
                                 {
-                                    H6gwsZ.Invoke((MethodInvoker)(() =>
+                                    lblStatus.Invoke((MethodInvoker)(() =>
                                     {
-                                        H6gwsZ.Text = string.Format("Loading Public Folders {0} of {1}", currentCOunt, folderCOll.Count);
+                                        lblStatus.Text = string.Format("Loading Public Folders {0} of {1}", currentCOunt, folderCOll.Count);
                                     }));
-                                    oq8ueZ.Invoke((MethodInvoker)(() =>
+                                    tvExchangeStructure.Invoke((MethodInvoker)(() =>
                                     {
                                         folderNode = topNode.Nodes.Add(folderPath[1], folderPath[1]);
                                         folderNode.Tag = folderName1.Id;
@@ -105,7 +105,7 @@ namespace ExternalConnector
                                 }
                                 else
                                 {
-                                    H6gwsZ.Text = string.Format("Loading Public Folders {0} of {1}", currentCOunt, folderCOll.Count);
+                                    lblStatus.Text = string.Format("Loading Public Folders {0} of {1}", currentCOunt, folderCOll.Count);
                                     folderNode = topNode.Nodes.Add(folderPath[1], folderPath[1]);
                                     folderNode.Tag = folderName1.Id;
 
@@ -114,17 +114,17 @@ namespace ExternalConnector
                             }
                             else
                             {
-                                if (H6gwsZ.InvokeRequired)
+                                if (lblStatus.InvokeRequired)
                                 {
-                                    H6gwsZ.Invoke((MethodInvoker)(() =>
+                                    lblStatus.Invoke((MethodInvoker)(() =>
                                     {
-                                        H6gwsZ.Text = string.Format("Loading Public Folders {0} of {1}", currentCOunt, folderCOll.Count);
+                                        lblStatus.Text = string.Format("Loading Public Folders {0} of {1}", currentCOunt, folderCOll.Count);
                                     }));
                                 }
                                 else
                                 {
 
-                                    H6gwsZ.Text = string.Format("Loading Public Folders {0} of {1}", currentCOunt, folderCOll.Count);
+                                    lblStatus.Text = string.Format("Loading Public Folders {0} of {1}", currentCOunt, folderCOll.Count);
 
                                 }
                                 folderNode = topNode.Nodes[folderPath[1]];
@@ -142,16 +142,16 @@ namespace ExternalConnector
                         LogManager().WriteToLog("ExchangeConnector", "getpublicfolders_foldercoll", ex.Message);
                     }
                 }
-                if (H6gwsZ.InvokeRequired)
+                if (lblStatus.InvokeRequired)
                 {
-                    H6gwsZ.Invoke((MethodInvoker)(()=>
+                    lblStatus.Invoke((MethodInvoker)(()=>
                     {
-                        H6gwsZ.Text = "Loading folders...";
+                        lblStatus.Text = "Loading folders...";
                     }));
                 }
                 else
                 {
-                    H6gwsZ.Text = "Loading folders...";
+                    lblStatus.Text = "Loading folders...";
                 
                 }
                 if (objexchangemail.strError != string.Empty && objexchangemail.strError != null)
@@ -214,26 +214,26 @@ namespace ExternalConnector
                 {
                     if (i == folderPath.Length - 1)
                     {
-                        if (oq8ueZ.InvokeRequired)
+                        if (tvExchangeStructure.InvokeRequired)
                         {
                             if (smtpAddress == string.Empty)
                             {
-                                oq8ueZ.Invoke((MethodInvoker)(()=>
+                                tvExchangeStructure.Invoke((MethodInvoker)(()=>
                                 {
                                     publicNode = publicNode.Nodes.Add(folderPath[i], folderPath[i]);
                                 }));
-                                oq8ueZ.Invoke((MethodInvoker)(()=>
+                                tvExchangeStructure.Invoke((MethodInvoker)(()=>
                                 {
                                     publicNode.Tag = folderName.Id; 
                                 }));
                             }
                             else
                             {
-                                oq8ueZ.Invoke((MethodInvoker)(()=>
+                                tvExchangeStructure.Invoke((MethodInvoker)(()=>
                                 {
                                     publicNode = publicNode.Nodes.Add(folderPath[i], folderPath[i]);
                                 }));
-                                oq8ueZ.Invoke((MethodInvoker)(()=>
+                                tvExchangeStructure.Invoke((MethodInvoker)(()=>
                                 {
                                     publicNode.Tag = folderName.Id + "|" + smtpAddress; 
                                 }));
@@ -258,9 +258,9 @@ namespace ExternalConnector
                     }
                     else
                     {
-                        if (oq8ueZ.InvokeRequired)
+                        if (tvExchangeStructure.InvokeRequired)
                         {
-                            oq8ueZ.Invoke((MethodInvoker)(()=>
+                            tvExchangeStructure.Invoke((MethodInvoker)(()=>
                             {
                                 publicNode = publicNode.Nodes[folderPath[i]];
                             }));
@@ -310,18 +310,18 @@ namespace ExternalConnector
         {
             try
             {
-                if (!atq.CancellationPending)
+                if (!bwLoadData.CancellationPending)
                 {
-                    if (avz.InvokeRequired)
+                    if (progressBarFolders.InvokeRequired)
                     {
-                        oq8ueZ.Invoke((MethodInvoker)(()=>
+                        tvExchangeStructure.Invoke((MethodInvoker)(()=>
                         {
-                            avz.Visible = true;
+                            progressBarFolders.Visible = true;
                         }));
                     }
                     else
                     {
-                        avz.Visible = true;
+                        progressBarFolders.Visible = true;
                     }
                     eDc9qZ = false;
 
@@ -342,7 +342,7 @@ namespace ExternalConnector
         {
             try
             {
-                avz.Visible = false;
+                progressBarFolders.Visible = false;
                 if (isEditMode && taskDetails.SelectedFolderOption == "availablefolders")
                 {
                     string xmlPath = string.Empty;
@@ -435,7 +435,7 @@ namespace ExternalConnector
                                 LogManager().WriteToLog("ExchangeConnector", "bgworker_runcompleted_folderIds", ex.Message);
                             }
                         }
-                        foreach (TreeNode node in oq8ueZ.Nodes)
+                        foreach (TreeNode node in tvExchangeStructure.Nodes)
                         {
                             try
                             {

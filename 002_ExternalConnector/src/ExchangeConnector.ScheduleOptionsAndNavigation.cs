@@ -120,7 +120,7 @@ namespace ExternalConnector
 		private void MonthlyDayOption_CheckedChanged(object e, System.EventArgs g)
 		{
 			arg.Enabled = ard.Checked;
-			H6gwsZ.Enabled = ard.Checked;
+			lblStatus.Enabled = ard.Checked;
 		}
 		private void MonthlyWeekdayOption_CheckedChanged(object e, System.EventArgs g)
 		{

@@ -99,10 +99,10 @@ namespace ExternalConnector.Tests
                 ExchangeConnector form = Open("publicfolders");
                 SignInOnline(form);
                 Assert.Equal(2, Tab(form));
-                WaitWhile(() => Get<System.ComponentModel.BackgroundWorker>(form, "atq").IsBusy);
-                TreeNode publicFolders = Get<TreeView>(form, "oq8ueZ").Nodes[0];
+                WaitWhile(() => Get<System.ComponentModel.BackgroundWorker>(form, "bwLoadData").IsBusy);
+                TreeNode publicFolders = Get<TreeView>(form, "tvExchangeStructure").Nodes[0];
                 Assert.Equal(new[] { "Sales", "Support" }, publicFolders.Nodes.Cast<TreeNode>().Select(n => n.Text));
-                Get<RadioButton>(form, "NKbSK").Checked = true;
+                Get<RadioButton>(form, "rdbAvailableFolders").Checked = true;
                 publicFolders.Nodes["Sales"].Nodes["2024"].Checked = true;
                 Next(form);
 
@@ -206,11 +206,11 @@ namespace ExternalConnector.Tests
                 Next(form);
 
                 Assert.Equal(2, Tab(form));
-                WaitWhile(() => Get<System.ComponentModel.BackgroundWorker>(form, "atq").IsBusy);
-                TreeNode ann = Get<TreeView>(form, "oq8ueZ").Nodes[0].Nodes.Cast<TreeNode>().Single();
+                WaitWhile(() => Get<System.ComponentModel.BackgroundWorker>(form, "bwLoadData").IsBusy);
+                TreeNode ann = Get<TreeView>(form, "tvExchangeStructure").Nodes[0].Nodes.Cast<TreeNode>().Single();
                 Assert.Equal("Ann Smith", ann.Text);
                 Assert.Equal(new[] { "Inbox", "Junk E-mail", "Sent Items" }, ann.Nodes.Cast<TreeNode>().Select(n => n.Text));
-                Get<RadioButton>(form, "NKbSK").Checked = true;
+                Get<RadioButton>(form, "rdbAvailableFolders").Checked = true;
                 ann.Nodes["Inbox"].Nodes["Projects"].Checked = true;
                 Next(form);
                 Next(form);
@@ -303,7 +303,7 @@ namespace ExternalConnector.Tests
             {
                 ExchangeConnector form = Open("publicfolders");
                 SignInOnline(form);
-                WaitWhile(() => Get<System.ComponentModel.BackgroundWorker>(form, "atq").IsBusy);
+                WaitWhile(() => Get<System.ComponentModel.BackgroundWorker>(form, "bwLoadData").IsBusy);
                 Next(form);
                 Next(form);
                 Next(form);
