@@ -232,30 +232,30 @@ namespace ExternalConnector
                                     case "sent":
                                     case "created":
                                     case "modified":
-                                        IEnumerable<DataGridViewRow> rows = Nemgf.Rows.Cast<DataGridViewRow>().Where(r => r.Tag.ToString() == lvItemKey);
+                                        IEnumerable<DataGridViewRow> rows = dgvDateConditions.Rows.Cast<DataGridViewRow>().Where(r => r.Tag.ToString() == lvItemKey);
                                         if (rows.ToList().Count == 0)
                                         {
-                                            int num = Nemgf.Rows.Add(Key, condition, valuetxt, includeval, auq.Images[1]);
-                                            Nemgf.Rows[num].Tag = lvItemKey;
+                                            int num = dgvDateConditions.Rows.Add(Key, condition, valuetxt, includeval, imageListConditions.Images[1]);
+                                            dgvDateConditions.Rows[num].Tag = lvItemKey;
                                         }
                                         break;
                                     case "subject":
                                     case "body":
-                                        IEnumerable<DataGridViewRow> Subjectrows = axg.Rows.Cast<DataGridViewRow>().Where(r => r.Tag.ToString() == lvItemKey);
+                                        IEnumerable<DataGridViewRow> Subjectrows = dgvContentConditions.Rows.Cast<DataGridViewRow>().Where(r => r.Tag.ToString() == lvItemKey);
                                         if (Subjectrows.ToList().Count == 0)
                                         {
-                                            int num = axg.Rows.Add(Key, condition, valuetxt, includeval, auq.Images[1]);
-                                            axg.Rows[num].Tag = lvItemKey;
+                                            int num = dgvContentConditions.Rows.Add(Key, condition, valuetxt, includeval, imageListConditions.Images[1]);
+                                            dgvContentConditions.Rows[num].Tag = lvItemKey;
                                         }
                                         break;
                                     case "from":
                                     case "to":
                                     case "cc":
-                                        IEnumerable<DataGridViewRow> Addressrows = gnfz9.Rows.Cast<DataGridViewRow>().Where(r => r.Tag.ToString() == lvItemKey);
+                                        IEnumerable<DataGridViewRow> Addressrows = dgvRecipientConditions.Rows.Cast<DataGridViewRow>().Where(r => r.Tag.ToString() == lvItemKey);
                                         if (Addressrows.ToList().Count == 0)
                                         {
-                                            int num = gnfz9.Rows.Add(Key, condition, valuetxt, includeval, auq.Images[1]);
-                                            gnfz9.Rows[num].Tag = lvItemKey;
+                                            int num = dgvRecipientConditions.Rows.Add(Key, condition, valuetxt, includeval, imageListConditions.Images[1]);
+                                            dgvRecipientConditions.Rows[num].Tag = lvItemKey;
                                         }
                                         break;
                                     case "categories":
@@ -263,11 +263,11 @@ namespace ExternalConnector
                                     case "hasattachments":
                                     case "importance":
                                     case "size":
-                                        IEnumerable<DataGridViewRow> OtherSettingsrows = ZKyqZZ.Rows.Cast<DataGridViewRow>().Where(r => r.Tag.ToString() == lvItemKey);
+                                        IEnumerable<DataGridViewRow> OtherSettingsrows = dgvOtherConditions.Rows.Cast<DataGridViewRow>().Where(r => r.Tag.ToString() == lvItemKey);
                                         if (OtherSettingsrows.ToList().Count == 0)
                                         {
-                                            int num = ZKyqZZ.Rows.Add(Key, condition, valuetxt, includeval, auq.Images[1]);
-                                            ZKyqZZ.Rows[num].Tag = lvItemKey;
+                                            int num = dgvOtherConditions.Rows.Add(Key, condition, valuetxt, includeval, imageListConditions.Images[1]);
+                                            dgvOtherConditions.Rows[num].Tag = lvItemKey;
                                         }
                                         break;
                                 }
@@ -475,7 +475,7 @@ namespace ExternalConnector
         /// <returns>LogicalOperator</returns>
         private LogicalOperator GetLogicalOperator()
         {
-            if (TYRoJZ.Checked)
+            if (rdItm_And.Checked)
             {
                 return LogicalOperator.And;
             }

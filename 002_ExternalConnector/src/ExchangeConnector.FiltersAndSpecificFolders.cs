@@ -37,8 +37,8 @@ namespace ExternalConnector
         // Expand the entire tree
         private void treeViewExchangeStructure_BeforeCheck(object sender, EventArgs e)
         {
-            L0pht.Dock = DockStyle.Fill;
-            L0pht.ExpandAll();
+            tvwFolderAttributes.Dock = DockStyle.Fill;
+            tvwFolderAttributes.ExpandAll();
         }
 
         private void treeViewExchangeStructure_AfterCheck(object sender, TreeViewEventArgs e)
@@ -114,12 +114,12 @@ namespace ExternalConnector
                     try
                     {
                         string lvItemKey = string.Format("{0}{1}{2}", oRow.itemFieldValue,oRow.itemoperatorValue, oRow.advValue);
-                        IEnumerable<DataGridViewRow> query = from DataGridViewRow tb in Nemgf.Rows.Cast<DataGridViewRow>() where tb.Tag.Equals(lvItemKey) select tb;
+                        IEnumerable<DataGridViewRow> query = from DataGridViewRow tb in dgvDateConditions.Rows.Cast<DataGridViewRow>() where tb.Tag.Equals(lvItemKey) select tb;
 
                         if (query.ToList().Count == 0)
                         {
-                            int index = Nemgf.Rows.Add(oRow.itemFieldValue, oRow.itemoperatorValue, oRow.advValue, oRow.exclude, auq.Images[1]);
-                            Nemgf.Rows[index].Tag = lvItemKey;
+                            int index = dgvDateConditions.Rows.Add(oRow.itemFieldValue, oRow.itemoperatorValue, oRow.advValue, oRow.exclude, imageListConditions.Images[1]);
+                            dgvDateConditions.Rows[index].Tag = lvItemKey;
                         }
                     }
                     catch (Exception er)
@@ -143,12 +143,12 @@ namespace ExternalConnector
                     try
                     {
                         string lvItemKey = string.Format("{0}{1}{2}", oRow.itemFieldValue, oRow.itemoperatorValue, oRow.advValue);
-                        IEnumerable<DataGridViewRow> query = from DataGridViewRow tb in axg.Rows.Cast<DataGridViewRow>() where tb.Tag.Equals(lvItemKey) select tb;
+                        IEnumerable<DataGridViewRow> query = from DataGridViewRow tb in dgvContentConditions.Rows.Cast<DataGridViewRow>() where tb.Tag.Equals(lvItemKey) select tb;
 
                         if (query.ToList().Count == 0)
                         {
-                            int index = axg.Rows.Add(oRow.itemFieldValue, oRow.itemoperatorValue, oRow.advValue, oRow.exclude, auq.Images[1]);
-                            axg.Rows[index].Tag = lvItemKey;
+                            int index = dgvContentConditions.Rows.Add(oRow.itemFieldValue, oRow.itemoperatorValue, oRow.advValue, oRow.exclude, imageListConditions.Images[1]);
+                            dgvContentConditions.Rows[index].Tag = lvItemKey;
                         }
                     }
                     catch (Exception er)
@@ -171,12 +171,12 @@ namespace ExternalConnector
                     try
                     {
                         string lvItemKey = string.Format("{0}{1}{2}", oRow.itemFieldValue, oRow.itemoperatorValue, oRow.advValue);
-                        IEnumerable<DataGridViewRow> query = from DataGridViewRow tb in gnfz9.Rows.Cast<DataGridViewRow>() where tb.Tag.Equals(lvItemKey) select tb;
+                        IEnumerable<DataGridViewRow> query = from DataGridViewRow tb in dgvRecipientConditions.Rows.Cast<DataGridViewRow>() where tb.Tag.Equals(lvItemKey) select tb;
 
                         if (query.ToList().Count == 0)
                         {
-                            int index = gnfz9.Rows.Add(oRow.itemFieldValue, oRow.itemoperatorValue, oRow.advValue, oRow.exclude, auq.Images[1]);
-                            gnfz9.Rows[index].Tag = lvItemKey;
+                            int index = dgvRecipientConditions.Rows.Add(oRow.itemFieldValue, oRow.itemoperatorValue, oRow.advValue, oRow.exclude, imageListConditions.Images[1]);
+                            dgvRecipientConditions.Rows[index].Tag = lvItemKey;
                         }
                     }
                     catch (Exception er)
@@ -199,12 +199,12 @@ namespace ExternalConnector
                     try
                     {
                         string lvItemKey = string.Format("{0}{1}{2}", oRow.itemFieldValue, oRow.itemoperatorValue, oRow.advValue);
-                        IEnumerable<DataGridViewRow> query = from DataGridViewRow tb in ZKyqZZ.Rows.Cast<DataGridViewRow>() where tb.Tag.Equals(lvItemKey) select tb;
+                        IEnumerable<DataGridViewRow> query = from DataGridViewRow tb in dgvOtherConditions.Rows.Cast<DataGridViewRow>() where tb.Tag.Equals(lvItemKey) select tb;
 
                         if (query.ToList().Count == 0)
                         {
-                            int index = ZKyqZZ.Rows.Add(oRow.itemFieldValue, oRow.itemoperatorValue, oRow.advValue, oRow.exclude, auq.Images[1]);
-                            ZKyqZZ.Rows[index].Tag = lvItemKey;
+                            int index = dgvOtherConditions.Rows.Add(oRow.itemFieldValue, oRow.itemoperatorValue, oRow.advValue, oRow.exclude, imageListConditions.Images[1]);
+                            dgvOtherConditions.Rows[index].Tag = lvItemKey;
                         }
                     }
                     catch (Exception er)
@@ -217,33 +217,33 @@ namespace ExternalConnector
 
         private void dataGridView2_CellContentDoubleClick(object sender, DataGridViewCellEventArgs e)
         {
-            if (gnfz9.CurrentCell.ColumnIndex == 4 && gnfz9.CurrentCell.RowIndex >= 0)
+            if (dgvRecipientConditions.CurrentCell.ColumnIndex == 4 && dgvRecipientConditions.CurrentCell.RowIndex >= 0)
             {
-                gnfz9.Rows.Remove(gnfz9.CurrentRow);
+                dgvRecipientConditions.Rows.Remove(dgvRecipientConditions.CurrentRow);
             }
         }
 
         private void dataGridView3_CellContentDoubleClick(object sender, DataGridViewCellEventArgs e)
         {
-            if (axg.CurrentCell.ColumnIndex == 4 && axg.CurrentCell.RowIndex >= 0)
+            if (dgvContentConditions.CurrentCell.ColumnIndex == 4 && dgvContentConditions.CurrentCell.RowIndex >= 0)
             {
-                axg.Rows.Remove(axg.CurrentRow);
+                dgvContentConditions.Rows.Remove(dgvContentConditions.CurrentRow);
             }
         }
 
         private void dataGridView1_CellContentDoubleClick(object sender, DataGridViewCellEventArgs e)
         {
-            if (Nemgf.CurrentCell.ColumnIndex == 4 && Nemgf.CurrentCell.RowIndex >= 0)
+            if (dgvDateConditions.CurrentCell.ColumnIndex == 4 && dgvDateConditions.CurrentCell.RowIndex >= 0)
             {
-                Nemgf.Rows.Remove(Nemgf.CurrentRow);
+                dgvDateConditions.Rows.Remove(dgvDateConditions.CurrentRow);
             }
         }
 
         private void dataGridView4_CellContentDoubleClick(object sender, DataGridViewCellEventArgs e)
         {
-            if (ZKyqZZ.CurrentCell.ColumnIndex == 4 && ZKyqZZ.CurrentCell.RowIndex >= 0)
+            if (dgvOtherConditions.CurrentCell.ColumnIndex == 4 && dgvOtherConditions.CurrentCell.RowIndex >= 0)
             {
-                ZKyqZZ.Rows.Remove(ZKyqZZ.CurrentRow);
+                dgvOtherConditions.Rows.Remove(dgvOtherConditions.CurrentRow);
             }
         }
 
@@ -252,23 +252,23 @@ namespace ExternalConnector
         #region Message Filter Events
         private void rdbGetAllWithoutFilter_CheckedChanged(object sender, EventArgs e)
         {
-            axi.Enabled = false;
-            axc.Enabled = false;
-            axb.Enabled = false;
-            if (G0r0h.Checked)
+            pnlSaveTemplate.Enabled = false;
+            cmbItemConditionTemplate.Enabled = false;
+            btnFilterTemplate.Enabled = false;
+            if (rdbSpecifyCriteria.Checked)
             {
-                axi.Enabled = true;
+                pnlSaveTemplate.Enabled = true;
             }
 
-            if (xsd1K.Checked)
+            if (rdbSavedSearch.Checked)
             {
-                if (axc.Items.Count > 0 && axc.SelectedIndex == -1)
+                if (cmbItemConditionTemplate.Items.Count > 0 && cmbItemConditionTemplate.SelectedIndex == -1)
                 {
-                    axc.SelectedIndex = 0;
+                    cmbItemConditionTemplate.SelectedIndex = 0;
                 }
 
-                axc.Enabled = true;
-                axb.Enabled = true;
+                cmbItemConditionTemplate.Enabled = true;
+                btnFilterTemplate.Enabled = true;
             }
         }
 

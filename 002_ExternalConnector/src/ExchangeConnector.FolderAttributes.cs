@@ -35,7 +35,7 @@ namespace ExternalConnector
         private void LoadFolderAttributes()
         {
             // CHANGE_WRT/TEMP FIX - fix for Folder expanded/UI refreshnot happening
-            L0pht.Nodes.Clear(); // CHANGE_WRT/TEMP FIX - fix for Folder expanded/UI refresh not happening
+            tvwFolderAttributes.Nodes.Clear(); // CHANGE_WRT/TEMP FIX - fix for Folder expanded/UI refresh not happening
             try
             {
                 if (!rdbFolderTypes.Checked) // Query Type is Prefix, the attributes list is static and based on exchgConnType
@@ -43,7 +43,7 @@ namespace ExternalConnector
                     // Add the Other Folder Types to the Attribute Mapping Panel by default
                     if (exchgConnType == "publicfolders")
                     {
-                        TreeNode publicKn = L0pht.Nodes.Add("Public Folders             ");
+                        TreeNode publicKn = tvwFolderAttributes.Nodes.Add("Public Folders             ");
                         publicKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                         publicKn.Checked = true;
                         publicKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -57,7 +57,7 @@ namespace ExternalConnector
                     }
                     else
                     {
-                        TreeNode MessageFolderKn = L0pht.Nodes.Add("Message Folders                ");
+                        TreeNode MessageFolderKn = tvwFolderAttributes.Nodes.Add("Message Folders                ");
                         MessageFolderKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                         MessageFolderKn.Checked = true;
                         MessageFolderKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -68,7 +68,7 @@ namespace ExternalConnector
                         new TreeNode("DateTimeReceived (System.String)"), new TreeNode("DateTimeSent (System.String)"),
                         new TreeNode("ItemSize (System.String)"),
                         new TreeNode("PostedTime (System.String)") });
-                        TreeNode inboxKn = L0pht.Nodes.Add("Inbox                       ");
+                        TreeNode inboxKn = tvwFolderAttributes.Nodes.Add("Inbox                       ");
                         inboxKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                         inboxKn.Checked = true;
                         inboxKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -80,7 +80,7 @@ namespace ExternalConnector
                         new TreeNode("ItemSize (System.String)"),
                         new TreeNode("PostedTime (System.String)") });
 
-                        TreeNode draftsKn = L0pht.Nodes.Add("Drafts                    ");
+                        TreeNode draftsKn = tvwFolderAttributes.Nodes.Add("Drafts                    ");
                         draftsKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                         draftsKn.Checked = true;
                         draftsKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -92,7 +92,7 @@ namespace ExternalConnector
                         new TreeNode("ItemSize (System.String)"),
                         new TreeNode("PostedTime (System.String)") });
 
-                        TreeNode sentItemsKn = L0pht.Nodes.Add("Sent Items                      ");
+                        TreeNode sentItemsKn = tvwFolderAttributes.Nodes.Add("Sent Items                      ");
                         sentItemsKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                         sentItemsKn.Checked = true;
                         sentItemsKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -104,7 +104,7 @@ namespace ExternalConnector
                         new TreeNode("ItemSize (System.String)"),
                         new TreeNode("PostedTime (System.String)") });
 
-                        TreeNode deletedItemsKn = L0pht.Nodes.Add("Deleted Items                     ");
+                        TreeNode deletedItemsKn = tvwFolderAttributes.Nodes.Add("Deleted Items                     ");
                         deletedItemsKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                         deletedItemsKn.Checked = true;
                         deletedItemsKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -118,7 +118,7 @@ namespace ExternalConnector
 
 
 
-                        TreeNode contactsKn = L0pht.Nodes.Add("Contacts                                ");
+                        TreeNode contactsKn = tvwFolderAttributes.Nodes.Add("Contacts                                ");
                         contactsKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                         contactsKn.Checked = true;
                         contactsKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -149,7 +149,7 @@ namespace ExternalConnector
             new  TreeNode("Address (System.String)"),
             new  TreeNode("Email Address (System.String)") });
 
-                        TreeNode tasksKn = L0pht.Nodes.Add("Tasks                                       ");
+                        TreeNode tasksKn = tvwFolderAttributes.Nodes.Add("Tasks                                       ");
                         tasksKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                         tasksKn.Checked = true;
                         tasksKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -175,7 +175,7 @@ namespace ExternalConnector
             new TreeNode("StatusDescription (System.String)"),
             new TreeNode( "TotalWork (System.String)") });
 
-                        TreeNode calendarKn = L0pht.Nodes.Add("Calendar                                  ");
+                        TreeNode calendarKn = tvwFolderAttributes.Nodes.Add("Calendar                                  ");
                         calendarKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                         calendarKn.Checked = true;
                         calendarKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -204,7 +204,7 @@ namespace ExternalConnector
             new  TreeNode( "BccRecipients (System.String)")
             });
 
-                        TreeNode journalKn = L0pht.Nodes.Add("Journal                                     ");
+                        TreeNode journalKn = tvwFolderAttributes.Nodes.Add("Journal                                     ");
                         journalKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                         journalKn.Checked = true;
                         journalKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -216,7 +216,7 @@ namespace ExternalConnector
                         new TreeNode("ItemSize (System.String)"),
                         new TreeNode("PostedTime (System.String)") });
 
-                        TreeNode customKn = L0pht.Nodes.Add("Custom Folders                                 ");
+                        TreeNode customKn = tvwFolderAttributes.Nodes.Add("Custom Folders                                 ");
                         customKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                         customKn.Checked = true;
                         customKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -228,7 +228,7 @@ namespace ExternalConnector
                         new TreeNode("ItemSize (System.String)"),
                         new TreeNode("PostedTime (System.String)") });
 
-                        TreeNode otherKn = L0pht.Nodes.Add("Other Folders                                 ");
+                        TreeNode otherKn = tvwFolderAttributes.Nodes.Add("Other Folders                                 ");
                         otherKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                         otherKn.Checked = true;
                         otherKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -248,7 +248,7 @@ namespace ExternalConnector
                         switch (folderSelected.ToLower())
                         {
                             case "publicfolders":
-                                TreeNode publicKn = L0pht.Nodes.Add("Public Folders             ");
+                                TreeNode publicKn = tvwFolderAttributes.Nodes.Add("Public Folders             ");
                                 publicKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                                 publicKn.Checked = true;
                                 publicKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -261,7 +261,7 @@ namespace ExternalConnector
                             new TreeNode("PostedTime (System.String)") });
                                 break;
                             case "messagefolders":
-                                TreeNode MessageFolderKn = L0pht.Nodes.Add("Message Folders                ");
+                                TreeNode MessageFolderKn = tvwFolderAttributes.Nodes.Add("Message Folders                ");
                                 MessageFolderKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                                 MessageFolderKn.Checked = true;
                                 MessageFolderKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -275,7 +275,7 @@ namespace ExternalConnector
                                 break;
 
                             case "inbox":
-                                TreeNode inboxKn = L0pht.Nodes.Add("Inbox                       ");
+                                TreeNode inboxKn = tvwFolderAttributes.Nodes.Add("Inbox                       ");
                                 inboxKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                                 inboxKn.Checked = true;
                                 inboxKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -288,7 +288,7 @@ namespace ExternalConnector
                             new TreeNode("PostedTime (System.String)") });
                                 break;
                             case "drafts":
-                                TreeNode draftsKn = L0pht.Nodes.Add("Drafts                    ");
+                                TreeNode draftsKn = tvwFolderAttributes.Nodes.Add("Drafts                    ");
                                 draftsKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                                 draftsKn.Checked = true;
                                 draftsKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -302,7 +302,7 @@ namespace ExternalConnector
                                 break;
 
                             case "sentitems":
-                                TreeNode sentItemsKn = L0pht.Nodes.Add("Sent Items                      ");
+                                TreeNode sentItemsKn = tvwFolderAttributes.Nodes.Add("Sent Items                      ");
                                 sentItemsKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                                 sentItemsKn.Checked = true;
                                 sentItemsKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -316,7 +316,7 @@ namespace ExternalConnector
                                 break;
 
                             case "deleteditems":
-                                TreeNode deletedItemsKn = L0pht.Nodes.Add("Deleted Items                     ");
+                                TreeNode deletedItemsKn = tvwFolderAttributes.Nodes.Add("Deleted Items                     ");
                                 deletedItemsKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                                 deletedItemsKn.Checked = true;
                                 deletedItemsKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -330,7 +330,7 @@ namespace ExternalConnector
                                 break;
 
                             case "contacts":
-                                TreeNode contactsKn = L0pht.Nodes.Add("Contacts                                ");
+                                TreeNode contactsKn = tvwFolderAttributes.Nodes.Add("Contacts                                ");
                                 contactsKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                                 contactsKn.Checked = true;
                                 contactsKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -362,7 +362,7 @@ namespace ExternalConnector
                 new  TreeNode("Email Address (System.String)") });
                                 break;
                             case "tasks":
-                                TreeNode tasksKn = L0pht.Nodes.Add("Tasks                                       ");
+                                TreeNode tasksKn = tvwFolderAttributes.Nodes.Add("Tasks                                       ");
                                 tasksKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                                 tasksKn.Checked = true;
                                 tasksKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -389,7 +389,7 @@ namespace ExternalConnector
                 new TreeNode( "TotalWork (System.String)") });
                                 break;
                             case "calendar":
-                                TreeNode calendarKn = L0pht.Nodes.Add("Calendar                                  ");
+                                TreeNode calendarKn = tvwFolderAttributes.Nodes.Add("Calendar                                  ");
                                 calendarKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                                 calendarKn.Checked = true;
                                 calendarKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -419,7 +419,7 @@ namespace ExternalConnector
                 });
                                 break;
                             case "journal":
-                                TreeNode journalKn = L0pht.Nodes.Add("Journal                                     ");
+                                TreeNode journalKn = tvwFolderAttributes.Nodes.Add("Journal                                     ");
                                 journalKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                                 journalKn.Checked = true;
                                 journalKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -432,7 +432,7 @@ namespace ExternalConnector
                             new TreeNode("PostedTime (System.String)") });
                                 break;
                             case "custom":
-                                TreeNode customKn = L0pht.Nodes.Add("Custom Folders                                 ");
+                                TreeNode customKn = tvwFolderAttributes.Nodes.Add("Custom Folders                                 ");
                                 customKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                                 customKn.Checked = true;
                                 customKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -445,7 +445,7 @@ namespace ExternalConnector
                             new TreeNode("PostedTime (System.String)") });
                                 break;
                             case "others":
-                                TreeNode otherKn = L0pht.Nodes.Add("Other Folders                                 ");
+                                TreeNode otherKn = tvwFolderAttributes.Nodes.Add("Other Folders                                 ");
                                 otherKn.NodeFont = new Font(this.Font, FontStyle.Bold);
                                 otherKn.Checked = true;
                                 otherKn.Nodes.AddRange(new TreeNode[] { new TreeNode("From (System.String)"),
@@ -462,9 +462,9 @@ namespace ExternalConnector
                 }
                 try
                 { // Expand the folders
-                    L0pht.Nodes[0].Expand();
+                    tvwFolderAttributes.Nodes[0].Expand();
                     //Chceck the node by default
-                    foreach (TreeNode n in L0pht.Nodes)
+                    foreach (TreeNode n in tvwFolderAttributes.Nodes)
                     {
                         n.Checked = true;
                     }
@@ -575,7 +575,7 @@ namespace ExternalConnector
                                 {
                                     // Find the node corresponding to the folder and get the list of all its Children
                                     // Iterate through all the childrennodes and the corresponding attribute has checked set to true
-                                    IEnumerable<TreeNode> tn = L0pht.Nodes.Cast<TreeNode>().Where(p => p.Text.Contains(folderItemAttribute.folderName));
+                                    IEnumerable<TreeNode> tn = tvwFolderAttributes.Nodes.Cast<TreeNode>().Where(p => p.Text.Contains(folderItemAttribute.folderName));
                                     if (tn.ToList().Count > 0)
                                     {
                                         IEnumerable<TreeNode> childTN = tn.ToList<TreeNode>()[0].Nodes.Cast<TreeNode>().Where(g => g.Text == folderItemAttribute.folderColumnName);

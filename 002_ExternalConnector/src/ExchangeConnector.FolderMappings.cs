@@ -15,12 +15,12 @@ namespace ExternalConnector
     {
         private void LoadItemConditions(object sender, EventArgs e)
         {
-            Nemgf.Rows.Clear();
-            gnfz9.Rows.Clear();
-            ZKyqZZ.Rows.Clear();
-            axg.Rows.Clear();
+            dgvDateConditions.Rows.Clear();
+            dgvRecipientConditions.Rows.Clear();
+            dgvOtherConditions.Rows.Clear();
+            dgvContentConditions.Rows.Clear();
 
-            string itemConditionsFile = string.Format("{0}\\{1}\\{2}\\{3}.xml", logFolder, "FilterTemplates", axc.Text, "ItemConditions");
+            string itemConditionsFile = string.Format("{0}\\{1}\\{2}\\{3}.xml", logFolder, "FilterTemplates", cmbItemConditionTemplate.Text, "ItemConditions");
             if (File.Exists(itemConditionsFile))
             {
                 XDocument xDoc = XDocument.Load(itemConditionsFile);
@@ -42,23 +42,23 @@ namespace ExternalConnector
                             case "sent":
                             case "created":
                             case "modified":
-                                conditionGrid = Nemgf;
+                                conditionGrid = dgvDateConditions;
                                 break;
                             case "subject":
                             case "body":
-                                conditionGrid = axg;
+                                conditionGrid = dgvContentConditions;
                                 break;
                             case "from":
                             case "to":
                             case "cc":
-                                conditionGrid = gnfz9;
+                                conditionGrid = dgvRecipientConditions;
                                 break;
                             case "categories":
                             case "read or unread":
                             case "hasattachments":
                             case "importance":
                             case "size":
-                                conditionGrid = ZKyqZZ;
+                                conditionGrid = dgvOtherConditions;
                                 break;
                         }
 
@@ -67,7 +67,7 @@ namespace ExternalConnector
                             var existingRows = conditionGrid.Rows.Cast<DataGridViewRow>().Where(row => Convert.ToString(row.Tag) == lvItemKey);
                             if (existingRows.ToList().Count == 0)
                             {
-                                int rowIndex = conditionGrid.Rows.Add(property, condition, value, isExcluded, auq.Images[1]);
+                                int rowIndex = conditionGrid.Rows.Add(property, condition, value, isExcluded, imageListConditions.Images[1]);
                                 conditionGrid.Rows[rowIndex].Tag = lvItemKey;
                             }
                         }

@@ -115,10 +115,10 @@ namespace ExternalConnector
                 if (tabIndex == 3)
                 {
                     string folders = rdbFolderTypes.Checked + "|" + string.Join(",", rdbFolderTypes.Checked ? folderTypesSelected ?? new List<string>() : checkedNodes);
-                    if (!Equals(L0pht.Tag, folders))
+                    if (!Equals(tvwFolderAttributes.Tag, folders))
                     {
                         LoadFolderAttributes();
-                        L0pht.Tag = folders;
+                        tvwFolderAttributes.Tag = folders;
                     }
                 }
                 else if (tabIndex == 10)

@@ -19,23 +19,23 @@ namespace ExternalConnector
         #region Controls
         private Label lblBannerTitle, lblBannerDescription, lblExchangeServer, lblExchangeVersion, lblUserNameHint, lblStatus, H65UrZ, lblDestUserSummary;
         private WizardTabControl tabControlWizard;
-        private Button btnNext, btnBack, btnFinish, btnCancel, axb, aym;
-        private RadioButton rdbExchangeServer, rdbExchangeOnline, rdbAllMailboxes, rdbSelectedRecipients, rdbFolderTypes, rdbAvailableFolders, G0r0h, xsd1K, rdbGetAllWithoutFilter, TYRoJZ, rdItm_Or;
+        private Button btnNext, btnBack, btnFinish, btnCancel, btnFilterTemplate, aym;
+        private RadioButton rdbExchangeServer, rdbExchangeOnline, rdbAllMailboxes, rdbSelectedRecipients, rdbFolderTypes, rdbAvailableFolders, rdbSpecifyCriteria, rdbSavedSearch, rdbGetAllWithoutFilter, rdItm_And, rdItm_Or;
         private RadioButton rdbData, rdbAttachments, rdbDataAndAttachments, rdSingleMappingForFolderOption, rdDifferentMappingForFolderOption;
         private RadioButton avh, avi, kcrOwZ, rdbExistingList, rdbNewList, aug, auh, rdbColumnsHavingDifferentNames, NkoNRZ, aqr, ard, are;
         private TextBox txtExchangeServerName, txtExchangePassword, ChildDomainController, txtDomainPwd, txtTemplateName, tltru, atx, Txt_thDstName, arq, txtDescription;
-        private ComboBox cmbExchangeVersion, cmbExchangeUserName, drpDirUserName, cmbFolderSelection, axc, atu, iQYILZ, Cmb_LName, auc, avo, avq, gRKPA, V1If3, arm, arf, arh;
+        private ComboBox cmbExchangeVersion, cmbExchangeUserName, drpDirUserName, cmbFolderSelection, cmbItemConditionTemplate, atu, iQYILZ, Cmb_LName, auc, avo, avq, gRKPA, V1If3, arm, arf, arh;
         private GroupBox grpActiveDirectory, aqs;
         private ListView lvRecipient;
-        private Panel pnlPublicFolderTypes, pnlMessageFolderTypes, pnlFolderTree, axi, pnlDestinationOptions, aRtfPZ, ari, aqx, arc, aqv, AiZokZ;
+        private Panel pnlPublicFolderTypes, pnlMessageFolderTypes, pnlFolderTree, pnlSaveTemplate, pnlDestinationOptions, aRtfPZ, ari, aqx, arc, aqv, AiZokZ;
         private CheckBox chkAllPublicFolders, chkPublicFoldersRecursive, chkAllItems, chkMessageFoldersRecursive, chkInbox, chkDrafts, chkSentItems, chkDeletedItems, chkContacts, chkTasks, chkCalendar, chkJournal, chkCustom, chkOthers, chkShowSpecificFolders, chkSaveTemplate, chkDestinationList;
         private CheckBox arb, ArHZx, aqz, yXepuZ, ara, vWG0nZ, UlUCKZ;
-        private TreeView tvExchangeStructure, L0pht, skz1lZ;
+        private TreeView tvExchangeStructure, tvwFolderAttributes, skz1lZ;
         private ProgressBar progressBarFolders;
         private BackgroundWorker bwLoadData;
         private ListBox lstSpecificFolders;
-        private DataGridView Nemgf, axg, gnfz9, ZKyqZZ;
-        private ImageList auq;
+        private DataGridView dgvDateConditions, dgvContentConditions, dgvRecipientConditions, dgvOtherConditions;
+        private ImageList imageListConditions;
         private TreeGridView tcptO;
         private OneClickDataGrid ti0Mn;
         private NumericUpDown arj, aqy, arg, Bki0lZ;
@@ -46,9 +46,9 @@ namespace ExternalConnector
         {
             components = new Container();
             errorProvider1 = new ErrorProvider(components) { ContainerControl = this };
-            auq = new ImageList(components);
-            auq.Images.Add(new Bitmap(16, 16));
-            auq.Images.Add(new Bitmap(16, 16));
+            imageListConditions = new ImageList(components);
+            imageListConditions.Images.Add(new Bitmap(16, 16));
+            imageListConditions.Images.Add(new Bitmap(16, 16));
             SuspendLayout();
 
             Panel banner = new Panel { Dock = DockStyle.Top, Height = 56, BackColor = Color.White };
@@ -133,29 +133,29 @@ namespace ExternalConnector
 
             // 3 item attributes
             Put(tabs[3], new Label { AutoSize = true }, 12, 10, 0, "Item properties to fetch, by folder:");
-            L0pht = Put(tabs[3], new TreeView { CheckBoxes = true, Height = 320 }, 12, 32, 700, null);
+            tvwFolderAttributes = Put(tabs[3], new TreeView { CheckBoxes = true, Height = 320 }, 12, 32, 700, null);
 
             // 4 item search
             rdbGetAllWithoutFilter = Put(tabs[4], new RadioButton(), 12, 8, 0, "All items (no search)");
-            G0r0h = Put(tabs[4], new RadioButton { Checked = true }, 200, 8, 0, "Specify search criteria");
-            xsd1K = Put(tabs[4], new RadioButton(), 400, 8, 0, "Load a saved search:");
-            axc = Put(tabs[4], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Enabled = false }, 540, 6, 110, null);
-            axb = Put(tabs[4], new Button { Enabled = false }, 656, 5, 60, "Edit...");
+            rdbSpecifyCriteria = Put(tabs[4], new RadioButton { Checked = true }, 200, 8, 0, "Specify search criteria");
+            rdbSavedSearch = Put(tabs[4], new RadioButton(), 400, 8, 0, "Load a saved search:");
+            cmbItemConditionTemplate = Put(tabs[4], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Enabled = false }, 540, 6, 110, null);
+            btnFilterTemplate = Put(tabs[4], new Button { Enabled = false }, 656, 5, 60, "Edit...");
             Button btndaterange = Put(tabs[4], new Button(), 12, 34, 110, "Date range...");
             Button btncontentfilter = Put(tabs[4], new Button(), 128, 34, 110, "Subject / body...");
             Button btnrecipientfilter = Put(tabs[4], new Button(), 244, 34, 110, "Recipients...");
             Button btnMessageheaderfilter = Put(tabs[4], new Button(), 360, 34, 110, "Other...");
             Panel logical = Put(tabs[4], new Panel { Height = 24 }, 480, 34, 236, null);
-            TYRoJZ = Put(logical, new RadioButton { Checked = true }, 0, 3, 0, "Match all (AND)");
+            rdItm_And = Put(logical, new RadioButton { Checked = true }, 0, 3, 0, "Match all (AND)");
             rdItm_Or = Put(logical, new RadioButton(), 120, 3, 0, "Any (OR)");
-            Nemgf = ConditionGrid(tabs[4], 12, 64);
-            axg = ConditionGrid(tabs[4], 370, 64);
-            gnfz9 = ConditionGrid(tabs[4], 12, 190);
-            ZKyqZZ = ConditionGrid(tabs[4], 370, 190);
-            axi = Put(tabs[4], new Panel { Height = 28 }, 12, 318, 700, null);
-            chkSaveTemplate = Put(axi, new CheckBox(), 0, 4, 0, "Save the criteria as:");
-            txtTemplateName = Put(axi, new TextBox(), 150, 2, 200, "");
-            Button btnSave = Put(axi, new Button(), 360, 1, 100, "Save as...");
+            dgvDateConditions = ConditionGrid(tabs[4], 12, 64);
+            dgvContentConditions = ConditionGrid(tabs[4], 370, 64);
+            dgvRecipientConditions = ConditionGrid(tabs[4], 12, 190);
+            dgvOtherConditions = ConditionGrid(tabs[4], 370, 190);
+            pnlSaveTemplate = Put(tabs[4], new Panel { Height = 28 }, 12, 318, 700, null);
+            chkSaveTemplate = Put(pnlSaveTemplate, new CheckBox(), 0, 4, 0, "Save the criteria as:");
+            txtTemplateName = Put(pnlSaveTemplate, new TextBox(), 150, 2, 200, "");
+            Button btnSave = Put(pnlSaveTemplate, new Button(), 360, 1, 100, "Save as...");
 
             // 5 mail item settings
             rdbData = Put(tabs[5], new RadioButton { Checked = true }, 12, 10, 0, "Item data only");
@@ -315,20 +315,20 @@ namespace ExternalConnector
             btnDirCncl.Click += btnDirCncl_Click;
             bwLoadData.DoWork += backgroundWorker1_DoWork;
             bwLoadData.RunWorkerCompleted += backgroundWorker1_Completed;
-            L0pht.AfterCheck += treeListAllTypes_AfterCheck;
+            tvwFolderAttributes.AfterCheck += treeListAllTypes_AfterCheck;
             rdbGetAllWithoutFilter.CheckedChanged += rdbGetAllWithoutFilter_CheckedChanged;
-            G0r0h.CheckedChanged += rdbGetAllWithoutFilter_CheckedChanged;
-            xsd1K.CheckedChanged += rdbGetAllWithoutFilter_CheckedChanged;
-            axc.SelectedIndexChanged += LoadItemConditions;
-            axb.Click += btnFilterTemplate_Click;
+            rdbSpecifyCriteria.CheckedChanged += rdbGetAllWithoutFilter_CheckedChanged;
+            rdbSavedSearch.CheckedChanged += rdbGetAllWithoutFilter_CheckedChanged;
+            cmbItemConditionTemplate.SelectedIndexChanged += LoadItemConditions;
+            btnFilterTemplate.Click += btnFilterTemplate_Click;
             btndaterange.Click += btndaterange_Click;
             btncontentfilter.Click += btncontentfilter_Click;
             btnrecipientfilter.Click += btnrecipientfilter_Click;
             btnMessageheaderfilter.Click += btnMessageheaderfilter_Click;
-            Nemgf.CellContentDoubleClick += dataGridView1_CellContentDoubleClick;
-            gnfz9.CellContentDoubleClick += dataGridView2_CellContentDoubleClick;
-            axg.CellContentDoubleClick += dataGridView3_CellContentDoubleClick;
-            ZKyqZZ.CellContentDoubleClick += dataGridView4_CellContentDoubleClick;
+            dgvDateConditions.CellContentDoubleClick += dataGridView1_CellContentDoubleClick;
+            dgvRecipientConditions.CellContentDoubleClick += dataGridView2_CellContentDoubleClick;
+            dgvContentConditions.CellContentDoubleClick += dataGridView3_CellContentDoubleClick;
+            dgvOtherConditions.CellContentDoubleClick += dataGridView4_CellContentDoubleClick;
             btnSave.Click += btnSave_Click;
             atu.SelectedIndexChanged += (sender, e) => LoadSPlistsAuthentication(atu.SelectedIndex);
             aug.CheckedChanged += rdbRootFolder_CheckedChanged;
@@ -417,14 +417,11 @@ namespace ExternalConnector
         private CheckBox chkArchive { get { return chkOthers; } }
         private TreeView mailboxfoldersQtreeview { get { return tvExchangeStructure; } }
         private Control lblProgress { get { return progressBarFolders; } }
-        private TreeView tvwFolderAttributes { get { return L0pht; } }
-        private ComboBox cmbProfile { get { return axc; } }
-        private ComboBox cmbItemConditionTemplate { get { return axc; } }
-        private DataGridView dgvBasicConditions { get { return Nemgf; } }
-        private DataGridView dgvAdvancedConditions { get { return axg; } }
-        private DataGridView dgvCustomConditions { get { return gnfz9; } }
-        private DataGridView dgvAdditionalConditions { get { return ZKyqZZ; } }
-        private RadioButton rdItm_And { get { return TYRoJZ; } }
+        private ComboBox cmbProfile { get { return cmbItemConditionTemplate; } }
+        private DataGridView dgvBasicConditions { get { return dgvDateConditions; } }
+        private DataGridView dgvAdvancedConditions { get { return dgvContentConditions; } }
+        private DataGridView dgvCustomConditions { get { return dgvRecipientConditions; } }
+        private DataGridView dgvAdditionalConditions { get { return dgvOtherConditions; } }
         private RadioButton rdDataOnly { get { return rdbData; } }
         private RadioButton rdAttachmentsOnly { get { return rdbAttachments; } }
         private RadioButton rdDataAndAttachments { get { return rdbDataAndAttachments; } }

@@ -232,10 +232,10 @@ namespace ExternalConnector
 			try
 			{
 				bool i = false;
-				axi.Visible = false;
+				pnlSaveTemplate.Visible = false;
 				if (tabControlWizard.SelectedIndex == 5)
 				{
-					axi.Visible = true;
+					pnlSaveTemplate.Visible = true;
 				}
 				if (!rdbExchangeServer.Checked && tabControlWizard.SelectedIndex == 2 && !i)
 				{

@@ -107,7 +107,7 @@ namespace ExternalConnector.Tests
                 Next(form);
 
                 Assert.Equal(3, Tab(form));
-                TreeNode attributes = Get<TreeView>(form, "L0pht").Nodes[0];
+                TreeNode attributes = Get<TreeView>(form, "tvwFolderAttributes").Nodes[0];
                 attributes.Nodes.Cast<TreeNode>().Single(n => n.Text == "From (System.String)").Checked = true;
                 attributes.Nodes.Cast<TreeNode>().Single(n => n.Text == "Subject (System.String)").Checked = true;
                 Next(form);
@@ -390,7 +390,7 @@ namespace ExternalConnector.Tests
                 });
                 Ui.Click(form, "btnMessageheaderfilter_Click");
                 Assert.Equal(DialogResult.None, afterInvalid);
-                Assert.Contains(Get<DataGridView>(form, "ZKyqZZ").Rows.Cast<DataGridViewRow>(), r => (string)r.Cells[0].Value == "Size");
+                Assert.Contains(Get<DataGridView>(form, "dgvOtherConditions").Rows.Cast<DataGridViewRow>(), r => (string)r.Cells[0].Value == "Size");
                 form.Close();
             });
         }
