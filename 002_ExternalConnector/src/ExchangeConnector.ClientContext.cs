@@ -10,26 +10,26 @@ namespace ExternalConnector
     {
         private ClientContext GetContext()
         {
-            ClientContext _ctx = new ClientContext(tltru.Text);
+            ClientContext _ctx = new ClientContext(txtSharePointSiteUrl.Text);
             Microsoft.SharePoint.Client.Web _web = null;
-            if (atu.SelectedIndex == 0)
+            if (cmbAuthenticationType.SelectedIndex == 0)
             {
                 try
                 {
-                    if (atx.Text == "StoredCredentials")
+                    if (txtSharePointPassword.Text == "StoredCredentials")
                     {
                         _ctx.Credentials = CredentialCache.DefaultCredentials;
                     }
                     else
                     {
-                        if (iQYILZ.Text.Trim().Contains("\\"))
+                        if (cmbSharePointUserName.Text.Trim().Contains("\\"))
                         {
-                            string[] arrValues = iQYILZ.Text.Trim().Split('\\');
-                            _ctx.Credentials = new NetworkCredential(arrValues[1], atx.Text, arrValues[0]);
+                            string[] arrValues = cmbSharePointUserName.Text.Trim().Split('\\');
+                            _ctx.Credentials = new NetworkCredential(arrValues[1], txtSharePointPassword.Text, arrValues[0]);
                         }
                         else
                         {
-                            _ctx.Credentials = new NetworkCredential(iQYILZ.Text.Trim(), atx.Text.Trim());
+                            _ctx.Credentials = new NetworkCredential(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                         }
                         ServicePointManager.ServerCertificateValidationCallback = MyRemoteCertificateValidationCallback;
                         try
@@ -56,18 +56,18 @@ namespace ExternalConnector
                     return null;
                 }
             }
-            else if (atu.SelectedIndex == 1)
+            else if (cmbAuthenticationType.SelectedIndex == 1)
             {
                 try
                 {
-                    if (atx.Text == "StoredCredentials")
+                    if (txtSharePointPassword.Text == "StoredCredentials")
                     {
                         _ctx.Credentials = CredentialCache.DefaultCredentials;
                     }
                     else
                     {
                         _ctx.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
-                        _ctx.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(iQYILZ.Text.Trim(), atx.Text.Trim());
+                        _ctx.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                     }
 
                     _web = _ctx?.Web;
@@ -85,19 +85,19 @@ namespace ExternalConnector
                     return null;
                 }
             }
-            else if (atu.SelectedIndex == 2)
+            else if (cmbAuthenticationType.SelectedIndex == 2)
             {
                 try
                 {
-                    if (atx.Text == "StoredCredentials")
+                    if (txtSharePointPassword.Text == "StoredCredentials")
                     {
                         _ctx.Credentials = CredentialCache.DefaultCredentials;
                     }
                     else
                     {
                         var password = new System.Security.SecureString();
-                        foreach (char c in atx.Text.Trim()) password.AppendChar(c);
-                        _ctx.Credentials = new SharePointOnlineCredentials(iQYILZ.Text.Trim(), password);
+                        foreach (char c in txtSharePointPassword.Text.Trim()) password.AppendChar(c);
+                        _ctx.Credentials = new SharePointOnlineCredentials(cmbSharePointUserName.Text.Trim(), password);
                     }
                     _web = _ctx?.Web;
                     _ctx.Load(_web);
@@ -114,11 +114,11 @@ namespace ExternalConnector
                     return null;
                 }
             }
-            else if (atu.SelectedIndex == 3)
+            else if (cmbAuthenticationType.SelectedIndex == 3)
             {
                 try
                 {
-                    string samlEndPoint = tltru.Text.Trim();
+                    string samlEndPoint = txtSharePointSiteUrl.Text.Trim();
                     coll = GetAuthenticatedCookies(samlEndPoint);
                     if (coll == null)
                     {
@@ -156,7 +156,7 @@ namespace ExternalConnector
         {
             try
             {
-                foreach (DataGridViewRow dgv in tcptO.SelectedRows)
+                foreach (DataGridViewRow dgv in tgvMultiListMapping.SelectedRows)
                 {
                     try
                     {
@@ -179,9 +179,9 @@ namespace ExternalConnector
                                     CommonLogger.Instance().WriteToLog("exchangeconnector", "btnRemoveMultiMapping_Click_foreach", Ex.Message);
                                 }
                             }
-                            tcptO.Nodes.Remove(nde);
-                            tcptO.Update();
-                            tcptO.Refresh();
+                            tgvMultiListMapping.Nodes.Remove(nde);
+                            tgvMultiListMapping.Update();
+                            tgvMultiListMapping.Refresh();
                         }
                         else
                         {

@@ -76,11 +76,11 @@ namespace ExternalConnector
                 nodeIndex = treeIndex;
                 treeSelectedNode = taskText;
                 bannertext(0);
-                atu.SelectedIndex = 0;
-                iQYILZ.Text = Environment.UserDomainName + "\\" + Environment.UserName;
+                cmbAuthenticationType.SelectedIndex = 0;
+                cmbSharePointUserName.Text = Environment.UserDomainName + "\\" + Environment.UserName;
                 ProfileManager profilemgr = new ProfileManager();
                 string[] profiles = profilemgr.GetProfiles();
-                iQYILZ.Items.AddRange(profiles);
+                cmbSharePointUserName.Items.AddRange(profiles);
                 cmbExchangeUserName.Items.AddRange(profiles);
                 drpDirUserName.Items.AddRange(profiles);
                 arm.SelectedIndex = 0;
@@ -139,7 +139,7 @@ namespace ExternalConnector
                 {
                     if (isEditMode)
                     {
-                        auc.SelectedIndex = 0;
+                        cmbListTemplate.SelectedIndex = 0;
                         btnBack.Enabled = false;
                         btnFinish.Enabled = false;
                         arm.SelectedIndex = 0;
@@ -155,7 +155,7 @@ namespace ExternalConnector
                         flb9MZ.Value = DateTime.Now;
                         T0rKR.Value = DateTime.Now.AddMinutes(5);
                         bannertext(tabControlWizard.SelectedIndex);
-                        iQYILZ.Text = Environment.UserDomainName + "\\" + Environment.UserName;
+                        cmbSharePointUserName.Text = Environment.UserDomainName + "\\" + Environment.UserName;
                         if (tabControlWizard.SelectedIndex == tabControlWizard.TabCount - 1)
                         {
                             btnNext.Enabled = false;
@@ -174,7 +174,7 @@ namespace ExternalConnector
                         }
                         cmbExchangeUserName.Text = Environment.UserDomainName + "\\" + Environment.UserName;
                         drpDirUserName.Text = Environment.UserDomainName + "\\" + Environment.UserName;
-                        auc.SelectedIndex = 0;
+                        cmbListTemplate.SelectedIndex = 0;
                         Pelvera.Windows.Application.Logging.Log.eWkNW().WriteToLog("NewTaskInitialize", "ExchangeConnector()", "Initialized");
                     }
 

@@ -335,13 +335,13 @@ namespace ExternalConnector
         {
             try
             {
-                skz1lZ.Visible = false;
-                aym.Visible = false;
+                tvTargetFolders.Visible = false;
+                btnRefreshSpecificFolders.Visible = false;
 
-                if (ayl.Checked)
+                if (rdoSpecificFolder.Checked)
                 {
-                    skz1lZ.Visible = true;
-                    aym.Visible = true;
+                    tvTargetFolders.Visible = true;
+                    btnRefreshSpecificFolders.Visible = true;
 
                     if (!isSpecificFoldersLoaded)
                     {
@@ -469,10 +469,10 @@ namespace ExternalConnector
         {
             try
             {
-                if (ayl.Checked)
+                if (rdoSpecificFolder.Checked)
                 {
-                    skz1lZ.Visible = true;
-                    aym.Visible = true;
+                    tvTargetFolders.Visible = true;
+                    btnRefreshSpecificFolders.Visible = true;
 
                     processStatus = new ProcessStatus(false);
                     processStatus.ProcessStart += ProcessStatus_ProcessStart;

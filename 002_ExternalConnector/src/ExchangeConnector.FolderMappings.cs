@@ -100,29 +100,29 @@ namespace ExternalConnector
         {
             try
             {
-                avo.DataSource = null;
-                avq.DataSource = null;
-                avo.Items.Clear();
-                avq.Items.Clear();
+                drpMultiList.DataSource = null;
+                cmbFolders.DataSource = null;
+                drpMultiList.Items.Clear();
+                cmbFolders.Items.Clear();
 
                 List<string> listTitles = new List<string>();
                 foreach (SP.List list in lists)
                 {
-                    if (avh.Checked)
+                    if (rdbListsAndLibraries.Checked)
                     {
                         if ((list.BaseTemplate == 100 || list.BaseTemplate == 104 || list.BaseTemplate == 101 || list.BaseTemplate == 105 || list.BaseTemplate == 107 || list.BaseTemplate == 106 || list.BaseTemplate == 171) && list.BaseTemplate != 600 && !list.Hidden && !list.IsApplicationList)
                         {
                             listTitles.Add(list.Title);
                         }
                     }
-                    else if (avi.Checked)
+                    else if (rdbLists.Checked)
                     {
                         if ((list.BaseTemplate == 100 || list.BaseTemplate == 104 || list.BaseTemplate == 105 || list.BaseTemplate == 107 || list.BaseTemplate == 106 || list.BaseTemplate == 171) && list.BaseTemplate != 600 && !list.Hidden && !list.IsApplicationList)
                         {
                             listTitles.Add(list.Title);
                         }
                     }
-                    else if (kcrOwZ.Checked)
+                    else if (rdbLibraries.Checked)
                     {
                         if (list.BaseTemplate == 101 && list.BaseTemplate != 600 && !list.Hidden && !list.IsApplicationList)
                         {
@@ -133,11 +133,11 @@ namespace ExternalConnector
 
                 foreach (string title in listTitles)
                 {
-                    avo.Items.Add(title);
+                    drpMultiList.Items.Add(title);
                 }
-                if (avo.Items.Count > 0)
+                if (drpMultiList.Items.Count > 0)
                 {
-                    avo.SelectedIndex = 0;
+                    drpMultiList.SelectedIndex = 0;
                 }
 
                 if (cmbFolderSelection.SelectedIndex == 0)
@@ -148,7 +148,7 @@ namespace ExternalConnector
                         {
                             if (!folderType.Contains("recursive"))
                             {
-                                avq.Items.Add(folderType);
+                                cmbFolders.Items.Add(folderType);
                             }
                         }
                         catch (Exception ex)
@@ -156,9 +156,9 @@ namespace ExternalConnector
                             Logger.GetInstance().WriteToLog("exchangeconnector", "loadfoldermappings_folderTypesSelected", ex.Message);
                         }
                     }
-                    if (avq.Items.Count > 0)
+                    if (cmbFolders.Items.Count > 0)
                     {
-                        avq.SelectedIndex = 0;
+                        cmbFolders.SelectedIndex = 0;
                     }
                 }
                 else if (cmbFolderSelection.SelectedIndex == 1)
@@ -195,14 +195,14 @@ namespace ExternalConnector
                             Logger.GetInstance().WriteToLog("exchangeconnector", "loadfoldermappings_checkedNodes", ex.Message);
                         }
                     }
-                    avq.DataSource = new BindingSource(folderNames, null);
-                    avq.DisplayMember = "Value";
-                    avq.ValueMember = "Key";
+                    cmbFolders.DataSource = new BindingSource(folderNames, null);
+                    cmbFolders.DisplayMember = "Value";
+                    cmbFolders.ValueMember = "Key";
                 }
 
-                if (avq.Items.Count > 0)
+                if (cmbFolders.Items.Count > 0)
                 {
-                    avq.SelectedIndex = 0;
+                    cmbFolders.SelectedIndex = 0;
                 }
                 if (isEditMode)
                 {
@@ -217,10 +217,10 @@ namespace ExternalConnector
 
         private void LoadNewListMappings()
         {
-            SP.ClientContext context = new SP.ClientContext(tltru.Text);
-            ti0Mn.Columns.Clear();
+            SP.ClientContext context = new SP.ClientContext(txtSharePointSiteUrl.Text);
+            gridColumnMapping.Columns.Clear();
 
-            if (atu.SelectedIndex == 3)
+            if (cmbAuthenticationType.SelectedIndex == 3)
             {
                 context.ExecutingWebRequest += (object requestSender, SP.WebRequestEventArgs requestArgs) =>
                 {
@@ -232,36 +232,36 @@ namespace ExternalConnector
                     }
                 };
             }
-            else if (atu.SelectedIndex == 2)
+            else if (cmbAuthenticationType.SelectedIndex == 2)
             {
                 SecureString securePassword = new SecureString();
-                foreach (char c in atx.Text.Trim())
+                foreach (char c in txtSharePointPassword.Text.Trim())
                 {
                     securePassword.AppendChar(c);
                 }
-                context.Credentials = new SP.SharePointOnlineCredentials(iQYILZ.Text.Trim(), securePassword);
+                context.Credentials = new SP.SharePointOnlineCredentials(cmbSharePointUserName.Text.Trim(), securePassword);
             }
-            else if (atu.SelectedIndex == 1)
+            else if (cmbAuthenticationType.SelectedIndex == 1)
             {
                 context.AuthenticationMode = SP.ClientAuthenticationMode.FormsAuthentication;
-                context.FormsAuthenticationLoginInfo = new SP.FormsAuthenticationLoginInfo(iQYILZ.Text.Trim(), atx.Text.Trim());
+                context.FormsAuthenticationLoginInfo = new SP.FormsAuthenticationLoginInfo(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
             }
-            else if (atu.SelectedIndex == 0)
+            else if (cmbAuthenticationType.SelectedIndex == 0)
             {
-                if (atx.Text == "StoredCredentials")
+                if (txtSharePointPassword.Text == "StoredCredentials")
                 {
                     context.Credentials = CredentialCache.DefaultCredentials;
                 }
                 else
                 {
-                    if (iQYILZ.Text.Trim().Contains("\\"))
+                    if (cmbSharePointUserName.Text.Trim().Contains("\\"))
                     {
-                        string[] domainUser = iQYILZ.Text.Trim().Split('\\');
-                        context.Credentials = new NetworkCredential(domainUser[1], atx.Text.Trim(), domainUser[0]);
+                        string[] domainUser = cmbSharePointUserName.Text.Trim().Split('\\');
+                        context.Credentials = new NetworkCredential(domainUser[1], txtSharePointPassword.Text.Trim(), domainUser[0]);
                     }
                     else
                     {
-                        context.Credentials = new NetworkCredential(iQYILZ.Text.Trim(), atx.Text.Trim());
+                        context.Credentials = new NetworkCredential(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                     }
                     ServicePointManager.ServerCertificateValidationCallback = ValidateServerCertificate;
                     try
@@ -278,15 +278,15 @@ namespace ExternalConnector
 
                     ProfileManager profileManager = new ProfileManager();
                     string[] profiles = profileManager.GetProfiles();
-                    if (!profileManager.IsProfileExists(iQYILZ.Text.Trim()))
+                    if (!profileManager.IsProfileExists(cmbSharePointUserName.Text.Trim()))
                     {
                         try
                         {
-                            profileManager.AddProfile(iQYILZ.Text.Trim(), atx.Text.Trim());
+                            profileManager.AddProfile(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                         }
                         catch (Exception ex)
                         {
-                            Logger.GetInstance().WriteToLog("LoadMappings", "LoadMappings_AddProfile", ex.Message + " User: " + iQYILZ.Text);
+                            Logger.GetInstance().WriteToLog("LoadMappings", "LoadMappings_AddProfile", ex.Message + " User: " + cmbSharePointUserName.Text);
                         }
                     }
                 }
@@ -373,10 +373,10 @@ namespace ExternalConnector
                 }
             }
 
-            ti0Mn.Columns.Add(spColumn);
-            ti0Mn.Columns.Add(spColumnType);
-            ti0Mn.Columns.Add(dbColumn);
-            ti0Mn.Columns.Add(referenceColumn);
+            gridColumnMapping.Columns.Add(spColumn);
+            gridColumnMapping.Columns.Add(spColumnType);
+            gridColumnMapping.Columns.Add(dbColumn);
+            gridColumnMapping.Columns.Add(referenceColumn);
             spColumn.Width = 180;
             spColumnType.Width = 150;
             dbColumn.Width = 200;

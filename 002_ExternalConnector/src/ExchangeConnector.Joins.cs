@@ -123,11 +123,11 @@ namespace ExternalConnector
                 }
                 else if (tabIndex == 10)
                 {
-                    string list = string.Join("|", tltru.Text, Cmb_LName.Text, rdbNewList.Checked, auc.Text, string.Join(",", folderAttributeCollection.Select(a => a.folderAttribute)));
-                    if (ti0Mn.Columns.Count == 0 || !Equals(ti0Mn.Tag, list))
+                    string list = string.Join("|", txtSharePointSiteUrl.Text, Cmb_LName.Text, rdbNewList.Checked, cmbListTemplate.Text, string.Join(",", folderAttributeCollection.Select(a => a.folderAttribute)));
+                    if (gridColumnMapping.Columns.Count == 0 || !Equals(gridColumnMapping.Tag, list))
                     {
                         LoadMappings();
-                        ti0Mn.Tag = list;
+                        gridColumnMapping.Tag = list;
                     }
                 }
             }
@@ -172,8 +172,8 @@ namespace ExternalConnector
         /// <summary>Folders change the item properties to map: the single-list grid is built again when next shown.</summary>
         private void ResetListMappings()
         {
-            ti0Mn.Columns.Clear();
-            ti0Mn.Tag = null;
+            gridColumnMapping.Columns.Clear();
+            gridColumnMapping.Tag = null;
         }
 
         /// <summary>Keeps the folder-to-list mappings of the tree grid, which LoadMapping shows again once the grid is emptied.</summary>
@@ -184,7 +184,7 @@ namespace ExternalConnector
                 return;
             }
             columnMappingDetailsList = new List<ColumnMappingDetails>();
-            foreach (TreeGridNode folderNode in tcptO.Nodes)
+            foreach (TreeGridNode folderNode in tgvMultiListMapping.Nodes)
             {
                 ColumnMappingDetails mapping = new ColumnMappingDetails();
                 mapping.fldName = Convert.ToString(folderNode.Tag);
@@ -207,8 +207,8 @@ namespace ExternalConnector
         private string fldAdUser()
         {
             string[] addressProperties = { "From", "To", "Cc", "ToRecipients", "CcRecipients", "BccRecipients", "Organizer", "Owner", "Email Address" };
-            bool newList = ti0Mn.Columns.Count == 4;
-            foreach (DataGridViewRow row in ti0Mn.Rows)
+            bool newList = gridColumnMapping.Columns.Count == 4;
+            foreach (DataGridViewRow row in gridColumnMapping.Rows)
             {
                 string column = Convert.ToString(row.Cells[0].Value);
                 string type = newList ? Convert.ToString(row.Cells[1].Value) : column;
@@ -225,22 +225,22 @@ namespace ExternalConnector
         /// <summary>User name and password are asked for every SharePoint sign-in but the federated one.</summary>
         private void LoadSPlistsAuthentication(int authenticationType)
         {
-            iQYILZ.Enabled = authenticationType != 3;
-            atx.Enabled = authenticationType != 3;
+            cmbSharePointUserName.Enabled = authenticationType != 3;
+            txtSharePointPassword.Enabled = authenticationType != 3;
         }
 
         /// <summary>The folder tab of the list: its root folder ("root") and the folders below it.</summary>
         private void LoadTreeViewNew()
         {
-            skz1lZ.Nodes.Clear();
-            TreeNode root = skz1lZ.Nodes.Add("root", rdbNewList.Checked ? Txt_thDstName.Text.Trim() : Cmb_LName.Text.Trim());
+            tvTargetFolders.Nodes.Clear();
+            TreeNode root = tvTargetFolders.Nodes.Add("root", rdbNewList.Checked ? Txt_thDstName.Text.Trim() : Cmb_LName.Text.Trim());
             if (rdbExistingList.Checked)
             {
                 LoadSubFolders(root, root.Name);
             }
             root.Expand();
-            TreeNode[] saved = isEditMode && taskDetails != null ? skz1lZ.Nodes.Find(taskDetails.TargetFolderPath ?? string.Empty, true) : new TreeNode[0];
-            skz1lZ.SelectedNode = saved.Length > 0 ? saved[0] : root;
+            TreeNode[] saved = isEditMode && taskDetails != null ? tvTargetFolders.Nodes.Find(taskDetails.TargetFolderPath ?? string.Empty, true) : new TreeNode[0];
+            tvTargetFolders.SelectedNode = saved.Length > 0 ? saved[0] : root;
         }
 
         /// <summary>Fills a node with the folders below the list folder it stands for (its server-relative URL, or "root").</summary>

@@ -19,25 +19,25 @@ namespace ExternalConnector
         #region Controls
         private Label lblBannerTitle, lblBannerDescription, lblExchangeServer, lblExchangeVersion, lblUserNameHint, lblStatus, H65UrZ, lblDestUserSummary;
         private WizardTabControl tabControlWizard;
-        private Button btnNext, btnBack, btnFinish, btnCancel, btnFilterTemplate, aym;
+        private Button btnNext, btnBack, btnFinish, btnCancel, btnFilterTemplate, btnRefreshSpecificFolders;
         private RadioButton rdbExchangeServer, rdbExchangeOnline, rdbAllMailboxes, rdbSelectedRecipients, rdbFolderTypes, rdbAvailableFolders, rdbSpecifyCriteria, rdbSavedSearch, rdbGetAllWithoutFilter, rdItm_And, rdItm_Or;
         private RadioButton rdbData, rdbAttachments, rdbDataAndAttachments, rdSingleMappingForFolderOption, rdDifferentMappingForFolderOption;
-        private RadioButton avh, avi, kcrOwZ, rdbExistingList, rdbNewList, aug, auh, rdbColumnsHavingDifferentNames, NkoNRZ, aqr, ard, are;
-        private TextBox txtExchangeServerName, txtExchangePassword, ChildDomainController, txtDomainPwd, txtTemplateName, tltru, atx, Txt_thDstName, arq, txtDescription;
-        private ComboBox cmbExchangeVersion, cmbExchangeUserName, drpDirUserName, cmbFolderSelection, cmbItemConditionTemplate, atu, iQYILZ, Cmb_LName, auc, avo, avq, gRKPA, V1If3, arm, arf, arh;
+        private RadioButton rdbListsAndLibraries, rdbLists, rdbLibraries, rdbExistingList, rdbNewList, rdoDefaultFolder, rdoSpecificFolder, rdbColumnsHavingDifferentNames, NkoNRZ, aqr, ard, are;
+        private TextBox txtExchangeServerName, txtExchangePassword, ChildDomainController, txtDomainPwd, txtTemplateName, txtSharePointSiteUrl, txtSharePointPassword, Txt_thDstName, arq, txtDescription;
+        private ComboBox cmbExchangeVersion, cmbExchangeUserName, drpDirUserName, cmbFolderSelection, cmbItemConditionTemplate, cmbAuthenticationType, cmbSharePointUserName, Cmb_LName, cmbListTemplate, drpMultiList, cmbFolders, cmbMultiListOverwriteConditions, cmbOverwriteCondition, arm, arf, arh;
         private GroupBox grpActiveDirectory, aqs;
         private ListView lvRecipient;
         private Panel pnlPublicFolderTypes, pnlMessageFolderTypes, pnlFolderTree, pnlSaveTemplate, pnlDestinationOptions, aRtfPZ, ari, aqx, arc, aqv, AiZokZ;
         private CheckBox chkAllPublicFolders, chkPublicFoldersRecursive, chkAllItems, chkMessageFoldersRecursive, chkInbox, chkDrafts, chkSentItems, chkDeletedItems, chkContacts, chkTasks, chkCalendar, chkJournal, chkCustom, chkOthers, chkShowSpecificFolders, chkSaveTemplate, chkDestinationList;
         private CheckBox arb, ArHZx, aqz, yXepuZ, ara, vWG0nZ, UlUCKZ;
-        private TreeView tvExchangeStructure, tvwFolderAttributes, skz1lZ;
+        private TreeView tvExchangeStructure, tvwFolderAttributes, tvTargetFolders;
         private ProgressBar progressBarFolders;
         private BackgroundWorker bwLoadData;
         private ListBox lstSpecificFolders;
         private DataGridView dgvDateConditions, dgvContentConditions, dgvRecipientConditions, dgvOtherConditions;
         private ImageList imageListConditions;
-        private TreeGridView tcptO;
-        private OneClickDataGrid ti0Mn;
+        private TreeGridView tgvMultiListMapping;
+        private OneClickDataGrid gridColumnMapping;
         private NumericUpDown arj, aqy, arg, Bki0lZ;
         private DateTimePicker T0rKR, flb9MZ;
         #endregion
@@ -167,18 +167,18 @@ namespace ExternalConnector
 
             // 6 site
             Put(tabs[6], new Label { AutoSize = true }, 12, 12, 0, "Site URL:");
-            tltru = Put(tabs[6], new TextBox(), 160, 9, 500, "");
+            txtSharePointSiteUrl = Put(tabs[6], new TextBox(), 160, 9, 500, "");
             Put(tabs[6], new Label { AutoSize = true }, 12, 40, 0, "Authentication:");
-            atu = Put(tabs[6], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 160, 37, 300, null);
-            atu.Items.AddRange(new object[] { "Windows authentication", "Forms authentication", "SharePoint Online", "Federated (claims) authentication" });
+            cmbAuthenticationType = Put(tabs[6], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 160, 37, 300, null);
+            cmbAuthenticationType.Items.AddRange(new object[] { "Windows authentication", "Forms authentication", "SharePoint Online", "Federated (claims) authentication" });
             Put(tabs[6], new Label { AutoSize = true }, 12, 68, 0, "User name:");
-            iQYILZ = Put(tabs[6], new ComboBox(), 160, 65, 300, null);
+            cmbSharePointUserName = Put(tabs[6], new ComboBox(), 160, 65, 300, null);
             Put(tabs[6], new Label { AutoSize = true }, 12, 96, 0, "Password:");
-            atx = Put(tabs[6], new TextBox { UseSystemPasswordChar = true }, 160, 93, 300, "");
+            txtSharePointPassword = Put(tabs[6], new TextBox { UseSystemPasswordChar = true }, 160, 93, 300, "");
             Put(tabs[6], new Label { AutoSize = true }, 12, 128, 0, "Show:");
-            avh = Put(tabs[6], new RadioButton { Checked = true }, 160, 126, 0, "Lists and libraries");
-            avi = Put(tabs[6], new RadioButton(), 320, 126, 0, "Lists");
-            kcrOwZ = Put(tabs[6], new RadioButton(), 420, 126, 0, "Document libraries");
+            rdbListsAndLibraries = Put(tabs[6], new RadioButton { Checked = true }, 160, 126, 0, "Lists and libraries");
+            rdbLists = Put(tabs[6], new RadioButton(), 320, 126, 0, "Lists");
+            rdbLibraries = Put(tabs[6], new RadioButton(), 420, 126, 0, "Document libraries");
 
             // 7 list
             rdbExistingList = Put(tabs[7], new RadioButton { Checked = true }, 12, 12, 0, "Existing list:");
@@ -186,38 +186,38 @@ namespace ExternalConnector
             rdbNewList = Put(tabs[7], new RadioButton(), 12, 42, 0, "New list:");
             Txt_thDstName = Put(tabs[7], new TextBox(), 160, 40, 300, "");
             Put(tabs[7], new Label { AutoSize = true }, 30, 70, 0, "Template:");
-            auc = Put(tabs[7], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 160, 67, 200, null);
-            auc.Items.AddRange(new object[] { "GenericList", "Announcements", "Contacts", "Tasks", "DocumentLibrary" });
+            cmbListTemplate = Put(tabs[7], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 160, 67, 200, null);
+            cmbListTemplate.Items.AddRange(new object[] { "GenericList", "Announcements", "Contacts", "Tasks", "DocumentLibrary" });
             Panel target = Put(tabs[7], new Panel { Height = 52 }, 12, 106, 400, null);
-            aug = Put(target, new RadioButton { Checked = true }, 0, 4, 0, "Add the items to the list's root folder");
-            auh = Put(target, new RadioButton(), 0, 28, 0, "Add the items to a folder of the list");
+            rdoDefaultFolder = Put(target, new RadioButton { Checked = true }, 0, 4, 0, "Add the items to the list's root folder");
+            rdoSpecificFolder = Put(target, new RadioButton(), 0, 28, 0, "Add the items to a folder of the list");
             chkDestinationList = new CheckBox { Checked = true };
 
             // 8 folder in the list
             Put(tabs[8], new Label { AutoSize = true }, 12, 10, 0, "Folder to add the items to:");
-            skz1lZ = Put(tabs[8], new TreeView { HideSelection = false, Height = 300 }, 12, 32, 600, null);
-            aym = Put(tabs[8], new Button(), 622, 32, 90, "&Refresh");
+            tvTargetFolders = Put(tabs[8], new TreeView { HideSelection = false, Height = 300 }, 12, 32, 600, null);
+            btnRefreshSpecificFolders = Put(tabs[8], new Button(), 622, 32, 90, "&Refresh");
 
             // 9 folders to lists
             Put(tabs[9], new Label { AutoSize = true }, 12, 12, 0, "Folder:");
-            avq = Put(tabs[9], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 70, 9, 230, null);
+            cmbFolders = Put(tabs[9], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 70, 9, 230, null);
             Put(tabs[9], new Label { AutoSize = true }, 312, 12, 0, "List:");
-            avo = Put(tabs[9], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 350, 9, 230, null);
+            drpMultiList = Put(tabs[9], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 350, 9, 230, null);
             Button btnAddMultiMapping = Put(tabs[9], new Button(), 590, 8, 120, "Map columns...");
-            tcptO = Put(tabs[9], new TreeGridView { Height = 250, AllowUserToResizeRows = false }, 12, 40, 600, null);
-            tcptO.Columns.Add(new TreeGridColumn { HeaderText = "Folder / item property", Width = 250 });
-            tcptO.Columns.Add(new DataGridViewTextBoxColumn { HeaderText = "List / list column", Width = 220 });
-            tcptO.Columns.Add(new DataGridViewCheckBoxColumn { HeaderText = "Reference", ReadOnly = true, AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill });
+            tgvMultiListMapping = Put(tabs[9], new TreeGridView { Height = 250, AllowUserToResizeRows = false }, 12, 40, 600, null);
+            tgvMultiListMapping.Columns.Add(new TreeGridColumn { HeaderText = "Folder / item property", Width = 250 });
+            tgvMultiListMapping.Columns.Add(new DataGridViewTextBoxColumn { HeaderText = "List / list column", Width = 220 });
+            tgvMultiListMapping.Columns.Add(new DataGridViewCheckBoxColumn { HeaderText = "Reference", ReadOnly = true, AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill });
             Button btnRemoveMultiMapping = Put(tabs[9], new Button(), 622, 40, 90, "&Remove");
             Put(tabs[9], new Label { AutoSize = true }, 12, 304, 0, "If the item exists:");
-            gRKPA = Put(tabs[9], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 160, 301, 300, null);
+            cmbMultiListOverwriteConditions = Put(tabs[9], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 160, 301, 300, null);
 
             // 10 column mapping
-            ti0Mn = Put(tabs[10], new OneClickDataGrid { Height = 280, RowHeadersVisible = false, EditMode = DataGridViewEditMode.EditOnKeystrokeOrF2 }, 12, 10, 700, null);
+            gridColumnMapping = Put(tabs[10], new OneClickDataGrid { Height = 280, RowHeadersVisible = false, EditMode = DataGridViewEditMode.EditOnKeystrokeOrF2 }, 12, 10, 700, null);
             Put(tabs[10], new Label { AutoSize = true }, 12, 304, 0, "If the item exists:");
-            V1If3 = Put(tabs[10], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 160, 301, 300, null);
+            cmbOverwriteCondition = Put(tabs[10], new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 160, 301, 300, null);
             rdbColumnsHavingDifferentNames = new RadioButton();
-            foreach (ComboBox overwrite in new[] { gRKPA, V1If3 })
+            foreach (ComboBox overwrite in new[] { cmbMultiListOverwriteConditions, cmbOverwriteCondition })
             {
                 overwrite.Items.AddRange(new object[] { "Skip the list item if already exists", "Overwrite the existing list item", "Update the existing list item", "Add as new list item" });
             }
@@ -330,13 +330,13 @@ namespace ExternalConnector
             dgvContentConditions.CellContentDoubleClick += dataGridView3_CellContentDoubleClick;
             dgvOtherConditions.CellContentDoubleClick += dataGridView4_CellContentDoubleClick;
             btnSave.Click += btnSave_Click;
-            atu.SelectedIndexChanged += (sender, e) => LoadSPlistsAuthentication(atu.SelectedIndex);
-            aug.CheckedChanged += rdbRootFolder_CheckedChanged;
-            auh.CheckedChanged += rdbSpecificFolders_Checked;
-            skz1lZ.BeforeExpand += treeSpecificFolders_BeforeExpand_1;
-            aym.Click += btnRefreshSpecificFolders_Click;
+            cmbAuthenticationType.SelectedIndexChanged += (sender, e) => LoadSPlistsAuthentication(cmbAuthenticationType.SelectedIndex);
+            rdoDefaultFolder.CheckedChanged += rdbRootFolder_CheckedChanged;
+            rdoSpecificFolder.CheckedChanged += rdbSpecificFolders_Checked;
+            tvTargetFolders.BeforeExpand += treeSpecificFolders_BeforeExpand_1;
+            btnRefreshSpecificFolders.Click += btnRefreshSpecificFolders_Click;
             btnAddMultiMapping.Click += drpMultiList_SelectedIndexChanged1;
-            tcptO.CellContentClick += treeGridView1_CellContentClick;
+            tgvMultiListMapping.CellContentClick += treeGridView1_CellContentClick;
             btnRemoveMultiMapping.Click += btnRemoveMultiMapping_Click;
             NkoNRZ.Click += DisableScheduleOptions;
             aqr.Click += EnableScheduleOptions;
@@ -426,56 +426,46 @@ namespace ExternalConnector
         private RadioButton rdAttachmentsOnly { get { return rdbAttachments; } }
         private RadioButton rdDataAndAttachments { get { return rdbDataAndAttachments; } }
         private RadioButton chkMultipleLists { get { return rdDifferentMappingForFolderOption; } }
-        private TextBox Txt_thSiteUrl { get { return tltru; } }
-        private TextBox txtDestinationUrl { get { return tltru; } }
-        private TextBox txtServerUrl { get { return tltru; } }
-        private TextBox txtDestURL { get { return tltru; } }
-        private ComboBox cmb_thAuthScheme { get { return atu; } }
-        private ComboBox cmbAuthenticationType { get { return atu; } }
-        private ComboBox cmdAuthType { get { return atu; } }
-        private ComboBox cmbSPAuthType { get { return atu; } }
-        private ComboBox cbDatabase { get { return atu; } }
-        private ComboBox Txt_thUsername { get { return iQYILZ; } }
-        private ComboBox txtDestUserName { get { return iQYILZ; } }
-        private ComboBox txtUserName { get { return iQYILZ; } }
-        private ComboBox cbSPUsername { get { return iQYILZ; } }
-        private TextBox CredTypeCmb { get { return atx; } }
-        private TextBox txtPassword { get { return atx; } }
-        private TextBox txtSPPassword { get { return atx; } }
-        private TextBox cmbDestCredType { get { return atx; } }
-        private RadioButton thCb_list { get { return avh; } }
-        private RadioButton ThrCb_doc { get { return avi; } }
-        private RadioButton rdoListSelMail { get { return kcrOwZ; } }
+        private TextBox Txt_thSiteUrl { get { return txtSharePointSiteUrl; } }
+        private TextBox txtDestinationUrl { get { return txtSharePointSiteUrl; } }
+        private TextBox txtServerUrl { get { return txtSharePointSiteUrl; } }
+        private TextBox txtDestURL { get { return txtSharePointSiteUrl; } }
+        private ComboBox cmb_thAuthScheme { get { return cmbAuthenticationType; } }
+        private ComboBox cmdAuthType { get { return cmbAuthenticationType; } }
+        private ComboBox cmbSPAuthType { get { return cmbAuthenticationType; } }
+        private ComboBox cbDatabase { get { return cmbAuthenticationType; } }
+        private ComboBox Txt_thUsername { get { return cmbSharePointUserName; } }
+        private ComboBox txtDestUserName { get { return cmbSharePointUserName; } }
+        private ComboBox txtUserName { get { return cmbSharePointUserName; } }
+        private ComboBox cbSPUsername { get { return cmbSharePointUserName; } }
+        private TextBox CredTypeCmb { get { return txtSharePointPassword; } }
+        private TextBox txtPassword { get { return txtSharePointPassword; } }
+        private TextBox txtSPPassword { get { return txtSharePointPassword; } }
+        private TextBox cmbDestCredType { get { return txtSharePointPassword; } }
+        private RadioButton thCb_list { get { return rdbListsAndLibraries; } }
+        private RadioButton ThrCb_doc { get { return rdbLists; } }
+        private RadioButton rdoListSelMail { get { return rdbLibraries; } }
         private RadioButton thRbSelList { get { return rdbExistingList; } }
         private RadioButton Chk_thDstCreate { get { return rdbNewList; } }
         private ComboBox cmbExistingList { get { return Cmb_LName; } }
         private ComboBox cmdExistingList { get { return Cmb_LName; } }
         private TextBox txtNewListName { get { return Txt_thDstName; } }
-        private ComboBox Cmb_ListTemplates { get { return auc; } }
-        private ComboBox cmbListTemplate { get { return auc; } }
-        private ComboBox cmdListType { get { return auc; } }
-        private RadioButton rdoDefaultFolder { get { return aug; } }
-        private RadioButton rdoSpecificFolder { get { return auh; } }
-        private RadioButton chkTargetSpecificFolder { get { return auh; } }
-        private RadioButton ayl { get { return auh; } }
-        private TreeView tvwFolderHolder { get { return skz1lZ; } }
-        private TreeView tvTargetFolders { get { return skz1lZ; } }
-        private ComboBox drpMultiList { get { return avo; } }
-        private ComboBox cmbFolders { get { return avq; } }
-        private ComboBox chkPublicFolders { get { return avq; } }
-        private ComboBox drpDisplayColumn { get { return avq; } }
-        private TreeGridView tgvMultiListMapping { get { return tcptO; } }
-        private TreeGridView grdMultiListMapping { get { return tcptO; } }
-        private TreeGridView tgvMultipleMapping { get { return tcptO; } }
-        private TreeGridView tvgContainerListMapping { get { return tcptO; } }
-        private TreeGridView treeGridView1 { get { return tcptO; } }
-        private ComboBox cmbMultiListOverwriteConditions { get { return gRKPA; } }
-        private ComboBox cmbOverwriteMultiple { get { return gRKPA; } }
-        private OneClickDataGrid dgvMapping { get { return ti0Mn; } }
-        private OneClickDataGrid dgvColumnMapping { get { return ti0Mn; } }
-        private OneClickDataGrid dgvUsrSpMapping { get { return ti0Mn; } }
-        private ComboBox cmbOverwriteConditions { get { return V1If3; } }
-        private ComboBox cmbOverriteMul { get { return V1If3; } }
+        private ComboBox Cmb_ListTemplates { get { return cmbListTemplate; } }
+        private ComboBox cmdListType { get { return cmbListTemplate; } }
+        private RadioButton chkTargetSpecificFolder { get { return rdoSpecificFolder; } }
+        private TreeView tvwFolderHolder { get { return tvTargetFolders; } }
+        private ComboBox chkPublicFolders { get { return cmbFolders; } }
+        private ComboBox drpDisplayColumn { get { return cmbFolders; } }
+        private TreeGridView grdMultiListMapping { get { return tgvMultiListMapping; } }
+        private TreeGridView tgvMultipleMapping { get { return tgvMultiListMapping; } }
+        private TreeGridView tvgContainerListMapping { get { return tgvMultiListMapping; } }
+        private TreeGridView treeGridView1 { get { return tgvMultiListMapping; } }
+        private ComboBox cmbOverwriteMultiple { get { return cmbMultiListOverwriteConditions; } }
+        private OneClickDataGrid dgvMapping { get { return gridColumnMapping; } }
+        private OneClickDataGrid dgvColumnMapping { get { return gridColumnMapping; } }
+        private OneClickDataGrid dgvUsrSpMapping { get { return gridColumnMapping; } }
+        private ComboBox cmbOverwriteConditions { get { return cmbOverwriteCondition; } }
+        private ComboBox cmbOverriteMul { get { return cmbOverwriteCondition; } }
         private TextBox txtConnectionName { get { return arq; } }
         private TextBox txtTaskname { get { return arq; } }
         private TextBox txt_ConnectorName { get { return arq; } }

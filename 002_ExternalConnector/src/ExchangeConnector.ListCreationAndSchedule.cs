@@ -67,8 +67,8 @@ namespace ExternalConnector
 
         private void LstCreate_RunScheduledOperation(string createList)
         {
-            var clientContext = new ClientContext(tltru.Text);
-            if (atu.SelectedIndex == 3)
+            var clientContext = new ClientContext(txtSharePointSiteUrl.Text);
+            if (cmbAuthenticationType.SelectedIndex == 3)
             {
                 clientContext.ExecutingWebRequest += delegate (object sender, WebRequestEventArgs e)
                 {
@@ -80,38 +80,38 @@ namespace ExternalConnector
                     }
                 };
             }
-            else if (atu.SelectedIndex == 2)
+            else if (cmbAuthenticationType.SelectedIndex == 2)
             {
                 SecureString secPassword = new SecureString();
-                string password = this.atx.Text.Trim();
+                string password = this.txtSharePointPassword.Text.Trim();
                 for (int i = 0; i < password.Length; i++)
                 {
                     char readChar = password[i];
                     secPassword.AppendChar(readChar);
                 }
-                clientContext.Credentials = new SharePointOnlineCredentials((this.iQYILZ.Text.Trim()), secPassword);
+                clientContext.Credentials = new SharePointOnlineCredentials((this.cmbSharePointUserName.Text.Trim()), secPassword);
             }
-            else if (atu.SelectedIndex == 1)
+            else if (cmbAuthenticationType.SelectedIndex == 1)
             {
                 clientContext.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
-                clientContext.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(iQYILZ.Text.Trim(), atx.Text.Trim());
+                clientContext.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
             }
-            else if (atu.SelectedIndex == 0)
+            else if (cmbAuthenticationType.SelectedIndex == 0)
             {
-                if (atx.Text == "StoredCredentials")
+                if (txtSharePointPassword.Text == "StoredCredentials")
                 {
                     clientContext.Credentials = CredentialCache.DefaultCredentials;
                 }
                 else
                 {
-                    if (iQYILZ.Text.Trim().Contains("\\"))
+                    if (cmbSharePointUserName.Text.Trim().Contains("\\"))
                     {
-                        string[] logdet = iQYILZ.Text.Trim().Split('\\');
-                        clientContext.Credentials = new NetworkCredential(logdet[1], atx.Text.Trim(), logdet[0]);
+                        string[] logdet = cmbSharePointUserName.Text.Trim().Split('\\');
+                        clientContext.Credentials = new NetworkCredential(logdet[1], txtSharePointPassword.Text.Trim(), logdet[0]);
                     }
                     else
                     {
-                        clientContext.Credentials = new NetworkCredential(iQYILZ.Text.Trim(), atx.Text.Trim());
+                        clientContext.Credentials = new NetworkCredential(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                     }
                     ServicePointManager.ServerCertificateValidationCallback = new System.Net.Security.RemoteCertificateValidationCallback(bah);
 
@@ -129,16 +129,16 @@ namespace ExternalConnector
                     string[] profiles;
                     var profileManager = new ProfileManager();
                     profiles = profileManager.GetProfiles();
-                    if (!profileManager.IsProfileExists(iQYILZ.Text.Trim()))
+                    if (!profileManager.IsProfileExists(cmbSharePointUserName.Text.Trim()))
                     {
                         try
                         {
-                            profileManager.AddProfile(iQYILZ.Text.Trim(), atx.Text.Trim());
+                            profileManager.AddProfile(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                         }
                         catch (Exception ex)
                         {
                             Pelvera.Windows.Application.Log.Log.GetInstance().WriteToLog("LoadMappings",
-                               "LoadMappings_AddProfile", ex.Message + " User: " + iQYILZ.Text);
+                               "LoadMappings_AddProfile", ex.Message + " User: " + cmbSharePointUserName.Text);
                         }
                     }
                 }
@@ -156,7 +156,7 @@ namespace ExternalConnector
                     {
                         ListCreationInformation creationInfo = new ListCreationInformation();
                         creationInfo.Title = createList;
-                        creationInfo.TemplateType = lstTemplateType(auc.SelectedItem.ToString());
+                        creationInfo.TemplateType = lstTemplateType(cmbListTemplate.SelectedItem.ToString());
                         var newlist = clientContext.Web.Lists.Add(creationInfo);
 
                         Pelvera.Windows.Application.Log.Log.GetInstance().WriteToLog("NewList_add", "TempTaskRUnner", "List " + createList + " added");
@@ -206,24 +206,24 @@ namespace ExternalConnector
             switch (duplicate.ToLower())
             {
                 case "skip the list item if already exists":
-                    V1If3.SelectedIndex = 0;
-                    gRKPA.SelectedIndex = 0;
+                    cmbOverwriteCondition.SelectedIndex = 0;
+                    cmbMultiListOverwriteConditions.SelectedIndex = 0;
                     break;
                 case "overwrite the existing list item":
-                    V1If3.SelectedIndex = 1;
-                    gRKPA.SelectedIndex = 1;
+                    cmbOverwriteCondition.SelectedIndex = 1;
+                    cmbMultiListOverwriteConditions.SelectedIndex = 1;
                     break;
                 case "update the existing list item":
-                    V1If3.SelectedIndex = 2;
-                    gRKPA.SelectedIndex = 2;
+                    cmbOverwriteCondition.SelectedIndex = 2;
+                    cmbMultiListOverwriteConditions.SelectedIndex = 2;
                     break;
                 case "add as new list item":
-                    V1If3.SelectedIndex = 3;
-                    gRKPA.SelectedIndex = 3;
+                    cmbOverwriteCondition.SelectedIndex = 3;
+                    cmbMultiListOverwriteConditions.SelectedIndex = 3;
                     break;
                 default:
-                    V1If3.SelectedIndex = 4;
-                    gRKPA.SelectedIndex = 4;
+                    cmbOverwriteCondition.SelectedIndex = 4;
+                    cmbMultiListOverwriteConditions.SelectedIndex = 4;
                     break;
 
             }

@@ -247,12 +247,12 @@ namespace ExternalConnector
 					tabControlWizard.SelectedIndex = 9;
 					i = true;
 				}
-				if (tabControlWizard.SelectedIndex == 10 && !multipleList && auh.Checked && !i)
+				if (tabControlWizard.SelectedIndex == 10 && !multipleList && rdoSpecificFolder.Checked && !i)
 				{
 					tabControlWizard.SelectedIndex = 8;
 					i = true;
 				}
-				if (tabControlWizard.SelectedIndex == 10 && !multipleList && aug.Checked && !i)
+				if (tabControlWizard.SelectedIndex == 10 && !multipleList && rdoDefaultFolder.Checked && !i)
 				{
 					tabControlWizard.SelectedIndex = 7;
 					i = true;
@@ -310,12 +310,12 @@ namespace ExternalConnector
 						tabControlWizard.SelectedIndex = 9;
 						m = true;
 					}
-					if (tabControlWizard.SelectedIndex == 7 && !multipleList && auh.Checked)
+					if (tabControlWizard.SelectedIndex == 7 && !multipleList && rdoSpecificFolder.Checked)
 					{
 						tabControlWizard.SelectedIndex = 8;
 						m = true;
 					}
-					if (tabControlWizard.SelectedIndex == 7 && !multipleList && aug.Checked)
+					if (tabControlWizard.SelectedIndex == 7 && !multipleList && rdoDefaultFolder.Checked)
 					{
 						tabControlWizard.SelectedIndex = 10;
 						m = true;

@@ -126,16 +126,16 @@ namespace ExternalConnector.Tests
                 SignInSharePoint(form);
                 ComboBox lists = Get<ComboBox>(form, "Cmb_LName");
                 Assert.Equal(new object[] { "Mails" }, lists.Items.Cast<object>());
-                Get<RadioButton>(form, "auh").Checked = true;
+                Get<RadioButton>(form, "rdoSpecificFolder").Checked = true;
                 Next(form);
 
                 Assert.Equal(8, Tab(form));
-                TreeView target = Get<TreeView>(form, "skz1lZ");
+                TreeView target = Get<TreeView>(form, "tvTargetFolders");
                 target.SelectedNode = target.Nodes["root"].Nodes["/sites/mail/Lists/Mails/Archive"];
                 Next(form);
 
                 Assert.Equal(10, Tab(form));
-                DataGridView mapping = Get<DataGridView>(form, "ti0Mn");
+                DataGridView mapping = Get<DataGridView>(form, "gridColumnMapping");
                 mapping.Rows.Add("Sender (Text)", "From (System.String)", true);
                 mapping.Rows.Add("Title (Text)", "Subject (System.String)", false);
                 Next(form);
@@ -181,7 +181,7 @@ namespace ExternalConnector.Tests
                     Next(edit);
                     Assert.Equal(tab, Tab(edit));
                 }
-                DataGridView mapping = Get<DataGridView>(edit, "ti0Mn");
+                DataGridView mapping = Get<DataGridView>(edit, "gridColumnMapping");
                 mapping.CurrentCell = mapping[2, 1];
                 Assert.Equal(new object[] { "Sender (Text)", "From (System.String)", true }, mapping.Rows[0].Cells.Cast<DataGridViewCell>().Select(c => c.Value));
                 edit.Dispose();
@@ -231,7 +231,7 @@ namespace ExternalConnector.Tests
                 Next(form);
 
                 Assert.Equal(10, Tab(form));
-                DataGridView mapping = Get<DataGridView>(form, "ti0Mn");
+                DataGridView mapping = Get<DataGridView>(form, "gridColumnMapping");
                 Assert.Equal(4, mapping.Columns.Count);
                 mapping.Rows.Add("Topic", "Single line of text", "Subject (System.String)", true);
                 Next(form);
@@ -309,14 +309,14 @@ namespace ExternalConnector.Tests
                 Next(form);
                 Get<RadioButton>(form, "rdDifferentMappingForFolderOption").Checked = true;
                 Next(form);
-                Get<TextBox>(form, "tltru").Text = Site;
-                Get<ComboBox>(form, "iQYILZ").Text = "CONTOSO\\admin";
+                Get<TextBox>(form, "txtSharePointSiteUrl").Text = Site;
+                Get<ComboBox>(form, "cmbSharePointUserName").Text = "CONTOSO\\admin";
                 Ui.AnswerMessageBox("Yes");
                 Next(form);
 
                 Assert.Equal(9, Tab(form));
-                Assert.Equal(new object[] { "publicfolders" }, Get<ComboBox>(form, "avq").Items.Cast<object>());
-                Assert.Equal(new object[] { "Mails" }, Get<ComboBox>(form, "avo").Items.Cast<object>());
+                Assert.Equal(new object[] { "publicfolders" }, Get<ComboBox>(form, "cmbFolders").Items.Cast<object>());
+                Assert.Equal(new object[] { "Mails" }, Get<ComboBox>(form, "drpMultiList").Items.Cast<object>());
                 Ui.WhenShown(f => f is FolderColumnMapping, f =>
                 {
                     DataGridView columns = Get<DataGridView>(f, "dgvMapping");
@@ -325,7 +325,7 @@ namespace ExternalConnector.Tests
                     Get<Button>(f, "btnOk").PerformClick();
                 });
                 Ui.Click(form, "drpMultiList_SelectedIndexChanged1");
-                AdvancedDataGridView.TreeGridNode folder = Get<AdvancedDataGridView.TreeGridView>(form, "tcptO").Nodes.Single();
+                AdvancedDataGridView.TreeGridNode folder = Get<AdvancedDataGridView.TreeGridView>(form, "tgvMultiListMapping").Nodes.Single();
                 Assert.Equal("publicfolders|Mails", folder.Tag);
                 Assert.Equal(new object[] { "From (System.String)", "Sender (Text)", true }, folder.Nodes.Single().Cells.Cast<DataGridViewCell>().Select(c => c.Value));
                 Next(form);
@@ -448,9 +448,9 @@ namespace ExternalConnector.Tests
         private static void SignInSharePoint(ExchangeConnector form)
         {
             Assert.Equal(6, Tab(form));
-            Get<TextBox>(form, "tltru").Text = Site;
-            Get<ComboBox>(form, "iQYILZ").Text = "CONTOSO\\admin";
-            Get<TextBox>(form, "atx").Text = "sp-pass";
+            Get<TextBox>(form, "txtSharePointSiteUrl").Text = Site;
+            Get<ComboBox>(form, "cmbSharePointUserName").Text = "CONTOSO\\admin";
+            Get<TextBox>(form, "txtSharePointPassword").Text = "sp-pass";
             Ui.AnswerMessageBox("Yes");
             Next(form);
             Assert.Equal(7, Tab(form));
