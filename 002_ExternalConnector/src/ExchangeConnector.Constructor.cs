@@ -83,7 +83,7 @@ namespace ExternalConnector
                 cmbSharePointUserName.Items.AddRange(profiles);
                 cmbExchangeUserName.Items.AddRange(profiles);
                 drpDirUserName.Items.AddRange(profiles);
-                arm.SelectedIndex = 0;
+                drpScheduleType.SelectedIndex = 0;
                 string connConfigFile = string.Format("{0}\\{1}\\{2}\\{3}\\{4}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x", "Config");
                 if (!Directory.Exists(connConfigFile))
                 {
@@ -142,18 +142,18 @@ namespace ExternalConnector
                         cmbListTemplate.SelectedIndex = 0;
                         btnBack.Enabled = false;
                         btnFinish.Enabled = false;
-                        arm.SelectedIndex = 0;
-                        flb9MZ.Value = DateTime.Now;
-                        T0rKR.Value = DateTime.Now.AddMinutes(5);
+                        drpScheduleType.SelectedIndex = 0;
+                        dtpStartDate.Value = DateTime.Now;
+                        dtpStartTime.Value = DateTime.Now.AddMinutes(5);
                         Pelvera.Windows.Application.Logging.Log.eWkNW().WriteToLog("NewTaskInitialize", "ExchangeConnector()", "Edit task Initialized");
                         taskDetails = GetXmlDetailsInfo(treeSelectedNode);
                     }
                     else
                     {
-                        arm.SelectedIndex = 0;
-                        ari.Dock = DockStyle.Fill;
-                        flb9MZ.Value = DateTime.Now;
-                        T0rKR.Value = DateTime.Now.AddMinutes(5);
+                        drpScheduleType.SelectedIndex = 0;
+                        pnlDaily.Dock = DockStyle.Fill;
+                        dtpStartDate.Value = DateTime.Now;
+                        dtpStartTime.Value = DateTime.Now.AddMinutes(5);
                         bannertext(tabControlWizard.SelectedIndex);
                         cmbSharePointUserName.Text = Environment.UserDomainName + "\\" + Environment.UserName;
                         if (tabControlWizard.SelectedIndex == tabControlWizard.TabCount - 1)

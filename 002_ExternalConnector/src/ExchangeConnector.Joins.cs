@@ -44,7 +44,6 @@ namespace ExternalConnector
         private string folderIdTag = string.Empty;
         private int parentListItemIndex;
         private string selectedMonths = string.Empty;
-        private string aI2gy { get { return selectedMonths; } }
         private List<ColumnMappingDetails> columnMappingDetailsList = new List<ColumnMappingDetails>();
         private List<ColumnMappingDetails> MultipleMappingCollection { get { return columnMappingDetailsList; } set { columnMappingDetailsList = value; } }
         private List<FolderAttributeCollection> folderDetails { get { return folderAttributeCollection; } set { folderAttributeCollection = value; } }

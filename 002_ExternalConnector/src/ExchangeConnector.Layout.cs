@@ -17,19 +17,19 @@ namespace ExternalConnector
     public partial class ExchangeConnector
     {
         #region Controls
-        private Label lblBannerTitle, lblBannerDescription, lblExchangeServer, lblExchangeVersion, lblUserNameHint, lblStatus, H65UrZ, lblDestUserSummary;
+        private Label lblBannerTitle, lblBannerDescription, lblExchangeServer, lblExchangeVersion, lblUserNameHint, lblStatus, lblOfTheMonth, lblDestUserSummary;
         private WizardTabControl tabControlWizard;
         private Button btnNext, btnBack, btnFinish, btnCancel, btnFilterTemplate, btnRefreshSpecificFolders;
         private RadioButton rdbExchangeServer, rdbExchangeOnline, rdbAllMailboxes, rdbSelectedRecipients, rdbFolderTypes, rdbAvailableFolders, rdbSpecifyCriteria, rdbSavedSearch, rdbGetAllWithoutFilter, rdItm_And, rdItm_Or;
         private RadioButton rdbData, rdbAttachments, rdbDataAndAttachments, rdSingleMappingForFolderOption, rdDifferentMappingForFolderOption;
-        private RadioButton rdbListsAndLibraries, rdbLists, rdbLibraries, rdbExistingList, rdbNewList, rdoDefaultFolder, rdoSpecificFolder, rdbColumnsHavingDifferentNames, NkoNRZ, aqr, ard, are;
-        private TextBox txtExchangeServerName, txtExchangePassword, ChildDomainController, txtDomainPwd, txtTemplateName, txtSharePointSiteUrl, txtSharePointPassword, Txt_thDstName, arq, txtDescription;
-        private ComboBox cmbExchangeVersion, cmbExchangeUserName, drpDirUserName, cmbFolderSelection, cmbItemConditionTemplate, cmbAuthenticationType, cmbSharePointUserName, Cmb_LName, cmbListTemplate, drpMultiList, cmbFolders, cmbMultiListOverwriteConditions, cmbOverwriteCondition, arm, arf, arh;
-        private GroupBox grpActiveDirectory, aqs;
+        private RadioButton rdbListsAndLibraries, rdbLists, rdbLibraries, rdbExistingList, rdbNewList, rdoDefaultFolder, rdoSpecificFolder, rdbColumnsHavingDifferentNames, rdbRunNow, rdbSchedule, rdbMonthlyDay, rdbMonthlyWeekday;
+        private TextBox txtExchangeServerName, txtExchangePassword, ChildDomainController, txtDomainPwd, txtTemplateName, txtSharePointSiteUrl, txtSharePointPassword, Txt_thDstName, txtConnectionName, txtDescription;
+        private ComboBox cmbExchangeVersion, cmbExchangeUserName, drpDirUserName, cmbFolderSelection, cmbItemConditionTemplate, cmbAuthenticationType, cmbSharePointUserName, Cmb_LName, cmbListTemplate, drpMultiList, cmbFolders, cmbMultiListOverwriteConditions, cmbOverwriteCondition, drpScheduleType, cmbMonthlyWeek, cmbMonthlyWeekday;
+        private GroupBox grpActiveDirectory, grpSchedule;
         private ListView lvRecipient;
-        private Panel pnlPublicFolderTypes, pnlMessageFolderTypes, pnlFolderTree, pnlSaveTemplate, pnlDestinationOptions, aRtfPZ, ari, aqx, arc, aqv, AiZokZ;
+        private Panel pnlPublicFolderTypes, pnlMessageFolderTypes, pnlFolderTree, pnlSaveTemplate, pnlDestinationOptions, pnlScheduleSettings, pnlDaily, pnlWeekly, pnlMonthly, pnlOnce, idleSettings;
         private CheckBox chkAllPublicFolders, chkPublicFoldersRecursive, chkAllItems, chkMessageFoldersRecursive, chkInbox, chkDrafts, chkSentItems, chkDeletedItems, chkContacts, chkTasks, chkCalendar, chkJournal, chkCustom, chkOthers, chkShowSpecificFolders, chkSaveTemplate, chkDestinationList;
-        private CheckBox arb, ArHZx, aqz, yXepuZ, ara, vWG0nZ, UlUCKZ;
+        private CheckBox chkMonday, chkTuesday, chkWednesday, chkThursday, chkFriday, chkSaturday, chkSunday;
         private TreeView tvExchangeStructure, tvwFolderAttributes, tvTargetFolders;
         private ProgressBar progressBarFolders;
         private BackgroundWorker bwLoadData;
@@ -38,8 +38,8 @@ namespace ExternalConnector
         private ImageList imageListConditions;
         private TreeGridView tgvMultiListMapping;
         private OneClickDataGrid gridColumnMapping;
-        private NumericUpDown arj, aqy, arg, Bki0lZ;
-        private DateTimePicker T0rKR, flb9MZ;
+        private NumericUpDown numDailyInterval, numWeeklyInterval, numMonthlyDay, numIdleMinutes;
+        private DateTimePicker dtpStartTime, dtpStartDate;
         #endregion
 
         private void InitializeComponent()
@@ -224,53 +224,53 @@ namespace ExternalConnector
 
             // 11 connection name and start
             Put(tabs[11], new Label { AutoSize = true }, 12, 12, 0, "Connection name:");
-            arq = Put(tabs[11], new TextBox(), 160, 9, 300, "");
+            txtConnectionName = Put(tabs[11], new TextBox(), 160, 9, 300, "");
             Put(tabs[11], new Label { AutoSize = true }, 12, 40, 0, "Description:");
             txtDescription = Put(tabs[11], new TextBox(), 160, 37, 500, "");
-            NkoNRZ = Put(tabs[11], new RadioButton { Checked = true }, 12, 70, 0, "Run now");
-            aqr = Put(tabs[11], new RadioButton(), 160, 70, 0, "Schedule");
+            rdbRunNow = Put(tabs[11], new RadioButton { Checked = true }, 12, 70, 0, "Run now");
+            rdbSchedule = Put(tabs[11], new RadioButton(), 160, 70, 0, "Schedule");
             lblDestUserSummary = Put(tabs[11], new Label { AutoSize = true }, 300, 72, 0, "");
-            aqs = Put(tabs[11], new GroupBox { Height = 230, Enabled = false }, 12, 96, 700, "Schedule");
-            Put(aqs, new Label { AutoSize = true }, 12, 24, 0, "Run:");
-            arm = Put(aqs, new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 80, 21, 160, null);
-            arm.Items.AddRange(new object[] { "Daily", "Weekly", "Monthly", "Once", "At System startup", "At Logon", "When idle" });
-            Put(aqs, new Label { AutoSize = true }, 260, 24, 0, "Start time:");
-            T0rKR = Put(aqs, new DateTimePicker { Format = DateTimePickerFormat.Time, ShowUpDown = true }, 340, 21, 100, null);
-            aRtfPZ = Put(aqs, new Panel { Height = 170 }, 12, 52, 676, null);
-            ari = Put(aRtfPZ, new Panel(), 0, 0, 0, null);
-            Put(ari, new Label { AutoSize = true }, 0, 8, 0, "Every");
-            Put(ari, new Label { AutoSize = true }, 96, 8, 0, "day(s)");
-            arj = Put(ari, new NumericUpDown { Minimum = 1, Maximum = 9999, Value = 1 }, 40, 5, 50, null);
-            aqx = Put(aRtfPZ, new Panel { Visible = false }, 0, 0, 0, null);
-            Put(aqx, new Label { AutoSize = true }, 0, 8, 0, "Every");
-            Put(aqx, new Label { AutoSize = true }, 96, 8, 0, "week(s) on:");
-            aqy = Put(aqx, new NumericUpDown { Minimum = 1, Maximum = 9999, Value = 1 }, 40, 5, 50, null);
+            grpSchedule = Put(tabs[11], new GroupBox { Height = 230, Enabled = false }, 12, 96, 700, "Schedule");
+            Put(grpSchedule, new Label { AutoSize = true }, 12, 24, 0, "Run:");
+            drpScheduleType = Put(grpSchedule, new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, 80, 21, 160, null);
+            drpScheduleType.Items.AddRange(new object[] { "Daily", "Weekly", "Monthly", "Once", "At System startup", "At Logon", "When idle" });
+            Put(grpSchedule, new Label { AutoSize = true }, 260, 24, 0, "Start time:");
+            dtpStartTime = Put(grpSchedule, new DateTimePicker { Format = DateTimePickerFormat.Time, ShowUpDown = true }, 340, 21, 100, null);
+            pnlScheduleSettings = Put(grpSchedule, new Panel { Height = 170 }, 12, 52, 676, null);
+            pnlDaily = Put(pnlScheduleSettings, new Panel(), 0, 0, 0, null);
+            Put(pnlDaily, new Label { AutoSize = true }, 0, 8, 0, "Every");
+            Put(pnlDaily, new Label { AutoSize = true }, 96, 8, 0, "day(s)");
+            numDailyInterval = Put(pnlDaily, new NumericUpDown { Minimum = 1, Maximum = 9999, Value = 1 }, 40, 5, 50, null);
+            pnlWeekly = Put(pnlScheduleSettings, new Panel { Visible = false }, 0, 0, 0, null);
+            Put(pnlWeekly, new Label { AutoSize = true }, 0, 8, 0, "Every");
+            Put(pnlWeekly, new Label { AutoSize = true }, 96, 8, 0, "week(s) on:");
+            numWeeklyInterval = Put(pnlWeekly, new NumericUpDown { Minimum = 1, Maximum = 9999, Value = 1 }, 40, 5, 50, null);
             CheckBox[] days = {
-                arb = new CheckBox { Text = "Monday" }, ArHZx = new CheckBox { Text = "Tuesday" }, aqz = new CheckBox { Text = "Wednesday" },
-                yXepuZ = new CheckBox { Text = "Thursday" }, ara = new CheckBox { Text = "Friday" }, vWG0nZ = new CheckBox { Text = "Saturday" }, UlUCKZ = new CheckBox { Text = "Sunday" } };
+                chkMonday = new CheckBox { Text = "Monday" }, chkTuesday = new CheckBox { Text = "Tuesday" }, chkWednesday = new CheckBox { Text = "Wednesday" },
+                chkThursday = new CheckBox { Text = "Thursday" }, chkFriday = new CheckBox { Text = "Friday" }, chkSaturday = new CheckBox { Text = "Saturday" }, chkSunday = new CheckBox { Text = "Sunday" } };
             for (int i = 0; i < days.Length; i++)
             {
-                Put(aqx, days[i], (i % 4) * 120, 36 + (i / 4) * 24, 0, null);
+                Put(pnlWeekly, days[i], (i % 4) * 120, 36 + (i / 4) * 24, 0, null);
             }
-            arc = Put(aRtfPZ, new Panel { Visible = false }, 0, 0, 0, null);
-            ard = Put(arc, new RadioButton { Checked = true }, 0, 6, 0, "Day");
-            arg = Put(arc, new NumericUpDown { Minimum = 1, Maximum = 31, Value = 1 }, 110, 5, 50, null);
-            are = Put(arc, new RadioButton(), 0, 34, 0, "The");
-            arf = Put(arc, new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Enabled = false }, 110, 33, 100, null);
-            arf.Items.AddRange(new object[] { "First", "Second", "Third", "Fourth", "Last" });
-            arf.SelectedIndex = 0;
-            arh = Put(arc, new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Enabled = false }, 220, 33, 110, null);
-            arh.Items.AddRange(new object[] { "Sunday", "Monday", "Tuesday", "Wednesday", "Thursday", "Friday", "Saturday" });
-            arh.SelectedIndex = 1;
-            H65UrZ = Put(arc, new Label { AutoSize = true, Enabled = false }, 340, 36, 0, "of the month");
-            Button cmdMonths = Put(arc, new Button(), 0, 64, 130, "Select months...");
-            aqv = Put(aRtfPZ, new Panel { Visible = false }, 0, 0, 0, null);
-            Put(aqv, new Label { AutoSize = true }, 0, 8, 0, "On:");
-            flb9MZ = Put(aqv, new DateTimePicker { Format = DateTimePickerFormat.Short }, 40, 5, 110, null);
-            AiZokZ = Put(aRtfPZ, new Panel { Visible = false }, 0, 0, 0, null);
-            Put(AiZokZ, new Label { AutoSize = true }, 0, 8, 0, "When the computer is idle for");
-            Put(AiZokZ, new Label { AutoSize = true }, 236, 8, 0, "minutes");
-            Bki0lZ = Put(AiZokZ, new NumericUpDown { Minimum = 1, Maximum = 999, Value = 10 }, 180, 5, 50, null);
+            pnlMonthly = Put(pnlScheduleSettings, new Panel { Visible = false }, 0, 0, 0, null);
+            rdbMonthlyDay = Put(pnlMonthly, new RadioButton { Checked = true }, 0, 6, 0, "Day");
+            numMonthlyDay = Put(pnlMonthly, new NumericUpDown { Minimum = 1, Maximum = 31, Value = 1 }, 110, 5, 50, null);
+            rdbMonthlyWeekday = Put(pnlMonthly, new RadioButton(), 0, 34, 0, "The");
+            cmbMonthlyWeek = Put(pnlMonthly, new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Enabled = false }, 110, 33, 100, null);
+            cmbMonthlyWeek.Items.AddRange(new object[] { "First", "Second", "Third", "Fourth", "Last" });
+            cmbMonthlyWeek.SelectedIndex = 0;
+            cmbMonthlyWeekday = Put(pnlMonthly, new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Enabled = false }, 220, 33, 110, null);
+            cmbMonthlyWeekday.Items.AddRange(new object[] { "Sunday", "Monday", "Tuesday", "Wednesday", "Thursday", "Friday", "Saturday" });
+            cmbMonthlyWeekday.SelectedIndex = 1;
+            lblOfTheMonth = Put(pnlMonthly, new Label { AutoSize = true, Enabled = false }, 340, 36, 0, "of the month");
+            Button cmdMonths = Put(pnlMonthly, new Button(), 0, 64, 130, "Select months...");
+            pnlOnce = Put(pnlScheduleSettings, new Panel { Visible = false }, 0, 0, 0, null);
+            Put(pnlOnce, new Label { AutoSize = true }, 0, 8, 0, "On:");
+            dtpStartDate = Put(pnlOnce, new DateTimePicker { Format = DateTimePickerFormat.Short }, 40, 5, 110, null);
+            idleSettings = Put(pnlScheduleSettings, new Panel { Visible = false }, 0, 0, 0, null);
+            Put(idleSettings, new Label { AutoSize = true }, 0, 8, 0, "When the computer is idle for");
+            Put(idleSettings, new Label { AutoSize = true }, 236, 8, 0, "minutes");
+            numIdleMinutes = Put(idleSettings, new NumericUpDown { Minimum = 1, Maximum = 999, Value = 10 }, 180, 5, 50, null);
 
             Controls.Add(tabControlWizard);
             Controls.Add(buttons);
@@ -338,16 +338,16 @@ namespace ExternalConnector
             btnAddMultiMapping.Click += drpMultiList_SelectedIndexChanged1;
             tgvMultiListMapping.CellContentClick += treeGridView1_CellContentClick;
             btnRemoveMultiMapping.Click += btnRemoveMultiMapping_Click;
-            NkoNRZ.Click += DisableScheduleOptions;
-            aqr.Click += EnableScheduleOptions;
-            arm.SelectedIndexChanged += drpScheduleType_SelectedIndexChanged;
-            arj.KeyPress += DailyInterval_KeyPress;
-            aqy.KeyPress += WeeklyInterval_KeyPress;
-            ard.CheckedChanged += MonthlyDayOption_CheckedChanged;
-            are.CheckedChanged += MonthlyWeekdayOption_CheckedChanged;
-            arg.KeyPress += MonthlyDay_KeyPress;
+            rdbRunNow.Click += DisableScheduleOptions;
+            rdbSchedule.Click += EnableScheduleOptions;
+            drpScheduleType.SelectedIndexChanged += drpScheduleType_SelectedIndexChanged;
+            numDailyInterval.KeyPress += DailyInterval_KeyPress;
+            numWeeklyInterval.KeyPress += WeeklyInterval_KeyPress;
+            rdbMonthlyDay.CheckedChanged += MonthlyDayOption_CheckedChanged;
+            rdbMonthlyWeekday.CheckedChanged += MonthlyWeekdayOption_CheckedChanged;
+            numMonthlyDay.KeyPress += MonthlyDay_KeyPress;
             cmdMonths.Click += cmdMonths_Click;
-            Bki0lZ.KeyPress += IdleMinutes_KeyPress;
+            numIdleMinutes.KeyPress += IdleMinutes_KeyPress;
             ResumeLayout(false);
         }
 
@@ -466,10 +466,8 @@ namespace ExternalConnector
         private OneClickDataGrid dgvUsrSpMapping { get { return gridColumnMapping; } }
         private ComboBox cmbOverwriteConditions { get { return cmbOverwriteCondition; } }
         private ComboBox cmbOverriteMul { get { return cmbOverwriteCondition; } }
-        private TextBox txtConnectionName { get { return arq; } }
-        private TextBox txtTaskname { get { return arq; } }
-        private TextBox txt_ConnectorName { get { return arq; } }
-        private RadioButton rdbRunnow { get { return NkoNRZ; } }
+        private TextBox txtTaskname { get { return txtConnectionName; } }
+        private TextBox txt_ConnectorName { get { return txtConnectionName; } }
         private ErrorProvider errorProvider { get { return errorProvider1; } }
         #endregion
     }

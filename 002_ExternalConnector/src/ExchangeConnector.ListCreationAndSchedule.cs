@@ -257,57 +257,57 @@ namespace ExternalConnector
         }
         private void ScheduleDetailsEdit(GetScheduleDetails getScheduleDetails)
         {
-            int scheduleIndex = arm.Items.IndexOf(getScheduleDetails.ScheduleType);
-            arm.SelectedIndex = scheduleIndex;
-            ari.Visible = false;
-            aqx.Visible = false;
-            arc.Visible = false;
-            aqv.Visible = false;
-            AiZokZ.Visible = false;
-            arq.Text = getScheduleDetails.TaskName;
-            aqr.Checked = true;
-            aRtfPZ.Enabled = true;
-            aqs.Enabled = true;
-            this.T0rKR.Value = DateTime.Parse(getScheduleDetails.StartTime);
+            int scheduleIndex = drpScheduleType.Items.IndexOf(getScheduleDetails.ScheduleType);
+            drpScheduleType.SelectedIndex = scheduleIndex;
+            pnlDaily.Visible = false;
+            pnlWeekly.Visible = false;
+            pnlMonthly.Visible = false;
+            pnlOnce.Visible = false;
+            idleSettings.Visible = false;
+            txtConnectionName.Text = getScheduleDetails.TaskName;
+            rdbSchedule.Checked = true;
+            pnlScheduleSettings.Enabled = true;
+            grpSchedule.Enabled = true;
+            this.dtpStartTime.Value = DateTime.Parse(getScheduleDetails.StartTime);
             switch (getScheduleDetails.ScheduleType)
             {
                 case "Daily":
                     {
-                        ari.Visible = true;
-                        ari.Dock = DockStyle.Fill;
-                        ari.BringToFront();
-                        arj.Value = Decimal.Parse(getScheduleDetails.DaysInterval);
+                        pnlDaily.Visible = true;
+                        pnlDaily.Dock = DockStyle.Fill;
+                        pnlDaily.BringToFront();
+                        numDailyInterval.Value = Decimal.Parse(getScheduleDetails.DaysInterval);
                         break;
                     }
                 case "Monthly":
                     {
-                        arc.Visible = true;
-                        arc.Dock = DockStyle.Fill;
-                        arc.BringToFront();
+                        pnlMonthly.Visible = true;
+                        pnlMonthly.Dock = DockStyle.Fill;
+                        pnlMonthly.BringToFront();
                         selectedMonths = getScheduleDetails.SelectedMonths;
                         if (getScheduleDetails.ScheduleRunType.ToLower() == "monthlydayofweek")
                         {
-                            are.Checked = true;
-                            arf.Text = getScheduleDetails.WeekPart;
-                            arh.Text = getScheduleDetails.WeekDays;
+                            rdbMonthlyWeekday.Checked = true;
+                            cmbMonthlyWeek.Text = getScheduleDetails.WeekPart;
+                            cmbMonthlyWeekday.Text = getScheduleDetails.WeekDays;
                             SelectMonths selmonth = new SelectMonths(getScheduleDetails.SelectedMonths);
                         }
                         else
                         {
-                            arg.Value = Decimal.Parse(getScheduleDetails.DayOfMonth);
+                            numMonthlyDay.Value = Decimal.Parse(getScheduleDetails.DayOfMonth);
                         }
                         break;
                     }
                 case "Weekly":
                     {
 
-                        arb.Checked = false;
-                        ArHZx.Checked = false;
-                        aqz.Checked = false;
-                        yXepuZ.Checked = false;
-                        ara.Checked = false;
-                        vWG0nZ.Checked = false;
-                        UlUCKZ.Checked = false;
+                        chkMonday.Checked = false;
+                        chkTuesday.Checked = false;
+                        chkWednesday.Checked = false;
+                        chkThursday.Checked = false;
+                        chkFriday.Checked = false;
+                        chkSaturday.Checked = false;
+                        chkSunday.Checked = false;
 
                         string[] SplitDays = null;
                         SplitDays = Strings.Split(getScheduleDetails.SelectedWeekDays, " | ", -1, Microsoft.VisualBasic.CompareMethod.Binary);
@@ -317,52 +317,52 @@ namespace ExternalConnector
                             switch (SplitDays[jj].ToString())
                             {
                                 case "MONDAY":
-                                    arb.Checked = true;
+                                    chkMonday.Checked = true;
                                     break;
                                 case "TUESDAY":
-                                    ArHZx.Checked = true;
+                                    chkTuesday.Checked = true;
                                     break;
                                 case "WEDNESDAY":
-                                    aqz.Checked = true;
+                                    chkWednesday.Checked = true;
                                     break;
                                 case "THURSDAY":
-                                    yXepuZ.Checked = true;
+                                    chkThursday.Checked = true;
                                     break;
                                 case "FRIDAY":
-                                    ara.Checked = true;
+                                    chkFriday.Checked = true;
                                     break;
                                 case "SATURDAY":
-                                    vWG0nZ.Checked = true;
+                                    chkSaturday.Checked = true;
                                     break;
                                 case "SUNDAY":
-                                    UlUCKZ.Checked = true;
+                                    chkSunday.Checked = true;
                                     break;
 
                             }
 
 
                         }
-                        aqx.Visible = true;
-                        aqx.Dock = DockStyle.Fill;
-                        aqx.BringToFront();
-                        aqy.Value = Decimal.Parse(getScheduleDetails.WeeksInterval);
+                        pnlWeekly.Visible = true;
+                        pnlWeekly.Dock = DockStyle.Fill;
+                        pnlWeekly.BringToFront();
+                        numWeeklyInterval.Value = Decimal.Parse(getScheduleDetails.WeeksInterval);
                         break;
                     }
                 case "Once":
                     {
 
-                        aqv.Visible = true;
-                        aqv.Dock = DockStyle.Fill;
-                        aqv.BringToFront();
-                        this.flb9MZ.Value = DateTime.Parse(getScheduleDetails.StartDate);
+                        pnlOnce.Visible = true;
+                        pnlOnce.Dock = DockStyle.Fill;
+                        pnlOnce.BringToFront();
+                        this.dtpStartDate.Value = DateTime.Parse(getScheduleDetails.StartDate);
                         break;
                     }
                 case "When idle":
                     {
 
-                        AiZokZ.Visible = true;
-                        AiZokZ.Dock = DockStyle.Fill;
-                        AiZokZ.BringToFront();
+                        idleSettings.Visible = true;
+                        idleSettings.Dock = DockStyle.Fill;
+                        idleSettings.BringToFront();
                         break;
                     }
                 case "At System startup":
@@ -375,10 +375,10 @@ namespace ExternalConnector
                     }
                 default:
                     {
-                        ari.Visible = true;
-                        ari.Dock = DockStyle.Fill;
-                        ari.BringToFront();
-                        arj.Value = Decimal.Parse(getScheduleDetails.DaysInterval);
+                        pnlDaily.Visible = true;
+                        pnlDaily.Dock = DockStyle.Fill;
+                        pnlDaily.BringToFront();
+                        numDailyInterval.Value = Decimal.Parse(getScheduleDetails.DaysInterval);
                         break;
                     }
             }
@@ -469,11 +469,11 @@ namespace ExternalConnector
                 newRow["WeekDays"] = newSchedule.WeekDays;
                 newRow["WeekPart"] = newSchedule.WeekPart;
                 newRow["SelectedMonths"] = newSchedule.SelectedMonths;
-                newRow["OptDayChecked"] = ard.Checked;
-                newRow["ScheduleType"] = arm.Text;
+                newRow["OptDayChecked"] = rdbMonthlyDay.Checked;
+                newRow["ScheduleType"] = drpScheduleType.Text;
                 foreach (DataColumn unset in xmlDT.Columns) { if (newRow[unset] == DBNull.Value) newRow[unset] = string.Empty; }
                 xmlDT.Rows.Add(newRow);
-                xmlDT.WriteXml(taskSettingsFolder + "\\" + this.arq.Text.Trim() + "\\ScheduleDetails.xml");
+                xmlDT.WriteXml(taskSettingsFolder + "\\" + this.txtConnectionName.Text.Trim() + "\\ScheduleDetails.xml");
 
             }
             catch (Exception ex)
@@ -500,47 +500,47 @@ namespace ExternalConnector
                 newSchedule.UserName = username;
                 newSchedule.Password = password;
                 newSchedule.EnableSchedule = true;
-                switch (arm.Text)
+                switch (drpScheduleType.Text)
                 {
                     case "Daily":
                         newSchedule.ScheduleRunType = ScheduleTaskRunType.Daily;
-                        newSchedule.DaysInterval = int.Parse(arj.Value.ToString());
+                        newSchedule.DaysInterval = int.Parse(numDailyInterval.Value.ToString());
                         break;
                     case "Weekly":
                         newSchedule.ScheduleRunType = ScheduleTaskRunType.Weekly;
-                        newSchedule.WeeksInterval = int.Parse(aqy.Value.ToString());
+                        newSchedule.WeeksInterval = int.Parse(numWeeklyInterval.Value.ToString());
                         selectedDays = string.Empty;
 
-                        selectedDays = UlUCKZ.Checked ? "Sunday" : "";
-                        selectedDays += (arb.Checked ? (selectedDays != string.Empty ? " | " : "") + "Monday" : "");
-                        selectedDays += (ArHZx.Checked ? (selectedDays != string.Empty ? " | " : "") + "Tuesday" : "");
-                        selectedDays += (aqz.Checked ? (selectedDays != string.Empty ? " | " : "") + "Wednesday" : "");
-                        selectedDays += (yXepuZ.Checked ? (selectedDays != string.Empty ? " | " : "") + "Thursday" : "");
-                        selectedDays += (ara.Checked ? (selectedDays != string.Empty ? " | " : "") + "Friday" : "");
-                        selectedDays += (vWG0nZ.Checked ? (selectedDays != string.Empty ? " | " : "") + "Saturday" : "");
+                        selectedDays = chkSunday.Checked ? "Sunday" : "";
+                        selectedDays += (chkMonday.Checked ? (selectedDays != string.Empty ? " | " : "") + "Monday" : "");
+                        selectedDays += (chkTuesday.Checked ? (selectedDays != string.Empty ? " | " : "") + "Tuesday" : "");
+                        selectedDays += (chkWednesday.Checked ? (selectedDays != string.Empty ? " | " : "") + "Wednesday" : "");
+                        selectedDays += (chkThursday.Checked ? (selectedDays != string.Empty ? " | " : "") + "Thursday" : "");
+                        selectedDays += (chkFriday.Checked ? (selectedDays != string.Empty ? " | " : "") + "Friday" : "");
+                        selectedDays += (chkSaturday.Checked ? (selectedDays != string.Empty ? " | " : "") + "Saturday" : "");
 
                        
                         newSchedule.SelectedWeekDays = selectedDays.ToUpper();
 
                         break;
                     case "Monthly":
-                        if (ard.Checked)
+                        if (rdbMonthlyDay.Checked)
                         {
                             newSchedule.ScheduleRunType = ScheduleTaskRunType.Monthly;
-                            newSchedule.DayOfMonth = int.Parse(arg.Value.ToString());
+                            newSchedule.DayOfMonth = int.Parse(numMonthlyDay.Value.ToString());
                         }
                         else
                         {
                             newSchedule.ScheduleRunType = ScheduleTaskRunType.MonthlyDayOfWeek;
-                            newSchedule.WeekPart = (ScheduleTaskWeekPart)arf.SelectedIndex;
-                            newSchedule.WeekDays = (ScheduleTaskWeekDays)arh.SelectedIndex;
+                            newSchedule.WeekPart = (ScheduleTaskWeekPart)cmbMonthlyWeek.SelectedIndex;
+                            newSchedule.WeekDays = (ScheduleTaskWeekDays)cmbMonthlyWeekday.SelectedIndex;
                         }
-                        newSchedule.SelectedMonths = aI2gy;
+                        newSchedule.SelectedMonths = selectedMonths;
                         break;
                     case "Once":
                         newSchedule.ScheduleRunType = ScheduleTaskRunType.Once;
-                        newSchedule.StartDate = this.flb9MZ.Value.ToString();
-                        newSchedule.StartTime = this.T0rKR.Value.ToString("HH:mm");
+                        newSchedule.StartDate = this.dtpStartDate.Value.ToString();
+                        newSchedule.StartTime = this.dtpStartTime.Value.ToString("HH:mm");
                         break;
                     case "At System startup":
                         newSchedule.ScheduleRunType = ScheduleTaskRunType.AtSystemStartup;
@@ -550,24 +550,24 @@ namespace ExternalConnector
                         break;
                     case "When idle":
                         newSchedule.ScheduleRunType = ScheduleTaskRunType.WhenIdle;
-                        newSchedule.IdleInterval = int.Parse(Bki0lZ.Value.ToString());
+                        newSchedule.IdleInterval = int.Parse(numIdleMinutes.Value.ToString());
                         break;
                     default:
                         break;
                 }
-                switch (arm.SelectedIndex)
+                switch (drpScheduleType.SelectedIndex)
                 {
                     case 0:
-                        newSchedule.StartTime = this.T0rKR.Value.ToString("HH:mm");
+                        newSchedule.StartTime = this.dtpStartTime.Value.ToString("HH:mm");
                         break;
                     case 1:
-                        newSchedule.StartTime = this.T0rKR.Value.ToString("HH:mm");
+                        newSchedule.StartTime = this.dtpStartTime.Value.ToString("HH:mm");
                         break;
                     case 2:
-                        newSchedule.StartTime = this.T0rKR.Value.ToString("HH:mm");
+                        newSchedule.StartTime = this.dtpStartTime.Value.ToString("HH:mm");
                         break;
                     case 3:
-                        newSchedule.StartTime = this.T0rKR.Value.ToString("HH:mm");
+                        newSchedule.StartTime = this.dtpStartTime.Value.ToString("HH:mm");
                         break;
                 }
                 if (isEditMode)

@@ -520,7 +520,7 @@ namespace ExternalConnector
             //For Load and Copy
             else
             {
-                rdbRunnow.Checked = true;
+                rdbRunNow.Checked = true;
             }
             return xml;
         }

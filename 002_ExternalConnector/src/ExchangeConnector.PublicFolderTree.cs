@@ -282,7 +282,7 @@ namespace ExternalConnector
             try
             {
                 bool checkNamingConventionsObj = true;
-                if (arq.Text.Trim().IndexOfAny(Path.GetInvalidFileNameChars()) != -1)
+                if (txtConnectionName.Text.Trim().IndexOfAny(Path.GetInvalidFileNameChars()) != -1)
                 {
                     checkNamingConventionsObj = false;
                     MessageBox.Show("Connection name contains some special characters. Remove them and click Finish to save the connection", "Connection", MessageBoxButtons.OK, MessageBoxIcon.Warning);
@@ -290,11 +290,11 @@ namespace ExternalConnector
 
                 if (checkNamingConventionsObj)
                 {
-                    if (NkoNRZ.Checked)
+                    if (rdbRunNow.Checked)
                     {
                         this.TempTaskCreation();
                     }
-                    else if (aqr.Checked)
+                    else if (rdbSchedule.Checked)
                     {
                         this.ScheduleTaskCreation();
                     }

@@ -17,59 +17,59 @@ namespace ExternalConnector
 		{
 			try
 			{
-				ari.Visible = false;
-				aqx.Visible = false;
-				arc.Visible = false;
-				aqv.Visible = false;
-				AiZokZ.Visible = false;
-				string m = arm.Text;
+				pnlDaily.Visible = false;
+				pnlWeekly.Visible = false;
+				pnlMonthly.Visible = false;
+				pnlOnce.Visible = false;
+				idleSettings.Visible = false;
+				string m = drpScheduleType.Text;
 				if ((object)m != null)
 				switch (m)
 				{
 				case "Daily":
-					ari.Visible = true;
-					ari.Dock = DockStyle.Fill;
-					ari.BringToFront();
+					pnlDaily.Visible = true;
+					pnlDaily.Dock = DockStyle.Fill;
+					pnlDaily.BringToFront();
 				break;
 
 				case "Weekly":
-					aqx.Visible = true;
-					aqx.Dock = DockStyle.Fill;
-					aqx.BringToFront();
+					pnlWeekly.Visible = true;
+					pnlWeekly.Dock = DockStyle.Fill;
+					pnlWeekly.BringToFront();
 				break;
 
 				case "Monthly":
-					arc.Visible = true;
-					arc.Dock = DockStyle.Fill;
-					arc.BringToFront();
+					pnlMonthly.Visible = true;
+					pnlMonthly.Dock = DockStyle.Fill;
+					pnlMonthly.BringToFront();
 				break;
 
 				case "Once":
-					aqv.Visible = true;
-					aqv.Dock = DockStyle.Fill;
-					aqv.BringToFront();
+					pnlOnce.Visible = true;
+					pnlOnce.Dock = DockStyle.Fill;
+					pnlOnce.BringToFront();
 				break;
 
 				case "When idle":
-					AiZokZ.Visible = true;
-					AiZokZ.Dock = DockStyle.Fill;
-					AiZokZ.BringToFront();
+					idleSettings.Visible = true;
+					idleSettings.Dock = DockStyle.Fill;
+					idleSettings.BringToFront();
 				break;
 
 				}
-				switch (arm.SelectedIndex)
+				switch (drpScheduleType.SelectedIndex)
 				{
 				case 0:
 				case 1:
 				case 2:
 				case 3:
-					T0rKR.Enabled = true;
+					dtpStartTime.Enabled = true;
 				break;
 
 				case 4:
 				case 5:
 				case 6:
-					T0rKR.Enabled = false;
+					dtpStartTime.Enabled = false;
 				break;
 
 				}
@@ -83,11 +83,11 @@ namespace ExternalConnector
 		}
 		private void DisableScheduleOptions(object e, System.EventArgs g)
 		{
-			aqs.Enabled = false;
+			grpSchedule.Enabled = false;
 		}
 		private void EnableScheduleOptions(object e, System.EventArgs g)
 		{
-			aqs.Enabled = true;
+			grpSchedule.Enabled = true;
 		}
 		private void IdleMinutes_KeyPress(object e, KeyPressEventArgs g)
 		{
@@ -97,7 +97,7 @@ namespace ExternalConnector
 			}
 			else
 			{
-				if (Microsoft.VisualBasic.Strings.Len(Bki0lZ.Text)== 3 & char.IsNumber(g.KeyChar))
+				if (Microsoft.VisualBasic.Strings.Len(numIdleMinutes.Text)== 3 & char.IsNumber(g.KeyChar))
 				{
 					g.Handled = true;
 				}
@@ -111,7 +111,7 @@ namespace ExternalConnector
 			}
 			else
 			{
-				if (Microsoft.VisualBasic.Strings.Len(aqy.Text)== 4 & char.IsNumber(g.KeyChar))
+				if (Microsoft.VisualBasic.Strings.Len(numWeeklyInterval.Text)== 4 & char.IsNumber(g.KeyChar))
 				{
 					g.Handled = true;
 				}
@@ -119,14 +119,14 @@ namespace ExternalConnector
 		}
 		private void MonthlyDayOption_CheckedChanged(object e, System.EventArgs g)
 		{
-			arg.Enabled = ard.Checked;
-			lblStatus.Enabled = ard.Checked;
+			numMonthlyDay.Enabled = rdbMonthlyDay.Checked;
+			lblStatus.Enabled = rdbMonthlyDay.Checked;
 		}
 		private void MonthlyWeekdayOption_CheckedChanged(object e, System.EventArgs g)
 		{
-			arf.Enabled = are.Checked;
-			arh.Enabled = are.Checked;
-			H65UrZ.Enabled = are.Checked;
+			cmbMonthlyWeek.Enabled = rdbMonthlyWeekday.Checked;
+			cmbMonthlyWeekday.Enabled = rdbMonthlyWeekday.Checked;
+			lblOfTheMonth.Enabled = rdbMonthlyWeekday.Checked;
 		}
 		private void MonthlyDay_KeyPress(object e, KeyPressEventArgs g)
 		{
@@ -136,7 +136,7 @@ namespace ExternalConnector
 			}
 			else
 			{
-				if (Microsoft.VisualBasic.Strings.Len(arg.Text)== 2 & char.IsNumber(g.KeyChar))
+				if (Microsoft.VisualBasic.Strings.Len(numMonthlyDay.Text)== 2 & char.IsNumber(g.KeyChar))
 				{
 					g.Handled = true;
 				}
@@ -170,7 +170,7 @@ namespace ExternalConnector
 			}
 			else
 			{
-				if (Microsoft.VisualBasic.Strings.Len(arj.Text)== 4 & char.IsNumber(g.KeyChar))
+				if (Microsoft.VisualBasic.Strings.Len(numDailyInterval.Text)== 4 & char.IsNumber(g.KeyChar))
 				{
 					g.Handled = true;
 				}

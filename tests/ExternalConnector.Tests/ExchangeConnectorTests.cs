@@ -141,7 +141,7 @@ namespace ExternalConnector.Tests
                 Next(form);
 
                 Assert.Equal(11, Tab(form));
-                Get<TextBox>(form, "arq").Text = "Sales2024";
+                Get<TextBox>(form, "txtConnectionName").Text = "Sales2024";
                 Ui.AnswerMessageBox("No");
                 Ui.Click(form, "lnkFinish_Click");
                 Assert.True(form.IsDisposed);
@@ -236,10 +236,10 @@ namespace ExternalConnector.Tests
                 mapping.Rows.Add("Topic", "Single line of text", "Subject (System.String)", true);
                 Next(form);
 
-                Get<TextBox>(form, "arq").Text = "AnnProjects";
-                Get<RadioButton>(form, "aqr").Checked = true;
-                Get<ComboBox>(form, "arm").SelectedIndex = 2;
-                Get<NumericUpDown>(form, "arg").Value = 15;
+                Get<TextBox>(form, "txtConnectionName").Text = "AnnProjects";
+                Get<RadioButton>(form, "rdbSchedule").Checked = true;
+                Get<ComboBox>(form, "drpScheduleType").SelectedIndex = 2;
+                Get<NumericUpDown>(form, "numMonthlyDay").Value = 15;
                 Ui.WhenShown(f => f is SelectMonths, f =>
                 {
                     foreach (CheckBox month in new[] { "chkJan", "chkFeb", "chkMar", "chkApril", "chkMay", "chkJune", "chkJuly", "chkAug", "chkSep", "chkOct", "chkNov", "chkDec" }.Select(n => Get<CheckBox>(f, n)))
@@ -288,9 +288,9 @@ namespace ExternalConnector.Tests
             {
                 ExchangeConnector edit = new ExchangeConnector("AnnProjects", true, 0, "messagefolders");
                 Assert.Equal("Ann Smith", Get<ListView>(edit, "lvRecipient").Items.Cast<ListViewItem>().Single().Text);
-                Assert.True(Get<RadioButton>(edit, "aqr").Checked);
-                Assert.Equal("Monthly", Get<ComboBox>(edit, "arm").Text);
-                Assert.Equal(15, Get<NumericUpDown>(edit, "arg").Value);
+                Assert.True(Get<RadioButton>(edit, "rdbSchedule").Checked);
+                Assert.Equal("Monthly", Get<ComboBox>(edit, "drpScheduleType").Text);
+                Assert.Equal(15, Get<NumericUpDown>(edit, "numMonthlyDay").Value);
                 Assert.Equal("JANUARY | JULY", Get<string>(edit, "selectedMonths"));
                 edit.Dispose();
             });
@@ -331,7 +331,7 @@ namespace ExternalConnector.Tests
                 Next(form);
 
                 Assert.Equal(11, Tab(form));
-                Get<TextBox>(form, "arq").Text = "PublicToLists";
+                Get<TextBox>(form, "txtConnectionName").Text = "PublicToLists";
                 Ui.Click(form, "lnkFinish_Click");
                 WaitWhile(() => Application.OpenForms.Cast<Form>().Any(f => f.GetType().Name == "TempTaskRunner" && !f.IsDisposed));
             });
