@@ -107,7 +107,7 @@ namespace ExternalConnector
                         }
                         catch (Exception readEx)
                         {
-                            Pelvera.Windows.Application.Logging.Log.eWkNW().WriteToLog("ExchangeConnector", "EvalSiteRead", readEx.Message);
+                            Pelvera.Windows.Application.Logging.Log.GetInstance().WriteToLog("ExchangeConnector", "EvalSiteRead", readEx.Message);
                         }
                     }
                 }
@@ -121,12 +121,12 @@ namespace ExternalConnector
                 }
 
                 Pelvera.Windows.Application.Logging.Log.ChangeFileType(LogFileType.log);
-                Pelvera.Windows.Application.Logging.Log.eWkNW().ProductLongName = "External Data Connector for SharePoint";
-                Pelvera.Windows.Application.Logging.Log.eWkNW().ProductName = "ExternalDataConnector";
-                Pelvera.Windows.Application.Logging.Log.eWkNW().GatewaySignalName = "External Data Connector Gateway";
-                Pelvera.Windows.Application.Logging.Log.eWkNW().ProductVersion = Product.Version;
-                Pelvera.Windows.Application.Logging.Log.eWkNW().ErrorLogPath = logFolder + "\\ErrorLog";
-                Pelvera.Windows.Application.Logging.Log.eWkNW().WriteToLog("App Start", "", "");
+                Pelvera.Windows.Application.Logging.Log.GetInstance().ProductLongName = "External Data Connector for SharePoint";
+                Pelvera.Windows.Application.Logging.Log.GetInstance().ProductName = "ExternalDataConnector";
+                Pelvera.Windows.Application.Logging.Log.GetInstance().GatewaySignalName = "External Data Connector Gateway";
+                Pelvera.Windows.Application.Logging.Log.GetInstance().ProductVersion = Product.Version;
+                Pelvera.Windows.Application.Logging.Log.GetInstance().ErrorLogPath = logFolder + "\\ErrorLog";
+                Pelvera.Windows.Application.Logging.Log.GetInstance().WriteToLog("App Start", "", "");
                 string appDataPath = string.Format("{0}\\{1}\\{2}\\{3}", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Pelvera", "ExternalDataConnector", "2x");
                 Licensing.LicenseManager productBase = new Licensing.LicenseManager();
                 productBase.SetLicensePath(appDataPath);
@@ -145,7 +145,7 @@ namespace ExternalConnector
                         drpScheduleType.SelectedIndex = 0;
                         dtpStartDate.Value = DateTime.Now;
                         dtpStartTime.Value = DateTime.Now.AddMinutes(5);
-                        Pelvera.Windows.Application.Logging.Log.eWkNW().WriteToLog("NewTaskInitialize", "ExchangeConnector()", "Edit task Initialized");
+                        Pelvera.Windows.Application.Logging.Log.GetInstance().WriteToLog("NewTaskInitialize", "ExchangeConnector()", "Edit task Initialized");
                         taskDetails = GetXmlDetailsInfo(treeSelectedNode);
                     }
                     else
@@ -175,7 +175,7 @@ namespace ExternalConnector
                         cmbExchangeUserName.Text = Environment.UserDomainName + "\\" + Environment.UserName;
                         drpDirUserName.Text = Environment.UserDomainName + "\\" + Environment.UserName;
                         cmbListTemplate.SelectedIndex = 0;
-                        Pelvera.Windows.Application.Logging.Log.eWkNW().WriteToLog("NewTaskInitialize", "ExchangeConnector()", "Initialized");
+                        Pelvera.Windows.Application.Logging.Log.GetInstance().WriteToLog("NewTaskInitialize", "ExchangeConnector()", "Initialized");
                     }
 
                 }
@@ -203,7 +203,7 @@ namespace ExternalConnector
             }
             catch (Exception ex)
             {
-                Pelvera.Windows.Application.Logging.Log.eWkNW().WriteToLog("ExchangeConnector", "ExchangeConnector_load", ex.Message);
+                Pelvera.Windows.Application.Logging.Log.GetInstance().WriteToLog("ExchangeConnector", "ExchangeConnector_load", ex.Message);
             }
         }
         private void treatExchangeServer(string connType)
@@ -297,7 +297,7 @@ namespace ExternalConnector
 
             catch (Exception ex)
             {
-                Pelvera.Windows.Application.Logging.Log.eWkNW().WriteToLog("ExchangeConnector", "bannertext", ex.Message);
+                Pelvera.Windows.Application.Logging.Log.GetInstance().WriteToLog("ExchangeConnector", "bannertext", ex.Message);
             }
         }
         #region Custom Function
@@ -448,7 +448,7 @@ namespace ExternalConnector
             }
             catch (Exception ex)
             {
-                Pelvera.Windows.Application.Logging.Log.eWkNW().WriteToLog("ExchangeConnector", "getfolderbytypes()", ex.Message);
+                Pelvera.Windows.Application.Logging.Log.GetInstance().WriteToLog("ExchangeConnector", "getfolderbytypes()", ex.Message);
             }
         }
         private void GetMsgFolders(ExchangeMail exmail)
@@ -587,12 +587,12 @@ namespace ExternalConnector
                             }
                             catch (Exception ex)
                             {
-                                Pelvera.Windows.Application.Logging.Log.eWkNW().WriteToLog("ExchangeConnector", "getmsgfolders_foldercoll", ex.Message);
+                                Pelvera.Windows.Application.Logging.Log.GetInstance().WriteToLog("ExchangeConnector", "getmsgfolders_foldercoll", ex.Message);
                             }
                         }
                         if (exmail.strError != string.Empty && exmail.strError != null)
                         {
-                            Pelvera.Windows.Application.Logging.Log.eWkNW().WriteToLog("ExchangeConnector", "getmsgfolders()", exmail.strError);
+                            Pelvera.Windows.Application.Logging.Log.GetInstance().WriteToLog("ExchangeConnector", "getmsgfolders()", exmail.strError);
                         }
                     }
                 }
@@ -610,7 +610,7 @@ namespace ExternalConnector
             }
             catch (Exception ex)
             {
-                Pelvera.Windows.Application.Logging.Log.eWkNW().WriteToLog("ExchangeConnector", "getmsgfolders()", ex.Message);
+                Pelvera.Windows.Application.Logging.Log.GetInstance().WriteToLog("ExchangeConnector", "getmsgfolders()", ex.Message);
             }
         }
         #endregion

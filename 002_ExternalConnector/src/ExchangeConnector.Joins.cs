@@ -85,7 +85,6 @@ namespace ExternalConnector
         private static bool RemoteCertificateValidationCallback(object sender, X509Certificate certificate, X509Chain chain, SslPolicyErrors errors) { return ValidateServerCertificate(sender, certificate, chain, errors); }
         private static bool spsRemoteCertificateValidationCallback(object sender, X509Certificate certificate, X509Chain chain, SslPolicyErrors errors) { return ValidateServerCertificate(sender, certificate, chain, errors); }
         private static bool MyRemoteCertificateValidationCallback(object sender, X509Certificate certificate, X509Chain chain, SslPolicyErrors errors) { return ValidateServerCertificate(sender, certificate, chain, errors); }
-        private static bool bah(object sender, X509Certificate certificate, X509Chain chain, SslPolicyErrors errors) { return ValidateServerCertificate(sender, certificate, chain, errors); }
 
         public static CookieCollection GetAuthenticatedCookies(string targetSiteUrl, string loginPageUrl, Form parentWindow, bool isSecondAttempt)
         {

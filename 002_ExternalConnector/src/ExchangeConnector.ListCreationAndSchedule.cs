@@ -35,7 +35,7 @@ namespace ExternalConnector
             }
             catch(Exception ex) 
             {
-                Pelvera.Windows.Application.Log.Log.GetInstance().WriteToLog(apz, "GetAllNodes", ex.Message);
+                Pelvera.Windows.Application.Log.Log.GetInstance().WriteToLog(classNameExchConnector, "GetAllNodes", ex.Message);
             }
             return nodesList;
         }
@@ -113,7 +113,7 @@ namespace ExternalConnector
                     {
                         clientContext.Credentials = new NetworkCredential(cmbSharePointUserName.Text.Trim(), txtSharePointPassword.Text.Trim());
                     }
-                    ServicePointManager.ServerCertificateValidationCallback = new System.Net.Security.RemoteCertificateValidationCallback(bah);
+                    ServicePointManager.ServerCertificateValidationCallback = new System.Net.Security.RemoteCertificateValidationCallback(ValidateServerCertificate);
 
                     try
                     {

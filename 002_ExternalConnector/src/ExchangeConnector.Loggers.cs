@@ -8,7 +8,7 @@ namespace Pelvera.Windows.Application.Logging
 {
     public static class Log
     {
-        public static LogManager eWkNW() { return LogManager.GetInstance(); }
+        public static LogManager GetInstance() { return LogManager.GetInstance(); }
         public static void ChangeFileType(LogFileType fileType) { LogManager.SetLogFileType(fileType); }
     }
 }
@@ -41,7 +41,6 @@ namespace ExternalConnector
     public partial class ExchangeConnector
     {
         private const string exchg = "ExchangeConnector";
-        private const string apz = "ExchangeConnector";
         private const string classNameExchConnector = "ExchangeConnector";
 
         private static LogManager _Log { get { return Pelvera.Common.Logger.LogManager.GetInstance(); } }

@@ -89,7 +89,7 @@ namespace ExternalConnector
 
                         try
                         {
-                            string ewe = string.Empty;
+                            string errorMessage = string.Empty;
                             if (rdoExchangeOnline.Checked)
                             {
                                 if (txtExUser.Text.Trim().Contains("\\"))
@@ -112,7 +112,7 @@ namespace ExternalConnector
                                     exchangeMail.Exchangeversion = cmbExchangeVersion.Text.Trim();
                                     exchangeMail.GetInput();
                                     exchangeMail.Connect(Service);
-                                    ewe = exchangeMail.strError;
+                                    errorMessage = exchangeMail.strError;
                                 }
                                 else
                                 {
@@ -132,7 +132,7 @@ namespace ExternalConnector
                                     exchangeMail.Exchangeversion = cmbExchangeVersion.Text.Trim();
                                     exchangeMail.GetInput();
                                     exchangeMail.Connect(Service);
-                                    ewe = exchangeMail.strError;
+                                    errorMessage = exchangeMail.strError;
                                 }
                             }
                             else
@@ -148,12 +148,12 @@ namespace ExternalConnector
                                 Service.EnableScpLookup = false;
                                 try
                                 { Service.Url = new Uri("https://outlook.office365.com/EWS/Exchange.asmx"); }
-                                catch (Exception exp) { isBufferOut = false; ewe = exp.Message; }
+                                catch (Exception exp) { isBufferOut = false; errorMessage = exp.Message; }
                             }
-                            if (ewe != string.Empty)
+                            if (errorMessage != string.Empty)
                             {
                                 isBufferOut = false;
-                                MessageBox.Show(ewe, "Exchange login", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                                MessageBox.Show(errorMessage, "Exchange login", MessageBoxButtons.OK, MessageBoxIcon.Error);
                             }
                             if (isBufferOut == true)
                             {
