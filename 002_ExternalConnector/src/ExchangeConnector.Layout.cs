@@ -374,24 +374,14 @@ namespace ExternalConnector
         }
 
         #region The other pieces' names for the controls above
-        private RadioButton rdoExchangeOnline { get { return rdbExchangeServer; } }
         private RadioButton rbltOnPremExchange { get { return rdbExchangeServer; } }
         private RadioButton rbltExchangeOnline { get { return rdbExchangeOnline; } }
         private TextBox ExchangeServername { get { return txtExchangeServerName; } }
-        private TextBox txtDataSource { get { return txtExchangeServerName; } }
-        private TextBox txtHostName { get { return txtExchangeServerName; } }
         private TextBox txtExchangeLocation { get { return txtExchangeServerName; } }
-        private ComboBox txtExchangeServer { get { return cmbExchangeVersion; } }
-        private ComboBox txtDatabaseName { get { return cmbExchangeVersion; } }
         private ComboBox txtExUser { get { return cmbExchangeUserName; } }
-        private ComboBox txtDbUserName { get { return cmbExchangeUserName; } }
-        private ComboBox txtDBUserName { get { return cmbExchangeUserName; } }
         private TextBox txtExPwd { get { return txtExchangePassword; } }
-        private TextBox cmbDbCredType { get { return txtExchangePassword; } }
-        private TextBox txtCurntDBPassword { get { return txtExchangePassword; } }
         private TextBox txtDC { get { return ChildDomainController; } }
         private TextBox txtAdName { get { return ChildDomainController; } }
-        private TextBox txtSqlDBUserName { get { return ChildDomainController; } }
         private ComboBox txtDomainUser { get { return drpDirUserName; } }
         private ComboBox txtAdUserName { get { return drpDirUserName; } }
         private ComboBox txtWndUserName { get { return drpDirUserName; } }
@@ -409,14 +399,12 @@ namespace ExternalConnector
         private RadioButton rdAvailableFolders { get { return rdbAvailableFolders; } }
         private ComboBox drpDestination { get { return cmbFolderSelection; } }
         private ComboBox cmbContainerType { get { return cmbFolderSelection; } }
-        private ComboBox drpSrcColumn { get { return cmbFolderSelection; } }
         private CheckBox chkNotes { get { return chkOthers; } }
         private CheckBox chkOutbox { get { return chkOthers; } }
         private CheckBox chkRSSFeed { get { return chkOthers; } }
         private CheckBox chkJunkEmail { get { return chkOthers; } }
         private CheckBox chkArchive { get { return chkOthers; } }
         private TreeView mailboxfoldersQtreeview { get { return tvExchangeStructure; } }
-        private Control lblProgress { get { return progressBarFolders; } }
         private ComboBox cmbProfile { get { return cmbItemConditionTemplate; } }
         private DataGridView dgvBasicConditions { get { return dgvDateConditions; } }
         private DataGridView dgvAdvancedConditions { get { return dgvContentConditions; } }
@@ -433,18 +421,12 @@ namespace ExternalConnector
         private ComboBox cmb_thAuthScheme { get { return cmbAuthenticationType; } }
         private ComboBox cmdAuthType { get { return cmbAuthenticationType; } }
         private ComboBox cmbSPAuthType { get { return cmbAuthenticationType; } }
-        private ComboBox cbDatabase { get { return cmbAuthenticationType; } }
         private ComboBox Txt_thUsername { get { return cmbSharePointUserName; } }
         private ComboBox txtDestUserName { get { return cmbSharePointUserName; } }
         private ComboBox txtUserName { get { return cmbSharePointUserName; } }
         private ComboBox cbSPUsername { get { return cmbSharePointUserName; } }
-        private TextBox CredTypeCmb { get { return txtSharePointPassword; } }
         private TextBox txtPassword { get { return txtSharePointPassword; } }
         private TextBox txtSPPassword { get { return txtSharePointPassword; } }
-        private TextBox cmbDestCredType { get { return txtSharePointPassword; } }
-        private RadioButton thCb_list { get { return rdbListsAndLibraries; } }
-        private RadioButton ThrCb_doc { get { return rdbLists; } }
-        private RadioButton rdoListSelMail { get { return rdbLibraries; } }
         private RadioButton thRbSelList { get { return rdbExistingList; } }
         private RadioButton Chk_thDstCreate { get { return rdbNewList; } }
         private ComboBox cmbExistingList { get { return Cmb_LName; } }
@@ -454,8 +436,6 @@ namespace ExternalConnector
         private ComboBox cmdListType { get { return cmbListTemplate; } }
         private RadioButton chkTargetSpecificFolder { get { return rdoSpecificFolder; } }
         private TreeView tvwFolderHolder { get { return tvTargetFolders; } }
-        private ComboBox chkPublicFolders { get { return cmbFolders; } }
-        private ComboBox drpDisplayColumn { get { return cmbFolders; } }
         private TreeGridView grdMultiListMapping { get { return tgvMultiListMapping; } }
         private TreeGridView tgvMultipleMapping { get { return tgvMultiListMapping; } }
         private TreeGridView tvgContainerListMapping { get { return tgvMultiListMapping; } }

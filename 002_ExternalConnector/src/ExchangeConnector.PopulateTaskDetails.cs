@@ -29,7 +29,7 @@ namespace ExternalConnector
         {
             GetXmlDetails xml = new GetXmlDetails();
             txtTaskname.Text = taskName;
-            LoadSPlistsAuthentication(cbDatabase.SelectedIndex);
+            LoadSPlistsAuthentication(cmbAuthenticationType.SelectedIndex);
             List<ColumnMapping> mappingCollection = new List<ColumnMapping>();
             GetScheduleDetails getSchedulexml = new GetScheduleDetails();
             string appdataFilelocation = string.Empty;
@@ -276,22 +276,22 @@ namespace ExternalConnector
             else
             {
                 rbltOnPremExchange.Checked = true;
-                txtDatabaseName.Text = xml.DataBaseName;
+                cmbExchangeVersion.Text = xml.DataBaseName;
             }
-            txtHostName.Text = xml.DataSource;
-            txtSqlDBUserName.Text = xml.AdName;
+            txtExchangeServerName.Text = xml.DataSource;
+            ChildDomainController.Text = xml.AdName;
             ProfileManager ProfileManager = new ProfileManager();
             if (ProfileManager.IsProfileExists(xml.DbUserName))
             {
                 NetworkCredential objIntegratedSecurityNetworkCredential = (System.Net.NetworkCredential)ProfileManager.GetNetworkCredential(xml.DbUserName);
 
-                txtDBUserName.Text = objIntegratedSecurityNetworkCredential.UserName;
-                txtCurntDBPassword.Text = objIntegratedSecurityNetworkCredential.Password;
+                cmbExchangeUserName.Text = objIntegratedSecurityNetworkCredential.UserName;
+                txtExchangePassword.Text = objIntegratedSecurityNetworkCredential.Password;
             }
             else
             {
-                txtDBUserName.Text = xml.DbUserName;
-                txtCurntDBPassword.Text = string.Empty;
+                cmbExchangeUserName.Text = xml.DbUserName;
+                txtExchangePassword.Text = string.Empty;
             }
 
             if (ProfileManager.IsProfileExists(xml.AdUserNam))

@@ -155,7 +155,7 @@ namespace ExternalConnector
                         {
                             try
                             {
-                                if (drpSrcColumn.SelectedIndex == 0)
+                                if (cmbFolderSelection.SelectedIndex == 0)
                                 {
                                     TreeGridNode newTreeNode = this.tgvMultipleMapping.Nodes.Add(new object[] { colMapping.fldName.Split('|')[0], colMapping.lstName, false });
 
@@ -180,7 +180,7 @@ namespace ExternalConnector
                                     {
                                         nc.fldNametoCompare = string.Format("{0}|{1}", allfldNames[0].Trim(), allfldNames[1].Trim());
                                     }
-                                    var srcDetails = from KeyValuePair<string, string> item in drpDisplayColumn.Items where nc.CheckName(item) == true select item;
+                                    var srcDetails = from KeyValuePair<string, string> item in cmbFolders.Items where nc.CheckName(item) == true select item;
                                     if (srcDetails.ToList().Count > 0)
                                     {
                                         TreeGridNode newTreeNode = this.tgvMultipleMapping.Nodes.Add(new object[] { srcDetails.ToList()[0].Value, colMapping.lstName, false });

@@ -33,14 +33,14 @@ namespace ExternalConnector
         private bool fldsValidation(int tabindex)
         {
             bool isBufferOut = true;
-            lblProgress.Visible = false;
+            progressBarFolders.Visible = false;
 
             try
             {
                 ExchangeMailExtractor.ExchangeMail exchangeMail = new ExchangeMailExtractor.ExchangeMail();
                 if (tabindex == 0)
                 {
-                    if (ExchangeServername.Text.Trim() == string.Empty && rdoExchangeOnline.Checked)
+                    if (ExchangeServername.Text.Trim() == string.Empty && rdbExchangeServer.Checked)
                     {
                         isBufferOut = false; this.errorProvider1.SetError(ExchangeServername, "Exchange Server name cannot be empty");
                     }
@@ -79,7 +79,7 @@ namespace ExternalConnector
                             Utility.CLog.GetInstance().WriteToLog("ExchangeConnector", "foldvalidation_tabindex=1", exp.Message);
                         }
                         ServicePointManager.ServerCertificateValidationCallback = new RemoteCertificateValidationCallback(RemoteCertificateValidationCallback);
-                        if (rdoExchangeOnline.Checked)
+                        if (rdbExchangeServer.Checked)
                         {
                             Service = new ExchangeService(GetExhangeServerVersion(cmbExchangeVersion.Text.Trim()));
                         }
@@ -90,7 +90,7 @@ namespace ExternalConnector
                         try
                         {
                             string errorMessage = string.Empty;
-                            if (rdoExchangeOnline.Checked)
+                            if (rdbExchangeServer.Checked)
                             {
                                 if (txtExUser.Text.Trim().Contains("\\"))
                                 {
@@ -162,7 +162,7 @@ namespace ExternalConnector
                                 if (!pm.IsProfileExists(txtExUser.Text.Trim()))
                                     pm.AddProfile(txtExUser.Text.Trim(), txtExPwd.Text.Trim());
                             }
-                            if (rdoExchangeOnline.Checked == false && isBufferOut == true)
+                            if (rdbExchangeServer.Checked == false && isBufferOut == true)
                             {
                                 adusers = new List<ADUserDetails>();
 
@@ -179,7 +179,7 @@ namespace ExternalConnector
                             MessageBox.Show(exp.Message, "Exchange login", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                         }
                     }
-                    if (isBufferOut == true && rdoExchangeOnline.Checked)
+                    if (isBufferOut == true && rdbExchangeServer.Checked)
                     {
                         if (ChildDomainController.Text.Trim() == string.Empty)
                         {
@@ -197,7 +197,7 @@ namespace ExternalConnector
                         {
                             this.errorProvider1.Clear();
                             //get AD users
-                            if (rdoExchangeOnline.Checked)
+                            if (rdbExchangeServer.Checked)
                             {
                                 adusers = new List<ADUserDetails>();
                                 isBufferOut = LoadOnlineAdUsersNew();
@@ -210,7 +210,7 @@ namespace ExternalConnector
                                 }
                             }
 
-                            if (rdoExchangeOnline.Checked == false)
+                            if (rdbExchangeServer.Checked == false)
                             {
                                 adusers = new List<ADUserDetails>();
 
@@ -299,7 +299,7 @@ namespace ExternalConnector
                 {
                     try
                     {
-                        lblProgress.Visible = true;
+                        progressBarFolders.Visible = true;
 
                         folderDetails = new List<FolderAttributeCollection>();
                         try
@@ -370,18 +370,18 @@ namespace ExternalConnector
                                     else
                                     {
                                         this.errorProvider1.Clear();
-                                        if (CredTypeCmb.Text == "StoredCredentials")
+                                        if (txtSharePointPassword.Text == "StoredCredentials")
                                             ctx.Credentials = CredentialCache.DefaultCredentials;
                                         else
                                         {
                                             if (Txt_thUsername.Text.Trim().Contains(@"\"))
                                             {
                                                 string[] credentialArr = Txt_thUsername.Text.Trim().Split('\\');
-                                                ctx.Credentials = new NetworkCredential(credentialArr[1], CredTypeCmb.Text, credentialArr[0]);
+                                                ctx.Credentials = new NetworkCredential(credentialArr[1], txtSharePointPassword.Text, credentialArr[0]);
                                             }
                                             else
                                             {
-                                                ctx.Credentials = new NetworkCredential(Txt_thUsername.Text.Trim(), CredTypeCmb.Text.Trim());
+                                                ctx.Credentials = new NetworkCredential(Txt_thUsername.Text.Trim(), txtSharePointPassword.Text.Trim());
                                             }
 
                                             ServicePointManager.ServerCertificateValidationCallback = new RemoteCertificateValidationCallback(spsRemoteCertificateValidationCallback);
@@ -402,7 +402,7 @@ namespace ExternalConnector
                                             {
                                                 try
                                                 {
-                                                    pm.AddProfile(Txt_thUsername.Text.Trim(), CredTypeCmb.Text.Trim());
+                                                    pm.AddProfile(Txt_thUsername.Text.Trim(), txtSharePointPassword.Text.Trim());
                                                     Utility.CLog.GetInstance().WriteToLog("ProfileManager", "AddProfile", Txt_thUsername.Text.Trim() + " added in credential manager");
                                                 }
                                                 catch (Exception exp)
@@ -420,21 +420,21 @@ namespace ExternalConnector
                                         {
                                             try
                                             {
-                                                if (thCb_list.Checked)  // List
+                                                if (rdbListsAndLibraries.Checked)  // Lists and libraries
                                                 {
                                                     if (((list.BaseTemplate == 100) | (list.BaseTemplate == 101) | (list.BaseTemplate == 104) | (list.BaseTemplate == 105) | (list.BaseTemplate == 107) | (list.BaseTemplate == 106) | (list.BaseTemplate == 171)) & ((list.BaseTemplate != 600) & (list.Hidden == false)) & (list.IsApplicationList == false))
                                                     {
                                                         Cmb_LName.Items.Add(list.Title);
                                                     }
                                                 }
-                                                else if (ThrCb_doc.Checked)  // Doc
+                                                else if (rdbLists.Checked)  // Lists
                                                 {
                                                     if (((list.BaseTemplate == 100) | (list.BaseTemplate == 105) | (list.BaseTemplate == 104) | (list.BaseTemplate == 107) | (list.BaseTemplate == 106) | (list.BaseTemplate == 171)) & ((list.BaseTemplate != 600) & (list.Hidden == false)) & (list.IsApplicationList == false))
                                                     {
                                                         Cmb_LName.Items.Add(list.Title);
                                                     }
                                                 }
-                                                else if (rdoListSelMail.Checked) // mail
+                                                else if (rdbLibraries.Checked) // Document libraries
                                                 {
                                                     if (list.BaseTemplate == 101 && (list.BaseTemplate != 600) & (list.Hidden == false) & (list.IsApplicationList == false))
                                                     {
@@ -508,19 +508,19 @@ namespace ExternalConnector
                                     else
                                     {
                                         this.errorProvider1.Clear();
-                                        if (CredTypeCmb.Text == "StoredCredentials")
+                                        if (txtSharePointPassword.Text == "StoredCredentials")
                                             ctx.Credentials = CredentialCache.DefaultCredentials;
                                         else
                                         {
                                             ctx.AuthenticationMode = ClientAuthenticationMode.FormsAuthentication;
-                                            ctx.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(Txt_thUsername.Text.Trim(), CredTypeCmb.Text.Trim());
+                                            ctx.FormsAuthenticationLoginInfo = new FormsAuthenticationLoginInfo(Txt_thUsername.Text.Trim(), txtSharePointPassword.Text.Trim());
                                             ProfileManager pm = new ProfileManager();
                                             string[] collec = pm.GetProfiles();
                                             if (!pm.IsProfileExists(Txt_thUsername.Text.Trim()))
                                             {
                                                 try
                                                 {
-                                                    pm.AddProfile(Txt_thUsername.Text.Trim(), CredTypeCmb.Text.Trim());
+                                                    pm.AddProfile(Txt_thUsername.Text.Trim(), txtSharePointPassword.Text.Trim());
                                                     Utility.CLog.GetInstance().WriteToLog("ProfileManager", "AddProfile", Txt_thUsername.Text.Trim() + "added in credential manager");
                                                 }
                                                 catch (Exception exp)
@@ -537,21 +537,21 @@ namespace ExternalConnector
                                         {
                                             try
                                             {
-                                                if (thCb_list.Checked)  // List
+                                                if (rdbListsAndLibraries.Checked)  // Lists and libraries
                                                 {
                                                     if (((list.BaseTemplate == 100) | (list.BaseTemplate == 101) | (list.BaseTemplate == 104) | (list.BaseTemplate == 105) | (list.BaseTemplate == 107) | (list.BaseTemplate == 106) | (list.BaseTemplate == 171)) & ((list.BaseTemplate != 600) & (list.Hidden == false)) & (list.IsApplicationList == false))
                                                     {
                                                         Cmb_LName.Items.Add(list.Title);
                                                     }
                                                 }
-                                                else if (ThrCb_doc.Checked)  // Doc
+                                                else if (rdbLists.Checked)  // Lists
                                                 {
                                                     if (((list.BaseTemplate == 100) | (list.BaseTemplate == 105) | (list.BaseTemplate == 104) | (list.BaseTemplate == 107) | (list.BaseTemplate == 106) | (list.BaseTemplate == 171)) & ((list.BaseTemplate != 600) & (list.Hidden == false)) & (list.IsApplicationList == false))
                                                     {
                                                         Cmb_LName.Items.Add(list.Title);
                                                     }
                                                 }
-                                                else if (rdoListSelMail.Checked) // mail
+                                                else if (rdbLibraries.Checked) // Document libraries
                                                 {
                                                     if (list.BaseTemplate == 101 && (list.BaseTemplate != 600) & (list.Hidden == false) & (list.IsApplicationList == false))
                                                     {
@@ -619,12 +619,12 @@ namespace ExternalConnector
                                     else
                                     {
                                         this.errorProvider1.Clear();
-                                        if (CredTypeCmb.Text == "StoredCredentials")
+                                        if (txtSharePointPassword.Text == "StoredCredentials")
                                             ctx.Credentials = CredentialCache.DefaultCredentials;
                                         else
                                         {
                                             SecureString passWord = new SecureString();
-                                            char[] password = CredTypeCmb.Text.Trim().ToCharArray();
+                                            char[] password = txtSharePointPassword.Text.Trim().ToCharArray();
                                             foreach (char c in password)
                                             { passWord.AppendChar(c); }
                                             ctx.Credentials = new SharePointOnlineCredentials(Txt_thUsername.Text.Trim(), passWord);
@@ -634,7 +634,7 @@ namespace ExternalConnector
                                             {
                                                 try
                                                 {
-                                                    pm.AddProfile(Txt_thUsername.Text.Trim(), CredTypeCmb.Text.Trim());
+                                                    pm.AddProfile(Txt_thUsername.Text.Trim(), txtSharePointPassword.Text.Trim());
                                                     Utility.CLog.GetInstance().WriteToLog("ProfileManager", "AddProfile", Txt_thUsername.Text.Trim() + "added in credential manager");
                                                 }
                                                 catch (Exception exp)
@@ -651,21 +651,21 @@ namespace ExternalConnector
                                         {
                                             try
                                             {
-                                                if (thCb_list.Checked)  // List
+                                                if (rdbListsAndLibraries.Checked)  // Lists and libraries
                                                 {
                                                     if (((list.BaseTemplate == 100) | (list.BaseTemplate == 101) | (list.BaseTemplate == 104) | (list.BaseTemplate == 105) | (list.BaseTemplate == 107) | (list.BaseTemplate == 106) | (list.BaseTemplate == 171)) & ((list.BaseTemplate != 600) & (list.Hidden == false)) & (list.IsApplicationList == false))
                                                     {
                                                         Cmb_LName.Items.Add(list.Title);
                                                     }
                                                 }
-                                                else if (ThrCb_doc.Checked)  // Doc
+                                                else if (rdbLists.Checked)  // Lists
                                                 {
                                                     if (((list.BaseTemplate == 100) | (list.BaseTemplate == 105) | (list.BaseTemplate == 104) | (list.BaseTemplate == 107) | (list.BaseTemplate == 106) | (list.BaseTemplate == 171)) & ((list.BaseTemplate != 600) & (list.Hidden == false)) & (list.IsApplicationList == false))
                                                     {
                                                         Cmb_LName.Items.Add(list.Title);
                                                     }
                                                 }
-                                                else if (rdoListSelMail.Checked) // mail
+                                                else if (rdbLibraries.Checked) // Document libraries
                                                 {
                                                     if (list.BaseTemplate == 101 && (list.BaseTemplate != 600) & (list.Hidden == false) & (list.IsApplicationList == false))
                                                     {
@@ -750,21 +750,21 @@ namespace ExternalConnector
                                     {
                                         try
                                         {
-                                            if (thCb_list.Checked)  // List
+                                            if (rdbListsAndLibraries.Checked)  // Lists and libraries
                                             {
                                                 if (((list.BaseTemplate == 100) | (list.BaseTemplate == 104) | (list.BaseTemplate == 101) | (list.BaseTemplate == 105) | (list.BaseTemplate == 107) | (list.BaseTemplate == 106) | (list.BaseTemplate == 171)) & ((list.BaseTemplate != 600) & (list.Hidden == false)) & (list.IsApplicationList == false))
                                                 {
                                                     Cmb_LName.Items.Add(list.Title);
                                                 }
                                             }
-                                            else if (ThrCb_doc.Checked)  // Doc
+                                            else if (rdbLists.Checked)  // Lists
                                             {
                                                 if (((list.BaseTemplate == 100) | (list.BaseTemplate == 104) | (list.BaseTemplate == 105) | (list.BaseTemplate == 107) | (list.BaseTemplate == 106) | (list.BaseTemplate == 171)) & ((list.BaseTemplate != 600) & (list.Hidden == false)) & (list.IsApplicationList == false))
                                                 {
                                                     Cmb_LName.Items.Add(list.Title);
                                                 }
                                             }
-                                            else if (rdoListSelMail.Checked) // mail
+                                            else if (rdbLibraries.Checked) // Document libraries
                                             {
                                                 if (list.BaseTemplate == 101 && (list.BaseTemplate != 600) & (list.Hidden == false) & (list.IsApplicationList == false))
                                                 {
@@ -980,7 +980,7 @@ namespace ExternalConnector
                     //split all folders
                     if (drpDestination.SelectedIndex == 0)
                     {
-                        foreach (string ite in chkPublicFolders.Items)
+                        foreach (string ite in cmbFolders.Items)
                         {
                             folderNames.Add(ite);
 
@@ -989,7 +989,7 @@ namespace ExternalConnector
                     }
                     else if (drpDestination.SelectedIndex == 1)
                     {
-                        foreach (KeyValuePair<string, string> ite in chkPublicFolders.Items)
+                        foreach (KeyValuePair<string, string> ite in cmbFolders.Items)
                         {
                             try
                             {

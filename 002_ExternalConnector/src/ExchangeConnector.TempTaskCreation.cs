@@ -219,7 +219,7 @@ namespace ExternalConnector
                 {
                     schedulerxRow["DestSpAuthenticationType"] = "WindowsAuthentication";
                     schedulerxRow["DestWndUserName"] = txtDestUserName.Text.Trim();
-                    if (cmbDestCredType.Text.ToLower() == "storedcredentials")
+                    if (txtSharePointPassword.Text.ToLower() == "storedcredentials")
                     {
                         schedulerxRow["WndCredType"] = "Default";
                     }
@@ -236,7 +236,7 @@ namespace ExternalConnector
                 {
                     schedulerxRow["DestSpAuthenticationType"] = "FormsAuthentication";
                     schedulerxRow["DestWndUserName"] = txtDestUserName.Text.Trim();
-                    if (cmbDestCredType.Text.ToLower() == "storedcredentials")
+                    if (txtSharePointPassword.Text.ToLower() == "storedcredentials")
                     {
                         schedulerxRow["WndCredType"] = "Default";
                     }
@@ -253,7 +253,7 @@ namespace ExternalConnector
                 {
                     schedulerxRow["DestSpAuthenticationType"] = "CloudAuthentication";
                     schedulerxRow["DestWndUserName"] = txtDestUserName.Text.Trim();
-                    if (cmbDestCredType.Text.ToLower() == "storedcredentials")
+                    if (txtSharePointPassword.Text.ToLower() == "storedcredentials")
                     {
                         schedulerxRow["WndCredType"] = "Default";
                     }
@@ -275,9 +275,9 @@ namespace ExternalConnector
                     schedulerxRow["WndCredType"] = string.Empty;
                 }
                 schedulerxRow["DataSourceProvider"] = 0;
-                schedulerxRow["DataSource"] = txtDataSource.Text.Trim();
+                schedulerxRow["DataSource"] = txtExchangeServerName.Text.Trim();
                 schedulerxRow["OdbcDriver"] = string.Empty;
-                if (cmbDbCredType.Text.Trim().ToLower() == "storedcredentials")
+                if (txtExchangePassword.Text.Trim().ToLower() == "storedcredentials")
                 {
                     schedulerxRow["DbAuthType"] = "Default";
                 }
@@ -286,10 +286,10 @@ namespace ExternalConnector
                     schedulerxRow["DbAuthType"] = "Entered";
                 }
 
-                schedulerxRow["DbUserName"] = txtDbUserName.Text.Trim();
+                schedulerxRow["DbUserName"] = cmbExchangeUserName.Text.Trim();
                 if (rdbExchangeServer.Checked)
                 {
-                    schedulerxRow["DataBaseName"] = txtExchangeServer.Text.Trim();
+                    schedulerxRow["DataBaseName"] = cmbExchangeVersion.Text.Trim();
                 }
                 else
                 {
