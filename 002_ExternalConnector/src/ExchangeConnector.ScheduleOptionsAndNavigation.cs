@@ -13,7 +13,7 @@ namespace ExternalConnector
 {
 	public partial class ExchangeConnector : Form
 	{
-		private void drpScheduleType_SelectedIndexChanged(object e, System.EventArgs g)
+		private void drpScheduleType_SelectedIndexChanged(object sender, System.EventArgs e)
 		{
 			try
 			{
@@ -22,9 +22,9 @@ namespace ExternalConnector
 				pnlMonthly.Visible = false;
 				pnlOnce.Visible = false;
 				idleSettings.Visible = false;
-				string m = drpScheduleType.Text;
-				if ((object)m != null)
-				switch (m)
+				string scheduleType = drpScheduleType.Text;
+				if (scheduleType != null)
+				switch (scheduleType)
 				{
 				case "Daily":
 					pnlDaily.Visible = true;
@@ -74,147 +74,147 @@ namespace ExternalConnector
 
 				}
 			}
-			catch (System.Exception i)
+			catch (System.Exception ex)
 			{
 				Logger.GetInstance().WriteToLog("ExchangeConnector", "drpScheduleType_SelectedIndexChanged"
-				, i.Message);
+				, ex.Message);
 			}
 			Refresh();
 		}
-		private void DisableScheduleOptions(object e, System.EventArgs g)
+		private void DisableScheduleOptions(object sender, System.EventArgs e)
 		{
 			grpSchedule.Enabled = false;
 		}
-		private void EnableScheduleOptions(object e, System.EventArgs g)
+		private void EnableScheduleOptions(object sender, System.EventArgs e)
 		{
 			grpSchedule.Enabled = true;
 		}
-		private void IdleMinutes_KeyPress(object e, KeyPressEventArgs g)
+		private void IdleMinutes_KeyPress(object sender, KeyPressEventArgs e)
 		{
-			if (!char.IsNumber(g.KeyChar) & !(Microsoft.VisualBasic.Strings.Asc(g.KeyChar)== 8))
+			if (!char.IsNumber(e.KeyChar) & !(Microsoft.VisualBasic.Strings.Asc(e.KeyChar)== 8))
 			{
-				g.Handled = true;
+				e.Handled = true;
 			}
 			else
 			{
-				if (Microsoft.VisualBasic.Strings.Len(numIdleMinutes.Text)== 3 & char.IsNumber(g.KeyChar))
+				if (Microsoft.VisualBasic.Strings.Len(numIdleMinutes.Text)== 3 & char.IsNumber(e.KeyChar))
 				{
-					g.Handled = true;
+					e.Handled = true;
 				}
 			}
 		}
-		private void WeeklyInterval_KeyPress(object e, KeyPressEventArgs g)
+		private void WeeklyInterval_KeyPress(object sender, KeyPressEventArgs e)
 		{
-			if (!char.IsNumber(g.KeyChar) & !(Microsoft.VisualBasic.Strings.Asc(g.KeyChar)== 8))
+			if (!char.IsNumber(e.KeyChar) & !(Microsoft.VisualBasic.Strings.Asc(e.KeyChar)== 8))
 			{
-				g.Handled = true;
+				e.Handled = true;
 			}
 			else
 			{
-				if (Microsoft.VisualBasic.Strings.Len(numWeeklyInterval.Text)== 4 & char.IsNumber(g.KeyChar))
+				if (Microsoft.VisualBasic.Strings.Len(numWeeklyInterval.Text)== 4 & char.IsNumber(e.KeyChar))
 				{
-					g.Handled = true;
+					e.Handled = true;
 				}
 			}
 		}
-		private void MonthlyDayOption_CheckedChanged(object e, System.EventArgs g)
+		private void MonthlyDayOption_CheckedChanged(object sender, System.EventArgs e)
 		{
 			numMonthlyDay.Enabled = rdbMonthlyDay.Checked;
 			lblStatus.Enabled = rdbMonthlyDay.Checked;
 		}
-		private void MonthlyWeekdayOption_CheckedChanged(object e, System.EventArgs g)
+		private void MonthlyWeekdayOption_CheckedChanged(object sender, System.EventArgs e)
 		{
 			cmbMonthlyWeek.Enabled = rdbMonthlyWeekday.Checked;
 			cmbMonthlyWeekday.Enabled = rdbMonthlyWeekday.Checked;
 			lblOfTheMonth.Enabled = rdbMonthlyWeekday.Checked;
 		}
-		private void MonthlyDay_KeyPress(object e, KeyPressEventArgs g)
+		private void MonthlyDay_KeyPress(object sender, KeyPressEventArgs e)
 		{
-			if (!char.IsNumber(g.KeyChar) & !(Microsoft.VisualBasic.Strings.Asc(g.KeyChar)== 8))
+			if (!char.IsNumber(e.KeyChar) & !(Microsoft.VisualBasic.Strings.Asc(e.KeyChar)== 8))
 			{
-				g.Handled = true;
+				e.Handled = true;
 			}
 			else
 			{
-				if (Microsoft.VisualBasic.Strings.Len(numMonthlyDay.Text)== 2 & char.IsNumber(g.KeyChar))
+				if (Microsoft.VisualBasic.Strings.Len(numMonthlyDay.Text)== 2 & char.IsNumber(e.KeyChar))
 				{
-					g.Handled = true;
+					e.Handled = true;
 				}
 			}
 		}
-		private void cmdMonths_Click(object e, System.EventArgs g)
+		private void cmdMonths_Click(object sender, System.EventArgs e)
 		{
-			SelectMonths i = new SelectMonths(selectedMonths);
-			i.StartPosition = FormStartPosition.CenterScreen;
-			i.ShowDialog();
+			SelectMonths selectMonths = new SelectMonths(selectedMonths);
+			selectMonths.StartPosition = FormStartPosition.CenterScreen;
+			selectMonths.ShowDialog();
 			try
 			{
-				using (i) {
-					if (i.DialogResult == DialogResult.OK)
+				using (selectMonths) {
+					if (selectMonths.DialogResult == DialogResult.OK)
 					{
-						selectedMonths = i._selectedMonths;
+						selectedMonths = selectMonths._selectedMonths;
 					}
 				}
 			}
-			catch (System.Exception m)
+			catch (System.Exception ex)
 			{
 				Logger.GetInstance().WriteToLog("ScheduleSettings", "cmdMonths_Click()"
-				, m.Message);
+				, ex.Message);
 			}
 		}
-		private void DailyInterval_KeyPress(object e, KeyPressEventArgs g)
+		private void DailyInterval_KeyPress(object sender, KeyPressEventArgs e)
 		{
-			if (!char.IsNumber(g.KeyChar) & !(Microsoft.VisualBasic.Strings.Asc(g.KeyChar)== 8))
+			if (!char.IsNumber(e.KeyChar) & !(Microsoft.VisualBasic.Strings.Asc(e.KeyChar)== 8))
 			{
-				g.Handled = true;
+				e.Handled = true;
 			}
 			else
 			{
-				if (Microsoft.VisualBasic.Strings.Len(numDailyInterval.Text)== 4 & char.IsNumber(g.KeyChar))
+				if (Microsoft.VisualBasic.Strings.Len(numDailyInterval.Text)== 4 & char.IsNumber(e.KeyChar))
 				{
-					g.Handled = true;
+					e.Handled = true;
 				}
 			}
 		}
-		private Collection<Folder> GetSubFolders(Folder e, Collection<Folder> g)
+		private Collection<Folder> GetSubFolders(Folder folder, Collection<Folder> folders)
 		{
-			FolderView i;
-			FindFoldersResults m;
-			System.Exception t;
+			FolderView folderView;
+			FindFoldersResults results;
+			System.Exception error;
 			try
 			{
-				i = new FolderView(int.MaxValue);
-				m = e.FindFolders(i);
-				foreach (Folder s in m.Folders)
+				folderView = new FolderView(int.MaxValue);
+				results = folder.FindFolders(folderView);
+				foreach (Folder subFolder in results.Folders)
 				{
 					try
 					{
-						g.Add(s);
-						if (s.FindFolders(i).TotalCount > 0)
+						folders.Add(subFolder);
+						if (subFolder.FindFolders(folderView).TotalCount > 0)
 						{
-							GetSubFolders(s, g);
+							GetSubFolders(subFolder, folders);
 						}
 					}
-					catch (System.Exception @if)
+					catch (System.Exception ex)
 					{
-						t = @if;
+						error = ex;
 						Logger.GetInstance().WriteToLog("ExchangeConnector", "GetSubFOlders"
-						, t.Message);
+						, error.Message);
 					}
 				}
 			}
-			catch (System.Exception @in)
+			catch (System.Exception ex)
 			{
-				t = @in;
+				error = ex;
 				Logger.GetInstance().WriteToLog("ExchangeConnector", "GetSubFOlders"
-				, t.Message);
+				, error.Message);
 			}
-			return g;
+			return folders;
 		}
-		private ExchangeVersion GetExchangeVersion(string e)
+		private ExchangeVersion GetExchangeVersion(string version)
 		{
-			string g = e.ToLower();
-			if ((object)g != null) switch (g) {
+			string lowerVersion = version.ToLower();
+			if (lowerVersion != null) switch (lowerVersion) {
 			case "exchange 2010":
 				return ExchangeVersion.Exchange2010_SP2;
 
@@ -227,47 +227,47 @@ namespace ExternalConnector
 			}
 			return ExchangeVersion.Exchange2010;
 		}
-		private void btnBack_Click(object e, System.EventArgs g)
+		private void btnBack_Click(object sender, System.EventArgs e)
 		{
 			try
 			{
-				bool i = false;
+				bool tabChanged = false;
 				pnlSaveTemplate.Visible = false;
 				if (tabControlWizard.SelectedIndex == 5)
 				{
 					pnlSaveTemplate.Visible = true;
 				}
-				if (!rdbExchangeServer.Checked && tabControlWizard.SelectedIndex == 2 && !i)
+				if (!rdbExchangeServer.Checked && tabControlWizard.SelectedIndex == 2 && !tabChanged)
 				{
 					tabControlWizard.SelectedIndex = 0;
-					i = true;
+					tabChanged = true;
 				}
-				if (tabControlWizard.SelectedIndex == 11 && multipleList && !i)
+				if (tabControlWizard.SelectedIndex == 11 && multipleList && !tabChanged)
 				{
 					tabControlWizard.SelectedIndex = 9;
-					i = true;
+					tabChanged = true;
 				}
-				if (tabControlWizard.SelectedIndex == 10 && !multipleList && rdoSpecificFolder.Checked && !i)
+				if (tabControlWizard.SelectedIndex == 10 && !multipleList && rdoSpecificFolder.Checked && !tabChanged)
 				{
 					tabControlWizard.SelectedIndex = 8;
-					i = true;
+					tabChanged = true;
 				}
-				if (tabControlWizard.SelectedIndex == 10 && !multipleList && rdoDefaultFolder.Checked && !i)
+				if (tabControlWizard.SelectedIndex == 10 && !multipleList && rdoDefaultFolder.Checked && !tabChanged)
 				{
 					tabControlWizard.SelectedIndex = 7;
-					i = true;
+					tabChanged = true;
 				}
-				if (tabControlWizard.SelectedIndex == 9 && !i)
+				if (tabControlWizard.SelectedIndex == 9 && !tabChanged)
 				{
 					tabControlWizard.SelectedIndex = 6;
-					i = true;
+					tabChanged = true;
 				}
-				if (tabControlWizard.SelectedIndex == 2 && exchgConnType == "publicfolders" && !i)
+				if (tabControlWizard.SelectedIndex == 2 && exchgConnType == "publicfolders" && !tabChanged)
 				{
-					i = true;
+					tabChanged = true;
 					tabControlWizard.SelectedIndex = 0;
 				}
-				if (!i)
+				if (!tabChanged)
 				{
 					tabControlWizard.SelectedIndex -= 1;
 				}
@@ -290,52 +290,52 @@ namespace ExternalConnector
 					btnNext.Enabled = true;
 				}
 			}
-			catch (System.Exception m)
+			catch (System.Exception ex)
 			{
 				Logger.GetInstance().WriteToLog("ExchangeConnector", "btnBack_Click"
-				, m.Message);
+				, ex.Message);
 			}
 		}
-		private void btnNext_Click(object e, System.EventArgs g)
+		private void btnNext_Click(object sender, System.EventArgs e)
 		{
 			try
 			{
 				Cursor = Cursors.WaitCursor;
-				bool i = ValidateTab(tabControlWizard.SelectedIndex);
-				bool m = false;
-				if (i)
+				bool isValid = ValidateTab(tabControlWizard.SelectedIndex);
+				bool tabChanged = false;
+				if (isValid)
 				{
 					if (tabControlWizard.SelectedIndex == 6 && multipleList)
 					{
 						tabControlWizard.SelectedIndex = 9;
-						m = true;
+						tabChanged = true;
 					}
 					if (tabControlWizard.SelectedIndex == 7 && !multipleList && rdoSpecificFolder.Checked)
 					{
 						tabControlWizard.SelectedIndex = 8;
-						m = true;
+						tabChanged = true;
 					}
 					if (tabControlWizard.SelectedIndex == 7 && !multipleList && rdoDefaultFolder.Checked)
 					{
 						tabControlWizard.SelectedIndex = 10;
-						m = true;
+						tabChanged = true;
 					}
-					if (tabControlWizard.SelectedIndex == 8 && !m)
+					if (tabControlWizard.SelectedIndex == 8 && !tabChanged)
 					{
 						tabControlWizard.SelectedIndex = 10;
-						m = true;
+						tabChanged = true;
 					}
-					if (tabControlWizard.SelectedIndex == 9 && !m)
+					if (tabControlWizard.SelectedIndex == 9 && !tabChanged)
 					{
 						tabControlWizard.SelectedIndex = 11;
-						m = true;
+						tabChanged = true;
 					}
 					if (tabControlWizard.SelectedIndex == 0 && exchgConnType == "publicfolders")
 					{
-						m = true;
+						tabChanged = true;
 						tabControlWizard.SelectedIndex = 2;
 					}
-					if (!m)
+					if (!tabChanged)
 					{
 						tabControlWizard.SelectedIndex += 1;
 					}
@@ -359,17 +359,17 @@ namespace ExternalConnector
 				}
 				Cursor = Cursors.Default;
 			}
-			catch (System.Exception s)
+			catch (System.Exception ex)
 			{
 				Logger.GetInstance().WriteToLog("ExchangeConnector", "btnNext_Click"
-				, s.Message);
+				, ex.Message);
 			}
 			finally
 			{
 				Cursor = Cursors.Default;
 			}
 		}
-		private void btnCancel_Click(object e, System.EventArgs g)
+		private void btnCancel_Click(object sender, System.EventArgs e)
 		{
 			if (MessageBox.Show("Are you sure you want to close this wizard?", "Connection Wizard", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
 			{
