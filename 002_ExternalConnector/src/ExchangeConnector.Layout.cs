@@ -1,8 +1,7 @@
 /*
  * Layout of the Exchange to SharePoint wizard (it had none): a banner, twelve tab pages without
- * headers and the Back/Next/Finish/Cancel buttons. Each control is declared once under the name
- * most of the code uses; the other pieces' names for the same control are the alias properties at
- * the end. Tabs: 0 credentials, 1 recipients, 2 folders, 3 item attributes, 4 item search, 5 mail
+ * headers and the Back/Next/Finish/Cancel buttons. Each control is declared once; the other
+ * pieces' names for the same control are the alias properties at the end. Tabs: 0 credentials, 1 recipients, 2 folders, 3 item attributes, 4 item search, 5 mail
  * item settings, 6 SharePoint site, 7 list, 8 folder in the list, 9 folders to lists, 10 column
  * mapping, 11 connection name and start.
  */
