@@ -1,5 +1,5 @@
 // Stand-in for the Outlook interop assembly (Microsoft.Office.Interop.Outlook): the COM interfaces
-// and enums the PST import (002 TempTaskRunner.6/.12) calls, with the members it reads. Outlook is a
+// and enums the PST import (002 TempTaskRunner.PstImportAndEvents/.OutlookMetadata) calls, with the members it reads. Outlook is a
 // host program that cannot run here, so nothing implements them: the import's
 // Activator.CreateInstance of the Outlook class fails and the import logs that.
 using System;
