@@ -264,11 +264,11 @@ Partial Public Class LicenseForm
             Me.ExpirationPanel.BringToFront()
             ' SelectionColor must be set before SelectedText so that it applies to the text being
             ' inserted at the caret.
-            Me.LogTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(Drawing.KnownColor.ControlText)
-            Me.LogTextBox.SelectedText = "The following error occurred while loading license information:" & Environment.NewLine & Environment.NewLine
+            Me.LicenseInfoTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(Drawing.KnownColor.ControlText)
+            Me.LicenseInfoTextBox.SelectedText = "The following error occurred while loading license information:" & Environment.NewLine & Environment.NewLine
 
-            Me.LogTextBox.SelectionColor = Color.Red
-            Me.LogTextBox.SelectedText = oExp.Message
+            Me.LicenseInfoTextBox.SelectionColor = Color.Red
+            Me.LicenseInfoTextBox.SelectedText = oExp.Message
         End Try
 
     End Sub

@@ -21,10 +21,10 @@ Partial Public Class LicenseForm
 
         If _license.IsModuleBased = True Then
             ' Display Multiple TABs based on active modules.
-            TopPanel.Visible = True
-            ListPanel.Visible = False
+            ModulesPanel.Visible = True
+            NonModulesPanel.Visible = False
 
-            TopPanel.BringToFront()
+            ModulesPanel.BringToFront()
             ModulesLabel.Text = "Modules:"
 
             ' In module mode each Settings key is a module name and its value is the version,
@@ -39,7 +39,7 @@ Partial Public Class LicenseForm
             ' them along, and they end up on the last tab. PopulateLicenseDetails moves them again
             ' onto whichever tab is selected.
             For Each TabPageItems In MainTabs.TabPages
-                TabPageItems.Controls.Add(ContentPanel)
+                TabPageItems.Controls.Add(LicenseDetailsPanel)
                 TabPageItems.Controls.Add(EvaluationPanel)
                 TabPageItems.Controls.Add(ExpirationPanel)
                 TabPageItems.Controls.Add(NfrConsultingLicensePanel)
@@ -54,10 +54,10 @@ Partial Public Class LicenseForm
 
             ' In this mode no tab pages exist, so PopulateLicenseDetails does nothing when its
             ' event fires (its TabPages.Count guard fails).
-            TopPanel.Visible = False
-            ListPanel.Visible = True
+            ModulesPanel.Visible = False
+            NonModulesPanel.Visible = True
 
-            ListPanel.BringToFront()
+            NonModulesPanel.BringToFront()
         End If
 
         LoadLicenseInfo()
@@ -80,7 +80,7 @@ Partial Public Class LicenseForm
             ' pass.
             MainTabs.SelectedTab.Controls.Clear()
 
-            MainTabs.SelectedTab.Controls.Add(ContentPanel)
+            MainTabs.SelectedTab.Controls.Add(LicenseDetailsPanel)
             MainTabs.SelectedTab.Controls.Add(EvaluationPanel)
             MainTabs.SelectedTab.Controls.Add(ExpirationPanel)
             MainTabs.SelectedTab.Controls.Add(NfrConsultingLicensePanel)
@@ -125,7 +125,7 @@ Partial Public Class LicenseForm
                     LicenseUtilities.ReadWriteProductLicense("USE_CONFIG_FILE", "GET", LicenseUtilities.ConfigFilePath, LicenseUtilities.ProductEdition, LicenseUtilities.ProductVersion, String.Empty, String.Empty, _licenseCode, _currentDayText, _evalDurationText, _licenseEdition, _licenseType, _productName, _licenseNote, _evaluationDays, String.Empty, _customerCompany, String.Empty, String.Empty, String.Empty, _expiresOnText, String.Empty, _validFrom, _activationDate, _maintenanceDate, _moduleNames, _licenseMessages, _edition)
                 End If
 
-                LogTextBox.Text = ""
+                LicenseInfoTextBox.Text = ""
 
                 ' An empty note becomes ".". A note that is Nothing throws here, and the Catch
                 ' below shows that message in the log.
@@ -140,29 +140,29 @@ Partial Public Class LicenseForm
                     ExpirationPanel.Visible = True
                     ExpirationPanel.BringToFront()
 
-                    LogTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
-                    LogTextBox.SelectedText = "Unable to retrieve license information from the license files." + Environment.NewLine + Environment.NewLine
-                    LogTextBox.SelectedText = "Please uninstall and reinstall the application or contact technical support at support@pelvera.example with the product name and version for more information."
+                    LicenseInfoTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
+                    LicenseInfoTextBox.SelectedText = "Unable to retrieve license information from the license files." + Environment.NewLine + Environment.NewLine
+                    LicenseInfoTextBox.SelectedText = "Please uninstall and reinstall the application or contact technical support at support@pelvera.example with the product name and version for more information."
                 Else
                     If _license.IsLicenseValid = True Then
                         ExpirationPanel.Visible = True
                         ExpirationPanel.BringToFront()
 
-                        LogTextBox.Text = ""
+                        LicenseInfoTextBox.Text = ""
 
                         'Details
 
                         as_ProductKeyName = "Your " + _productName + " has expired."
 
-                        LogTextBox.SelectionFont = VersionFont
-                        LogTextBox.SelectionColor = System.Drawing.Color.Red
-                        LogTextBox.SelectedText = as_ProductKeyName
+                        LicenseInfoTextBox.SelectionFont = VersionFont
+                        LicenseInfoTextBox.SelectionColor = System.Drawing.Color.Red
+                        LicenseInfoTextBox.SelectedText = as_ProductKeyName
 
                         as_ProductKeyName = Environment.NewLine + Environment.NewLine + "Please purchase the product to continue using the software by visiting the " + "Pelvera" + " website." + Environment.NewLine + Environment.NewLine + "Click 'Register License Key' button to register the product if you have the valid license."
 
-                        LogTextBox.SelectionFont = LicenseWarningFont
-                        LogTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
-                        LogTextBox.SelectedText = as_ProductKeyName
+                        LicenseInfoTextBox.SelectionFont = LicenseWarningFont
+                        LicenseInfoTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
+                        LicenseInfoTextBox.SelectedText = as_ProductKeyName
 
                         UpgradeButton.Text = "&Purchase..."
                         UpgradeButton.Tag = "http://www.pelvera.example"
@@ -409,8 +409,8 @@ Partial Public Class LicenseForm
                                 NfrcValidToTextBox.Text = LicenseUtilities.GetCultureDateText(_expiresOnText)
 
                             ElseIf _licenseType = "Single License" Or _licenseType = "Multi License" Then
-                                ContentPanel.Visible = True
-                                ContentPanel.BringToFront()
+                                LicenseDetailsPanel.Visible = True
+                                LicenseDetailsPanel.BringToFront()
 
                                 Dim m_strOfflineMaintenance As String
                                 Dim strMaintenance As String
@@ -418,7 +418,7 @@ Partial Public Class LicenseForm
                                 m_strOfflineMaintenance = ""
                                 strMaintenance = ""
 
-                                NotesLabel.Text = "Software" + vbCrLf + "Maintenance:"
+                                SubscriptionOrMaintenanceLabel.Text = "Software" + vbCrLf + "Maintenance:"
 
 
                                 ' Both the start and expiry dates come from the same source: the
@@ -441,19 +441,19 @@ Partial Public Class LicenseForm
                                 ' selected. If that maintenance has expired, the selection
                                 ' switches back to OptionOneRadio further down.
                                 If String.IsNullOrEmpty(strMaintenance) = False Then
-                                    OptionTwoRadio.Checked = True
-                                    OptionTwoRadio.Enabled = True
+                                    MaintenanceYesRadio.Checked = True
+                                    MaintenanceYesRadio.Enabled = True
 
-                                    OptionOneRadio.Enabled = False
-                                    OptionOneRadio.Checked = False
+                                    MaintenanceNoRadio.Enabled = False
+                                    MaintenanceNoRadio.Checked = False
 
-                                    AddressLabel.Text = "Maintenance" + vbCrLf + "Valid From:"
-                                    PhoneLabel.Text = "Maintenance" + vbCrLf + "Valid Until:"
+                                    ValidFromLabel.Text = "Maintenance" + vbCrLf + "Valid From:"
+                                    ValidToLabel.Text = "Maintenance" + vbCrLf + "Valid Until:"
 
-                                    SearchLabel.Visible = True
-                                    SearchTextBox.Visible = True
-                                    SearchLabel.Text = "Expires on:"
-                                    SearchTextBox.Text = LicenseUtilities.GetCultureDateText(strMaintenance)
+                                    ExpiresOnLabel.Visible = True
+                                    ExpiresOnTextBox.Visible = True
+                                    ExpiresOnLabel.Text = "Expires on:"
+                                    ExpiresOnTextBox.Text = LicenseUtilities.GetCultureDateText(strMaintenance)
 
                                     MaintenanceStatusTextBox.Font = MaintenancePurchaseFont
                                     MaintenanceStatusTextBox.ForeColor = Color.Black
@@ -466,66 +466,66 @@ Partial Public Class LicenseForm
                                         If _license.IsMaintenanceExpired(LicenseUtilities.ModuleName) = False Then
                                             Dim fondays As Integer
                                             fondays = _license.GetRemainingDays(strMaintenance)
-                                            EmailTextBox.Text = fondays
+                                            RemainingDaysTextBox.Text = fondays
                                         Else
-                                            CityLabel.Text = "Expired on:"
-                                            CityTextBox.Text = LicenseUtilities.GetCultureDateText(strMaintenance)
+                                            SingleExpiresOnLabel.Text = "Expired on:"
+                                            SingleExpiresOnTextBox.Text = LicenseUtilities.GetCultureDateText(strMaintenance)
 
                                             MaintenanceStatusTextBox.Font = MaintenanceExpirationFont
                                             MaintenanceStatusTextBox.ForeColor = Color.Red
                                             MaintenanceStatusTextBox.Text = "Expired"
 
-                                            EmailTextBox.Text = "0"
+                                            RemainingDaysTextBox.Text = "0"
 
-                                            OptionTwoRadio.Checked = False
-                                            OptionTwoRadio.Enabled = False
-                                            OptionOneRadio.Enabled = True
-                                            OptionOneRadio.Checked = True
+                                            MaintenanceYesRadio.Checked = False
+                                            MaintenanceYesRadio.Enabled = False
+                                            MaintenanceNoRadio.Enabled = True
+                                            MaintenanceNoRadio.Checked = True
                                         End If
                                     Else
                                         If _license.IsMaintenanceExpired("") = False Then
                                             Dim fondays As Integer
                                             fondays = _license.GetRemainingDays(strMaintenance)
-                                            EmailTextBox.Text = fondays
+                                            RemainingDaysTextBox.Text = fondays
                                         Else
-                                            CityLabel.Text = "Maintenance" + vbCrLf + "Expired on:"
-                                            CityTextBox.Text = LicenseUtilities.GetCultureDateText(strMaintenance)
+                                            SingleExpiresOnLabel.Text = "Maintenance" + vbCrLf + "Expired on:"
+                                            SingleExpiresOnTextBox.Text = LicenseUtilities.GetCultureDateText(strMaintenance)
 
                                             MaintenanceStatusTextBox.Font = MaintenanceExpirationFont
                                             MaintenanceStatusTextBox.ForeColor = Color.Red
                                             MaintenanceStatusTextBox.Text = "Expired"
 
-                                            EmailTextBox.Text = "0"
+                                            RemainingDaysTextBox.Text = "0"
 
-                                            OptionTwoRadio.Checked = False
-                                            OptionTwoRadio.Enabled = False
-                                            OptionOneRadio.Enabled = True
-                                            OptionOneRadio.Checked = True
+                                            MaintenanceYesRadio.Checked = False
+                                            MaintenanceYesRadio.Enabled = False
+                                            MaintenanceNoRadio.Enabled = True
+                                            MaintenanceNoRadio.Checked = True
                                         End If
                                     End If
 
-                                    AddressTextBox.Text = LicenseUtilities.GetCultureDateText(m_strOfflineMaintenance)
-                                    PhoneTextBox.Text = LicenseUtilities.GetCultureDateText(strMaintenance)
+                                    ValidFromTextBox.Text = LicenseUtilities.GetCultureDateText(m_strOfflineMaintenance)
+                                    ValidToTextBox.Text = LicenseUtilities.GetCultureDateText(strMaintenance)
                                 Else
                                     ' With no maintenance date, the date and remaining-days fields
                                     ' are hidden and the status reads "None".
-                                    SearchLabel.Visible = False
-                                    SearchTextBox.Visible = False
+                                    ExpiresOnLabel.Visible = False
+                                    ExpiresOnTextBox.Visible = False
 
-                                    OptionOneRadio.Checked = True
-                                    OptionOneRadio.Enabled = True
-                                    OptionTwoRadio.Checked = False
-                                    OptionTwoRadio.Enabled = False
+                                    MaintenanceNoRadio.Checked = True
+                                    MaintenanceNoRadio.Enabled = True
+                                    MaintenanceYesRadio.Checked = False
+                                    MaintenanceYesRadio.Enabled = False
 
-                                    AddressLabel.Visible = False
-                                    AddressTextBox.Visible = False
-                                    PhoneLabel.Visible = False
-                                    PhoneTextBox.Visible = False
+                                    ValidFromLabel.Visible = False
+                                    ValidFromTextBox.Visible = False
+                                    ValidToLabel.Visible = False
+                                    ValidToTextBox.Visible = False
 
-                                    AddressLabel.Text = "Valid From:"
-                                    PhoneLabel.Text = "Valid Until:"
-                                    EmailLabel.Visible = False
-                                    EmailTextBox.Visible = False
+                                    ValidFromLabel.Text = "Valid From:"
+                                    ValidToLabel.Text = "Valid Until:"
+                                    RemainingDaysLabel.Visible = False
+                                    RemainingDaysTextBox.Visible = False
 
                                     MaintenanceStatusTextBox.Font = MaintenancePurchaseFont
                                     MaintenanceStatusTextBox.ForeColor = Color.Black
@@ -533,7 +533,7 @@ Partial Public Class LicenseForm
                                 End If
 
                                 LicensedToTextBox.Text = _customerCompany
-                                ServerTextBox.Text = _licenseNote.Trim()
+                                DescriptionTextBox.Text = _licenseNote.Trim()
                             End If
                             ' IIf evaluates both arguments and returns Object. An NFR license is
                             ' offered a purchase, and the other licensed types an upgrade.
@@ -578,10 +578,10 @@ Partial Public Class LicenseForm
                 ExpirationPanel.Visible = True
                 ExpirationPanel.BringToFront()
 
-                LogTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
-                LogTextBox.SelectedText = "The following error occurred while loading license information:" + Environment.NewLine + Environment.NewLine
-                LogTextBox.SelectionColor = System.Drawing.Color.Red
-                LogTextBox.SelectedText = as_ErrObj.Message
+                LicenseInfoTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
+                LicenseInfoTextBox.SelectedText = "The following error occurred while loading license information:" + Environment.NewLine + Environment.NewLine
+                LicenseInfoTextBox.SelectionColor = System.Drawing.Color.Red
+                LicenseInfoTextBox.SelectedText = as_ErrObj.Message
             End Try
 
         End If

@@ -28,21 +28,21 @@ Partial Class LicenseForm
         Me.MainTabs = New System.Windows.Forms.TabControl()
         Me.FirstTabPage = New System.Windows.Forms.TabPage()
         Me.ExpirationPanel = New System.Windows.Forms.Panel()
-        Me.LogTextBox = New System.Windows.Forms.RichTextBox()
-        Me.ContentPanel = New System.Windows.Forms.Panel()
+        Me.LicenseInfoTextBox = New System.Windows.Forms.RichTextBox()
+        Me.LicenseDetailsPanel = New System.Windows.Forms.Panel()
         Me.MaintenanceStatusTextBox = New System.Windows.Forms.TextBox()
-        Me.ServerTextBox = New System.Windows.Forms.TextBox()
-        Me.SearchTextBox = New System.Windows.Forms.TextBox()
-        Me.SearchLabel = New System.Windows.Forms.Label()
-        Me.EmailTextBox = New System.Windows.Forms.TextBox()
-        Me.EmailLabel = New System.Windows.Forms.Label()
-        Me.PhoneTextBox = New System.Windows.Forms.TextBox()
-        Me.PhoneLabel = New System.Windows.Forms.Label()
-        Me.AddressTextBox = New System.Windows.Forms.TextBox()
-        Me.AddressLabel = New System.Windows.Forms.Label()
-        Me.OptionOneRadio = New System.Windows.Forms.RadioButton()
-        Me.OptionTwoRadio = New System.Windows.Forms.RadioButton()
-        Me.NotesLabel = New System.Windows.Forms.Label()
+        Me.DescriptionTextBox = New System.Windows.Forms.TextBox()
+        Me.ExpiresOnTextBox = New System.Windows.Forms.TextBox()
+        Me.ExpiresOnLabel = New System.Windows.Forms.Label()
+        Me.RemainingDaysTextBox = New System.Windows.Forms.TextBox()
+        Me.RemainingDaysLabel = New System.Windows.Forms.Label()
+        Me.ValidToTextBox = New System.Windows.Forms.TextBox()
+        Me.ValidToLabel = New System.Windows.Forms.Label()
+        Me.ValidFromTextBox = New System.Windows.Forms.TextBox()
+        Me.ValidFromLabel = New System.Windows.Forms.Label()
+        Me.MaintenanceNoRadio = New System.Windows.Forms.RadioButton()
+        Me.MaintenanceYesRadio = New System.Windows.Forms.RadioButton()
+        Me.SubscriptionOrMaintenanceLabel = New System.Windows.Forms.Label()
         Me.DescriptionLabel = New System.Windows.Forms.Label()
         Me.LicenseTypeTextBox = New System.Windows.Forms.TextBox()
         Me.LicenseTypeLabel = New System.Windows.Forms.Label()
@@ -76,56 +76,56 @@ Partial Class LicenseForm
         Me.EvalLicenseTypeTextBox = New System.Windows.Forms.TextBox()
         Me.EvalLicenseTypeLabel = New System.Windows.Forms.Label()
         Me.SecondTabPage = New System.Windows.Forms.TabPage()
-        Me.TopPanel = New System.Windows.Forms.Panel()
-        Me.ListPanel = New System.Windows.Forms.Panel()
-        Me.ActionsGroup = New System.Windows.Forms.GroupBox()
-        Me.SidePanel = New System.Windows.Forms.Panel()
+        Me.ModulesPanel = New System.Windows.Forms.Panel()
+        Me.NonModulesPanel = New System.Windows.Forms.Panel()
+        Me.SingleGroup = New System.Windows.Forms.GroupBox()
+        Me.SingleLicenseDetailsPanel = New System.Windows.Forms.Panel()
         Me.SingleMaintenanceStatusTextBox = New System.Windows.Forms.TextBox()
         Me.SingleMaintenanceStatusLabel = New System.Windows.Forms.Label()
-        Me.StateTextBox = New System.Windows.Forms.TextBox()
-        Me.CityTextBox = New System.Windows.Forms.TextBox()
-        Me.CityLabel = New System.Windows.Forms.Label()
-        Me.ZipTextBox = New System.Windows.Forms.TextBox()
-        Me.ZipLabel = New System.Windows.Forms.Label()
-        Me.RegionTextBox = New System.Windows.Forms.TextBox()
-        Me.RegionLabel = New System.Windows.Forms.Label()
-        Me.LimitTextBox = New System.Windows.Forms.TextBox()
-        Me.LimitLabel = New System.Windows.Forms.Label()
-        Me.ModeTwoRadio = New System.Windows.Forms.RadioButton()
-        Me.ModeOneRadio = New System.Windows.Forms.RadioButton()
-        Me.ModeLabel = New System.Windows.Forms.Label()
-        Me.KeyLabel = New System.Windows.Forms.Label()
-        Me.KeyTextBox = New System.Windows.Forms.TextBox()
-        Me.TokenLabel = New System.Windows.Forms.Label()
-        Me.TokenTextBox = New System.Windows.Forms.TextBox()
-        Me.ServerLabel = New System.Windows.Forms.Label()
-        Me.InfoPanel = New System.Windows.Forms.Panel()
-        Me.InfoTextBox = New System.Windows.Forms.TextBox()
-        Me.WarningTextBox = New System.Windows.Forms.TextBox()
-        Me.WarningLabel = New System.Windows.Forms.Label()
-        Me.ErrorTextBox = New System.Windows.Forms.TextBox()
-        Me.ErrorLabel = New System.Windows.Forms.Label()
-        Me.ProgressTextBox = New System.Windows.Forms.TextBox()
-        Me.ProgressLabel = New System.Windows.Forms.Label()
-        Me.NoteHintLabel = New System.Windows.Forms.Label()
-        Me.CountryTextBox = New System.Windows.Forms.TextBox()
-        Me.CountryLabel = New System.Windows.Forms.Label()
+        Me.SingleDescriptionTextBox = New System.Windows.Forms.TextBox()
+        Me.SingleExpiresOnTextBox = New System.Windows.Forms.TextBox()
+        Me.SingleExpiresOnLabel = New System.Windows.Forms.Label()
+        Me.SingleRemainingDaysTextBox = New System.Windows.Forms.TextBox()
+        Me.SingleRemainingDaysLabel = New System.Windows.Forms.Label()
+        Me.SingleValidToTextBox = New System.Windows.Forms.TextBox()
+        Me.SingleValidToLabel = New System.Windows.Forms.Label()
+        Me.SingleValidFromTextBox = New System.Windows.Forms.TextBox()
+        Me.SingleValidFromLabel = New System.Windows.Forms.Label()
+        Me.SingleMaintenanceNoRadio = New System.Windows.Forms.RadioButton()
+        Me.SingleMaintenanceYesRadio = New System.Windows.Forms.RadioButton()
+        Me.SingleSubscriptionOrMaintenanceLabel = New System.Windows.Forms.Label()
+        Me.SingleDescriptionLabel = New System.Windows.Forms.Label()
+        Me.SingleLicenseTypeTextBox = New System.Windows.Forms.TextBox()
+        Me.SingleLicenseTypeLabel = New System.Windows.Forms.Label()
+        Me.SingleLicensedToTextBox = New System.Windows.Forms.TextBox()
+        Me.SingleLicensedToLabel = New System.Windows.Forms.Label()
+        Me.SingleEvaluationPanel = New System.Windows.Forms.Panel()
+        Me.SingleEvalDescriptionTextBox = New System.Windows.Forms.TextBox()
+        Me.SingleCurrentDayTextBox = New System.Windows.Forms.TextBox()
+        Me.SingleCurrentDayLabel = New System.Windows.Forms.Label()
+        Me.SingleEvalDurationTextBox = New System.Windows.Forms.TextBox()
+        Me.SingleEvalDurationLabel = New System.Windows.Forms.Label()
+        Me.SingleEvalRemainingDaysTextBox = New System.Windows.Forms.TextBox()
+        Me.SingleEvalRemainingDaysLabel = New System.Windows.Forms.Label()
+        Me.SingleEvalDescriptionLabel = New System.Windows.Forms.Label()
+        Me.SingleEvalLicenseTypeTextBox = New System.Windows.Forms.TextBox()
+        Me.SingleEvalLicenseTypeLabel = New System.Windows.Forms.Label()
         Me.SingleExpirationPanel = New System.Windows.Forms.Panel()
-        Me.OutputTextBox = New System.Windows.Forms.RichTextBox()
-        Me.ActionPanel = New System.Windows.Forms.Panel()
+        Me.SingleLicenseInfoTextBox = New System.Windows.Forms.RichTextBox()
+        Me.SingleNfrConsultingLicensePanel = New System.Windows.Forms.Panel()
         Me.SingleNfrValidDetailsPanel = New System.Windows.Forms.Panel()
-        Me.ChecksumTextBox = New System.Windows.Forms.TextBox()
-        Me.LinkTextBox = New System.Windows.Forms.TextBox()
-        Me.SignatureLabel = New System.Windows.Forms.Label()
-        Me.ContactTextBox = New System.Windows.Forms.TextBox()
-        Me.ExtraLabel = New System.Windows.Forms.Label()
+        Me.SingleNfrcValidFromTextBox = New System.Windows.Forms.TextBox()
+        Me.SingleNfrcRemainingDaysTextBox = New System.Windows.Forms.TextBox()
+        Me.SingleNfrcRemainingDaysLabel = New System.Windows.Forms.Label()
+        Me.SingleNfrcValidToTextBox = New System.Windows.Forms.TextBox()
+        Me.SingleNfrcValidToLabel = New System.Windows.Forms.Label()
         Me.SingleNfrcValidFromLabel = New System.Windows.Forms.Label()
-        Me.LicenseTextBox = New System.Windows.Forms.TextBox()
-        Me.AuthorTextBox = New System.Windows.Forms.TextBox()
-        Me.HashTextBox = New System.Windows.Forms.TextBox()
-        Me.SignatureTextBox = New System.Windows.Forms.TextBox()
-        Me.ChecksumLabel = New System.Windows.Forms.Label()
-        Me.HashLabel = New System.Windows.Forms.Label()
+        Me.SingleNfrcDescriptionTextBox = New System.Windows.Forms.TextBox()
+        Me.SingleNfrcExpiresOnTextBox = New System.Windows.Forms.TextBox()
+        Me.SingleNfrcLicensedToTextBox = New System.Windows.Forms.TextBox()
+        Me.SingleNfrcLicenseTypeTextBox = New System.Windows.Forms.TextBox()
+        Me.SingleNfrcDescriptionLabel = New System.Windows.Forms.Label()
+        Me.SingleNfrcExpiresOnLabel = New System.Windows.Forms.Label()
         Me.SingleNfrcLicensedToLabel = New System.Windows.Forms.Label()
         Me.SingleNfrcLicenseTypeLabel = New System.Windows.Forms.Label()
         Me.ComputerNameLabel = New System.Windows.Forms.Label()
@@ -140,17 +140,17 @@ Partial Class LicenseForm
         Me.MainTabs.SuspendLayout()
         Me.FirstTabPage.SuspendLayout()
         Me.ExpirationPanel.SuspendLayout()
-        Me.ContentPanel.SuspendLayout()
+        Me.LicenseDetailsPanel.SuspendLayout()
         Me.NfrConsultingLicensePanel.SuspendLayout()
         Me.NfrValidDetailsPanel.SuspendLayout()
         Me.EvaluationPanel.SuspendLayout()
-        Me.TopPanel.SuspendLayout()
-        Me.ListPanel.SuspendLayout()
-        Me.ActionsGroup.SuspendLayout()
-        Me.SidePanel.SuspendLayout()
-        Me.InfoPanel.SuspendLayout()
+        Me.ModulesPanel.SuspendLayout()
+        Me.NonModulesPanel.SuspendLayout()
+        Me.SingleGroup.SuspendLayout()
+        Me.SingleLicenseDetailsPanel.SuspendLayout()
+        Me.SingleEvaluationPanel.SuspendLayout()
         Me.SingleExpirationPanel.SuspendLayout()
-        Me.ActionPanel.SuspendLayout()
+        Me.SingleNfrConsultingLicensePanel.SuspendLayout()
         Me.SingleNfrValidDetailsPanel.SuspendLayout()
         CType(Me.ProductPictureBox, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
@@ -322,7 +322,7 @@ Partial Class LicenseForm
         '
         Me.FirstTabPage.BackColor = System.Drawing.SystemColors.Control
         Me.FirstTabPage.Controls.Add(Me.ExpirationPanel)
-        Me.FirstTabPage.Controls.Add(Me.ContentPanel)
+        Me.FirstTabPage.Controls.Add(Me.LicenseDetailsPanel)
         Me.FirstTabPage.Controls.Add(Me.NfrConsultingLicensePanel)
         Me.FirstTabPage.Controls.Add(Me.EvaluationPanel)
         Me.FirstTabPage.ForeColor = System.Drawing.SystemColors.WindowText
@@ -336,7 +336,7 @@ Partial Class LicenseForm
         'pnlExpiration
         '
         Me.ExpirationPanel.AutoScroll = True
-        Me.ExpirationPanel.Controls.Add(Me.LogTextBox)
+        Me.ExpirationPanel.Controls.Add(Me.LicenseInfoTextBox)
         Me.ExpirationPanel.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ExpirationPanel.Location = New System.Drawing.Point(3, 3)
         Me.ExpirationPanel.Name = "pnlExpiration"
@@ -345,42 +345,42 @@ Partial Class LicenseForm
         '
         'txtLicenseInfo
         '
-        Me.LogTextBox.BackColor = System.Drawing.SystemColors.Control
-        Me.LogTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.LogTextBox.Location = New System.Drawing.Point(3, 4)
-        Me.LogTextBox.Name = "txtLicenseInfo"
-        Me.LogTextBox.ReadOnly = True
-        Me.LogTextBox.ScrollBars = System.Windows.Forms.RichTextBoxScrollBars.Vertical
-        Me.LogTextBox.Size = New System.Drawing.Size(494, 140)
-        Me.LogTextBox.TabIndex = 24
-        Me.LogTextBox.Text = ""
+        Me.LicenseInfoTextBox.BackColor = System.Drawing.SystemColors.Control
+        Me.LicenseInfoTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
+        Me.LicenseInfoTextBox.Location = New System.Drawing.Point(3, 4)
+        Me.LicenseInfoTextBox.Name = "txtLicenseInfo"
+        Me.LicenseInfoTextBox.ReadOnly = True
+        Me.LicenseInfoTextBox.ScrollBars = System.Windows.Forms.RichTextBoxScrollBars.Vertical
+        Me.LicenseInfoTextBox.Size = New System.Drawing.Size(494, 140)
+        Me.LicenseInfoTextBox.TabIndex = 24
+        Me.LicenseInfoTextBox.Text = ""
         '
         'PnlLicenseDetails
         '
-        Me.ContentPanel.AutoScroll = True
-        Me.ContentPanel.Controls.Add(Me.MaintenanceStatusTextBox)
-        Me.ContentPanel.Controls.Add(Me.ServerTextBox)
-        Me.ContentPanel.Controls.Add(Me.SearchTextBox)
-        Me.ContentPanel.Controls.Add(Me.SearchLabel)
-        Me.ContentPanel.Controls.Add(Me.EmailTextBox)
-        Me.ContentPanel.Controls.Add(Me.EmailLabel)
-        Me.ContentPanel.Controls.Add(Me.PhoneTextBox)
-        Me.ContentPanel.Controls.Add(Me.PhoneLabel)
-        Me.ContentPanel.Controls.Add(Me.AddressTextBox)
-        Me.ContentPanel.Controls.Add(Me.AddressLabel)
-        Me.ContentPanel.Controls.Add(Me.OptionOneRadio)
-        Me.ContentPanel.Controls.Add(Me.OptionTwoRadio)
-        Me.ContentPanel.Controls.Add(Me.NotesLabel)
-        Me.ContentPanel.Controls.Add(Me.DescriptionLabel)
-        Me.ContentPanel.Controls.Add(Me.LicenseTypeTextBox)
-        Me.ContentPanel.Controls.Add(Me.LicenseTypeLabel)
-        Me.ContentPanel.Controls.Add(Me.LicensedToTextBox)
-        Me.ContentPanel.Controls.Add(Me.LicensedToLabel)
-        Me.ContentPanel.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.ContentPanel.Location = New System.Drawing.Point(3, 3)
-        Me.ContentPanel.Name = "PnlLicenseDetails"
-        Me.ContentPanel.Size = New System.Drawing.Size(513, 144)
-        Me.ContentPanel.TabIndex = 2
+        Me.LicenseDetailsPanel.AutoScroll = True
+        Me.LicenseDetailsPanel.Controls.Add(Me.MaintenanceStatusTextBox)
+        Me.LicenseDetailsPanel.Controls.Add(Me.DescriptionTextBox)
+        Me.LicenseDetailsPanel.Controls.Add(Me.ExpiresOnTextBox)
+        Me.LicenseDetailsPanel.Controls.Add(Me.ExpiresOnLabel)
+        Me.LicenseDetailsPanel.Controls.Add(Me.RemainingDaysTextBox)
+        Me.LicenseDetailsPanel.Controls.Add(Me.RemainingDaysLabel)
+        Me.LicenseDetailsPanel.Controls.Add(Me.ValidToTextBox)
+        Me.LicenseDetailsPanel.Controls.Add(Me.ValidToLabel)
+        Me.LicenseDetailsPanel.Controls.Add(Me.ValidFromTextBox)
+        Me.LicenseDetailsPanel.Controls.Add(Me.ValidFromLabel)
+        Me.LicenseDetailsPanel.Controls.Add(Me.MaintenanceNoRadio)
+        Me.LicenseDetailsPanel.Controls.Add(Me.MaintenanceYesRadio)
+        Me.LicenseDetailsPanel.Controls.Add(Me.SubscriptionOrMaintenanceLabel)
+        Me.LicenseDetailsPanel.Controls.Add(Me.DescriptionLabel)
+        Me.LicenseDetailsPanel.Controls.Add(Me.LicenseTypeTextBox)
+        Me.LicenseDetailsPanel.Controls.Add(Me.LicenseTypeLabel)
+        Me.LicenseDetailsPanel.Controls.Add(Me.LicensedToTextBox)
+        Me.LicenseDetailsPanel.Controls.Add(Me.LicensedToLabel)
+        Me.LicenseDetailsPanel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.LicenseDetailsPanel.Location = New System.Drawing.Point(3, 3)
+        Me.LicenseDetailsPanel.Name = "PnlLicenseDetails"
+        Me.LicenseDetailsPanel.Size = New System.Drawing.Size(513, 144)
+        Me.LicenseDetailsPanel.TabIndex = 2
         '
         'txtMaintenanceStatus
         '
@@ -395,124 +395,124 @@ Partial Class LicenseForm
         '
         'txtDescription
         '
-        Me.ServerTextBox.AcceptsReturn = True
-        Me.ServerTextBox.BackColor = System.Drawing.SystemColors.Control
-        Me.ServerTextBox.Location = New System.Drawing.Point(114, 57)
-        Me.ServerTextBox.Multiline = True
-        Me.ServerTextBox.Name = "txtDescription"
-        Me.ServerTextBox.ReadOnly = True
-        Me.ServerTextBox.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
-        Me.ServerTextBox.Size = New System.Drawing.Size(383, 43)
-        Me.ServerTextBox.TabIndex = 5
+        Me.DescriptionTextBox.AcceptsReturn = True
+        Me.DescriptionTextBox.BackColor = System.Drawing.SystemColors.Control
+        Me.DescriptionTextBox.Location = New System.Drawing.Point(114, 57)
+        Me.DescriptionTextBox.Multiline = True
+        Me.DescriptionTextBox.Name = "txtDescription"
+        Me.DescriptionTextBox.ReadOnly = True
+        Me.DescriptionTextBox.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
+        Me.DescriptionTextBox.Size = New System.Drawing.Size(383, 43)
+        Me.DescriptionTextBox.TabIndex = 5
         '
         'txtExpiresOn
         '
-        Me.SearchTextBox.Location = New System.Drawing.Point(114, 132)
-        Me.SearchTextBox.Name = "txtExpiresOn"
-        Me.SearchTextBox.ReadOnly = True
-        Me.SearchTextBox.Size = New System.Drawing.Size(383, 21)
-        Me.SearchTextBox.TabIndex = 9
+        Me.ExpiresOnTextBox.Location = New System.Drawing.Point(114, 132)
+        Me.ExpiresOnTextBox.Name = "txtExpiresOn"
+        Me.ExpiresOnTextBox.ReadOnly = True
+        Me.ExpiresOnTextBox.Size = New System.Drawing.Size(383, 21)
+        Me.ExpiresOnTextBox.TabIndex = 9
         '
         'lblExpiresOn
         '
-        Me.SearchLabel.AutoSize = True
-        Me.SearchLabel.Location = New System.Drawing.Point(7, 135)
-        Me.SearchLabel.Name = "lblExpiresOn"
-        Me.SearchLabel.Size = New System.Drawing.Size(63, 13)
-        Me.SearchLabel.TabIndex = 8
-        Me.SearchLabel.Text = "Expires On:"
+        Me.ExpiresOnLabel.AutoSize = True
+        Me.ExpiresOnLabel.Location = New System.Drawing.Point(7, 135)
+        Me.ExpiresOnLabel.Name = "lblExpiresOn"
+        Me.ExpiresOnLabel.Size = New System.Drawing.Size(63, 13)
+        Me.ExpiresOnLabel.TabIndex = 8
+        Me.ExpiresOnLabel.Text = "Expires On:"
         '
         'txtRemainingDays
         '
-        Me.EmailTextBox.Location = New System.Drawing.Point(112, 210)
-        Me.EmailTextBox.Name = "txtRemainingDays"
-        Me.EmailTextBox.ReadOnly = True
-        Me.EmailTextBox.Size = New System.Drawing.Size(383, 21)
-        Me.EmailTextBox.TabIndex = 14
-        Me.EmailTextBox.Visible = False
+        Me.RemainingDaysTextBox.Location = New System.Drawing.Point(112, 210)
+        Me.RemainingDaysTextBox.Name = "txtRemainingDays"
+        Me.RemainingDaysTextBox.ReadOnly = True
+        Me.RemainingDaysTextBox.Size = New System.Drawing.Size(383, 21)
+        Me.RemainingDaysTextBox.TabIndex = 14
+        Me.RemainingDaysTextBox.Visible = False
         '
         'lblRemainingDays
         '
-        Me.EmailLabel.AutoSize = True
-        Me.EmailLabel.Location = New System.Drawing.Point(7, 213)
-        Me.EmailLabel.Name = "lblRemainingDays"
-        Me.EmailLabel.Size = New System.Drawing.Size(87, 13)
-        Me.EmailLabel.TabIndex = 13
-        Me.EmailLabel.Text = "Remaining Days:"
-        Me.EmailLabel.Visible = False
+        Me.RemainingDaysLabel.AutoSize = True
+        Me.RemainingDaysLabel.Location = New System.Drawing.Point(7, 213)
+        Me.RemainingDaysLabel.Name = "lblRemainingDays"
+        Me.RemainingDaysLabel.Size = New System.Drawing.Size(87, 13)
+        Me.RemainingDaysLabel.TabIndex = 13
+        Me.RemainingDaysLabel.Text = "Remaining Days:"
+        Me.RemainingDaysLabel.Visible = False
         '
         'txtValidTo
         '
-        Me.PhoneTextBox.Location = New System.Drawing.Point(112, 182)
-        Me.PhoneTextBox.Name = "txtValidTo"
-        Me.PhoneTextBox.ReadOnly = True
-        Me.PhoneTextBox.Size = New System.Drawing.Size(383, 21)
-        Me.PhoneTextBox.TabIndex = 12
-        Me.PhoneTextBox.Visible = False
+        Me.ValidToTextBox.Location = New System.Drawing.Point(112, 182)
+        Me.ValidToTextBox.Name = "txtValidTo"
+        Me.ValidToTextBox.ReadOnly = True
+        Me.ValidToTextBox.Size = New System.Drawing.Size(383, 21)
+        Me.ValidToTextBox.TabIndex = 12
+        Me.ValidToTextBox.Visible = False
         '
         'lblValidTo
         '
-        Me.PhoneLabel.AutoSize = True
-        Me.PhoneLabel.Location = New System.Drawing.Point(7, 182)
-        Me.PhoneLabel.Name = "lblValidTo"
-        Me.PhoneLabel.Size = New System.Drawing.Size(48, 13)
-        Me.PhoneLabel.TabIndex = 11
-        Me.PhoneLabel.Text = "Valid To:"
-        Me.PhoneLabel.Visible = False
+        Me.ValidToLabel.AutoSize = True
+        Me.ValidToLabel.Location = New System.Drawing.Point(7, 182)
+        Me.ValidToLabel.Name = "lblValidTo"
+        Me.ValidToLabel.Size = New System.Drawing.Size(48, 13)
+        Me.ValidToLabel.TabIndex = 11
+        Me.ValidToLabel.Text = "Valid To:"
+        Me.ValidToLabel.Visible = False
         '
         'txtValidFrom
         '
-        Me.AddressTextBox.Location = New System.Drawing.Point(114, 155)
-        Me.AddressTextBox.Name = "txtValidFrom"
-        Me.AddressTextBox.ReadOnly = True
-        Me.AddressTextBox.Size = New System.Drawing.Size(383, 21)
-        Me.AddressTextBox.TabIndex = 11
-        Me.AddressTextBox.Visible = False
+        Me.ValidFromTextBox.Location = New System.Drawing.Point(114, 155)
+        Me.ValidFromTextBox.Name = "txtValidFrom"
+        Me.ValidFromTextBox.ReadOnly = True
+        Me.ValidFromTextBox.Size = New System.Drawing.Size(383, 21)
+        Me.ValidFromTextBox.TabIndex = 11
+        Me.ValidFromTextBox.Visible = False
         '
         'lblValidFrom
         '
-        Me.AddressLabel.AutoSize = True
-        Me.AddressLabel.Location = New System.Drawing.Point(7, 155)
-        Me.AddressLabel.Name = "lblValidFrom"
-        Me.AddressLabel.Size = New System.Drawing.Size(60, 13)
-        Me.AddressLabel.TabIndex = 10
-        Me.AddressLabel.Text = "Valid From:"
-        Me.AddressLabel.Visible = False
+        Me.ValidFromLabel.AutoSize = True
+        Me.ValidFromLabel.Location = New System.Drawing.Point(7, 155)
+        Me.ValidFromLabel.Name = "lblValidFrom"
+        Me.ValidFromLabel.Size = New System.Drawing.Size(60, 13)
+        Me.ValidFromLabel.TabIndex = 10
+        Me.ValidFromLabel.Text = "Valid From:"
+        Me.ValidFromLabel.Visible = False
         '
         'rdoNo
         '
-        Me.OptionOneRadio.AutoSize = True
-        Me.OptionOneRadio.Enabled = False
-        Me.OptionOneRadio.Location = New System.Drawing.Point(162, 126)
-        Me.OptionOneRadio.Name = "rdoNo"
-        Me.OptionOneRadio.Size = New System.Drawing.Size(38, 17)
-        Me.OptionOneRadio.TabIndex = 19
-        Me.OptionOneRadio.TabStop = True
-        Me.OptionOneRadio.Text = "No"
-        Me.OptionOneRadio.UseVisualStyleBackColor = True
-        Me.OptionOneRadio.Visible = False
+        Me.MaintenanceNoRadio.AutoSize = True
+        Me.MaintenanceNoRadio.Enabled = False
+        Me.MaintenanceNoRadio.Location = New System.Drawing.Point(162, 126)
+        Me.MaintenanceNoRadio.Name = "rdoNo"
+        Me.MaintenanceNoRadio.Size = New System.Drawing.Size(38, 17)
+        Me.MaintenanceNoRadio.TabIndex = 19
+        Me.MaintenanceNoRadio.TabStop = True
+        Me.MaintenanceNoRadio.Text = "No"
+        Me.MaintenanceNoRadio.UseVisualStyleBackColor = True
+        Me.MaintenanceNoRadio.Visible = False
         '
         'rdoYes
         '
-        Me.OptionTwoRadio.AutoSize = True
-        Me.OptionTwoRadio.Enabled = False
-        Me.OptionTwoRadio.Location = New System.Drawing.Point(112, 126)
-        Me.OptionTwoRadio.Name = "rdoYes"
-        Me.OptionTwoRadio.Size = New System.Drawing.Size(42, 17)
-        Me.OptionTwoRadio.TabIndex = 18
-        Me.OptionTwoRadio.TabStop = True
-        Me.OptionTwoRadio.Text = "Yes"
-        Me.OptionTwoRadio.UseVisualStyleBackColor = True
-        Me.OptionTwoRadio.Visible = False
+        Me.MaintenanceYesRadio.AutoSize = True
+        Me.MaintenanceYesRadio.Enabled = False
+        Me.MaintenanceYesRadio.Location = New System.Drawing.Point(112, 126)
+        Me.MaintenanceYesRadio.Name = "rdoYes"
+        Me.MaintenanceYesRadio.Size = New System.Drawing.Size(42, 17)
+        Me.MaintenanceYesRadio.TabIndex = 18
+        Me.MaintenanceYesRadio.TabStop = True
+        Me.MaintenanceYesRadio.Text = "Yes"
+        Me.MaintenanceYesRadio.UseVisualStyleBackColor = True
+        Me.MaintenanceYesRadio.Visible = False
         '
         'lblSubscriptionOrMaintenance
         '
-        Me.NotesLabel.AutoSize = True
-        Me.NotesLabel.Location = New System.Drawing.Point(7, 97)
-        Me.NotesLabel.Name = "lblSubscriptionOrMaintenance"
-        Me.NotesLabel.Size = New System.Drawing.Size(105, 13)
-        Me.NotesLabel.TabIndex = 6
-        Me.NotesLabel.Text = "Maintenance Active:"
+        Me.SubscriptionOrMaintenanceLabel.AutoSize = True
+        Me.SubscriptionOrMaintenanceLabel.Location = New System.Drawing.Point(7, 97)
+        Me.SubscriptionOrMaintenanceLabel.Name = "lblSubscriptionOrMaintenance"
+        Me.SubscriptionOrMaintenanceLabel.Size = New System.Drawing.Size(105, 13)
+        Me.SubscriptionOrMaintenanceLabel.TabIndex = 6
+        Me.SubscriptionOrMaintenanceLabel.Text = "Maintenance Active:"
         '
         'lblDescription
         '
@@ -841,59 +841,59 @@ Partial Class LicenseForm
         '
         'pnlModules
         '
-        Me.TopPanel.Controls.Add(Me.MainTabs)
-        Me.TopPanel.Location = New System.Drawing.Point(7, 225)
-        Me.TopPanel.Name = "pnlModules"
-        Me.TopPanel.Size = New System.Drawing.Size(536, 185)
-        Me.TopPanel.TabIndex = 13
+        Me.ModulesPanel.Controls.Add(Me.MainTabs)
+        Me.ModulesPanel.Location = New System.Drawing.Point(7, 225)
+        Me.ModulesPanel.Name = "pnlModules"
+        Me.ModulesPanel.Size = New System.Drawing.Size(536, 185)
+        Me.ModulesPanel.TabIndex = 13
         '
         'pnlNonModules
         '
-        Me.ListPanel.Controls.Add(Me.ActionsGroup)
-        Me.ListPanel.Location = New System.Drawing.Point(7, 225)
-        Me.ListPanel.Name = "pnlNonModules"
-        Me.ListPanel.Size = New System.Drawing.Size(536, 185)
-        Me.ListPanel.TabIndex = 14
+        Me.NonModulesPanel.Controls.Add(Me.SingleGroup)
+        Me.NonModulesPanel.Location = New System.Drawing.Point(7, 225)
+        Me.NonModulesPanel.Name = "pnlNonModules"
+        Me.NonModulesPanel.Size = New System.Drawing.Size(536, 185)
+        Me.NonModulesPanel.TabIndex = 14
         '
         'grpSingle
         '
-        Me.ActionsGroup.Controls.Add(Me.SidePanel)
-        Me.ActionsGroup.Controls.Add(Me.InfoPanel)
-        Me.ActionsGroup.Controls.Add(Me.SingleExpirationPanel)
-        Me.ActionsGroup.Controls.Add(Me.ActionPanel)
-        Me.ActionsGroup.Location = New System.Drawing.Point(3, 0)
-        Me.ActionsGroup.Name = "grpSingle"
-        Me.ActionsGroup.Size = New System.Drawing.Size(520, 185)
-        Me.ActionsGroup.TabIndex = 1
-        Me.ActionsGroup.TabStop = False
+        Me.SingleGroup.Controls.Add(Me.SingleLicenseDetailsPanel)
+        Me.SingleGroup.Controls.Add(Me.SingleEvaluationPanel)
+        Me.SingleGroup.Controls.Add(Me.SingleExpirationPanel)
+        Me.SingleGroup.Controls.Add(Me.SingleNfrConsultingLicensePanel)
+        Me.SingleGroup.Location = New System.Drawing.Point(3, 0)
+        Me.SingleGroup.Name = "grpSingle"
+        Me.SingleGroup.Size = New System.Drawing.Size(520, 185)
+        Me.SingleGroup.TabIndex = 1
+        Me.SingleGroup.TabStop = False
         '
         'PnlSingleLicenseDetails
         '
-        Me.SidePanel.AutoScroll = True
-        Me.SidePanel.Controls.Add(Me.SingleMaintenanceStatusTextBox)
-        Me.SidePanel.Controls.Add(Me.SingleMaintenanceStatusLabel)
-        Me.SidePanel.Controls.Add(Me.StateTextBox)
-        Me.SidePanel.Controls.Add(Me.CityTextBox)
-        Me.SidePanel.Controls.Add(Me.CityLabel)
-        Me.SidePanel.Controls.Add(Me.ZipTextBox)
-        Me.SidePanel.Controls.Add(Me.ZipLabel)
-        Me.SidePanel.Controls.Add(Me.RegionTextBox)
-        Me.SidePanel.Controls.Add(Me.RegionLabel)
-        Me.SidePanel.Controls.Add(Me.LimitTextBox)
-        Me.SidePanel.Controls.Add(Me.LimitLabel)
-        Me.SidePanel.Controls.Add(Me.ModeTwoRadio)
-        Me.SidePanel.Controls.Add(Me.ModeOneRadio)
-        Me.SidePanel.Controls.Add(Me.ModeLabel)
-        Me.SidePanel.Controls.Add(Me.KeyLabel)
-        Me.SidePanel.Controls.Add(Me.KeyTextBox)
-        Me.SidePanel.Controls.Add(Me.TokenLabel)
-        Me.SidePanel.Controls.Add(Me.TokenTextBox)
-        Me.SidePanel.Controls.Add(Me.ServerLabel)
-        Me.SidePanel.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.SidePanel.Location = New System.Drawing.Point(3, 17)
-        Me.SidePanel.Name = "PnlSingleLicenseDetails"
-        Me.SidePanel.Size = New System.Drawing.Size(514, 165)
-        Me.SidePanel.TabIndex = 0
+        Me.SingleLicenseDetailsPanel.AutoScroll = True
+        Me.SingleLicenseDetailsPanel.Controls.Add(Me.SingleMaintenanceStatusTextBox)
+        Me.SingleLicenseDetailsPanel.Controls.Add(Me.SingleMaintenanceStatusLabel)
+        Me.SingleLicenseDetailsPanel.Controls.Add(Me.SingleDescriptionTextBox)
+        Me.SingleLicenseDetailsPanel.Controls.Add(Me.SingleExpiresOnTextBox)
+        Me.SingleLicenseDetailsPanel.Controls.Add(Me.SingleExpiresOnLabel)
+        Me.SingleLicenseDetailsPanel.Controls.Add(Me.SingleRemainingDaysTextBox)
+        Me.SingleLicenseDetailsPanel.Controls.Add(Me.SingleRemainingDaysLabel)
+        Me.SingleLicenseDetailsPanel.Controls.Add(Me.SingleValidToTextBox)
+        Me.SingleLicenseDetailsPanel.Controls.Add(Me.SingleValidToLabel)
+        Me.SingleLicenseDetailsPanel.Controls.Add(Me.SingleValidFromTextBox)
+        Me.SingleLicenseDetailsPanel.Controls.Add(Me.SingleValidFromLabel)
+        Me.SingleLicenseDetailsPanel.Controls.Add(Me.SingleMaintenanceNoRadio)
+        Me.SingleLicenseDetailsPanel.Controls.Add(Me.SingleMaintenanceYesRadio)
+        Me.SingleLicenseDetailsPanel.Controls.Add(Me.SingleSubscriptionOrMaintenanceLabel)
+        Me.SingleLicenseDetailsPanel.Controls.Add(Me.SingleDescriptionLabel)
+        Me.SingleLicenseDetailsPanel.Controls.Add(Me.SingleLicenseTypeTextBox)
+        Me.SingleLicenseDetailsPanel.Controls.Add(Me.SingleLicenseTypeLabel)
+        Me.SingleLicenseDetailsPanel.Controls.Add(Me.SingleLicensedToTextBox)
+        Me.SingleLicenseDetailsPanel.Controls.Add(Me.SingleLicensedToLabel)
+        Me.SingleLicenseDetailsPanel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.SingleLicenseDetailsPanel.Location = New System.Drawing.Point(3, 17)
+        Me.SingleLicenseDetailsPanel.Name = "PnlSingleLicenseDetails"
+        Me.SingleLicenseDetailsPanel.Size = New System.Drawing.Size(514, 165)
+        Me.SingleLicenseDetailsPanel.TabIndex = 0
         '
         'txtSingleMaintanenceStatus
         '
@@ -920,298 +920,298 @@ Partial Class LicenseForm
         '
         'txtSingleDescription
         '
-        Me.StateTextBox.BackColor = System.Drawing.SystemColors.Control
-        Me.StateTextBox.Location = New System.Drawing.Point(114, 57)
-        Me.StateTextBox.Multiline = True
-        Me.StateTextBox.Name = "txtSingleDescription"
-        Me.StateTextBox.ReadOnly = True
-        Me.StateTextBox.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
-        Me.StateTextBox.Size = New System.Drawing.Size(383, 43)
-        Me.StateTextBox.TabIndex = 5
+        Me.SingleDescriptionTextBox.BackColor = System.Drawing.SystemColors.Control
+        Me.SingleDescriptionTextBox.Location = New System.Drawing.Point(114, 57)
+        Me.SingleDescriptionTextBox.Multiline = True
+        Me.SingleDescriptionTextBox.Name = "txtSingleDescription"
+        Me.SingleDescriptionTextBox.ReadOnly = True
+        Me.SingleDescriptionTextBox.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
+        Me.SingleDescriptionTextBox.Size = New System.Drawing.Size(383, 43)
+        Me.SingleDescriptionTextBox.TabIndex = 5
         '
         'txtSingleExpiresOn
         '
-        Me.CityTextBox.Location = New System.Drawing.Point(114, 132)
-        Me.CityTextBox.Name = "txtSingleExpiresOn"
-        Me.CityTextBox.ReadOnly = True
-        Me.CityTextBox.Size = New System.Drawing.Size(383, 21)
-        Me.CityTextBox.TabIndex = 9
+        Me.SingleExpiresOnTextBox.Location = New System.Drawing.Point(114, 132)
+        Me.SingleExpiresOnTextBox.Name = "txtSingleExpiresOn"
+        Me.SingleExpiresOnTextBox.ReadOnly = True
+        Me.SingleExpiresOnTextBox.Size = New System.Drawing.Size(383, 21)
+        Me.SingleExpiresOnTextBox.TabIndex = 9
         '
         'lblSingleExpiresOn
         '
-        Me.CityLabel.AutoSize = True
-        Me.CityLabel.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.CityLabel.Location = New System.Drawing.Point(7, 135)
-        Me.CityLabel.Name = "lblSingleExpiresOn"
-        Me.CityLabel.Size = New System.Drawing.Size(63, 13)
-        Me.CityLabel.TabIndex = 8
-        Me.CityLabel.Text = "Expires On:"
+        Me.SingleExpiresOnLabel.AutoSize = True
+        Me.SingleExpiresOnLabel.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleExpiresOnLabel.Location = New System.Drawing.Point(7, 135)
+        Me.SingleExpiresOnLabel.Name = "lblSingleExpiresOn"
+        Me.SingleExpiresOnLabel.Size = New System.Drawing.Size(63, 13)
+        Me.SingleExpiresOnLabel.TabIndex = 8
+        Me.SingleExpiresOnLabel.Text = "Expires On:"
         '
         'txtSingleRemainingDays
         '
-        Me.ZipTextBox.Location = New System.Drawing.Point(112, 210)
-        Me.ZipTextBox.Name = "txtSingleRemainingDays"
-        Me.ZipTextBox.ReadOnly = True
-        Me.ZipTextBox.Size = New System.Drawing.Size(383, 21)
-        Me.ZipTextBox.TabIndex = 13
-        Me.ZipTextBox.Visible = False
+        Me.SingleRemainingDaysTextBox.Location = New System.Drawing.Point(112, 210)
+        Me.SingleRemainingDaysTextBox.Name = "txtSingleRemainingDays"
+        Me.SingleRemainingDaysTextBox.ReadOnly = True
+        Me.SingleRemainingDaysTextBox.Size = New System.Drawing.Size(383, 21)
+        Me.SingleRemainingDaysTextBox.TabIndex = 13
+        Me.SingleRemainingDaysTextBox.Visible = False
         '
         'lblSingleRemainingDays
         '
-        Me.ZipLabel.AutoSize = True
-        Me.ZipLabel.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.ZipLabel.Location = New System.Drawing.Point(7, 213)
-        Me.ZipLabel.Name = "lblSingleRemainingDays"
-        Me.ZipLabel.Size = New System.Drawing.Size(87, 13)
-        Me.ZipLabel.TabIndex = 12
-        Me.ZipLabel.Text = "Remaining Days:"
-        Me.ZipLabel.Visible = False
+        Me.SingleRemainingDaysLabel.AutoSize = True
+        Me.SingleRemainingDaysLabel.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleRemainingDaysLabel.Location = New System.Drawing.Point(7, 213)
+        Me.SingleRemainingDaysLabel.Name = "lblSingleRemainingDays"
+        Me.SingleRemainingDaysLabel.Size = New System.Drawing.Size(87, 13)
+        Me.SingleRemainingDaysLabel.TabIndex = 12
+        Me.SingleRemainingDaysLabel.Text = "Remaining Days:"
+        Me.SingleRemainingDaysLabel.Visible = False
         '
         'txtSingleValidTo
         '
-        Me.RegionTextBox.Location = New System.Drawing.Point(112, 182)
-        Me.RegionTextBox.Name = "txtSingleValidTo"
-        Me.RegionTextBox.ReadOnly = True
-        Me.RegionTextBox.Size = New System.Drawing.Size(383, 21)
-        Me.RegionTextBox.TabIndex = 11
-        Me.RegionTextBox.Visible = False
+        Me.SingleValidToTextBox.Location = New System.Drawing.Point(112, 182)
+        Me.SingleValidToTextBox.Name = "txtSingleValidTo"
+        Me.SingleValidToTextBox.ReadOnly = True
+        Me.SingleValidToTextBox.Size = New System.Drawing.Size(383, 21)
+        Me.SingleValidToTextBox.TabIndex = 11
+        Me.SingleValidToTextBox.Visible = False
         '
         'lblSingleValidTo
         '
-        Me.RegionLabel.AutoSize = True
-        Me.RegionLabel.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.RegionLabel.Location = New System.Drawing.Point(7, 182)
-        Me.RegionLabel.Name = "lblSingleValidTo"
-        Me.RegionLabel.Size = New System.Drawing.Size(48, 13)
-        Me.RegionLabel.TabIndex = 10
-        Me.RegionLabel.Text = "Valid To:"
-        Me.RegionLabel.Visible = False
+        Me.SingleValidToLabel.AutoSize = True
+        Me.SingleValidToLabel.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleValidToLabel.Location = New System.Drawing.Point(7, 182)
+        Me.SingleValidToLabel.Name = "lblSingleValidTo"
+        Me.SingleValidToLabel.Size = New System.Drawing.Size(48, 13)
+        Me.SingleValidToLabel.TabIndex = 10
+        Me.SingleValidToLabel.Text = "Valid To:"
+        Me.SingleValidToLabel.Visible = False
         '
         'txtSingleValidFrom
         '
-        Me.LimitTextBox.Location = New System.Drawing.Point(112, 155)
-        Me.LimitTextBox.Name = "txtSingleValidFrom"
-        Me.LimitTextBox.ReadOnly = True
-        Me.LimitTextBox.Size = New System.Drawing.Size(383, 21)
-        Me.LimitTextBox.TabIndex = 10
-        Me.LimitTextBox.Visible = False
+        Me.SingleValidFromTextBox.Location = New System.Drawing.Point(112, 155)
+        Me.SingleValidFromTextBox.Name = "txtSingleValidFrom"
+        Me.SingleValidFromTextBox.ReadOnly = True
+        Me.SingleValidFromTextBox.Size = New System.Drawing.Size(383, 21)
+        Me.SingleValidFromTextBox.TabIndex = 10
+        Me.SingleValidFromTextBox.Visible = False
         '
         'lblSingleValidFrom
         '
-        Me.LimitLabel.AutoSize = True
-        Me.LimitLabel.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.LimitLabel.Location = New System.Drawing.Point(7, 155)
-        Me.LimitLabel.Name = "lblSingleValidFrom"
-        Me.LimitLabel.Size = New System.Drawing.Size(60, 13)
-        Me.LimitLabel.TabIndex = 9
-        Me.LimitLabel.Text = "Valid From:"
-        Me.LimitLabel.Visible = False
+        Me.SingleValidFromLabel.AutoSize = True
+        Me.SingleValidFromLabel.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleValidFromLabel.Location = New System.Drawing.Point(7, 155)
+        Me.SingleValidFromLabel.Name = "lblSingleValidFrom"
+        Me.SingleValidFromLabel.Size = New System.Drawing.Size(60, 13)
+        Me.SingleValidFromLabel.TabIndex = 9
+        Me.SingleValidFromLabel.Text = "Valid From:"
+        Me.SingleValidFromLabel.Visible = False
         '
         'rdoSingleNO
         '
-        Me.ModeTwoRadio.AutoSize = True
-        Me.ModeTwoRadio.Enabled = False
-        Me.ModeTwoRadio.Location = New System.Drawing.Point(162, 126)
-        Me.ModeTwoRadio.Name = "rdoSingleNO"
-        Me.ModeTwoRadio.Size = New System.Drawing.Size(38, 17)
-        Me.ModeTwoRadio.TabIndex = 18
-        Me.ModeTwoRadio.TabStop = True
-        Me.ModeTwoRadio.Text = "No"
-        Me.ModeTwoRadio.UseVisualStyleBackColor = True
-        Me.ModeTwoRadio.Visible = False
+        Me.SingleMaintenanceNoRadio.AutoSize = True
+        Me.SingleMaintenanceNoRadio.Enabled = False
+        Me.SingleMaintenanceNoRadio.Location = New System.Drawing.Point(162, 126)
+        Me.SingleMaintenanceNoRadio.Name = "rdoSingleNO"
+        Me.SingleMaintenanceNoRadio.Size = New System.Drawing.Size(38, 17)
+        Me.SingleMaintenanceNoRadio.TabIndex = 18
+        Me.SingleMaintenanceNoRadio.TabStop = True
+        Me.SingleMaintenanceNoRadio.Text = "No"
+        Me.SingleMaintenanceNoRadio.UseVisualStyleBackColor = True
+        Me.SingleMaintenanceNoRadio.Visible = False
         '
         'rdoSingleYes
         '
-        Me.ModeOneRadio.AutoSize = True
-        Me.ModeOneRadio.Enabled = False
-        Me.ModeOneRadio.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.ModeOneRadio.Location = New System.Drawing.Point(112, 126)
-        Me.ModeOneRadio.Name = "rdoSingleYes"
-        Me.ModeOneRadio.Size = New System.Drawing.Size(42, 17)
-        Me.ModeOneRadio.TabIndex = 15
-        Me.ModeOneRadio.TabStop = True
-        Me.ModeOneRadio.Text = "Yes"
-        Me.ModeOneRadio.UseVisualStyleBackColor = True
-        Me.ModeOneRadio.Visible = False
+        Me.SingleMaintenanceYesRadio.AutoSize = True
+        Me.SingleMaintenanceYesRadio.Enabled = False
+        Me.SingleMaintenanceYesRadio.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleMaintenanceYesRadio.Location = New System.Drawing.Point(112, 126)
+        Me.SingleMaintenanceYesRadio.Name = "rdoSingleYes"
+        Me.SingleMaintenanceYesRadio.Size = New System.Drawing.Size(42, 17)
+        Me.SingleMaintenanceYesRadio.TabIndex = 15
+        Me.SingleMaintenanceYesRadio.TabStop = True
+        Me.SingleMaintenanceYesRadio.Text = "Yes"
+        Me.SingleMaintenanceYesRadio.UseVisualStyleBackColor = True
+        Me.SingleMaintenanceYesRadio.Visible = False
         '
         'lblSingleSubscriptionOrMaintenance
         '
-        Me.ModeLabel.AutoSize = True
-        Me.ModeLabel.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.ModeLabel.Location = New System.Drawing.Point(7, 97)
-        Me.ModeLabel.Name = "lblSingleSubscriptionOrMaintenance"
-        Me.ModeLabel.Size = New System.Drawing.Size(105, 13)
-        Me.ModeLabel.TabIndex = 6
-        Me.ModeLabel.Text = "Maintenance Active:"
+        Me.SingleSubscriptionOrMaintenanceLabel.AutoSize = True
+        Me.SingleSubscriptionOrMaintenanceLabel.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleSubscriptionOrMaintenanceLabel.Location = New System.Drawing.Point(7, 97)
+        Me.SingleSubscriptionOrMaintenanceLabel.Name = "lblSingleSubscriptionOrMaintenance"
+        Me.SingleSubscriptionOrMaintenanceLabel.Size = New System.Drawing.Size(105, 13)
+        Me.SingleSubscriptionOrMaintenanceLabel.TabIndex = 6
+        Me.SingleSubscriptionOrMaintenanceLabel.Text = "Maintenance Active:"
         '
         'lblSingleDescription
         '
-        Me.KeyLabel.AutoSize = True
-        Me.KeyLabel.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.KeyLabel.Location = New System.Drawing.Point(7, 60)
-        Me.KeyLabel.Name = "lblSingleDescription"
-        Me.KeyLabel.Size = New System.Drawing.Size(102, 13)
-        Me.KeyLabel.TabIndex = 4
-        Me.KeyLabel.Text = "License Description:"
+        Me.SingleDescriptionLabel.AutoSize = True
+        Me.SingleDescriptionLabel.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleDescriptionLabel.Location = New System.Drawing.Point(7, 60)
+        Me.SingleDescriptionLabel.Name = "lblSingleDescription"
+        Me.SingleDescriptionLabel.Size = New System.Drawing.Size(102, 13)
+        Me.SingleDescriptionLabel.TabIndex = 4
+        Me.SingleDescriptionLabel.Text = "License Description:"
         '
         'txtSingleLicenseType
         '
-        Me.KeyTextBox.BackColor = System.Drawing.SystemColors.Control
-        Me.KeyTextBox.Location = New System.Drawing.Point(114, 30)
-        Me.KeyTextBox.Name = "txtSingleLicenseType"
-        Me.KeyTextBox.ReadOnly = True
-        Me.KeyTextBox.Size = New System.Drawing.Size(383, 21)
-        Me.KeyTextBox.TabIndex = 3
+        Me.SingleLicenseTypeTextBox.BackColor = System.Drawing.SystemColors.Control
+        Me.SingleLicenseTypeTextBox.Location = New System.Drawing.Point(114, 30)
+        Me.SingleLicenseTypeTextBox.Name = "txtSingleLicenseType"
+        Me.SingleLicenseTypeTextBox.ReadOnly = True
+        Me.SingleLicenseTypeTextBox.Size = New System.Drawing.Size(383, 21)
+        Me.SingleLicenseTypeTextBox.TabIndex = 3
         '
         'lblSingleLicenseType
         '
-        Me.TokenLabel.AutoSize = True
-        Me.TokenLabel.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.TokenLabel.Location = New System.Drawing.Point(7, 33)
-        Me.TokenLabel.Name = "lblSingleLicenseType"
-        Me.TokenLabel.Size = New System.Drawing.Size(73, 13)
-        Me.TokenLabel.TabIndex = 2
-        Me.TokenLabel.Text = "License Type:"
+        Me.SingleLicenseTypeLabel.AutoSize = True
+        Me.SingleLicenseTypeLabel.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleLicenseTypeLabel.Location = New System.Drawing.Point(7, 33)
+        Me.SingleLicenseTypeLabel.Name = "lblSingleLicenseType"
+        Me.SingleLicenseTypeLabel.Size = New System.Drawing.Size(73, 13)
+        Me.SingleLicenseTypeLabel.TabIndex = 2
+        Me.SingleLicenseTypeLabel.Text = "License Type:"
         '
         'txtSingleLicensedto
         '
-        Me.TokenTextBox.Location = New System.Drawing.Point(114, 3)
-        Me.TokenTextBox.Name = "txtSingleLicensedto"
-        Me.TokenTextBox.ReadOnly = True
-        Me.TokenTextBox.Size = New System.Drawing.Size(383, 21)
-        Me.TokenTextBox.TabIndex = 1
+        Me.SingleLicensedToTextBox.Location = New System.Drawing.Point(114, 3)
+        Me.SingleLicensedToTextBox.Name = "txtSingleLicensedto"
+        Me.SingleLicensedToTextBox.ReadOnly = True
+        Me.SingleLicensedToTextBox.Size = New System.Drawing.Size(383, 21)
+        Me.SingleLicensedToTextBox.TabIndex = 1
         '
         'lblSingleLicensedto
         '
-        Me.ServerLabel.AutoSize = True
-        Me.ServerLabel.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.ServerLabel.Location = New System.Drawing.Point(7, 6)
-        Me.ServerLabel.Name = "lblSingleLicensedto"
-        Me.ServerLabel.Size = New System.Drawing.Size(67, 13)
-        Me.ServerLabel.TabIndex = 0
-        Me.ServerLabel.Text = "Licensed To:"
+        Me.SingleLicensedToLabel.AutoSize = True
+        Me.SingleLicensedToLabel.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleLicensedToLabel.Location = New System.Drawing.Point(7, 6)
+        Me.SingleLicensedToLabel.Name = "lblSingleLicensedto"
+        Me.SingleLicensedToLabel.Size = New System.Drawing.Size(67, 13)
+        Me.SingleLicensedToLabel.TabIndex = 0
+        Me.SingleLicensedToLabel.Text = "Licensed To:"
         '
         'pnlSingleEvaluation
         '
-        Me.InfoPanel.AutoScroll = True
-        Me.InfoPanel.Controls.Add(Me.InfoTextBox)
-        Me.InfoPanel.Controls.Add(Me.WarningTextBox)
-        Me.InfoPanel.Controls.Add(Me.WarningLabel)
-        Me.InfoPanel.Controls.Add(Me.ErrorTextBox)
-        Me.InfoPanel.Controls.Add(Me.ErrorLabel)
-        Me.InfoPanel.Controls.Add(Me.ProgressTextBox)
-        Me.InfoPanel.Controls.Add(Me.ProgressLabel)
-        Me.InfoPanel.Controls.Add(Me.NoteHintLabel)
-        Me.InfoPanel.Controls.Add(Me.CountryTextBox)
-        Me.InfoPanel.Controls.Add(Me.CountryLabel)
-        Me.InfoPanel.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.InfoPanel.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.InfoPanel.Location = New System.Drawing.Point(3, 17)
-        Me.InfoPanel.Name = "pnlSingleEvaluation"
-        Me.InfoPanel.Size = New System.Drawing.Size(514, 165)
-        Me.InfoPanel.TabIndex = 17
+        Me.SingleEvaluationPanel.AutoScroll = True
+        Me.SingleEvaluationPanel.Controls.Add(Me.SingleEvalDescriptionTextBox)
+        Me.SingleEvaluationPanel.Controls.Add(Me.SingleCurrentDayTextBox)
+        Me.SingleEvaluationPanel.Controls.Add(Me.SingleCurrentDayLabel)
+        Me.SingleEvaluationPanel.Controls.Add(Me.SingleEvalDurationTextBox)
+        Me.SingleEvaluationPanel.Controls.Add(Me.SingleEvalDurationLabel)
+        Me.SingleEvaluationPanel.Controls.Add(Me.SingleEvalRemainingDaysTextBox)
+        Me.SingleEvaluationPanel.Controls.Add(Me.SingleEvalRemainingDaysLabel)
+        Me.SingleEvaluationPanel.Controls.Add(Me.SingleEvalDescriptionLabel)
+        Me.SingleEvaluationPanel.Controls.Add(Me.SingleEvalLicenseTypeTextBox)
+        Me.SingleEvaluationPanel.Controls.Add(Me.SingleEvalLicenseTypeLabel)
+        Me.SingleEvaluationPanel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.SingleEvaluationPanel.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleEvaluationPanel.Location = New System.Drawing.Point(3, 17)
+        Me.SingleEvaluationPanel.Name = "pnlSingleEvaluation"
+        Me.SingleEvaluationPanel.Size = New System.Drawing.Size(514, 165)
+        Me.SingleEvaluationPanel.TabIndex = 17
         '
         'txtSingleEvalDescription
         '
-        Me.InfoTextBox.Location = New System.Drawing.Point(114, 30)
-        Me.InfoTextBox.Multiline = True
-        Me.InfoTextBox.Name = "txtSingleEvalDescription"
-        Me.InfoTextBox.ReadOnly = True
-        Me.InfoTextBox.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
-        Me.InfoTextBox.Size = New System.Drawing.Size(383, 43)
-        Me.InfoTextBox.TabIndex = 3
+        Me.SingleEvalDescriptionTextBox.Location = New System.Drawing.Point(114, 30)
+        Me.SingleEvalDescriptionTextBox.Multiline = True
+        Me.SingleEvalDescriptionTextBox.Name = "txtSingleEvalDescription"
+        Me.SingleEvalDescriptionTextBox.ReadOnly = True
+        Me.SingleEvalDescriptionTextBox.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
+        Me.SingleEvalDescriptionTextBox.Size = New System.Drawing.Size(383, 43)
+        Me.SingleEvalDescriptionTextBox.TabIndex = 3
         '
         'txtSingleCurrentDay
         '
-        Me.WarningTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.WarningTextBox.Location = New System.Drawing.Point(114, 87)
-        Me.WarningTextBox.Name = "txtSingleCurrentDay"
-        Me.WarningTextBox.ReadOnly = True
-        Me.WarningTextBox.Size = New System.Drawing.Size(85, 14)
-        Me.WarningTextBox.TabIndex = 5
+        Me.SingleCurrentDayTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
+        Me.SingleCurrentDayTextBox.Location = New System.Drawing.Point(114, 87)
+        Me.SingleCurrentDayTextBox.Name = "txtSingleCurrentDay"
+        Me.SingleCurrentDayTextBox.ReadOnly = True
+        Me.SingleCurrentDayTextBox.Size = New System.Drawing.Size(85, 14)
+        Me.SingleCurrentDayTextBox.TabIndex = 5
         '
         'lblSingleCurrentDay
         '
-        Me.WarningLabel.AutoSize = True
-        Me.WarningLabel.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.WarningLabel.Location = New System.Drawing.Point(7, 87)
-        Me.WarningLabel.Name = "lblSingleCurrentDay"
-        Me.WarningLabel.Size = New System.Drawing.Size(84, 13)
-        Me.WarningLabel.TabIndex = 4
-        Me.WarningLabel.Text = "You are on day:"
+        Me.SingleCurrentDayLabel.AutoSize = True
+        Me.SingleCurrentDayLabel.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleCurrentDayLabel.Location = New System.Drawing.Point(7, 87)
+        Me.SingleCurrentDayLabel.Name = "lblSingleCurrentDay"
+        Me.SingleCurrentDayLabel.Size = New System.Drawing.Size(84, 13)
+        Me.SingleCurrentDayLabel.TabIndex = 4
+        Me.SingleCurrentDayLabel.Text = "You are on day:"
         '
         'txtSingleEvalDuration
         '
-        Me.ErrorTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.ErrorTextBox.Location = New System.Drawing.Point(107, 85)
-        Me.ErrorTextBox.Name = "txtSingleEvalDuration"
-        Me.ErrorTextBox.ReadOnly = True
-        Me.ErrorTextBox.Size = New System.Drawing.Size(85, 14)
-        Me.ErrorTextBox.TabIndex = 6
-        Me.ErrorTextBox.Visible = False
+        Me.SingleEvalDurationTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
+        Me.SingleEvalDurationTextBox.Location = New System.Drawing.Point(107, 85)
+        Me.SingleEvalDurationTextBox.Name = "txtSingleEvalDuration"
+        Me.SingleEvalDurationTextBox.ReadOnly = True
+        Me.SingleEvalDurationTextBox.Size = New System.Drawing.Size(85, 14)
+        Me.SingleEvalDurationTextBox.TabIndex = 6
+        Me.SingleEvalDurationTextBox.Visible = False
         '
         'lblSingleEvalDuration
         '
-        Me.ErrorLabel.AutoSize = True
-        Me.ErrorLabel.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.ErrorLabel.Location = New System.Drawing.Point(8, 85)
-        Me.ErrorLabel.Name = "lblSingleEvalDuration"
-        Me.ErrorLabel.Size = New System.Drawing.Size(52, 13)
-        Me.ErrorLabel.TabIndex = 5
-        Me.ErrorLabel.Text = "Duration:"
-        Me.ErrorLabel.Visible = False
+        Me.SingleEvalDurationLabel.AutoSize = True
+        Me.SingleEvalDurationLabel.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleEvalDurationLabel.Location = New System.Drawing.Point(8, 85)
+        Me.SingleEvalDurationLabel.Name = "lblSingleEvalDuration"
+        Me.SingleEvalDurationLabel.Size = New System.Drawing.Size(52, 13)
+        Me.SingleEvalDurationLabel.TabIndex = 5
+        Me.SingleEvalDurationLabel.Text = "Duration:"
+        Me.SingleEvalDurationLabel.Visible = False
         '
         'txtSingleEvalRemainingDays
         '
-        Me.ProgressTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.ProgressTextBox.Location = New System.Drawing.Point(114, 110)
-        Me.ProgressTextBox.Name = "txtSingleEvalRemainingDays"
-        Me.ProgressTextBox.ReadOnly = True
-        Me.ProgressTextBox.Size = New System.Drawing.Size(85, 14)
-        Me.ProgressTextBox.TabIndex = 7
+        Me.SingleEvalRemainingDaysTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
+        Me.SingleEvalRemainingDaysTextBox.Location = New System.Drawing.Point(114, 110)
+        Me.SingleEvalRemainingDaysTextBox.Name = "txtSingleEvalRemainingDays"
+        Me.SingleEvalRemainingDaysTextBox.ReadOnly = True
+        Me.SingleEvalRemainingDaysTextBox.Size = New System.Drawing.Size(85, 14)
+        Me.SingleEvalRemainingDaysTextBox.TabIndex = 7
         '
         'lblSingleEvalRemainingDays
         '
-        Me.ProgressLabel.AutoSize = True
-        Me.ProgressLabel.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.ProgressLabel.Location = New System.Drawing.Point(8, 109)
-        Me.ProgressLabel.Name = "lblSingleEvalRemainingDays"
-        Me.ProgressLabel.Size = New System.Drawing.Size(87, 13)
-        Me.ProgressLabel.TabIndex = 6
-        Me.ProgressLabel.Text = "Remaining Days:"
+        Me.SingleEvalRemainingDaysLabel.AutoSize = True
+        Me.SingleEvalRemainingDaysLabel.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleEvalRemainingDaysLabel.Location = New System.Drawing.Point(8, 109)
+        Me.SingleEvalRemainingDaysLabel.Name = "lblSingleEvalRemainingDays"
+        Me.SingleEvalRemainingDaysLabel.Size = New System.Drawing.Size(87, 13)
+        Me.SingleEvalRemainingDaysLabel.TabIndex = 6
+        Me.SingleEvalRemainingDaysLabel.Text = "Remaining Days:"
         '
         'lblSingleEvalDescription
         '
-        Me.NoteHintLabel.AutoSize = True
-        Me.NoteHintLabel.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.NoteHintLabel.Location = New System.Drawing.Point(8, 33)
-        Me.NoteHintLabel.Name = "lblSingleEvalDescription"
-        Me.NoteHintLabel.Size = New System.Drawing.Size(102, 13)
-        Me.NoteHintLabel.TabIndex = 2
-        Me.NoteHintLabel.Text = "License Description:"
+        Me.SingleEvalDescriptionLabel.AutoSize = True
+        Me.SingleEvalDescriptionLabel.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleEvalDescriptionLabel.Location = New System.Drawing.Point(8, 33)
+        Me.SingleEvalDescriptionLabel.Name = "lblSingleEvalDescription"
+        Me.SingleEvalDescriptionLabel.Size = New System.Drawing.Size(102, 13)
+        Me.SingleEvalDescriptionLabel.TabIndex = 2
+        Me.SingleEvalDescriptionLabel.Text = "License Description:"
         '
         'txtSingleEvalLicenseType
         '
-        Me.CountryTextBox.Location = New System.Drawing.Point(114, 4)
-        Me.CountryTextBox.Name = "txtSingleEvalLicenseType"
-        Me.CountryTextBox.ReadOnly = True
-        Me.CountryTextBox.Size = New System.Drawing.Size(383, 21)
-        Me.CountryTextBox.TabIndex = 1
+        Me.SingleEvalLicenseTypeTextBox.Location = New System.Drawing.Point(114, 4)
+        Me.SingleEvalLicenseTypeTextBox.Name = "txtSingleEvalLicenseType"
+        Me.SingleEvalLicenseTypeTextBox.ReadOnly = True
+        Me.SingleEvalLicenseTypeTextBox.Size = New System.Drawing.Size(383, 21)
+        Me.SingleEvalLicenseTypeTextBox.TabIndex = 1
         '
         'lblSingleEvalLicenseType
         '
-        Me.CountryLabel.AutoSize = True
-        Me.CountryLabel.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.CountryLabel.Location = New System.Drawing.Point(8, 7)
-        Me.CountryLabel.Name = "lblSingleEvalLicenseType"
-        Me.CountryLabel.Size = New System.Drawing.Size(73, 13)
-        Me.CountryLabel.TabIndex = 0
-        Me.CountryLabel.Text = "License Type:"
+        Me.SingleEvalLicenseTypeLabel.AutoSize = True
+        Me.SingleEvalLicenseTypeLabel.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleEvalLicenseTypeLabel.Location = New System.Drawing.Point(8, 7)
+        Me.SingleEvalLicenseTypeLabel.Name = "lblSingleEvalLicenseType"
+        Me.SingleEvalLicenseTypeLabel.Size = New System.Drawing.Size(73, 13)
+        Me.SingleEvalLicenseTypeLabel.TabIndex = 0
+        Me.SingleEvalLicenseTypeLabel.Text = "License Type:"
         '
         'pnlSingleExpiration
         '
         Me.SingleExpirationPanel.AutoScroll = True
-        Me.SingleExpirationPanel.Controls.Add(Me.OutputTextBox)
+        Me.SingleExpirationPanel.Controls.Add(Me.SingleLicenseInfoTextBox)
         Me.SingleExpirationPanel.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SingleExpirationPanel.ForeColor = System.Drawing.SystemColors.WindowText
         Me.SingleExpirationPanel.Location = New System.Drawing.Point(3, 17)
@@ -1221,41 +1221,41 @@ Partial Class LicenseForm
         '
         'txtSingleLicenseInfo
         '
-        Me.OutputTextBox.BackColor = System.Drawing.SystemColors.Control
-        Me.OutputTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.OutputTextBox.Location = New System.Drawing.Point(3, 4)
-        Me.OutputTextBox.Name = "txtSingleLicenseInfo"
-        Me.OutputTextBox.ReadOnly = True
-        Me.OutputTextBox.ScrollBars = System.Windows.Forms.RichTextBoxScrollBars.Vertical
-        Me.OutputTextBox.Size = New System.Drawing.Size(506, 142)
-        Me.OutputTextBox.TabIndex = 0
-        Me.OutputTextBox.Text = ""
+        Me.SingleLicenseInfoTextBox.BackColor = System.Drawing.SystemColors.Control
+        Me.SingleLicenseInfoTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
+        Me.SingleLicenseInfoTextBox.Location = New System.Drawing.Point(3, 4)
+        Me.SingleLicenseInfoTextBox.Name = "txtSingleLicenseInfo"
+        Me.SingleLicenseInfoTextBox.ReadOnly = True
+        Me.SingleLicenseInfoTextBox.ScrollBars = System.Windows.Forms.RichTextBoxScrollBars.Vertical
+        Me.SingleLicenseInfoTextBox.Size = New System.Drawing.Size(506, 142)
+        Me.SingleLicenseInfoTextBox.TabIndex = 0
+        Me.SingleLicenseInfoTextBox.Text = ""
         '
         'PnlSingleNFRConsultingLicenseDetails
         '
-        Me.ActionPanel.AutoScroll = True
-        Me.ActionPanel.Controls.Add(Me.SingleNfrValidDetailsPanel)
-        Me.ActionPanel.Controls.Add(Me.LicenseTextBox)
-        Me.ActionPanel.Controls.Add(Me.AuthorTextBox)
-        Me.ActionPanel.Controls.Add(Me.HashTextBox)
-        Me.ActionPanel.Controls.Add(Me.SignatureTextBox)
-        Me.ActionPanel.Controls.Add(Me.ChecksumLabel)
-        Me.ActionPanel.Controls.Add(Me.HashLabel)
-        Me.ActionPanel.Controls.Add(Me.SingleNfrcLicensedToLabel)
-        Me.ActionPanel.Controls.Add(Me.SingleNfrcLicenseTypeLabel)
-        Me.ActionPanel.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.ActionPanel.Location = New System.Drawing.Point(3, 17)
-        Me.ActionPanel.Name = "PnlSingleNFRConsultingLicenseDetails"
-        Me.ActionPanel.Size = New System.Drawing.Size(514, 165)
-        Me.ActionPanel.TabIndex = 17
+        Me.SingleNfrConsultingLicensePanel.AutoScroll = True
+        Me.SingleNfrConsultingLicensePanel.Controls.Add(Me.SingleNfrValidDetailsPanel)
+        Me.SingleNfrConsultingLicensePanel.Controls.Add(Me.SingleNfrcDescriptionTextBox)
+        Me.SingleNfrConsultingLicensePanel.Controls.Add(Me.SingleNfrcExpiresOnTextBox)
+        Me.SingleNfrConsultingLicensePanel.Controls.Add(Me.SingleNfrcLicensedToTextBox)
+        Me.SingleNfrConsultingLicensePanel.Controls.Add(Me.SingleNfrcLicenseTypeTextBox)
+        Me.SingleNfrConsultingLicensePanel.Controls.Add(Me.SingleNfrcDescriptionLabel)
+        Me.SingleNfrConsultingLicensePanel.Controls.Add(Me.SingleNfrcExpiresOnLabel)
+        Me.SingleNfrConsultingLicensePanel.Controls.Add(Me.SingleNfrcLicensedToLabel)
+        Me.SingleNfrConsultingLicensePanel.Controls.Add(Me.SingleNfrcLicenseTypeLabel)
+        Me.SingleNfrConsultingLicensePanel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.SingleNfrConsultingLicensePanel.Location = New System.Drawing.Point(3, 17)
+        Me.SingleNfrConsultingLicensePanel.Name = "PnlSingleNFRConsultingLicenseDetails"
+        Me.SingleNfrConsultingLicensePanel.Size = New System.Drawing.Size(514, 165)
+        Me.SingleNfrConsultingLicensePanel.TabIndex = 17
         '
         'PnlSingleNFRValidDetails
         '
-        Me.SingleNfrValidDetailsPanel.Controls.Add(Me.ChecksumTextBox)
-        Me.SingleNfrValidDetailsPanel.Controls.Add(Me.LinkTextBox)
-        Me.SingleNfrValidDetailsPanel.Controls.Add(Me.SignatureLabel)
-        Me.SingleNfrValidDetailsPanel.Controls.Add(Me.ContactTextBox)
-        Me.SingleNfrValidDetailsPanel.Controls.Add(Me.ExtraLabel)
+        Me.SingleNfrValidDetailsPanel.Controls.Add(Me.SingleNfrcValidFromTextBox)
+        Me.SingleNfrValidDetailsPanel.Controls.Add(Me.SingleNfrcRemainingDaysTextBox)
+        Me.SingleNfrValidDetailsPanel.Controls.Add(Me.SingleNfrcRemainingDaysLabel)
+        Me.SingleNfrValidDetailsPanel.Controls.Add(Me.SingleNfrcValidToTextBox)
+        Me.SingleNfrValidDetailsPanel.Controls.Add(Me.SingleNfrcValidToLabel)
         Me.SingleNfrValidDetailsPanel.Controls.Add(Me.SingleNfrcValidFromLabel)
         Me.SingleNfrValidDetailsPanel.Location = New System.Drawing.Point(7, 102)
         Me.SingleNfrValidDetailsPanel.Name = "PnlSingleNFRValidDetails"
@@ -1264,48 +1264,48 @@ Partial Class LicenseForm
         '
         'txtSingleNFRCValidFrom
         '
-        Me.ChecksumTextBox.Location = New System.Drawing.Point(104, 4)
-        Me.ChecksumTextBox.Name = "txtSingleNFRCValidFrom"
-        Me.ChecksumTextBox.ReadOnly = True
-        Me.ChecksumTextBox.Size = New System.Drawing.Size(383, 21)
-        Me.ChecksumTextBox.TabIndex = 7
+        Me.SingleNfrcValidFromTextBox.Location = New System.Drawing.Point(104, 4)
+        Me.SingleNfrcValidFromTextBox.Name = "txtSingleNFRCValidFrom"
+        Me.SingleNfrcValidFromTextBox.ReadOnly = True
+        Me.SingleNfrcValidFromTextBox.Size = New System.Drawing.Size(383, 21)
+        Me.SingleNfrcValidFromTextBox.TabIndex = 7
         '
         'txtSingleNFRCRemainingDays
         '
-        Me.LinkTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.LinkTextBox.Location = New System.Drawing.Point(104, 63)
-        Me.LinkTextBox.Name = "txtSingleNFRCRemainingDays"
-        Me.LinkTextBox.ReadOnly = True
-        Me.LinkTextBox.Size = New System.Drawing.Size(85, 14)
-        Me.LinkTextBox.TabIndex = 11
+        Me.SingleNfrcRemainingDaysTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
+        Me.SingleNfrcRemainingDaysTextBox.Location = New System.Drawing.Point(104, 63)
+        Me.SingleNfrcRemainingDaysTextBox.Name = "txtSingleNFRCRemainingDays"
+        Me.SingleNfrcRemainingDaysTextBox.ReadOnly = True
+        Me.SingleNfrcRemainingDaysTextBox.Size = New System.Drawing.Size(85, 14)
+        Me.SingleNfrcRemainingDaysTextBox.TabIndex = 11
         '
         'lblSingleNFRCRemainingDays
         '
-        Me.SignatureLabel.AutoSize = True
-        Me.SignatureLabel.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.SignatureLabel.Location = New System.Drawing.Point(1, 63)
-        Me.SignatureLabel.Name = "lblSingleNFRCRemainingDays"
-        Me.SignatureLabel.Size = New System.Drawing.Size(87, 13)
-        Me.SignatureLabel.TabIndex = 10
-        Me.SignatureLabel.Text = "Remaining Days:"
+        Me.SingleNfrcRemainingDaysLabel.AutoSize = True
+        Me.SingleNfrcRemainingDaysLabel.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleNfrcRemainingDaysLabel.Location = New System.Drawing.Point(1, 63)
+        Me.SingleNfrcRemainingDaysLabel.Name = "lblSingleNFRCRemainingDays"
+        Me.SingleNfrcRemainingDaysLabel.Size = New System.Drawing.Size(87, 13)
+        Me.SingleNfrcRemainingDaysLabel.TabIndex = 10
+        Me.SingleNfrcRemainingDaysLabel.Text = "Remaining Days:"
         '
         'txtSingleNFRCValidTo
         '
-        Me.ContactTextBox.Location = New System.Drawing.Point(104, 31)
-        Me.ContactTextBox.Name = "txtSingleNFRCValidTo"
-        Me.ContactTextBox.ReadOnly = True
-        Me.ContactTextBox.Size = New System.Drawing.Size(383, 21)
-        Me.ContactTextBox.TabIndex = 9
+        Me.SingleNfrcValidToTextBox.Location = New System.Drawing.Point(104, 31)
+        Me.SingleNfrcValidToTextBox.Name = "txtSingleNFRCValidTo"
+        Me.SingleNfrcValidToTextBox.ReadOnly = True
+        Me.SingleNfrcValidToTextBox.Size = New System.Drawing.Size(383, 21)
+        Me.SingleNfrcValidToTextBox.TabIndex = 9
         '
         'lblSingleNFRCValidTo
         '
-        Me.ExtraLabel.AutoSize = True
-        Me.ExtraLabel.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.ExtraLabel.Location = New System.Drawing.Point(1, 33)
-        Me.ExtraLabel.Name = "lblSingleNFRCValidTo"
-        Me.ExtraLabel.Size = New System.Drawing.Size(48, 13)
-        Me.ExtraLabel.TabIndex = 8
-        Me.ExtraLabel.Text = "Valid To:"
+        Me.SingleNfrcValidToLabel.AutoSize = True
+        Me.SingleNfrcValidToLabel.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleNfrcValidToLabel.Location = New System.Drawing.Point(1, 33)
+        Me.SingleNfrcValidToLabel.Name = "lblSingleNFRCValidTo"
+        Me.SingleNfrcValidToLabel.Size = New System.Drawing.Size(48, 13)
+        Me.SingleNfrcValidToLabel.TabIndex = 8
+        Me.SingleNfrcValidToLabel.Text = "Valid To:"
         '
         'lblSingleNFRCValidFrom
         '
@@ -1319,63 +1319,63 @@ Partial Class LicenseForm
         '
         'txtSingleNFRCDescription
         '
-        Me.LicenseTextBox.BackColor = System.Drawing.SystemColors.Control
-        Me.LicenseTextBox.Location = New System.Drawing.Point(112, 55)
-        Me.LicenseTextBox.Multiline = True
-        Me.LicenseTextBox.Name = "txtSingleNFRCDescription"
-        Me.LicenseTextBox.ReadOnly = True
-        Me.LicenseTextBox.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
-        Me.LicenseTextBox.Size = New System.Drawing.Size(383, 43)
-        Me.LicenseTextBox.TabIndex = 5
+        Me.SingleNfrcDescriptionTextBox.BackColor = System.Drawing.SystemColors.Control
+        Me.SingleNfrcDescriptionTextBox.Location = New System.Drawing.Point(112, 55)
+        Me.SingleNfrcDescriptionTextBox.Multiline = True
+        Me.SingleNfrcDescriptionTextBox.Name = "txtSingleNFRCDescription"
+        Me.SingleNfrcDescriptionTextBox.ReadOnly = True
+        Me.SingleNfrcDescriptionTextBox.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
+        Me.SingleNfrcDescriptionTextBox.Size = New System.Drawing.Size(383, 43)
+        Me.SingleNfrcDescriptionTextBox.TabIndex = 5
         '
         'txtSingleNFRCExpriesOn
         '
-        Me.AuthorTextBox.BackColor = System.Drawing.SystemColors.Control
-        Me.AuthorTextBox.Location = New System.Drawing.Point(112, 98)
-        Me.AuthorTextBox.Multiline = True
-        Me.AuthorTextBox.Name = "txtSingleNFRCExpriesOn"
-        Me.AuthorTextBox.ReadOnly = True
-        Me.AuthorTextBox.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
-        Me.AuthorTextBox.Size = New System.Drawing.Size(300, 29)
-        Me.AuthorTextBox.TabIndex = 12
-        Me.AuthorTextBox.Visible = False
+        Me.SingleNfrcExpiresOnTextBox.BackColor = System.Drawing.SystemColors.Control
+        Me.SingleNfrcExpiresOnTextBox.Location = New System.Drawing.Point(112, 98)
+        Me.SingleNfrcExpiresOnTextBox.Multiline = True
+        Me.SingleNfrcExpiresOnTextBox.Name = "txtSingleNFRCExpriesOn"
+        Me.SingleNfrcExpiresOnTextBox.ReadOnly = True
+        Me.SingleNfrcExpiresOnTextBox.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
+        Me.SingleNfrcExpiresOnTextBox.Size = New System.Drawing.Size(300, 29)
+        Me.SingleNfrcExpiresOnTextBox.TabIndex = 12
+        Me.SingleNfrcExpiresOnTextBox.Visible = False
         '
         'txtSingleNFRCLicensedTo
         '
-        Me.HashTextBox.Location = New System.Drawing.Point(112, 3)
-        Me.HashTextBox.Name = "txtSingleNFRCLicensedTo"
-        Me.HashTextBox.ReadOnly = True
-        Me.HashTextBox.Size = New System.Drawing.Size(383, 21)
-        Me.HashTextBox.TabIndex = 1
+        Me.SingleNfrcLicensedToTextBox.Location = New System.Drawing.Point(112, 3)
+        Me.SingleNfrcLicensedToTextBox.Name = "txtSingleNFRCLicensedTo"
+        Me.SingleNfrcLicensedToTextBox.ReadOnly = True
+        Me.SingleNfrcLicensedToTextBox.Size = New System.Drawing.Size(383, 21)
+        Me.SingleNfrcLicensedToTextBox.TabIndex = 1
         '
         'txtSingleNFRCLicenseType
         '
-        Me.SignatureTextBox.Location = New System.Drawing.Point(112, 30)
-        Me.SignatureTextBox.Name = "txtSingleNFRCLicenseType"
-        Me.SignatureTextBox.ReadOnly = True
-        Me.SignatureTextBox.Size = New System.Drawing.Size(383, 21)
-        Me.SignatureTextBox.TabIndex = 3
+        Me.SingleNfrcLicenseTypeTextBox.Location = New System.Drawing.Point(112, 30)
+        Me.SingleNfrcLicenseTypeTextBox.Name = "txtSingleNFRCLicenseType"
+        Me.SingleNfrcLicenseTypeTextBox.ReadOnly = True
+        Me.SingleNfrcLicenseTypeTextBox.Size = New System.Drawing.Size(383, 21)
+        Me.SingleNfrcLicenseTypeTextBox.TabIndex = 3
         '
         'lblSingleNFRCDescription
         '
-        Me.ChecksumLabel.AutoSize = True
-        Me.ChecksumLabel.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.ChecksumLabel.Location = New System.Drawing.Point(7, 58)
-        Me.ChecksumLabel.Name = "lblSingleNFRCDescription"
-        Me.ChecksumLabel.Size = New System.Drawing.Size(102, 13)
-        Me.ChecksumLabel.TabIndex = 4
-        Me.ChecksumLabel.Text = "License Description:"
+        Me.SingleNfrcDescriptionLabel.AutoSize = True
+        Me.SingleNfrcDescriptionLabel.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleNfrcDescriptionLabel.Location = New System.Drawing.Point(7, 58)
+        Me.SingleNfrcDescriptionLabel.Name = "lblSingleNFRCDescription"
+        Me.SingleNfrcDescriptionLabel.Size = New System.Drawing.Size(102, 13)
+        Me.SingleNfrcDescriptionLabel.TabIndex = 4
+        Me.SingleNfrcDescriptionLabel.Text = "License Description:"
         '
         'lblSingleNFRCExpriesOn
         '
-        Me.HashLabel.AutoSize = True
-        Me.HashLabel.ForeColor = System.Drawing.SystemColors.WindowText
-        Me.HashLabel.Location = New System.Drawing.Point(10, 101)
-        Me.HashLabel.Name = "lblSingleNFRCExpriesOn"
-        Me.HashLabel.Size = New System.Drawing.Size(63, 13)
-        Me.HashLabel.TabIndex = 5
-        Me.HashLabel.Text = "Expires On:"
-        Me.HashLabel.Visible = False
+        Me.SingleNfrcExpiresOnLabel.AutoSize = True
+        Me.SingleNfrcExpiresOnLabel.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.SingleNfrcExpiresOnLabel.Location = New System.Drawing.Point(10, 101)
+        Me.SingleNfrcExpiresOnLabel.Name = "lblSingleNFRCExpriesOn"
+        Me.SingleNfrcExpiresOnLabel.Size = New System.Drawing.Size(63, 13)
+        Me.SingleNfrcExpiresOnLabel.TabIndex = 5
+        Me.SingleNfrcExpiresOnLabel.Text = "Expires On:"
+        Me.SingleNfrcExpiresOnLabel.Visible = False
         '
         'lblSingleNFRCLicensedTo
         '
@@ -1495,8 +1495,8 @@ Partial Class LicenseForm
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         MyBase.CancelButton = Me.CancelButton
         Me.ClientSize = New System.Drawing.Size(549, 447)
-        Me.Controls.Add(Me.ListPanel)
-        Me.Controls.Add(Me.TopPanel)
+        Me.Controls.Add(Me.NonModulesPanel)
+        Me.Controls.Add(Me.ModulesPanel)
         Me.Controls.Add(Me.WebLabel)
         Me.Controls.Add(Me.SupportLabel)
         Me.Controls.Add(Me.CancelButton)
@@ -1533,24 +1533,24 @@ Partial Class LicenseForm
         Me.MainTabs.ResumeLayout(False)
         Me.FirstTabPage.ResumeLayout(False)
         Me.ExpirationPanel.ResumeLayout(False)
-        Me.ContentPanel.ResumeLayout(False)
-        Me.ContentPanel.PerformLayout()
+        Me.LicenseDetailsPanel.ResumeLayout(False)
+        Me.LicenseDetailsPanel.PerformLayout()
         Me.NfrConsultingLicensePanel.ResumeLayout(False)
         Me.NfrConsultingLicensePanel.PerformLayout()
         Me.NfrValidDetailsPanel.ResumeLayout(False)
         Me.NfrValidDetailsPanel.PerformLayout()
         Me.EvaluationPanel.ResumeLayout(False)
         Me.EvaluationPanel.PerformLayout()
-        Me.TopPanel.ResumeLayout(False)
-        Me.ListPanel.ResumeLayout(False)
-        Me.ActionsGroup.ResumeLayout(False)
-        Me.SidePanel.ResumeLayout(False)
-        Me.SidePanel.PerformLayout()
-        Me.InfoPanel.ResumeLayout(False)
-        Me.InfoPanel.PerformLayout()
+        Me.ModulesPanel.ResumeLayout(False)
+        Me.NonModulesPanel.ResumeLayout(False)
+        Me.SingleGroup.ResumeLayout(False)
+        Me.SingleLicenseDetailsPanel.ResumeLayout(False)
+        Me.SingleLicenseDetailsPanel.PerformLayout()
+        Me.SingleEvaluationPanel.ResumeLayout(False)
+        Me.SingleEvaluationPanel.PerformLayout()
         Me.SingleExpirationPanel.ResumeLayout(False)
-        Me.ActionPanel.ResumeLayout(False)
-        Me.ActionPanel.PerformLayout()
+        Me.SingleNfrConsultingLicensePanel.ResumeLayout(False)
+        Me.SingleNfrConsultingLicensePanel.PerformLayout()
         Me.SingleNfrValidDetailsPanel.ResumeLayout(False)
         Me.SingleNfrValidDetailsPanel.PerformLayout()
         CType(Me.ProductPictureBox, System.ComponentModel.ISupportInitialize).EndInit()

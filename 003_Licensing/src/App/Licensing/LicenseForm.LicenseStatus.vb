@@ -41,7 +41,7 @@ Partial Public Class LicenseForm
         Try
             ' Cleared first so successive refreshes do not accumulate text; every later write
             ' inserts at the caret through SelectedText.
-            LogTextBox.Text = ""
+            LicenseInfoTextBox.Text = ""
 
             ' Appending only when the period is missing keeps repeated refreshes from stacking
             ' periods. A Nothing note throws here, before any type check, and ends in the Catch as
@@ -56,9 +56,9 @@ Partial Public Class LicenseForm
                 ' The colour and font set before each SelectedText assignment apply only to the
                 ' run inserted by that assignment, so each message part takes the style set just
                 ' above it.
-                LogTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
-                LogTextBox.SelectedText = "Unable to retrieve license information from the license files." + Environment.NewLine + Environment.NewLine
-                LogTextBox.SelectedText = "Please uninstall and reinstall the application or contact technical support at support@fabrikam.example with the product name and version for more information."
+                LicenseInfoTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
+                LicenseInfoTextBox.SelectedText = "Unable to retrieve license information from the license files." + Environment.NewLine + Environment.NewLine
+                LicenseInfoTextBox.SelectedText = "Please uninstall and reinstall the application or contact technical support at support@fabrikam.example with the product name and version for more information."
 
             ElseIf _license.IsLicenseValid Then
 
@@ -66,20 +66,20 @@ Partial Public Class LicenseForm
                 ' the expired message takes the place of every type-specific panel.
                 ExpirationPanel.Visible = True
                 ExpirationPanel.BringToFront()
-                LogTextBox.Text = ""
+                LicenseInfoTextBox.Text = ""
                 Dim licenseName As String = "Your " & _productName & " has expired."
 
-                LogTextBox.SelectionFont = boldFont
-                LogTextBox.SelectionColor = System.Drawing.Color.Red
-                LogTextBox.SelectedText = licenseName
+                LicenseInfoTextBox.SelectionFont = boldFont
+                LicenseInfoTextBox.SelectionColor = System.Drawing.Color.Red
+                LicenseInfoTextBox.SelectedText = licenseName
 
                 Dim strText As String
                 strText = Environment.NewLine & Environment.NewLine & "Please purchase the product to continue using the software by visiting the Fabrikam website." & Environment.NewLine & Environment.NewLine
                 strText += "Click 'Register License Key' button to register the product if you have the valid license."
 
-                LogTextBox.SelectionFont = baseFont
-                LogTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
-                LogTextBox.SelectedText = strText
+                LicenseInfoTextBox.SelectionFont = baseFont
+                LicenseInfoTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
+                LicenseInfoTextBox.SelectedText = strText
 
                 UpgradeButton.Text = "&Purchase..."
                 UpgradeButton.Tag = "http://www.fabrikam.example"
@@ -258,13 +258,13 @@ Partial Public Class LicenseForm
                     NfrcValidToTextBox.Text = LicenseUtilities.GetCultureDateText(_expiresOnText)
 
                 ElseIf _licenseType = "Single License" Or _licenseType = "Multi License" Then
-                    ContentPanel.Visible = True
-                    ContentPanel.BringToFront()
+                    LicenseDetailsPanel.Visible = True
+                    LicenseDetailsPanel.BringToFront()
 
                     maintenanceExpiry = ""
                     maintenanceStart = ""
 
-                    NotesLabel.Text = "Software" + ControlChars.CrLf + "Maintenance:"
+                    SubscriptionOrMaintenanceLabel.Text = "Software" + ControlChars.CrLf + "Maintenance:"
 
                     maintenanceExpiry = _license.GetMaintenanceExpiryDate(LicenseUtilities.ModuleName)
                     maintenanceStart = _license.GetMaintenanceStartDate(LicenseUtilities.ModuleName)
@@ -279,19 +279,19 @@ Partial Public Class LicenseForm
                     ' expired maintenance period reverses that below, giving the same state as
                     ' having none.
                     If Not String.IsNullOrEmpty(maintenanceExpiry) Then
-                        OptionTwoRadio.Checked = True
-                        OptionTwoRadio.Enabled = True
-                        OptionOneRadio.Enabled = False
-                        OptionOneRadio.Checked = False
+                        MaintenanceYesRadio.Checked = True
+                        MaintenanceYesRadio.Enabled = True
+                        MaintenanceNoRadio.Enabled = False
+                        MaintenanceNoRadio.Checked = False
 
 
-                        AddressLabel.Text = "Maintenance" + ControlChars.CrLf + "Valid From:"
-                        PhoneLabel.Text = "Maintenance" + ControlChars.CrLf + "Valid Until:"
+                        ValidFromLabel.Text = "Maintenance" + ControlChars.CrLf + "Valid From:"
+                        ValidToLabel.Text = "Maintenance" + ControlChars.CrLf + "Valid Until:"
 
-                        SearchLabel.Visible = True
-                        SearchTextBox.Visible = True
-                        SearchLabel.Text = "Expires on:"
-                        SearchTextBox.Text = LicenseUtilities.GetCultureDateText(maintenanceExpiry)
+                        ExpiresOnLabel.Visible = True
+                        ExpiresOnTextBox.Visible = True
+                        ExpiresOnLabel.Text = "Expires on:"
+                        ExpiresOnTextBox.Text = LicenseUtilities.GetCultureDateText(maintenanceExpiry)
 
                         MaintenanceStatusTextBox.Font = regularFont
                         MaintenanceStatusTextBox.ForeColor = System.Drawing.Color.Black
@@ -299,54 +299,54 @@ Partial Public Class LicenseForm
 
                         If Not _license.IsMaintenanceExpired(LicenseUtilities.ModuleName) Then
                             remainingDays = _license.GetRemainingDays(maintenanceExpiry)
-                            EmailTextBox.Text = remainingDays
+                            RemainingDaysTextBox.Text = remainingDays
                         Else
 
                             ' The expiry date is shown again under the "Expired on:" caption. The
                             ' day count is fixed at "0" rather than taken from GetRemainingDays.
-                            SearchLabel.Text = "Expired on:"
-                            SearchTextBox.Text = LicenseUtilities.GetCultureDateText(maintenanceExpiry)
+                            ExpiresOnLabel.Text = "Expired on:"
+                            ExpiresOnTextBox.Text = LicenseUtilities.GetCultureDateText(maintenanceExpiry)
 
                             MaintenanceStatusTextBox.Font = boldRegularFont
                             MaintenanceStatusTextBox.ForeColor = System.Drawing.Color.Red
                             MaintenanceStatusTextBox.Text = "Expired"
-                            EmailTextBox.Text = "0"
+                            RemainingDaysTextBox.Text = "0"
 
-                            OptionTwoRadio.Checked = False
-                            OptionTwoRadio.Enabled = False
-                            OptionOneRadio.Enabled = True
-                            OptionOneRadio.Checked = True
+                            MaintenanceYesRadio.Checked = False
+                            MaintenanceYesRadio.Enabled = False
+                            MaintenanceNoRadio.Enabled = True
+                            MaintenanceNoRadio.Checked = True
 
                         End If
                         ' Start and end dates are filled for both current and expired maintenance.
-                        AddressTextBox.Text = LicenseUtilities.GetCultureDateText(maintenanceStart)
-                        PhoneTextBox.Text = LicenseUtilities.GetCultureDateText(maintenanceExpiry)
+                        ValidFromTextBox.Text = LicenseUtilities.GetCultureDateText(maintenanceStart)
+                        ValidToTextBox.Text = LicenseUtilities.GetCultureDateText(maintenanceExpiry)
 
                     Else
-                        SearchLabel.Visible = False
-                        SearchTextBox.Visible = False
-                        OptionTwoRadio.Checked = False
-                        OptionTwoRadio.Enabled = False
-                        OptionOneRadio.Enabled = True
-                        OptionOneRadio.Checked = True
+                        ExpiresOnLabel.Visible = False
+                        ExpiresOnTextBox.Visible = False
+                        MaintenanceYesRadio.Checked = False
+                        MaintenanceYesRadio.Enabled = False
+                        MaintenanceNoRadio.Enabled = True
+                        MaintenanceNoRadio.Checked = True
 
-                        AddressLabel.Visible = False
-                        AddressTextBox.Visible = False
-                        PhoneLabel.Visible = False
-                        PhoneTextBox.Visible = False
+                        ValidFromLabel.Visible = False
+                        ValidFromTextBox.Visible = False
+                        ValidToLabel.Visible = False
+                        ValidToTextBox.Visible = False
 
-                        AddressLabel.Text = "Valid From:"
-                        PhoneLabel.Text = "Valid Until:"
+                        ValidFromLabel.Text = "Valid From:"
+                        ValidToLabel.Text = "Valid Until:"
 
-                        EmailLabel.Visible = False
-                        EmailTextBox.Visible = False
+                        RemainingDaysLabel.Visible = False
+                        RemainingDaysTextBox.Visible = False
                         MaintenanceStatusTextBox.Font = regularFont
                         MaintenanceStatusTextBox.ForeColor = System.Drawing.Color.Black
                         MaintenanceStatusTextBox.Text = "None"
                     End If
 
                     LicensedToTextBox.Text = _customerCompany
-                    ServerTextBox.Text = _licenseNote.Trim
+                    DescriptionTextBox.Text = _licenseNote.Trim
                 End If
 
                 ' Among these types only NFR gets the Purchase caption. IIf evaluates both
@@ -384,11 +384,11 @@ Partial Public Class LicenseForm
             ExpirationPanel.Visible = True
             ExpirationPanel.BringToFront()
 
-            LogTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
-            LogTextBox.SelectedText = "The following error occurred while loading license information:" + Environment.NewLine + Environment.NewLine
+            LicenseInfoTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
+            LicenseInfoTextBox.SelectedText = "The following error occurred while loading license information:" + Environment.NewLine + Environment.NewLine
 
-            LogTextBox.SelectionColor = Color.Red
-            LogTextBox.SelectedText = ex.Message
+            LicenseInfoTextBox.SelectionColor = Color.Red
+            LicenseInfoTextBox.SelectedText = ex.Message
         End Try
 
     End Sub
@@ -416,7 +416,7 @@ Partial Public Class LicenseForm
         Dim maintenanceStart As String
         remainingDays = 0
         Try
-            OutputTextBox.Text = ""
+            SingleLicenseInfoTextBox.Text = ""
 
             If _licenseNote.EndsWith(".") = False Then _licenseNote = _licenseNote & "."
             If _licenseType Is Nothing OrElse _licenseType.Trim = "" Then
@@ -424,28 +424,28 @@ Partial Public Class LicenseForm
                 SingleExpirationPanel.Visible = True
                 SingleExpirationPanel.BringToFront()
 
-                OutputTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
-                OutputTextBox.SelectedText = "Unable to retrieve license information from the license files." + Environment.NewLine + Environment.NewLine
-                OutputTextBox.SelectedText = "Please uninstall and reinstall the application or contact technical support at support@fabrikam.example with the product name and version for more information."
+                SingleLicenseInfoTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
+                SingleLicenseInfoTextBox.SelectedText = "Unable to retrieve license information from the license files." + Environment.NewLine + Environment.NewLine
+                SingleLicenseInfoTextBox.SelectedText = "Please uninstall and reinstall the application or contact technical support at support@fabrikam.example with the product name and version for more information."
 
             ElseIf _license.IsLicenseValid Then
 
                 SingleExpirationPanel.Visible = True
                 SingleExpirationPanel.BringToFront()
-                OutputTextBox.Text = ""
+                SingleLicenseInfoTextBox.Text = ""
                 Dim licenseName As String = "Your " & _productName & " has expired."
 
-                OutputTextBox.SelectionFont = boldFont
-                OutputTextBox.SelectionColor = System.Drawing.Color.Red
-                OutputTextBox.SelectedText = licenseName
+                SingleLicenseInfoTextBox.SelectionFont = boldFont
+                SingleLicenseInfoTextBox.SelectionColor = System.Drawing.Color.Red
+                SingleLicenseInfoTextBox.SelectedText = licenseName
 
                 Dim strText As String
                 strText = Environment.NewLine & Environment.NewLine & "Please purchase the product to continue using the software by visiting the Fabrikam website." & Environment.NewLine & Environment.NewLine
                 strText += "Click 'Register License Key' button to register the product if you have the valid license."
 
-                OutputTextBox.SelectionFont = baseFont
-                OutputTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
-                OutputTextBox.SelectedText = strText
+                SingleLicenseInfoTextBox.SelectionFont = baseFont
+                SingleLicenseInfoTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
+                SingleLicenseInfoTextBox.SelectedText = strText
 
                 UpgradeButton.Text = "&Purchase..."
                 UpgradeButton.Tag = "http://www.fabrikam.example"
@@ -454,197 +454,197 @@ Partial Public Class LicenseForm
             ElseIf _licenseType = "Multi License" Or _licenseType = "Single License" Or _licenseType = "NFR License" Or _licenseType = "Consulting License" Or _licenseType = "Free License" Then
 
                 If _licenseType = "NFR License" Then
-                    ActionPanel.Visible = True
-                    ActionPanel.BringToFront()
+                    SingleNfrConsultingLicensePanel.Visible = True
+                    SingleNfrConsultingLicensePanel.BringToFront()
 
                     If _edition <> "" Then
-                        SignatureTextBox.Text = _edition & " - " & _productName
+                        SingleNfrcLicenseTypeTextBox.Text = _edition & " - " & _productName
                     Else
-                        SignatureTextBox.Text = _productName
+                        SingleNfrcLicenseTypeTextBox.Text = _productName
                     End If
 
 
-                    HashTextBox.Text = _customerCompany
+                    SingleNfrcLicensedToTextBox.Text = _customerCompany
 
                     If LicenseUtilities.NotifyOnChange Then
-                        LicenseTextBox.Text = "The application is currently running in Evaluation mode only. The product will be activated on " & LicenseUtilities.GetDisplayDate(_validFrom) & "." + ControlChars.CrLf + ControlChars.CrLf + _licenseNote.Trim
+                        SingleNfrcDescriptionTextBox.Text = "The application is currently running in Evaluation mode only. The product will be activated on " & LicenseUtilities.GetDisplayDate(_validFrom) & "." + ControlChars.CrLf + ControlChars.CrLf + _licenseNote.Trim
                     Else
-                        LicenseTextBox.Text = _licenseNote.Trim
+                        SingleNfrcDescriptionTextBox.Text = _licenseNote.Trim
                     End If
 
                     nfrExpiry = ""
                     nfrExpiry = _license.GetSubscriptionExpiryDate("")
                     If Not String.IsNullOrEmpty(nfrExpiry) Then
                         SingleNfrcValidFromLabel.Visible = True
-                        ChecksumTextBox.Visible = True
-                        ExtraLabel.Visible = True
-                        ContactTextBox.Visible = True
+                        SingleNfrcValidFromTextBox.Visible = True
+                        SingleNfrcValidToLabel.Visible = True
+                        SingleNfrcValidToTextBox.Visible = True
                         SingleNfrcValidFromLabel.Text = "Valid From:"
-                        ExtraLabel.Text = "Valid Until:"
+                        SingleNfrcValidToLabel.Text = "Valid Until:"
 
-                        SignatureLabel.Visible = True
-                        LinkTextBox.Visible = True
+                        SingleNfrcRemainingDaysLabel.Visible = True
+                        SingleNfrcRemainingDaysTextBox.Visible = True
                         If _license.IsSubscriptionExpired("") = False Then
                             remainingDays = _license.GetRemainingDays(nfrExpiry)
-                            LinkTextBox.Text = remainingDays
+                            SingleNfrcRemainingDaysTextBox.Text = remainingDays
                         Else
                             remainingDays = _license.GetRemainingDays(nfrExpiry)
-                            LinkTextBox.Text = remainingDays
+                            SingleNfrcRemainingDaysTextBox.Text = remainingDays
                         End If
 
-                        ChecksumTextBox.Text = LicenseUtilities.GetCultureDateText(_validFrom)
-                        ContactTextBox.Text = LicenseUtilities.GetCultureDateText(_expiresOnText)
+                        SingleNfrcValidFromTextBox.Text = LicenseUtilities.GetCultureDateText(_validFrom)
+                        SingleNfrcValidToTextBox.Text = LicenseUtilities.GetCultureDateText(_expiresOnText)
                     Else
                         SingleNfrcValidFromLabel.Visible = False
-                        ChecksumTextBox.Visible = False
-                        ExtraLabel.Visible = False
-                        ContactTextBox.Visible = False
+                        SingleNfrcValidFromTextBox.Visible = False
+                        SingleNfrcValidToLabel.Visible = False
+                        SingleNfrcValidToTextBox.Visible = False
                         SingleNfrcValidFromLabel.Text = "Valid From:"
-                        ExtraLabel.Text = "Valid Until:"
+                        SingleNfrcValidToLabel.Text = "Valid Until:"
 
-                        SignatureLabel.Visible = False
-                        LinkTextBox.Visible = False
+                        SingleNfrcRemainingDaysLabel.Visible = False
+                        SingleNfrcRemainingDaysTextBox.Visible = False
                     End If
 
                 End If
 
                 If _licenseType = "Free License" Then
-                    ActionPanel.Visible = True
-                    ActionPanel.BringToFront()
+                    SingleNfrConsultingLicensePanel.Visible = True
+                    SingleNfrConsultingLicensePanel.BringToFront()
 
                     If _edition <> "" Then
-                        SignatureTextBox.Text = _edition & " - " & _productName
+                        SingleNfrcLicenseTypeTextBox.Text = _edition & " - " & _productName
                     Else
-                        SignatureTextBox.Text = _productName
+                        SingleNfrcLicenseTypeTextBox.Text = _productName
                     End If
 
-                    HashTextBox.Text = _customerCompany
+                    SingleNfrcLicensedToTextBox.Text = _customerCompany
 
                     If LicenseUtilities.NotifyOnChange Then
-                        LicenseTextBox.Text = "The application is currently running in Evaluation mode only. The product will be activated on " & LicenseUtilities.GetDisplayDate(_validFrom) & "." + ControlChars.CrLf + ControlChars.CrLf + _licenseNote.Trim
+                        SingleNfrcDescriptionTextBox.Text = "The application is currently running in Evaluation mode only. The product will be activated on " & LicenseUtilities.GetDisplayDate(_validFrom) & "." + ControlChars.CrLf + ControlChars.CrLf + _licenseNote.Trim
                     Else
-                        LicenseTextBox.Text = _licenseNote.Trim
+                        SingleNfrcDescriptionTextBox.Text = _licenseNote.Trim
                     End If
 
                     freeExpiry = ""
                     freeExpiry = _license.GetSubscriptionExpiryDate("")
                     If Not String.IsNullOrEmpty(freeExpiry) Then
                         SingleNfrcValidFromLabel.Visible = True
-                        ChecksumTextBox.Visible = True
-                        ExtraLabel.Visible = True
-                        ContactTextBox.Visible = True
+                        SingleNfrcValidFromTextBox.Visible = True
+                        SingleNfrcValidToLabel.Visible = True
+                        SingleNfrcValidToTextBox.Visible = True
                         SingleNfrcValidFromLabel.Text = "Valid From:"
-                        ExtraLabel.Text = "Valid Until:"
+                        SingleNfrcValidToLabel.Text = "Valid Until:"
 
-                        SignatureLabel.Visible = True
-                        LinkTextBox.Visible = True
+                        SingleNfrcRemainingDaysLabel.Visible = True
+                        SingleNfrcRemainingDaysTextBox.Visible = True
                         If _license.IsSubscriptionExpired("") = False Then
                             remainingDays = _license.GetRemainingDays(freeExpiry)
-                            LinkTextBox.Text = remainingDays
+                            SingleNfrcRemainingDaysTextBox.Text = remainingDays
                         Else
                             remainingDays = _license.GetRemainingDays(freeExpiry)
-                            LinkTextBox.Text = remainingDays
+                            SingleNfrcRemainingDaysTextBox.Text = remainingDays
                         End If
 
-                        ChecksumTextBox.Text = LicenseUtilities.GetCultureDateText(_validFrom)
-                        ContactTextBox.Text = LicenseUtilities.GetCultureDateText(_expiresOnText)
+                        SingleNfrcValidFromTextBox.Text = LicenseUtilities.GetCultureDateText(_validFrom)
+                        SingleNfrcValidToTextBox.Text = LicenseUtilities.GetCultureDateText(_expiresOnText)
                     Else
                         SingleNfrcValidFromLabel.Visible = False
-                        ChecksumTextBox.Visible = False
-                        ExtraLabel.Visible = False
-                        ContactTextBox.Visible = False
+                        SingleNfrcValidFromTextBox.Visible = False
+                        SingleNfrcValidToLabel.Visible = False
+                        SingleNfrcValidToTextBox.Visible = False
                         SingleNfrcValidFromLabel.Text = "Valid From:"
-                        ExtraLabel.Text = "Valid Until:"
+                        SingleNfrcValidToLabel.Text = "Valid Until:"
 
-                        SignatureLabel.Visible = False
-                        LinkTextBox.Visible = False
+                        SingleNfrcRemainingDaysLabel.Visible = False
+                        SingleNfrcRemainingDaysTextBox.Visible = False
                     End If
 
                 End If
 
                 If _licenseType = "Consulting License" Then
-                    ActionPanel.Visible = True
-                    ActionPanel.BringToFront()
+                    SingleNfrConsultingLicensePanel.Visible = True
+                    SingleNfrConsultingLicensePanel.BringToFront()
 
                     If _edition <> "" Then
-                        SignatureTextBox.Text = _edition & " - " & _productName
+                        SingleNfrcLicenseTypeTextBox.Text = _edition & " - " & _productName
                     Else
-                        SignatureTextBox.Text = _productName
+                        SingleNfrcLicenseTypeTextBox.Text = _productName
                     End If
 
-                    HashTextBox.Text = _customerCompany
+                    SingleNfrcLicensedToTextBox.Text = _customerCompany
 
                     If LicenseUtilities.NotifyOnChange Then
-                        LicenseTextBox.Text = "The application is currently running in Evaluation mode only. The module will be activated on " & LicenseUtilities.GetDisplayDate(_validFrom) & "." + ControlChars.CrLf + ControlChars.CrLf + _licenseNote.Trim
+                        SingleNfrcDescriptionTextBox.Text = "The application is currently running in Evaluation mode only. The module will be activated on " & LicenseUtilities.GetDisplayDate(_validFrom) & "." + ControlChars.CrLf + ControlChars.CrLf + _licenseNote.Trim
                     Else
-                        LicenseTextBox.Text = _licenseNote.Trim
+                        SingleNfrcDescriptionTextBox.Text = _licenseNote.Trim
                     End If
 
                     consultingExpiry = ""
                     consultingExpiry = _license.GetSubscriptionExpiryDate("")
                     If Not String.IsNullOrEmpty(consultingExpiry) Then
                         SingleNfrcValidFromLabel.Visible = True
-                        ChecksumTextBox.Visible = True
-                        ExtraLabel.Visible = True
-                        ContactTextBox.Visible = True
+                        SingleNfrcValidFromTextBox.Visible = True
+                        SingleNfrcValidToLabel.Visible = True
+                        SingleNfrcValidToTextBox.Visible = True
                         SingleNfrcValidFromLabel.Text = "Valid From:"
-                        ExtraLabel.Text = "Valid Until:"
+                        SingleNfrcValidToLabel.Text = "Valid Until:"
 
-                        SignatureLabel.Visible = True
-                        LinkTextBox.Visible = True
+                        SingleNfrcRemainingDaysLabel.Visible = True
+                        SingleNfrcRemainingDaysTextBox.Visible = True
                         If _license.IsSubscriptionExpired("") = False Then
                             remainingDays = _license.GetRemainingDays(consultingExpiry)
-                            LinkTextBox.Text = remainingDays
+                            SingleNfrcRemainingDaysTextBox.Text = remainingDays
                         Else
                             remainingDays = _license.GetRemainingDays(consultingExpiry)
-                            LinkTextBox.Text = remainingDays
+                            SingleNfrcRemainingDaysTextBox.Text = remainingDays
                         End If
                     Else
                         SingleNfrcValidFromLabel.Visible = False
-                        ChecksumTextBox.Visible = False
-                        ExtraLabel.Visible = False
-                        ContactTextBox.Visible = False
+                        SingleNfrcValidFromTextBox.Visible = False
+                        SingleNfrcValidToLabel.Visible = False
+                        SingleNfrcValidToTextBox.Visible = False
                         SingleNfrcValidFromLabel.Text = "Valid From:"
-                        ExtraLabel.Text = "Valid Until:"
+                        SingleNfrcValidToLabel.Text = "Valid Until:"
 
-                        SignatureLabel.Visible = False
-                        LinkTextBox.Visible = False
+                        SingleNfrcRemainingDaysLabel.Visible = False
+                        SingleNfrcRemainingDaysTextBox.Visible = False
                     End If
-                    ChecksumTextBox.Text = LicenseUtilities.GetCultureDateText(_validFrom)
-                    ContactTextBox.Text = LicenseUtilities.GetCultureDateText(_expiresOnText)
+                    SingleNfrcValidFromTextBox.Text = LicenseUtilities.GetCultureDateText(_validFrom)
+                    SingleNfrcValidToTextBox.Text = LicenseUtilities.GetCultureDateText(_expiresOnText)
 
                 ElseIf _licenseType = "Single License" Or _licenseType = "Multi License" Then
-                    SidePanel.Visible = True
-                    SidePanel.BringToFront()
+                    SingleLicenseDetailsPanel.Visible = True
+                    SingleLicenseDetailsPanel.BringToFront()
 
                     maintenanceExpiry = ""
                     maintenanceStart = ""
 
-                    ModeLabel.Text = "Software" + ControlChars.CrLf + "Maintenance:"
+                    SingleSubscriptionOrMaintenanceLabel.Text = "Software" + ControlChars.CrLf + "Maintenance:"
 
                     maintenanceExpiry = _license.GetMaintenanceExpiryDate("")
                     maintenanceStart = _license.GetMaintenanceStartDate("")
 
                     If _edition <> "" Then
-                        KeyTextBox.Text = _edition & " - " & _productName
+                        SingleLicenseTypeTextBox.Text = _edition & " - " & _productName
                     Else
-                        KeyTextBox.Text = _productName
+                        SingleLicenseTypeTextBox.Text = _productName
                     End If
 
                     If Not String.IsNullOrEmpty(maintenanceExpiry) Then
                         ' Here ModeOne marks maintenance as present and ModeTwo marks it absent or
                         ' expired, the reverse of OptionOne/OptionTwo in the full layout.
-                        ModeOneRadio.Checked = True
-                        ModeOneRadio.Enabled = True
-                        ModeTwoRadio.Enabled = False
-                        ModeTwoRadio.Checked = False
+                        SingleMaintenanceYesRadio.Checked = True
+                        SingleMaintenanceYesRadio.Enabled = True
+                        SingleMaintenanceNoRadio.Enabled = False
+                        SingleMaintenanceNoRadio.Checked = False
 
 
-                        LimitLabel.Text = "Maintenance" + ControlChars.CrLf + "Valid From:"
-                        RegionLabel.Text = "Maintenance" + ControlChars.CrLf + "Valid Until:"
+                        SingleValidFromLabel.Text = "Maintenance" + ControlChars.CrLf + "Valid From:"
+                        SingleValidToLabel.Text = "Maintenance" + ControlChars.CrLf + "Valid Until:"
 
-                        CityLabel.Visible = True
-                        CityTextBox.Visible = True
+                        SingleExpiresOnLabel.Visible = True
+                        SingleExpiresOnTextBox.Visible = True
 
                         SingleMaintenanceStatusTextBox.Font = regularFont
                         SingleMaintenanceStatusTextBox.ForeColor = System.Drawing.Color.Black
@@ -652,71 +652,71 @@ Partial Public Class LicenseForm
 
                         ' The caption is set to "Expires on:" first and rewritten below when
                         ' maintenance has expired.
-                        CityLabel.Text = "Expires on:"
-                        CityTextBox.Text = LicenseUtilities.GetCultureDateText(maintenanceExpiry)
+                        SingleExpiresOnLabel.Text = "Expires on:"
+                        SingleExpiresOnTextBox.Text = LicenseUtilities.GetCultureDateText(maintenanceExpiry)
 
                         If Not _license.IsMaintenanceExpired("") Then
                             remainingDays = _license.GetRemainingDays(maintenanceExpiry)
-                            ZipTextBox.Text = remainingDays
+                            SingleRemainingDaysTextBox.Text = remainingDays
                         Else
 
                             SingleMaintenanceStatusTextBox.Font = boldRegularFont
                             SingleMaintenanceStatusTextBox.ForeColor = System.Drawing.Color.Red
                             SingleMaintenanceStatusTextBox.Text = "Expired"
-                            ZipTextBox.Text = "0"
+                            SingleRemainingDaysTextBox.Text = "0"
 
-                            CityLabel.Text = "Expired on:"
-                            CityTextBox.Text = LicenseUtilities.GetCultureDateText(maintenanceExpiry)
+                            SingleExpiresOnLabel.Text = "Expired on:"
+                            SingleExpiresOnTextBox.Text = LicenseUtilities.GetCultureDateText(maintenanceExpiry)
 
-                            ModeOneRadio.Checked = False
-                            ModeOneRadio.Enabled = False
-                            ModeTwoRadio.Enabled = True
-                            ModeTwoRadio.Checked = True
+                            SingleMaintenanceYesRadio.Checked = False
+                            SingleMaintenanceYesRadio.Enabled = False
+                            SingleMaintenanceNoRadio.Enabled = True
+                            SingleMaintenanceNoRadio.Checked = True
 
                         End If
-                        LimitTextBox.Text = LicenseUtilities.GetCultureDateText(maintenanceStart)
-                        RegionTextBox.Text = LicenseUtilities.GetCultureDateText(maintenanceExpiry)
+                        SingleValidFromTextBox.Text = LicenseUtilities.GetCultureDateText(maintenanceStart)
+                        SingleValidToTextBox.Text = LicenseUtilities.GetCultureDateText(maintenanceExpiry)
 
                     Else
-                        CityLabel.Visible = False
-                        CityTextBox.Visible = False
+                        SingleExpiresOnLabel.Visible = False
+                        SingleExpiresOnTextBox.Visible = False
                         SingleMaintenanceStatusTextBox.Font = regularFont
                         SingleMaintenanceStatusTextBox.ForeColor = System.Drawing.Color.Black
                         SingleMaintenanceStatusTextBox.Text = "None"
 
-                        ModeOneRadio.Checked = False
-                        ModeOneRadio.Enabled = False
-                        ModeTwoRadio.Enabled = True
-                        ModeTwoRadio.Checked = True
+                        SingleMaintenanceYesRadio.Checked = False
+                        SingleMaintenanceYesRadio.Enabled = False
+                        SingleMaintenanceNoRadio.Enabled = True
+                        SingleMaintenanceNoRadio.Checked = True
 
-                        LimitLabel.Visible = False
-                        LimitTextBox.Visible = False
-                        RegionLabel.Visible = False
-                        RegionTextBox.Visible = False
+                        SingleValidFromLabel.Visible = False
+                        SingleValidFromTextBox.Visible = False
+                        SingleValidToLabel.Visible = False
+                        SingleValidToTextBox.Visible = False
 
-                        LimitLabel.Text = "Valid From:"
-                        RegionLabel.Text = "Valid Until:"
+                        SingleValidFromLabel.Text = "Valid From:"
+                        SingleValidToLabel.Text = "Valid Until:"
 
-                        ZipLabel.Visible = False
-                        ZipTextBox.Visible = False
+                        SingleRemainingDaysLabel.Visible = False
+                        SingleRemainingDaysTextBox.Visible = False
                     End If
 
-                    TokenTextBox.Text = _customerCompany
-                    StateTextBox.Text = _licenseNote.Trim
+                    SingleLicensedToTextBox.Text = _customerCompany
+                    SingleDescriptionTextBox.Text = _licenseNote.Trim
                 End If
 
                 UpgradeButton.Text = CStr(IIf(_licenseType = "NFR License", "&Purchase...", "&Upgrade..."))
                 UpgradeButton.Tag = "http://www.fabrikam.example"
 
             ElseIf _licenseType = "Evaluation Copy" Then
-                InfoPanel.Visible = True
-                InfoPanel.BringToFront()
+                SingleEvaluationPanel.Visible = True
+                SingleEvaluationPanel.BringToFront()
 
-                ErrorTextBox.Text = _evaluationDays
-                WarningTextBox.Text = _license.GetRunCount() & " of " & _evaluationDays
-                ProgressTextBox.Text = _evaluationDays - _license.GetRunCount()
-                CountryTextBox.Text = _productName.Trim
-                InfoTextBox.Text = _licenseNote + evaluationText.Trim
+                SingleEvalDurationTextBox.Text = _evaluationDays
+                SingleCurrentDayTextBox.Text = _license.GetRunCount() & " of " & _evaluationDays
+                SingleEvalRemainingDaysTextBox.Text = _evaluationDays - _license.GetRunCount()
+                SingleEvalLicenseTypeTextBox.Text = _productName.Trim
+                SingleEvalDescriptionTextBox.Text = _licenseNote + evaluationText.Trim
 
                 UpgradeButton.Text = "&Purchase..."
                 UpgradeButton.Tag = "http://www.fabrikam.example"
@@ -727,11 +727,11 @@ Partial Public Class LicenseForm
             SingleExpirationPanel.Visible = True
             SingleExpirationPanel.BringToFront()
 
-            OutputTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
-            OutputTextBox.SelectedText = "The following error occurred while loading license information:" + Environment.NewLine + Environment.NewLine
+            SingleLicenseInfoTextBox.SelectionColor = System.Drawing.Color.FromKnownColor(KnownColor.ControlText)
+            SingleLicenseInfoTextBox.SelectedText = "The following error occurred while loading license information:" + Environment.NewLine + Environment.NewLine
 
-            OutputTextBox.SelectionColor = Color.Red
-            OutputTextBox.SelectedText = ex.Message
+            SingleLicenseInfoTextBox.SelectionColor = Color.Red
+            SingleLicenseInfoTextBox.SelectedText = ex.Message
         End Try
 
     End Sub

@@ -38,23 +38,23 @@ Partial Public Class LicenseForm
     Friend WithEvents MainTabs As System.Windows.Forms.TabControl
     Friend WithEvents FirstTabPage As System.Windows.Forms.TabPage
     Friend WithEvents SecondTabPage As System.Windows.Forms.TabPage
-    Friend WithEvents TopPanel As System.Windows.Forms.Panel
+    Friend WithEvents ModulesPanel As System.Windows.Forms.Panel
     ''' <summary>
     ''' This is Public, unlike the Friend controls, so it can be reached from outside this assembly.
     ''' Narrowing it to Friend removes that access.
     ''' </summary>
-    Public WithEvents ContentPanel As System.Windows.Forms.Panel
-    Friend WithEvents SearchTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents SearchLabel As System.Windows.Forms.Label
-    Friend WithEvents EmailTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents EmailLabel As System.Windows.Forms.Label
-    Friend WithEvents PhoneTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents PhoneLabel As System.Windows.Forms.Label
-    Friend WithEvents AddressTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents AddressLabel As System.Windows.Forms.Label
-    Friend WithEvents OptionOneRadio As System.Windows.Forms.RadioButton
-    Friend WithEvents OptionTwoRadio As System.Windows.Forms.RadioButton
-    Friend WithEvents NotesLabel As System.Windows.Forms.Label
+    Public WithEvents LicenseDetailsPanel As System.Windows.Forms.Panel
+    Friend WithEvents ExpiresOnTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents ExpiresOnLabel As System.Windows.Forms.Label
+    Friend WithEvents RemainingDaysTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents RemainingDaysLabel As System.Windows.Forms.Label
+    Friend WithEvents ValidToTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents ValidToLabel As System.Windows.Forms.Label
+    Friend WithEvents ValidFromTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents ValidFromLabel As System.Windows.Forms.Label
+    Friend WithEvents MaintenanceNoRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents MaintenanceYesRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents SubscriptionOrMaintenanceLabel As System.Windows.Forms.Label
     Friend WithEvents DescriptionLabel As System.Windows.Forms.Label
     Friend WithEvents LicenseTypeTextBox As System.Windows.Forms.TextBox
     Friend WithEvents LicenseTypeLabel As System.Windows.Forms.Label
@@ -75,61 +75,61 @@ Partial Public Class LicenseForm
     ''' <summary>
     ''' RichTextBox rather than TextBox, so this box can hold formatted text, not only plain text.
     ''' </summary>
-    Friend WithEvents LogTextBox As System.Windows.Forms.RichTextBox
+    Friend WithEvents LicenseInfoTextBox As System.Windows.Forms.RichTextBox
     Friend WithEvents CurrentDayTextBox As System.Windows.Forms.TextBox
     Friend WithEvents CurrentDayLabel As System.Windows.Forms.Label
-    Friend WithEvents ServerTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents DescriptionTextBox As System.Windows.Forms.TextBox
     Friend WithEvents EvalDescriptionTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents ListPanel As System.Windows.Forms.Panel
-    Friend WithEvents SidePanel As System.Windows.Forms.Panel
-    Friend WithEvents ServerLabel As System.Windows.Forms.Label
-    Friend WithEvents TokenTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents TokenLabel As System.Windows.Forms.Label
-    Friend WithEvents KeyTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents KeyLabel As System.Windows.Forms.Label
-    Friend WithEvents ModeLabel As System.Windows.Forms.Label
-    Friend WithEvents ModeOneRadio As System.Windows.Forms.RadioButton
-    Friend WithEvents ModeTwoRadio As System.Windows.Forms.RadioButton
-    Friend WithEvents LimitLabel As System.Windows.Forms.Label
-    Friend WithEvents LimitTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents RegionLabel As System.Windows.Forms.Label
-    Friend WithEvents RegionTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents ZipLabel As System.Windows.Forms.Label
-    Friend WithEvents ZipTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents CityLabel As System.Windows.Forms.Label
-    Friend WithEvents CityTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents StateTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents InfoPanel As System.Windows.Forms.Panel
-    Friend WithEvents CountryLabel As System.Windows.Forms.Label
-    Friend WithEvents CountryTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents NoteHintLabel As System.Windows.Forms.Label
-    Friend WithEvents ProgressLabel As System.Windows.Forms.Label
-    Friend WithEvents ProgressTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents ErrorLabel As System.Windows.Forms.Label
-    Friend WithEvents ErrorTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents WarningLabel As System.Windows.Forms.Label
-    Friend WithEvents WarningTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents InfoTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents NonModulesPanel As System.Windows.Forms.Panel
+    Friend WithEvents SingleLicenseDetailsPanel As System.Windows.Forms.Panel
+    Friend WithEvents SingleLicensedToLabel As System.Windows.Forms.Label
+    Friend WithEvents SingleLicensedToTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SingleLicenseTypeLabel As System.Windows.Forms.Label
+    Friend WithEvents SingleLicenseTypeTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SingleDescriptionLabel As System.Windows.Forms.Label
+    Friend WithEvents SingleSubscriptionOrMaintenanceLabel As System.Windows.Forms.Label
+    Friend WithEvents SingleMaintenanceYesRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents SingleMaintenanceNoRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents SingleValidFromLabel As System.Windows.Forms.Label
+    Friend WithEvents SingleValidFromTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SingleValidToLabel As System.Windows.Forms.Label
+    Friend WithEvents SingleValidToTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SingleRemainingDaysLabel As System.Windows.Forms.Label
+    Friend WithEvents SingleRemainingDaysTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SingleExpiresOnLabel As System.Windows.Forms.Label
+    Friend WithEvents SingleExpiresOnTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SingleDescriptionTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SingleEvaluationPanel As System.Windows.Forms.Panel
+    Friend WithEvents SingleEvalLicenseTypeLabel As System.Windows.Forms.Label
+    Friend WithEvents SingleEvalLicenseTypeTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SingleEvalDescriptionLabel As System.Windows.Forms.Label
+    Friend WithEvents SingleEvalRemainingDaysLabel As System.Windows.Forms.Label
+    Friend WithEvents SingleEvalRemainingDaysTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SingleEvalDurationLabel As System.Windows.Forms.Label
+    Friend WithEvents SingleEvalDurationTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SingleCurrentDayLabel As System.Windows.Forms.Label
+    Friend WithEvents SingleCurrentDayTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SingleEvalDescriptionTextBox As System.Windows.Forms.TextBox
     Friend WithEvents SingleExpirationPanel As System.Windows.Forms.Panel
-    Friend WithEvents OutputTextBox As System.Windows.Forms.RichTextBox
+    Friend WithEvents SingleLicenseInfoTextBox As System.Windows.Forms.RichTextBox
     Friend WithEvents ComputerNameLabel As System.Windows.Forms.Label
     Friend WithEvents FullComputerNameLabel As System.Windows.Forms.Label
     Friend WithEvents ComputerNameTextBox As System.Windows.Forms.TextBox
     Friend WithEvents FullComputerNameTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents ActionsGroup As System.Windows.Forms.GroupBox
+    Friend WithEvents SingleGroup As System.Windows.Forms.GroupBox
     Friend WithEvents RequestLicenseButton As System.Windows.Forms.Button
-    Friend WithEvents ActionPanel As System.Windows.Forms.Panel
-    Friend WithEvents LicenseTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents AuthorTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents LinkTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents ContactTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents ChecksumTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents HashTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents SignatureTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents ChecksumLabel As System.Windows.Forms.Label
-    Friend WithEvents HashLabel As System.Windows.Forms.Label
-    Friend WithEvents SignatureLabel As System.Windows.Forms.Label
-    Friend WithEvents ExtraLabel As System.Windows.Forms.Label
+    Friend WithEvents SingleNfrConsultingLicensePanel As System.Windows.Forms.Panel
+    Friend WithEvents SingleNfrcDescriptionTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SingleNfrcExpiresOnTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SingleNfrcRemainingDaysTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SingleNfrcValidToTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SingleNfrcValidFromTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SingleNfrcLicensedToTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SingleNfrcLicenseTypeTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SingleNfrcDescriptionLabel As System.Windows.Forms.Label
+    Friend WithEvents SingleNfrcExpiresOnLabel As System.Windows.Forms.Label
+    Friend WithEvents SingleNfrcRemainingDaysLabel As System.Windows.Forms.Label
+    Friend WithEvents SingleNfrcValidToLabel As System.Windows.Forms.Label
 #End Region
 End Class
 End Namespace
