@@ -17,8 +17,8 @@ namespace ExternalConnector
         private System.Windows.Forms.TabPage morechoices;
         private System.Windows.Forms.ListView lstFolderSearch;
         private System.Windows.Forms.Panel panel1;
-        private System.Windows.Forms.Button button1;
-        private System.Windows.Forms.Button button2;
+        private System.Windows.Forms.Button btnFolderAdd;
+        private System.Windows.Forms.Button btnFolderRemove;
         private System.Windows.Forms.Label label1;
         private System.Windows.Forms.DataGridViewComboBoxColumn grdNarrowSearchProperty;
         private System.Windows.Forms.DataGridViewComboBoxColumn grdNarrowSearchOperator;
@@ -32,8 +32,8 @@ namespace ExternalConnector
         private System.Windows.Forms.ColumnHeader grdBasicColumnCondition;
         private System.Windows.Forms.ColumnHeader grdBasicColumnValue;
         private System.Windows.Forms.ColumnHeader ColumnHeader2;
-        private System.Windows.Forms.Button btnBasicAdd;
-        private System.Windows.Forms.Button btnBasicRemove;
+        private System.Windows.Forms.Button btnSave;
+        private System.Windows.Forms.Button btnCancel;
         private System.Windows.Forms.Label label8;
         private System.Windows.Forms.Label label2;
         private System.Windows.Forms.TextBox txtFolderSearchValue;
@@ -160,8 +160,8 @@ namespace ExternalConnector
             this.grdSearchFolderConditionLogical = new System.Windows.Forms.ColumnHeader();
             this.grdSearchFolderConditionProperty = new System.Windows.Forms.ColumnHeader();
             this.grdSearchFolderConditionOperator = new System.Windows.Forms.ColumnHeader();
-            this.button1 = new System.Windows.Forms.Button();
-            this.button2 = new System.Windows.Forms.Button();
+            this.btnFolderAdd = new System.Windows.Forms.Button();
+            this.btnFolderRemove = new System.Windows.Forms.Button();
             this.label1 = new System.Windows.Forms.Label();
             this.label2 = new System.Windows.Forms.Label();
             this.txtFolderSearchValue = new System.Windows.Forms.TextBox();
@@ -271,8 +271,8 @@ namespace ExternalConnector
             this.ColumnHeader2 = new System.Windows.Forms.ColumnHeader();
             this.panel1 = new System.Windows.Forms.Panel();
             this.label8 = new System.Windows.Forms.Label();
-            this.btnBasicAdd = new System.Windows.Forms.Button();
-            this.btnBasicRemove = new System.Windows.Forms.Button();
+            this.btnSave = new System.Windows.Forms.Button();
+            this.btnCancel = new System.Windows.Forms.Button();
             this.grdNarrowSearchProperty = new System.Windows.Forms.DataGridViewComboBoxColumn();
             this.grdNarrowSearchOperator = new System.Windows.Forms.DataGridViewComboBoxColumn();
             this.grdNarrowSearchValue = new System.Windows.Forms.DataGridViewTextBoxColumn();
@@ -312,8 +312,8 @@ namespace ExternalConnector
             // 
             this.tabPage1.BackColor = System.Drawing.Color.WhiteSmoke;
             this.tabPage1.Controls.Add(this.groupBox1);
-            this.tabPage1.Controls.Add(this.button1);
-            this.tabPage1.Controls.Add(this.button2);
+            this.tabPage1.Controls.Add(this.btnFolderAdd);
+            this.tabPage1.Controls.Add(this.btnFolderRemove);
             this.tabPage1.Controls.Add(this.label1);
             this.tabPage1.Controls.Add(this.label2);
             this.tabPage1.Controls.Add(this.txtFolderSearchValue);
@@ -368,25 +368,25 @@ namespace ExternalConnector
             this.grdSearchFolderConditionOperator.Text = "Value";
             this.grdSearchFolderConditionOperator.Width = 228;
             // 
-            // button1
+            // btnFolderAdd
             // 
-            this.button1.Location = new System.Drawing.Point(412, 232);
-            this.button1.Name = "btnFolderAdd";
-            this.button1.Size = new System.Drawing.Size(75, 23);
-            this.button1.TabIndex = 17;
-            this.button1.Text = "Add";
-            this.button1.UseVisualStyleBackColor = true;
-            this.button1.Click += new System.EventHandler(this.btnFolderAdd_Click);
+            this.btnFolderAdd.Location = new System.Drawing.Point(412, 232);
+            this.btnFolderAdd.Name = "btnFolderAdd";
+            this.btnFolderAdd.Size = new System.Drawing.Size(75, 23);
+            this.btnFolderAdd.TabIndex = 17;
+            this.btnFolderAdd.Text = "Add";
+            this.btnFolderAdd.UseVisualStyleBackColor = true;
+            this.btnFolderAdd.Click += new System.EventHandler(this.btnFolderAdd_Click);
             // 
-            // button2
+            // btnFolderRemove
             // 
-            this.button2.Location = new System.Drawing.Point(493, 232);
-            this.button2.Name = "btnFolderRemove";
-            this.button2.Size = new System.Drawing.Size(75, 23);
-            this.button2.TabIndex = 16;
-            this.button2.Text = "Remove";
-            this.button2.UseVisualStyleBackColor = true;
-            this.button2.Click += new System.EventHandler(this.btnFolderRemove_Click);
+            this.btnFolderRemove.Location = new System.Drawing.Point(493, 232);
+            this.btnFolderRemove.Name = "btnFolderRemove";
+            this.btnFolderRemove.Size = new System.Drawing.Size(75, 23);
+            this.btnFolderRemove.TabIndex = 16;
+            this.btnFolderRemove.Text = "Remove";
+            this.btnFolderRemove.UseVisualStyleBackColor = true;
+            this.btnFolderRemove.Click += new System.EventHandler(this.btnFolderRemove_Click);
             // 
             // label1
             // 
@@ -1497,8 +1497,8 @@ namespace ExternalConnector
             // panel1
             // 
             this.panel1.Controls.Add(this.label8);
-            this.panel1.Controls.Add(this.btnBasicAdd);
-            this.panel1.Controls.Add(this.btnBasicRemove);
+            this.panel1.Controls.Add(this.btnSave);
+            this.panel1.Controls.Add(this.btnCancel);
             this.panel1.Dock = System.Windows.Forms.DockStyle.Bottom;
             this.panel1.Location = new System.Drawing.Point(0, 447);
             this.panel1.Name = "panel1";
@@ -1514,25 +1514,25 @@ namespace ExternalConnector
             this.label8.Size = new System.Drawing.Size(643, 2);
             this.label8.TabIndex = 2;
             // 
-            // btnBasicAdd
+            // btnSave
             // 
-            this.btnBasicAdd.Location = new System.Drawing.Point(480, 8);
-            this.btnBasicAdd.Name = "btnSave";
-            this.btnBasicAdd.Size = new System.Drawing.Size(75, 23);
-            this.btnBasicAdd.TabIndex = 1;
-            this.btnBasicAdd.Text = "Save";
-            this.btnBasicAdd.UseVisualStyleBackColor = true;
-            this.btnBasicAdd.Click += new System.EventHandler(this.btnSave_CLick);
+            this.btnSave.Location = new System.Drawing.Point(480, 8);
+            this.btnSave.Name = "btnSave";
+            this.btnSave.Size = new System.Drawing.Size(75, 23);
+            this.btnSave.TabIndex = 1;
+            this.btnSave.Text = "Save";
+            this.btnSave.UseVisualStyleBackColor = true;
+            this.btnSave.Click += new System.EventHandler(this.btnSave_CLick);
             // 
-            // btnBasicRemove
+            // btnCancel
             // 
-            this.btnBasicRemove.DialogResult = System.Windows.Forms.DialogResult.Cancel;
-            this.btnBasicRemove.Location = new System.Drawing.Point(561, 8);
-            this.btnBasicRemove.Name = "btnCancel";
-            this.btnBasicRemove.Size = new System.Drawing.Size(75, 23);
-            this.btnBasicRemove.TabIndex = 0;
-            this.btnBasicRemove.Text = "Cancel";
-            this.btnBasicRemove.UseVisualStyleBackColor = true;
+            this.btnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel;
+            this.btnCancel.Location = new System.Drawing.Point(561, 8);
+            this.btnCancel.Name = "btnCancel";
+            this.btnCancel.Size = new System.Drawing.Size(75, 23);
+            this.btnCancel.TabIndex = 0;
+            this.btnCancel.Text = "Cancel";
+            this.btnCancel.UseVisualStyleBackColor = true;
             // 
             // grdNarrowSearchProperty
             // 
@@ -1569,7 +1569,7 @@ namespace ExternalConnector
             // 
             this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 13F);
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
-            this.CancelButton = this.btnBasicRemove;
+            this.CancelButton = this.btnCancel;
             this.ClientSize = new System.Drawing.Size(643, 485);
             this.Controls.Add(this.panel1);
             this.Controls.Add(this.tabControl1);
