@@ -103,7 +103,7 @@ namespace ExternalConnector
                     pnlTaskMonthly.Visible = true;
                     pnlTaskMonthly.Dock = DockStyle.Fill;
                     pnlTaskMonthly.BringToFront();
-                    if (obj.ScheduleType.ToLower() == "runmonthlydayofweek")
+                    if (obj.OptDayChecked.ToLower() == "false")
                     {
                         rdbDayOfWeek.Checked = true;
                         cmbWeekPart.Text = obj.WeekPart;
