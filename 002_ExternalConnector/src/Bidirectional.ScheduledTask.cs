@@ -262,13 +262,13 @@ namespace ExternalConnector
                             drTask["WndCredType"] = "Entered";
                             ProfileManager pm = new ProfileManager();
                             Array arrProfiles = pm.GetProfiles();
-                            if (pm.IsProfileExists(txtOriginUsername.Text.Trim()))
+                            if (pm.IsProfileExists(txtSPUsername.Text.Trim()))
                             { }
                             else
                             {
                                 try
                                 {
-                                    pm.AddProfile(txtOriginUsername.Text.Trim(), txtOriginPassword.Text.Trim());
+                                    pm.AddProfile(txtSPUsername.Text.Trim(), cmbSharepointCred.Text.Trim());
                                 }
                                 catch (Exception ex)
                                 {
@@ -292,13 +292,13 @@ namespace ExternalConnector
                             drTask["WndCredType"] = "Entered";
                             ProfileManager pm = new ProfileManager();
                             Array arrProfiles = pm.GetProfiles();
-                            if (pm.IsProfileExists(txtOriginUsername.Text.Trim()))
+                            if (pm.IsProfileExists(txtSPUsername.Text.Trim()))
                             { }
                             else
                             {
                                 try
                                 {
-                                    pm.AddProfile(txtOriginUsername.Text.Trim(), txtOriginPassword.Text.Trim());
+                                    pm.AddProfile(txtSPUsername.Text.Trim(), cmbSharepointCred.Text.Trim());
                                 }
                                 catch (Exception ex)
                                 {
@@ -322,13 +322,13 @@ namespace ExternalConnector
                             drTask["WndCredType"] = "Entered";
                             ProfileManager pm = new ProfileManager();
                             Array arrProfiles = pm.GetProfiles();
-                            if (pm.IsProfileExists(txtOriginUsername.Text.Trim()))
+                            if (pm.IsProfileExists(txtSPUsername.Text.Trim()))
                             { }
                             else
                             {
                                 try
                                 {
-                                    pm.AddProfile(txtOriginUsername.Text.Trim(), txtOriginPassword.Text.Trim());
+                                    pm.AddProfile(txtSPUsername.Text.Trim(), cmbSharepointCred.Text.Trim());
                                 }
                                 catch (Exception ex)
                                 {
