@@ -121,6 +121,10 @@ namespace TaskRunner
                      //DO NOT MODIFY THIS CODE BLOCK - END
                     ******************************/
 
+                    if (string.IsNullOrEmpty(logFolder))
+                    {
+                        logFolder = string.Format("{0}\\{1}\\{2}\\{3}", ConnectorParent.AppDataPath(), "TaskHistory", Taskname, TimeStamp);
+                    }
                     historyPath = getAppDataFolderLocation();
 
                     if (!Directory.Exists(logFolder))

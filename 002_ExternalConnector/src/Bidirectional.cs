@@ -282,6 +282,10 @@ namespace ExternalConnector
                     }
                 }
 
+                if (string.IsNullOrEmpty(logFolder))
+                {
+                    logFolder = ConnectorParent.AppDataPath();
+                }
                 if (!Directory.Exists(logFolder))
                 {
                     Directory.CreateDirectory(logFolder);

@@ -91,6 +91,10 @@ namespace ExternalConnector
                     }
                 }
 
+                if (string.IsNullOrEmpty(logFolder))
+                {
+                    logFolder = ConnectorParent.AppDataPath();
+                }
                 if (!Directory.Exists(logFolder))
                 {
                     Directory.CreateDirectory(logFolder);

@@ -66,6 +66,10 @@ namespace ExternalConnector
                     }
                 }
             }
+            if (string.IsNullOrEmpty(logFolder))
+            {
+                logFolder = ConnectorParent.AppDataPath();
+            }
             if (isEditMode)
                 historyPath = FrmSelectTaskLocation();
             if (!Directory.Exists(logFolder))

@@ -140,6 +140,10 @@ namespace ExternalConnector
                     }
                 }
 
+                if (string.IsNullOrEmpty(logFolder))
+                {
+                    logFolder = string.Format(@"{0}\{1}\{2}\{3}\{4}", ConnectorParent.AppDataPath(), "RunnowTasks", _TaskName, "TaskHistory", currentTimestamp);
+                }
                 historyPath = getLogPath();
                 if (!Directory.Exists(logFolder))
                 {

@@ -181,6 +181,18 @@ namespace ExternalConnector.Tests
         }
 
         [Fact]
+        public void SettingsWithoutADataFolderOpenTheWizardOnTheDefaultFolder()
+        {
+            new XElement("Settings", new XElement("AppdataFolder")).Save(Path.Combine(ConfigFolder, "settings.xml"));
+            Ui.Run(() =>
+            {
+                SPToDataSource form = new SPToDataSource("", false, 0);
+                Assert.Equal(ConnectorParent.AppDataPath() + @"\ErrorLog", LogManager.GetInstance().ErrorLogPath);
+                form.Dispose();
+            });
+        }
+
+        [Fact]
         public void MappingWithoutReferenceColumnIsRefused()
         {
             Ui.Run(() =>
