@@ -56,7 +56,7 @@ namespace ExchangeMailExtractor
                                                 {
                                                     var fileAttachment = attach as FileAttachment;
 
-                                                    using (var fileStream = new FileStream(GetAttachmentFilePath(attach.Name), FileMode.OpenOrCreate, FileAccess.ReadWrite))
+                                                    using (var fileStream = new FileStream(GetAttachmentFilePath(attach.Name), FileMode.Create, FileAccess.ReadWrite))
                                                     {
                                                         fileAttachment.Load(fileStream);
                                                     }
@@ -149,7 +149,7 @@ namespace ExchangeMailExtractor
                                                 {
                                                     var fileAttachment = attach as FileAttachment;
 
-                                                    using (var fileStream = new FileStream(GetAttachmentFilePath(attach.Name), FileMode.OpenOrCreate, FileAccess.ReadWrite))
+                                                    using (var fileStream = new FileStream(GetAttachmentFilePath(attach.Name), FileMode.Create, FileAccess.ReadWrite))
                                                     {
                                                         fileAttachment.Load(fileStream);
                                                     }

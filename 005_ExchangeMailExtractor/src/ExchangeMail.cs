@@ -108,9 +108,8 @@ namespace ExchangeMailExtractor
                                             // Path.GetFileName drops any directory part of the
                                             // attachment name, so the file is written directly
                                             // under downloadFolder. No counter is applied here, so an
-                                            // existing file of that name is opened and written
-                                            // over from the start.
-                                            FileStream ns = new FileStream(downloadFolder + Path.GetFileName(attachment.Name), FileMode.OpenOrCreate, FileAccess.ReadWrite);
+                                            // existing file of that name is replaced.
+                                            FileStream ns = new FileStream(downloadFolder + Path.GetFileName(attachment.Name), FileMode.Create, FileAccess.ReadWrite);
                                             fileAttachment.Load(ns);
                                             ns.Close();
                                         }

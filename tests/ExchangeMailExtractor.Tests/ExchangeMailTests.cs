@@ -114,7 +114,8 @@ namespace ExchangeMailExtractor.Tests
             Assert.Equal(File.ReadAllBytes(Path.Combine(root, "Mailboxes", "alice@contoso.com", "Inbox", "invoice.eml")), File.ReadAllBytes(output + "Invoice 42.eml"));
             Assert.False(File.Exists(output + "Lunch invoice.eml"));
 
-            // Attachments: a file attachment by its name; an empty name takes the item attachments.
+            // Attachments: a file attachment by its name (over a longer file of that name); an empty name takes the item attachments.
+            File.WriteAllText(output + "report.txt", "an older and longer report");
             mail.Downloads.SetAttributeValue("DType", "Attachments");
             mail.IdCollection = new System.Collections.ObjectModel.Collection<idCollection>
             {
