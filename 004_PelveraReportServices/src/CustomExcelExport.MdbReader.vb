@@ -126,13 +126,12 @@ Partial Public Class CustomExcelExport
             While dataReader.Read()
                 Dim dr As New Row()
                 myWriter.WriteStartElement(dr)
-                ' The flags are reset for every column. After this loop they describe only the
-                ' last column examined, or the column that set HighlightComments and ended the
-                ' loop.
+                ' The flags are reset once per record, so a match in any column marks the whole
+                ' row; a later column that does not match leaves them set.
+                IsHiglightMatched = False
+                IsMatchcolor = False
+                HighlightComments = False
                 For Each head As [String] In Headers
-                    IsHiglightMatched = False
-                    IsMatchcolor = False
-                    HighlightComments = False
                     If IsHighlightNeeded AndAlso (Not IsNothing(ItemstoHighlightwithColor)) Then
                         For Each item In ItemtoHighlightListKeys
                             If mGlob.IsListContaningValue(dataReader(head).ToString, item, head, Columnkey, IsColumnMatched) Then
