@@ -23,6 +23,7 @@ Partial Public Class CustomExcelExport
         Dim parentColumn As Boolean = False
         Dim childColumn As Boolean = False
         Dim parentExpanderInt As Integer = 0
+        Dim hlp As Integer = 0
         childExpanderIndex = 0
         parentColumnIndex = 0
         childColumnIndex = 0
@@ -87,7 +88,6 @@ Partial Public Class CustomExcelExport
                 objOpenXmlWriter.WriteEndElement()
                 intRowCount += 1L
             End If
-            Dim hlp As Integer = 0
             'Changed to carry the report-> report->report for nested expander table data and column table
             If ParentExpanderName IsNot Nothing Or Not String.IsNullOrEmpty(ParentExpanderName) Then
                 parentExpander = True
@@ -364,8 +364,11 @@ Partial Public Class CustomExcelExport
             Next
 
         Catch ex As Exception
-            ' Errors are logged and not rethrown, so the caller sees no exception.
+            ' Errors are logged and not rethrown, so the caller sees no exception. Once a data row
+            ' has been started (hlp > 0) a Row is open, so it is closed here and later tables and
+            ' EndReportProcessing write into SheetData again.
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "AppendUserReportDataFromDataTable")
+            If hlp > 0 Then objOpenXmlWriter.WriteEndElement() ''ENDS THE ROW ELEMENT
         End Try
 
     End Sub

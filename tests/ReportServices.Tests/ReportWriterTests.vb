@@ -113,6 +113,18 @@ Public Class ReportWriterTests
     End Sub
 
     <Fact>
+    Public Sub XlsxUserReport_AfterATableThatFails_TheNextTableIsStillInTheSheet()
+        Dim writer As Object = Nothing
+        Dim exporter As New ScheduleExporter("Test Product", "TP", "2.0", Dir, Dir, False, "Staff", "today", "XLSX", writer)
+        ' A parent expander without its parent column name: the first row fails and is logged.
+        writer.AppendUserReportDataFromDataTable(Staff(1), "TRUE", "Name")
+        writer.AppendUserReportDataFromDataTable(Staff(2), "TRUE")
+        exporter.EndCustomExportprocess(writer)
+
+        Assert.Equal({"Person 1|City 1", "Person 2|City 2"}, ReadRows(Path.Combine(Dir, "Staff.XLSX")).Skip(2))
+    End Sub
+
+    <Fact>
     Public Sub Main_GridExport_ThroughTheDialog_WritesTheGridAndReportsSuccess()
         Dim writer As Object = Nothing
         Dim boxes As New List(Of String)
