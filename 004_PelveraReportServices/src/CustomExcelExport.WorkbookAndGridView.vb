@@ -103,8 +103,10 @@ Partial Public Class CustomExcelExport
     ''' <summary>
     ''' Insert a row and Data into a Excel sheet
     ''' </summary>
+    ''' <param name="CsvFileName">The CSV file whose lines become the rows of the workbook at
+    ''' InputFileName.</param>
     ''' <remarks></remarks>
-    Public Sub ExportContentsToExcelUsingCSV()
+    Public Sub ExportContentsToExcelUsingCSV(ByVal CsvFileName As String)
         Dim i As Long = 0
         Dim k As Long = 0
         Dim W As Long = 0
@@ -123,7 +125,7 @@ Partial Public Class CustomExcelExport
                 writer.WriteStartElement(New Worksheet)
                 writer.WriteStartElement(New SheetData)
 
-                Using sr As StreamReader = New StreamReader(InputFileName)
+                Using sr As StreamReader = New StreamReader(CsvFileName)
 
                     While sr.EndOfStream = False
                         Dim row As Row = New Row

@@ -125,6 +125,16 @@ Public Class ReportWriterTests
     End Sub
 
     <Fact>
+    Public Sub XlsxFromCsv_TheCsvLinesBecomeTheSheetRows()
+        Dim excel As New CustomExcelExport() With {.InputFileName = Path.Combine(Dir, "Grid.XLSX")}
+        excel.CreateSpreadsheetWorkbook(excel.InputFileName)
+        File.WriteAllLines(Path.Combine(Dir, "Grid.CSV"), {"Name,City", "Person 1,""City, 1"""})
+        excel.ExportContentsToExcelUsingCSV(Path.Combine(Dir, "Grid.CSV"))
+
+        Assert.Equal({"Name|City", "Person 1|City, 1"}, ReadRows(excel.InputFileName))
+    End Sub
+
+    <Fact>
     Public Sub Main_GridExport_ThroughTheDialog_WritesTheGridAndReportsSuccess()
         Dim writer As Object = Nothing
         Dim boxes As New List(Of String)
