@@ -301,7 +301,7 @@ Partial Public Class CustomExcelExport
                             Exit For
                         End If
 
-                    ElseIf Not (IsHighlightNeeded = True AndAlso (IsListContaningItem(dataReader(headeritem).ToString, ItemstoHiglight, headeritem, IsItemExistsinList) Or IsListContaningPermissioons(dataReader(headeritem).ToString, PermissionstoHighlight, headeritem, IsPermissionExistsinList) Or IsListContaningselectedAccounts(dataReader(headeritem).ToString, AccounttoHighlight, headeritem, IsAccountExistsinList))) Then
+                    ElseIf IsHighlightNeeded = True AndAlso (IsListContaningItem(dataReader(headeritem).ToString, ItemstoHiglight, headeritem, IsItemExistsinList) Or IsListContaningPermissioons(dataReader(headeritem).ToString, PermissionstoHighlight, headeritem, IsPermissionExistsinList) Or IsListContaningselectedAccounts(dataReader(headeritem).ToString, AccounttoHighlight, headeritem, IsAccountExistsinList)) Then
                         allowAllColumnFlag = True
                         Exit For
                     End If
