@@ -332,7 +332,7 @@ namespace TaskRunner
         }
         #endregion
 
-        /// <summary>Copies the mail items of one PST folder into the list, their mapped properties read from Outlook.</summary>
+        /// <summary>Copies the items of one PST folder into the list, their mapped properties read from Outlook.</summary>
         private void ProcessFolder(Outlook.MAPIFolder folder, TaskXmlDetails xmlDetails, string destList, string pstName)
         {
             try
@@ -349,11 +349,6 @@ namespace TaskRunner
                     {
                         break;
                     }
-                    Outlook.MailItem mailItem = entry as Outlook.MailItem;
-                    if (mailItem == null)
-                    {
-                        continue;
-                    }
                     totalRecords++;
                     try
                     {
@@ -364,7 +359,7 @@ namespace TaskRunner
                             Field field = list.Fields.GetByTitle(mapping.listColumn.Split('(')[0].Trim());
                             ctx.Load(field);
                             ctx.ExecuteQuery();
-                            string text = Convert.ToString(GetExchangeMetadata(mailItem, mapping.dbColumn.Split('(')[0].Trim()), CultureInfo.InvariantCulture);
+                            string text = Convert.ToString(GetExchangeMetadata(entry, mapping.dbColumn.Split('(')[0].Trim()), CultureInfo.InvariantCulture);
                             target[field.InternalName] = ConvertValueToFieldType(ctx, list, field, text, target, xmlDetails);
                         }
                         target.Update();

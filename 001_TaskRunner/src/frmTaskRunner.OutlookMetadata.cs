@@ -42,7 +42,7 @@ namespace TaskRunner
         #region Exchange Server Task Runner Methods
 
 
-        private object GetExchangeMetadata(MailItem olItem, string columnName)
+        private object GetExchangeMetadata(object olItem, string columnName)
         {
             object columnValue = string.Empty;
             try
@@ -52,12 +52,12 @@ namespace TaskRunner
                 switch (columnName)
                 {
                     case "From":
-                        columnValue = olItem.SenderEmailAddress;
+                        columnValue = ((MailItem)olItem).SenderEmailAddress;
                         break;
 
                     case "To":
                         string tempValue = string.Empty;
-                        foreach (Recipient oRecipient in olItem.Recipients)
+                        foreach (Recipient oRecipient in ((MailItem)olItem).Recipients)
                         {
                             tempValue = string.Format("{0}; {1}", tempValue, oRecipient.Address);
 
@@ -69,27 +69,27 @@ namespace TaskRunner
                         break;
 
                     case "Cc":
-                        columnValue = olItem.CC;
+                        columnValue = ((MailItem)olItem).CC;
                         break;
 
                     case "Body":
-                        columnValue = olItem.Body;
+                        columnValue = ((MailItem)olItem).Body;
                         break;
 
                     case "Subject":
-                        columnValue = olItem.Subject;
+                        columnValue = ((MailItem)olItem).Subject;
                         break;
 
                     case "DateTimeReceived":
-                        columnValue = olItem.ReceivedTime;
+                        columnValue = ((MailItem)olItem).ReceivedTime;
                         break;
 
                     case "DateTimeSent":
-                        columnValue = olItem.SentOn;
+                        columnValue = ((MailItem)olItem).SentOn;
                         break;
 
                     case "ItemSize":
-                        columnValue = olItem.Size;
+                        columnValue = ((MailItem)olItem).Size;
                         break;
 
 
@@ -503,7 +503,7 @@ namespace TaskRunner
                     #endregion
 
                     default:
-                        columnValue = olItem.Subject;
+                        columnValue = ((MailItem)olItem).Subject;
                         break;
                 }
 

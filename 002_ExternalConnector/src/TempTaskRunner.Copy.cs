@@ -514,7 +514,7 @@ namespace ExternalConnector
         }
         #endregion
 
-        /// <summary>Copies the mail items of one PST folder into the list, their mapped properties read from Outlook.</summary>
+        /// <summary>Copies the items of one PST folder into the list, their mapped properties read from Outlook.</summary>
         private void ProcessFolder(Outlook.MAPIFolder folder, GetXmlDetails xmlDetails, string destList, string pstName)
         {
             try
@@ -531,11 +531,6 @@ namespace ExternalConnector
                     {
                         break;
                     }
-                    Outlook.MailItem mailItem = entry as Outlook.MailItem;
-                    if (mailItem == null)
-                    {
-                        continue;
-                    }
                     totalRecords++;
                     try
                     {
@@ -548,7 +543,7 @@ namespace ExternalConnector
                                 Field field = list.Fields.GetByTitle(mapping.listColumn.Split('(')[0].Trim());
                                 ctx.Load(field);
                                 ctx.ExecuteQuery();
-                                string text = Convert.ToString(GetExchangeMetadata(mailItem, mapping.dbColumn.Split('(')[0].Trim()), CultureInfo.InvariantCulture);
+                                string text = Convert.ToString(GetExchangeMetadata(entry, mapping.dbColumn.Split('(')[0].Trim()), CultureInfo.InvariantCulture);
                                 target[field.InternalName] = ConvertValueToFieldType(ctx, list, field, text, target, xmlDetails);
                             }
                             catch (Exception ex)

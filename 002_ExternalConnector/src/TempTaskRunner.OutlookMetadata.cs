@@ -8,7 +8,7 @@ namespace ExternalConnector
 {
     public partial class TempTaskRunner
     {
-        private object GetExchangeMetadata(MailItem email, string metadataname)
+        private object GetExchangeMetadata(object email, string metadataname)
         {
             object objmetadata = string.Empty;
 
@@ -21,12 +21,12 @@ namespace ExternalConnector
 
                 if (metadataname == "From")
                 {
-                    objmetadata = email.SenderEmailAddress;  // Email address of sender
+                    objmetadata = ((MailItem)email).SenderEmailAddress;  // Email address of sender
                 }
                 else if (metadataname == "To")
                 {
                     string Email = string.Empty;
-                    foreach (Microsoft.Office.Interop.Outlook.Recipient recipient in email.Recipients)
+                    foreach (Microsoft.Office.Interop.Outlook.Recipient recipient in ((MailItem)email).Recipients)
                     {
                         Email = string.Format("{0}; {1}", Email, recipient.Address);
                         Email = Email.TrimStart(';').TrimEnd(';');
@@ -35,27 +35,27 @@ namespace ExternalConnector
                 }
                 else if (metadataname == "Cc")
                 {
-                    objmetadata = email.CC;    // holds all the email addresses of the recipients specified in the CC field
+                    objmetadata = ((MailItem)email).CC;    // holds all the email addresses of the recipients specified in the CC field
                 }
                 else if (metadataname == "Body")
                 {
-                    objmetadata = email.Body; // body of the message
+                    objmetadata = ((MailItem)email).Body; // body of the message
                 }
                 else if (metadataname == "Subject")
                 {
-                    objmetadata = email.Subject; // string that represents the subject of the email address
+                    objmetadata = ((MailItem)email).Subject; // string that represents the subject of the email address
                 }
                 else if (metadataname == "DateTimeReceived")
                 {
-                    objmetadata = email.ReceivedTime;
+                    objmetadata = ((MailItem)email).ReceivedTime;
                 }
                 else if (metadataname == "DateTimeSent")
                 {
-                    objmetadata = email.SentOn;
+                    objmetadata = ((MailItem)email).SentOn;
                 }
                 else if (metadataname == "ItemSize")
                 {
-                    objmetadata = email.Size; // item size
+                    objmetadata = ((MailItem)email).Size; // item size
                 }
                 else if (metadataname == "Duration")
                 {
@@ -441,7 +441,7 @@ namespace ExternalConnector
                     }
                 }
                 else
-                    objmetadata = email.Subject;
+                    objmetadata = ((MailItem)email).Subject;
             }
 
             catch (System.Exception ex)
