@@ -90,6 +90,7 @@ namespace ExternalConnector
                                     SqlConnection idConnection = new SqlConnection(connectionstring);
                                     string fieldVal = string.Empty;
                                     StringBuilder updateQuery = new StringBuilder();
+                                    List<object> values = new List<object>();
                                     updateQuery.Append(string.Format("UPDATE [{0}] SET ", xmlDetails.TableName));
                                     foreach (ColumnMapping mappingColumn in columnsMappingCollection)
                                     {
@@ -97,7 +98,7 @@ namespace ExternalConnector
                                         {
                                             fieldVal = dtDataSource.Rows[cnt1][mappingColumn.dbColumn].ToString();
                                             object val = ConvertValueToDbtype(fieldVal, mappingColumn.dbfldtype);
-                                            updateQuery.Append(string.Format(" [{0}] = {1},", mappingColumn.dbColumn, val));
+                                            updateQuery.Append(string.Format(" [{0}] = {1},", mappingColumn.dbColumn, Placeholder(values, val, "@")));
                                         }
                                         catch (Exception ex)
                                         {
@@ -108,7 +109,7 @@ namespace ExternalConnector
                                     string q1 = dtDataSource.Rows[cnt1][result.ToList()[0].dbColumn].ToString();
                                     object id1 = ConvertValueToDbtype(q1, dtDataSource.Columns[result.ToList()[0].dbColumn].DataType.FullName);
                                     string query = updateQuery.ToString().TrimEnd(',');
-                                    query = string.Format("{0} {1}", query, string.Format(" WHERE [{0}] = {1}", result.ToList()[0].dbColumn, id1));
+                                    query = string.Format("{0} {1}", query, string.Format(" WHERE [{0}] = {1}", result.ToList()[0].dbColumn, Placeholder(values, id1, "@")));
                                     if (query.ToLower().Contains("[["))
                                     {
                                         query = Utility.ReplaceOutsideLiterals(query, "[[", "[");
@@ -120,6 +121,7 @@ namespace ExternalConnector
                                     }
                                     
                                     SqlCommand myCommand1 = new SqlCommand(query, idConnection);
+                                    AddDbParameters(myCommand1, values);
                                     idConnection.Open();
                                     try
                                     {
@@ -136,6 +138,7 @@ namespace ExternalConnector
                                     OracleConnection idConnection = new OracleConnection(connectionstring);
                                     string fieldVal = string.Empty;
                                     StringBuilder updateQuery = new StringBuilder();
+                                    List<object> values = new List<object>();
                                     updateQuery.Append(string.Format("UPDATE [{0}] SET ", xmlDetails.TableName));
                                     foreach (ColumnMapping mappingColumn in columnsMappingCollection)
                                     {
@@ -143,7 +146,7 @@ namespace ExternalConnector
                                         {
                                             fieldVal = dtDataSource.Rows[cnt1][mappingColumn.dbColumn].ToString();
                                             object val = ConvertValueToDbtype(fieldVal, mappingColumn.dbfldtype);
-                                            updateQuery.Append(string.Format(" [{0}] = {1},", mappingColumn.dbColumn, val));
+                                            updateQuery.Append(string.Format(" [{0}] = {1},", mappingColumn.dbColumn, Placeholder(values, val, ":")));
                                         }
                                         catch (Exception ex)
                                         {
@@ -164,7 +167,7 @@ namespace ExternalConnector
                                     }
                                     object id1 = ConvertValueToDbtype(q2, t);
                                     string query = updateQuery.ToString().TrimEnd(',');
-                                    query = string.Format("{0} {1}", query, string.Format(" WHERE [{0}] = {1}", result.ToList()[0].dbColumn, id1));
+                                    query = string.Format("{0} {1}", query, string.Format(" WHERE [{0}] = {1}", result.ToList()[0].dbColumn, Placeholder(values, id1, ":")));
                                     if (query.ToLower().Contains("[["))
                                     {
                                         query = Utility.ReplaceOutsideLiterals(query, "[[", "\"");
@@ -184,6 +187,7 @@ namespace ExternalConnector
                                     }
                                     
                                     OracleCommand myCommand1 = new OracleCommand(query, idConnection);
+                                    AddDbParameters(myCommand1, values);
                                     idConnection.Open();
                                     try
                                     {
@@ -200,6 +204,7 @@ namespace ExternalConnector
                                     OdbcConnection idConnection = new OdbcConnection(connectionstring);
                                     string fieldVal = string.Empty;
                                     StringBuilder updateQuery = new StringBuilder();
+                                    List<object> values = new List<object>();
                                     if (connectionstring.ToLower().Contains("mysql odbc"))
                                     {
                                         updateQuery.Append(string.Format("UPDATE {0}.{1} SET ", xmlDetails.DataBaseName, xmlDetails.TableName));
@@ -209,7 +214,7 @@ namespace ExternalConnector
                                             {
                                                 fieldVal = dtDataSource.Rows[cnt1][mappingColumn.dbColumn].ToString();
                                                 object val = ConvertValueToDbtype(fieldVal, mappingColumn.dbfldtype);
-                                                updateQuery.Append(string.Format(" {0}.{1}.{2} = {3},", xmlDetails.DataBaseName, xmlDetails.TableName, mappingColumn.dbColumn, val));
+                                                updateQuery.Append(string.Format(" {0}.{1}.{2} = {3},", xmlDetails.DataBaseName, xmlDetails.TableName, mappingColumn.dbColumn, Placeholder(values, val, "?")));
                                             }
                                             catch (Exception ex)
                                             {
@@ -220,8 +225,9 @@ namespace ExternalConnector
                                         string q1 = dtDataSource.Rows[cnt1][result.ToList()[0].dbColumn].ToString();
                                         object id1 = ConvertValueToDbtype(q1, dtDataSource.Columns[result.ToList()[0].dbColumn].DataType.FullName);
                                         string query = updateQuery.ToString().TrimEnd(',');
-                                        query = string.Format("{0} {1}", query, string.Format(" WHERE {0}.{1}.{2} = {3}", xmlDetails.DataBaseName, xmlDetails.TableName, result.ToList()[0].dbColumn, id1));
+                                        query = string.Format("{0} {1}", query, string.Format(" WHERE {0}.{1}.{2} = {3}", xmlDetails.DataBaseName, xmlDetails.TableName, result.ToList()[0].dbColumn, Placeholder(values, id1, "?")));
                                         OdbcCommand myCommand1 = new OdbcCommand(query, idConnection);
+                                        AddDbParameters(myCommand1, values);
                                         idConnection.Open();
                                         try
                                         {
@@ -242,7 +248,7 @@ namespace ExternalConnector
                                             {
                                                 fieldVal = dtDataSource.Rows[cnt1][mappingColumn.dbColumn].ToString();
                                                 object val = ConvertValueToDbtype(fieldVal, mappingColumn.dbfldtype);
-                                                updateQuery.Append(string.Format(" [{0}] = {1},", mappingColumn.dbColumn, val));
+                                                updateQuery.Append(string.Format(" [{0}] = {1},", mappingColumn.dbColumn, Placeholder(values, val, "?")));
                                             }
                                             catch (Exception ex)
                                             {
@@ -253,7 +259,7 @@ namespace ExternalConnector
                                         string q1 = dtDataSource.Rows[cnt1][result.ToList()[0].dbColumn].ToString();
                                         object id1 = ConvertValueToDbtype(q1, dtDataSource.Columns[result.ToList()[0].dbColumn].DataType.FullName);
                                         string query = updateQuery.ToString().TrimEnd(',');
-                                        query = string.Format("{0} {1}", query, string.Format(" WHERE [{0}] = {1}", result.ToList()[0].dbColumn, id1));
+                                        query = string.Format("{0} {1}", query, string.Format(" WHERE [{0}] = {1}", result.ToList()[0].dbColumn, Placeholder(values, id1, "?")));
                                         if (query.ToLower().Contains("[["))
                                         {
                                             query = Utility.ReplaceOutsideLiterals(query, "[[", "[");
@@ -265,6 +271,7 @@ namespace ExternalConnector
                                         }
                                         
                                         OdbcCommand myCommand1 = new OdbcCommand(query, idConnection);
+                                        AddDbParameters(myCommand1, values);
                                         idConnection.Open();
                                         try
                                         {
@@ -343,6 +350,7 @@ namespace ExternalConnector
                                     SqlConnection idConnection = new SqlConnection(connectionstring);
                                     string fieldVal = string.Empty;
                                     StringBuilder insertQuery = new StringBuilder();
+                                    List<object> values = new List<object>();
                                     insertQuery.Append(string.Format("INSERT INTO [{0}] ", xmlDetails.TableName));
                                     insertQuery.Append("(");
                                     foreach (ColumnMapping mappingColumn in columnsMappingCollection)
@@ -370,7 +378,7 @@ namespace ExternalConnector
                                                 fieldVal = null;
                                             }
                                             object val = ConvertValueToDbtype(fieldVal, mappingColumn.dbfldtype);
-                                            insertQuery.Append(string.Format("{0}, ", val));
+                                            insertQuery.Append(string.Format("{0}, ", Placeholder(values, val, "@")));
                                         }
                                         catch (Exception ex)
                                         {
@@ -391,6 +399,7 @@ namespace ExternalConnector
                                     }
                                     
                                     SqlCommand myCommand1 = new SqlCommand(query, idConnection);
+                                    AddDbParameters(myCommand1, values);
                                     idConnection.Open();
                                     try
                                     {
@@ -407,6 +416,7 @@ namespace ExternalConnector
                                     OracleConnection idConnection = new OracleConnection(connectionstring);
                                     string fieldVal = string.Empty;
                                     StringBuilder insertQuery = new StringBuilder();
+                                    List<object> values = new List<object>();
                                     insertQuery.Append(string.Format("INSERT INTO [{0}] ", xmlDetails.TableName));
                                     insertQuery.Append("(");
                                     foreach (ColumnMapping mappingColumn in columnsMappingCollection)
@@ -434,7 +444,7 @@ namespace ExternalConnector
                                                 fieldVal = null;
                                             }
                                             object val = ConvertValueToDbtype(fieldVal, mappingColumn.dbfldtype);
-                                            insertQuery.Append(string.Format("{0}, ", val));
+                                            insertQuery.Append(string.Format("{0}, ", Placeholder(values, val, ":")));
                                         }
                                         catch (Exception ex)
                                         {
@@ -463,6 +473,7 @@ namespace ExternalConnector
                                     }
                                     
                                     OracleCommand myCommand1 = new OracleCommand(query, idConnection);
+                                    AddDbParameters(myCommand1, values);
                                     idConnection.Open();
                                     try
                                     {
@@ -479,6 +490,7 @@ namespace ExternalConnector
                                     OdbcConnection idConnection = new OdbcConnection(connectionstring);
                                     string fieldVal = string.Empty;
                                     StringBuilder insertQuery = new StringBuilder();
+                                    List<object> values = new List<object>();
                                     if (connectionstring.ToLower().Contains("mysql odbc"))
                                     {
                                         insertQuery.Append(string.Format("INSERT INTO {0}.{1} ", xmlDetails.DataBaseName, xmlDetails.TableName));
@@ -509,7 +521,7 @@ namespace ExternalConnector
                                                     fieldVal = null;
                                                 }
                                                 object val = ConvertValueToDbtype(fieldVal, mappingColumn.dbfldtype);
-                                                insertQuery.Append(string.Format("{0}, ", val));
+                                                insertQuery.Append(string.Format("{0}, ", Placeholder(values, val, "?")));
                                             }
                                             catch (Exception ex)
                                             {
@@ -549,7 +561,7 @@ namespace ExternalConnector
                                                     fieldVal = null;
                                                 }
                                                 object val = ConvertValueToDbtype(fieldVal, mappingColumn.dbfldtype);
-                                                insertQuery.Append(string.Format("{0}, ", val));
+                                                insertQuery.Append(string.Format("{0}, ", Placeholder(values, val, "?")));
                                             }
                                             catch (Exception ex)
                                             {
@@ -572,6 +584,7 @@ namespace ExternalConnector
                                     }
                                     
                                     OdbcCommand myCommand1 = new OdbcCommand(query, idConnection);
+                                    AddDbParameters(myCommand1, values);
                                     idConnection.Open();
                                     try
                                     {
@@ -652,10 +665,11 @@ namespace ExternalConnector
                                 {
                                     SqlConnection idConnection = new SqlConnection(connectionstring);
                                     StringBuilder deleteQuery = new StringBuilder();
+                                    List<object> values = new List<object>();
                                     deleteQuery.Append(string.Format("DELETE FROM [{0}]", xmlDetails.TableName));
                                     string q1 = deleteTable.Rows[cnt1][result.ToList()[0].dbColumn].ToString();
                                     object id1 = ConvertValueToDbtype(q1, deleteTable.Columns[result.ToList()[0].dbColumn].DataType.FullName);
-                                    deleteQuery.Append(string.Format(" WHERE [{0}] = {1}", result.ToList()[0].dbColumn, id1));
+                                    deleteQuery.Append(string.Format(" WHERE [{0}] = {1}", result.ToList()[0].dbColumn, Placeholder(values, id1, "@")));
                                     query = deleteQuery.ToString();
                                     
                                     if (query.ToLower().Contains("[["))
@@ -667,6 +681,7 @@ namespace ExternalConnector
                                         query = Utility.ReplaceOutsideLiterals(query, "]]", "]");
                                     }
                                     SqlCommand myCommand1 = new SqlCommand(query, idConnection);
+                                    AddDbParameters(myCommand1, values);
                                     idConnection.Open();
                                     try
                                     {
@@ -682,6 +697,7 @@ namespace ExternalConnector
                                 {
                                     OracleConnection idConnection = new OracleConnection(connectionstring);
                                     StringBuilder deleteQuery = new StringBuilder();
+                                    List<object> values = new List<object>();
                                     deleteQuery.Append(string.Format("DELETE FROM [{0}]", xmlDetails.TableName));
                                     string q1 = deleteTable.Rows[cnt1][result.ToList()[0].dbColumn].ToString();
                                     var q2 = (from mapping in columnsMappingCollection.Cast<ColumnMapping>() where mapping.dbColumn == result.ToList()[0].dbColumn select mapping.dbfldtype);
@@ -696,7 +712,7 @@ namespace ExternalConnector
                                     }
                                     object id1 = ConvertValueToDbtype(q1, t);
                                   
-                                    deleteQuery.Append(string.Format(" WHERE [{0}] = {1}", result.ToList()[0].dbColumn, id1));
+                                    deleteQuery.Append(string.Format(" WHERE [{0}] = {1}", result.ToList()[0].dbColumn, Placeholder(values, id1, ":")));
                                     query = deleteQuery.ToString();
                                     if (query.ToLower().Contains("[["))
                                     {
@@ -716,6 +732,7 @@ namespace ExternalConnector
                                         query = Utility.ReplaceOutsideLiterals(query, "]", "\"");
                                     }
                                     OracleCommand myCommand1 = new OracleCommand(query, idConnection);
+                                    AddDbParameters(myCommand1, values);
                                     idConnection.Open();
                                     try
                                     {
@@ -731,19 +748,20 @@ namespace ExternalConnector
                                 {
                                     OdbcConnection idConnection = new OdbcConnection(connectionstring);
                                     StringBuilder deleteQuery = new StringBuilder();
+                                    List<object> values = new List<object>();
                                     if (connectionstring.ToLower().Contains("mysql odbc"))
                                     {
                                         deleteQuery.Append(string.Format("DELETE FROM {0}.{1}", xmlDetails.DataBaseName, xmlDetails.TableName));
                                         string q1 = deleteTable.Rows[cnt1][result.ToList()[0].dbColumn].ToString();
                                         object id1 = ConvertValueToDbtype(q1, deleteTable.Columns[result.ToList()[0].dbColumn].DataType.FullName);
-                                        deleteQuery.Append(string.Format(" WHERE {0}.{1}.{2} = {3}", xmlDetails.DataBaseName, xmlDetails.TableName, result.ToList()[0].dbColumn, id1));
+                                        deleteQuery.Append(string.Format(" WHERE {0}.{1}.{2} = {3}", xmlDetails.DataBaseName, xmlDetails.TableName, result.ToList()[0].dbColumn, Placeholder(values, id1, "?")));
                                     }
                                     else
                                     {
                                         deleteQuery.Append(string.Format("DELETE FROM [{0}]", xmlDetails.TableName));
                                         string q1 = deleteTable.Rows[cnt1][result.ToList()[0].dbColumn].ToString();
                                         object id1 = ConvertValueToDbtype(q1, deleteTable.Columns[result.ToList()[0].dbColumn].DataType.FullName);
-                                        deleteQuery.Append(string.Format(" WHERE [{0}] = {1}", result.ToList()[0].dbColumn, id1));
+                                        deleteQuery.Append(string.Format(" WHERE [{0}] = {1}", result.ToList()[0].dbColumn, Placeholder(values, id1, "?")));
                                     }
                                     query = deleteQuery.ToString();
                                     if (query.ToLower().Contains("[["))
@@ -757,6 +775,7 @@ namespace ExternalConnector
                                     }
                                     
                                     OdbcCommand myCommand1 = new OdbcCommand(query, idConnection);
+                                    AddDbParameters(myCommand1, values);
                                     idConnection.Open();
                                     try
                                     {

@@ -128,22 +128,12 @@ namespace ExternalConnector
             return historyPath;
         }
 
+        /// <summary>
+        /// Converts a row value to the column's type, to go to the statement as a command parameter;
+        /// a value that does not convert goes as its text.
+        /// </summary>
         public object ConvertValueToDbtype(string fieldValue, string dbfldType)
         {
-            try
-            {
-                if (fieldValue != null)
-                {
-                    if (fieldValue.Contains("'"))
-                    {
-                        fieldValue = fieldValue.Replace("'", "''");
-                    }
-                }
-            }
-            catch (Exception ex)
-            {
-                ExceptionLogger.GetExceptionLogger().WriteToLog("GetConfiguration", "convertvaluetodbtype_singlequote", ex.Message);
-            }
             object strFldVal = fieldValue;
             try
             {
@@ -177,8 +167,7 @@ namespace ExternalConnector
                             }
                             else
                             {
-                                var bytes = System.Text.Encoding.ASCII.GetBytes(fieldValue);
-                                strFldVal = string.Format("'{0}'", bytes);
+                                strFldVal = System.Text.Encoding.ASCII.GetBytes(fieldValue);
                             }
                         }
                         break;
@@ -214,17 +203,11 @@ namespace ExternalConnector
                         {
                             if (fieldValue != null)
                             {
-                                DateTime dateValue = Convert.ToDateTime(fieldValue, System.Globalization.CultureInfo.InvariantCulture);
-                                strFldVal = dateValue.ToString("yyyy-MM-dd HH:mm:ss");
-                                strFldVal = string.Format("'{0}'", strFldVal);
+                                strFldVal = Convert.ToDateTime(fieldValue, System.Globalization.CultureInfo.InvariantCulture);
                             }
                             else
                             {
                                 strFldVal = SqlDateTime.Null;
-                            }
-                            if (dataSourceSettings.DataSourceProvider == 1 || dataSourceSettings.OdbcDriver.ToLower().Contains("oracle"))
-                            {
-                                strFldVal = string.Format("TO_DATE({0},'yyyy/mm/dd hh24:mi:ss')", Convert.ToString(strFldVal));
                             }
                         }
                         break;
@@ -236,9 +219,7 @@ namespace ExternalConnector
                             }
                             else
                             {
-                                DateTime dateValue1 = Convert.ToDateTime(fieldValue, System.Globalization.CultureInfo.InvariantCulture);
-                                strFldVal = dateValue1.ToString("yyyy-MM-dd HH:mm:ss");
-                                strFldVal = string.Format("'{0}'", strFldVal);
+                                strFldVal = Convert.ToDateTime(fieldValue, System.Globalization.CultureInfo.InvariantCulture);
                             }
                         }
                         break;
@@ -303,7 +284,6 @@ namespace ExternalConnector
                             else
                             {
                                 strFldVal = (Convert.ToSingle(fieldValue));
-                                strFldVal = string.Format("'{0}'", strFldVal);
                             }
                         }
                         break;
@@ -336,7 +316,6 @@ namespace ExternalConnector
                             else
                             {
                                 strFldVal = (TimeSpan.Parse(fieldValue));
-                                strFldVal = string.Format("'{0}'", strFldVal);
                             }
                         }
                         break;
@@ -349,7 +328,6 @@ namespace ExternalConnector
                             else
                             {
                                 strFldVal = (Convert.ToByte(fieldValue));
-                                strFldVal = string.Format("'{0}'", strFldVal);
                             }
                         }
                         break;
@@ -362,7 +340,6 @@ namespace ExternalConnector
                             else
                             {
                                 strFldVal = new Guid(fieldValue);
-                                strFldVal = string.Format("'{0}'", strFldVal);
                             }
                         }
                         break;
@@ -375,7 +352,6 @@ namespace ExternalConnector
                             else
                             {
                                 strFldVal = fieldValue;
-                                strFldVal = string.Format("'{0}'", strFldVal);
                             }
                         }
                         break;
@@ -387,6 +363,30 @@ namespace ExternalConnector
                 ExceptionLogger.GetExceptionLogger().WriteToLog("TempTaskRunner", "ConvertValueToDbType", ex.Message);
             }
             return strFldVal;
+        }
+
+        /// <summary>
+        /// Records a row value for the statement and returns its placeholder: "@pN" for SQL Server,
+        /// ":pN" for Oracle, "?" for ODBC.
+        /// </summary>
+        private static string Placeholder(List<object> values, object value, string marker)
+        {
+            values.Add(value);
+            return marker == "?" ? marker : marker + "p" + values.Count;
+        }
+
+        /// <summary>
+        /// Adds the recorded row values to the command as its parameters, in order; a null value goes as DBNull.
+        /// </summary>
+        private static void AddDbParameters(IDbCommand command, List<object> values)
+        {
+            for (int i = 0; i < values.Count; i++)
+            {
+                IDbDataParameter parameter = command.CreateParameter();
+                parameter.ParameterName = (command is SqlCommand ? "@p" : "p") + (i + 1);
+                parameter.Value = values[i] is INullable && ((INullable)values[i]).IsNull ? DBNull.Value : values[i];
+                command.Parameters.Add(parameter);
+            }
         }
 
         protected override CreateParams CreateParams

@@ -179,7 +179,7 @@ namespace ExternalConnector.Tests
             try
             {
                 AddList("Accounts", "<Field Name='AccountId' DisplayName='AccountId' Type='Number'/><Field Name='Credit' DisplayName='Credit' Type='Number'/>",
-                    "<Item ID='1'><Title>Alder</Title><AccountId>1</AccountId><Credit>2500.5</Credit></Item><Item ID='2'><Title>Birch</Title><AccountId>2</AccountId><Credit>75</Credit></Item>");
+                    "<Item ID='1'><Title>Alder C:\\Data\\</Title><AccountId>1</AccountId><Credit>2500.5</Credit></Item><Item ID='2'><Title>Birch's D:\\Reports\\</Title><AccountId>2</AccountId><Credit>75</Credit></Item>");
                 WriteTask("Accounts now", new Dictionary<string, object>
                 {
                     { "TaskType", "sptodb" }, { "DestinationUrl", SiteUrl }, { "DestSpAuthenticationType", "WindowsAuthentication" }, { "WndCredType", "Default" },
@@ -192,7 +192,8 @@ namespace ExternalConnector.Tests
 
                 Run("Accounts now", null);
 
-                Assert.Equal(new[] { "1|Alder|2500.50", "2|Birch|75.00" }, Rows("SELECT id, name, credit FROM " + table + " ORDER BY id"));
+                // names with backslashes and an apostrophe are stored exactly as the list holds them
+                Assert.Equal(new[] { "1|Alder C:\\Data\\|2500.50", "2|Birch's D:\\Reports\\|75.00" }, Rows("SELECT id, name, credit FROM " + table + " ORDER BY id"));
                 XElement history = History("Accounts now");
                 Assert.Equal("1", (string)history.Element("AddedRecords"));
                 Assert.Equal("1", (string)history.Element("DeletedRecords"));
