@@ -18,6 +18,7 @@ namespace TaskRunner
             System.Data.SqlClient.SqlConnection sqlConnection;
             string dbQuery, columnValue;
             System.Text.StringBuilder sbInsertQuery;
+            System.Collections.Generic.List<object> parameterValues;
             ColumnMapping columnMapping;
             object refColumnValue;
             string refColumnValue_1;
@@ -78,13 +79,14 @@ namespace TaskRunner
                                 sqlConnection = new System.Data.SqlClient.SqlConnection(connectionString);
                                 columnValue = string.Empty;
                                 sbInsertQuery = new System.Text.StringBuilder();
+                                parameterValues = new System.Collections.Generic.List<object>();
                                 sbInsertQuery.Append(string.Format("UPDATE [{0}] SET ", TaskRunnerDetails.TableName));
                                 foreach (ColumnMapping mappingItem in columnMappings) {
                                     columnMapping = mappingItem;
                                     try {
                                         columnValue = updateTable.Rows[i][columnMapping.dbColumn].ToString();
                                         refColumnValue = ConvertValueToDbtype(columnValue, columnMapping.dbfldtype);
-                                        sbInsertQuery.Append(string.Format(" [{0}] = {1},", columnMapping.dbColumn, refColumnValue));
+                                        sbInsertQuery.Append(string.Format(" [{0}] = {1},", columnMapping.dbColumn, Placeholder(parameterValues, refColumnValue, "@")));
                                     } catch (System.Exception ex) {
                                         ErrorLogger.GetInstance().ErrorLogPath = logFolder + "\\ErrorLog";
                                         ErrorLogger.GetInstance().WriteToLog("TaskRunner", "PerformSelectedOperation_Update", ex.Message);
@@ -93,12 +95,13 @@ namespace TaskRunner
                                 refColumnValue_1 = updateTable.Rows[i][searchColumnMapping.ToList()[0].dbColumn].ToString();
                                 refColumnValue_2 = ConvertValueToDbtype(refColumnValue_1, updateTable.Columns[searchColumnMapping.ToList()[0].dbColumn].DataType.FullName);
                                 dbQuery = sbInsertQuery.ToString().TrimEnd(new char[] { ',' });
-                                dbQuery = dbQuery + " " + string.Format(" WHERE [{0}] = {1}", searchColumnMapping.ToList()[0].dbColumn, refColumnValue_2);
+                                dbQuery = dbQuery + " " + string.Format(" WHERE [{0}] = {1}", searchColumnMapping.ToList()[0].dbColumn, Placeholder(parameterValues, refColumnValue_2, "@"));
                                 if (dbQuery.ToLower().Contains("[["))
                                     dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "[[", "[");
                                 if (dbQuery.ToLower().Contains("]]"))
                                     dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]]", "]");
                                 sqlCommand = new System.Data.SqlClient.SqlCommand(dbQuery, sqlConnection);
+                                AddDbParameters(sqlCommand, parameterValues);
                                 sqlConnection.Open();
                                 try {
                                     rec = sqlCommand.ExecuteNonQuery();
@@ -110,13 +113,14 @@ namespace TaskRunner
                                 oracleConnection = new System.Data.OracleClient.OracleConnection(connectionString);
                                 columnValue = string.Empty;
                                 sbInsertQuery = new System.Text.StringBuilder();
+                                parameterValues = new System.Collections.Generic.List<object>();
                                 sbInsertQuery.Append(string.Format("UPDATE [{0}] SET ", TaskRunnerDetails.TableName));
                                 foreach (ColumnMapping mappingItem in columnMappings) {
                                     columnMapping = mappingItem;
                                     try {
                                         columnValue = updateTable.Rows[i][columnMapping.dbColumn].ToString();
                                         refColumnValue = ConvertValueToDbtype(columnValue, columnMapping.dbfldtype);
-                                        sbInsertQuery.Append(string.Format(" [{0}] = {1},", columnMapping.dbColumn, refColumnValue));
+                                        sbInsertQuery.Append(string.Format(" [{0}] = {1},", columnMapping.dbColumn, Placeholder(parameterValues, refColumnValue, ":")));
                                     } catch (System.Exception ex) {
                                         ErrorLogger.GetInstance().ErrorLogPath = logFolder + "\\ErrorLog";
                                         ErrorLogger.GetInstance().WriteToLog("TaskRunner", "PerformSelectedOperation_Update", ex.Message);
@@ -133,7 +137,7 @@ namespace TaskRunner
                                     refColumnDatatype = deleteTable.Columns[searchColumnMapping.ToList()[0].dbColumn].DataType.FullName;
                                 refColumnValue_2 = ConvertValueToDbtype(refColumnValue_1, refColumnDatatype);
                                 dbQuery = sbInsertQuery.ToString().TrimEnd(new char[] { ',' });
-                                dbQuery = dbQuery + " " + string.Format(" WHERE [{0}] = {1}", searchColumnMapping.ToList()[0].dbColumn, refColumnValue_2);
+                                dbQuery = dbQuery + " " + string.Format(" WHERE [{0}] = {1}", searchColumnMapping.ToList()[0].dbColumn, Placeholder(parameterValues, refColumnValue_2, ":"));
                                 if (dbQuery.ToLower().Contains("[["))
                                     dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "[[", "\"");
                                 if (dbQuery.ToLower().Contains("]]"))
@@ -143,6 +147,7 @@ namespace TaskRunner
                                 if (dbQuery.ToLower().Contains("]"))
                                     dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]", "\"");
                                 oracleCommand = new System.Data.OracleClient.OracleCommand(dbQuery, oracleConnection);
+                                AddDbParameters(oracleCommand, parameterValues);
                                 oracleConnection.Open();
                                 try {
                                     rec = oracleCommand.ExecuteNonQuery();
@@ -154,6 +159,7 @@ namespace TaskRunner
                                 odbcConnection = new System.Data.Odbc.OdbcConnection(connectionString);
                                 columnValue = string.Empty;
                                 sbInsertQuery = new System.Text.StringBuilder();
+                                parameterValues = new System.Collections.Generic.List<object>();
                                 if (connectionString.ToLower().Contains("mysql odbc")) {
                                     sbInsertQuery.Append(string.Format("UPDATE {0}.{1} SET ", TaskRunnerDetails.DataBaseName, TaskRunnerDetails.TableName));
                                     foreach (ColumnMapping mappingItem in columnMappings) {
@@ -161,7 +167,7 @@ namespace TaskRunner
                                         try {
                                             columnValue = updateTable.Rows[i][columnMapping.dbColumn].ToString();
                                             refColumnValue = ConvertValueToDbtype(columnValue, columnMapping.dbfldtype);
-                                            sbInsertQuery.Append(string.Format(" {0}.{1}.{2} = {3},", TaskRunnerDetails.DataBaseName, TaskRunnerDetails.TableName, columnMapping.dbColumn, refColumnValue));
+                                            sbInsertQuery.Append(string.Format(" {0}.{1}.{2} = {3},", TaskRunnerDetails.DataBaseName, TaskRunnerDetails.TableName, columnMapping.dbColumn, Placeholder(parameterValues, refColumnValue, "?")));
                                         } catch (System.Exception ex) {
                                             ErrorLogger.GetInstance().ErrorLogPath = logFolder + "\\ErrorLog";
                                             ErrorLogger.GetInstance().WriteToLog("TaskRunnerForm", "PerformSelectedOperation_Update", ex.Message);
@@ -170,7 +176,7 @@ namespace TaskRunner
                                     refColumnValue_1 = updateTable.Rows[i][searchColumnMapping.ToList()[0].dbColumn].ToString();
                                     refColumnValue_2 = ConvertValueToDbtype(refColumnValue_1, updateTable.Columns[searchColumnMapping.ToList()[0].dbColumn].DataType.FullName);
                                     dbQuery = sbInsertQuery.ToString().TrimEnd(new char[] { ',' });
-                                    dbQuery = string.Format("{0} {1}", dbQuery, string.Format(" WHERE {0}.{1}.{2} = {3}", TaskRunnerDetails.DataBaseName, TaskRunnerDetails.TableName, searchColumnMapping.ToList()[0].dbColumn, refColumnValue_2));
+                                    dbQuery = string.Format("{0} {1}", dbQuery, string.Format(" WHERE {0}.{1}.{2} = {3}", TaskRunnerDetails.DataBaseName, TaskRunnerDetails.TableName, searchColumnMapping.ToList()[0].dbColumn, Placeholder(parameterValues, refColumnValue_2, "?")));
                                 } else {
                                     sbInsertQuery.Append(string.Format("UPDATE [{0}] SET ", TaskRunnerDetails.TableName));
                                     foreach (ColumnMapping mappingItem in columnMappings) {
@@ -178,7 +184,7 @@ namespace TaskRunner
                                         try {
                                             columnValue = updateTable.Rows[i][columnMapping.dbColumn].ToString();
                                             refColumnValue = ConvertValueToDbtype(columnValue, columnMapping.dbfldtype);
-                                            sbInsertQuery.Append(string.Format(" [{0}] = {1},", columnMapping.dbColumn, refColumnValue));
+                                            sbInsertQuery.Append(string.Format(" [{0}] = {1},", columnMapping.dbColumn, Placeholder(parameterValues, refColumnValue, "?")));
                                         } catch (System.Exception ex) {
                                             ErrorLogger.GetInstance().ErrorLogPath = logFolder + "\\ErrorLog";
                                             ErrorLogger.GetInstance().WriteToLog("TaskRunnerForm", "PerformSelectedOperation_Update", ex.Message);
@@ -187,13 +193,14 @@ namespace TaskRunner
                                     refColumnValue_1 = updateTable.Rows[i][searchColumnMapping.ToList()[0].dbColumn].ToString();
                                     refColumnValue_2 = ConvertValueToDbtype(refColumnValue_1, updateTable.Columns[searchColumnMapping.ToList()[0].dbColumn].DataType.FullName);
                                     dbQuery = sbInsertQuery.ToString().TrimEnd(new char[] { ',' });
-                                    dbQuery = dbQuery + " " + string.Format(" WHERE [{0}] = {1}", searchColumnMapping.ToList()[0].dbColumn, refColumnValue_2);
+                                    dbQuery = dbQuery + " " + string.Format(" WHERE [{0}] = {1}", searchColumnMapping.ToList()[0].dbColumn, Placeholder(parameterValues, refColumnValue_2, "?"));
                                     if (dbQuery.ToLower().Contains("[["))
                                         dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "[[", "[");
                                     if (dbQuery.ToLower().Contains("]]"))
                                         dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]]", "]");
                                 }
                                 odbcCommand = new System.Data.Odbc.OdbcCommand(dbQuery, odbcConnection);
+                                AddDbParameters(odbcCommand, parameterValues);
                                 odbcConnection.Open();
                                 try {
                                     rec = odbcCommand.ExecuteNonQuery();
@@ -233,6 +240,7 @@ namespace TaskRunner
                                 sqlConnection = new System.Data.SqlClient.SqlConnection(connectionString);
                                 columnValue = string.Empty;
                                 sbInsertQuery = new System.Text.StringBuilder();
+                                parameterValues = new System.Collections.Generic.List<object>();
                                 sbInsertQuery.Append(string.Format("INSERT INTO [{0}] ", TaskRunnerDetails.TableName));
                                 sbInsertQuery.Append("(");
                                 foreach (ColumnMapping mappingItem in columnMappings) {
@@ -255,7 +263,7 @@ namespace TaskRunner
                                             columnValue = null;
                                         }
                                         refColumnValue = ConvertValueToDbtype(columnValue, columnMapping.dbfldtype);
-                                        sbInsertQuery.Append(string.Format("{0}, ", refColumnValue));
+                                        sbInsertQuery.Append(string.Format("{0}, ", Placeholder(parameterValues, refColumnValue, "@")));
                                     } catch (System.Exception ex) {
                                         ErrorLogger.GetInstance().ErrorLogPath = logFolder + "\\ErrorLog";
                                         ErrorLogger.GetInstance().WriteToLog("TaskRunner", "PerformSelectedOperation_Update", ex.Message);
@@ -268,6 +276,7 @@ namespace TaskRunner
                                 if (dbQuery.ToLower().Contains("]]"))
                                     dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]]", "]");
                                 sqlCommand = new System.Data.SqlClient.SqlCommand(dbQuery, sqlConnection);
+                                AddDbParameters(sqlCommand, parameterValues);
                                 sqlConnection.Open();
                                 try {
                                     rec = sqlCommand.ExecuteNonQuery();
@@ -279,6 +288,7 @@ namespace TaskRunner
                                 oracleConnection = new System.Data.OracleClient.OracleConnection(connectionString);
                                 columnValue = string.Empty;
                                 sbInsertQuery = new System.Text.StringBuilder();
+                                parameterValues = new System.Collections.Generic.List<object>();
                                 sbInsertQuery.Append(string.Format("INSERT INTO [{0}] ", TaskRunnerDetails.TableName));
                                 sbInsertQuery.Append("(");
                                 foreach (ColumnMapping mappingItem in columnMappings) {
@@ -301,7 +311,7 @@ namespace TaskRunner
                                             columnValue = null;
                                         }
                                         refColumnValue = ConvertValueToDbtype(columnValue, columnMapping.dbfldtype);
-                                        sbInsertQuery.Append(string.Format("{0}, ", refColumnValue));
+                                        sbInsertQuery.Append(string.Format("{0}, ", Placeholder(parameterValues, refColumnValue, ":")));
                                     } catch (System.Exception ex) {
                                         ErrorLogger.GetInstance().ErrorLogPath = logFolder + "\\ErrorLog";
                                         ErrorLogger.GetInstance().WriteToLog("TaskRunner", "PerformSelectedOperation_Update", ex.Message);
@@ -318,6 +328,7 @@ namespace TaskRunner
                                 if (dbQuery.ToLower().Contains("]"))
                                     dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]", "\"");
                                 oracleCommand = new System.Data.OracleClient.OracleCommand(dbQuery, oracleConnection);
+                                AddDbParameters(oracleCommand, parameterValues);
                                 oracleConnection.Open();
                                 try {
                                     rec = oracleCommand.ExecuteNonQuery();
@@ -329,6 +340,7 @@ namespace TaskRunner
                                 odbcConnection = new System.Data.Odbc.OdbcConnection(connectionString);
                                 columnValue = string.Empty;
                                 sbInsertQuery = new System.Text.StringBuilder();
+                                parameterValues = new System.Collections.Generic.List<object>();
                                 if (connectionString.ToLower().Contains("mysql odbc")) {
                                     sbInsertQuery.Append(string.Format("INSERT INTO {0}.{1} ", TaskRunnerDetails.DataBaseName, TaskRunnerDetails.TableName));
                                     sbInsertQuery.Append("(");
@@ -352,7 +364,7 @@ namespace TaskRunner
                                                 columnValue = null;
                                             }
                                             refColumnValue = ConvertValueToDbtype(columnValue, columnMapping.dbfldtype);
-                                            sbInsertQuery.Append(string.Format("{0}, ", refColumnValue));
+                                            sbInsertQuery.Append(string.Format("{0}, ", Placeholder(parameterValues, refColumnValue, "?")));
                                         } catch (System.Exception ex) {
                                             ErrorLogger.GetInstance().ErrorLogPath = logFolder + "\\ErrorLog";
                                             ErrorLogger.GetInstance().WriteToLog("TaskRunnerForm", "PerformSelectedOperation_Update", ex.Message);
@@ -381,7 +393,7 @@ namespace TaskRunner
                                                 columnValue = null;
                                             }
                                             refColumnValue = ConvertValueToDbtype(columnValue, columnMapping.dbfldtype);
-                                            sbInsertQuery.Append(string.Format("{0}, ", refColumnValue));
+                                            sbInsertQuery.Append(string.Format("{0}, ", Placeholder(parameterValues, refColumnValue, "?")));
                                         } catch (System.Exception ex) {
                                             ErrorLogger.GetInstance().ErrorLogPath = logFolder + "\\ErrorLog";
                                             ErrorLogger.GetInstance().WriteToLog("TaskRunnerForm", "PerformSelectedOperation_Update", ex.Message);
@@ -395,6 +407,7 @@ namespace TaskRunner
                                 if (dbQuery.ToLower().Contains("]]"))
                                     dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]]", "]");
                                 odbcCommand = new System.Data.Odbc.OdbcCommand(dbQuery, odbcConnection);
+                                AddDbParameters(odbcCommand, parameterValues);
                                 odbcConnection.Open();
                                 try {
                                     rec = odbcCommand.ExecuteNonQuery();
@@ -437,16 +450,18 @@ namespace TaskRunner
                             if (TaskRunnerGlobal.DataSourceProvider == 0) {
                                 sqlConnection = new System.Data.SqlClient.SqlConnection(connectionString);
                                 sbInsertQuery = new System.Text.StringBuilder();
+                                parameterValues = new System.Collections.Generic.List<object>();
                                 sbInsertQuery.Append(string.Format("DELETE FROM [{0}]", TaskRunnerDetails.TableName));
                                 refColumnValue_1 = deleteTable.Rows[i][searchColumnMapping.ToList()[0].dbColumn].ToString();
                                 refColumnValue_2 = ConvertValueToDbtype(refColumnValue_1, deleteTable.Columns[searchColumnMapping.ToList()[0].dbColumn].DataType.FullName);
-                                sbInsertQuery.Append(string.Format(" WHERE [{0}] = {1}", searchColumnMapping.ToList()[0].dbColumn, refColumnValue_2));
+                                sbInsertQuery.Append(string.Format(" WHERE [{0}] = {1}", searchColumnMapping.ToList()[0].dbColumn, Placeholder(parameterValues, refColumnValue_2, "@")));
                                 dbQuery = sbInsertQuery.ToString();
                                 if (dbQuery.ToLower().Contains("[["))
                                     dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "[[", "[");
                                 if (dbQuery.ToLower().Contains("]]"))
                                     dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]]", "]");
                                 sqlCommand = new System.Data.SqlClient.SqlCommand(dbQuery, sqlConnection);
+                                AddDbParameters(sqlCommand, parameterValues);
                                 sqlConnection.Open();
                                 try {
                                     rec = sqlCommand.ExecuteNonQuery();
@@ -457,6 +472,7 @@ namespace TaskRunner
                             } else if (TaskRunnerGlobal.DataSourceProvider == 1) {
                                 oracleConnection = new System.Data.OracleClient.OracleConnection(connectionString);
                                 sbInsertQuery = new System.Text.StringBuilder();
+                                parameterValues = new System.Collections.Generic.List<object>();
                                 sbInsertQuery.Append(string.Format("DELETE FROM [{0}]", TaskRunnerDetails.TableName));
                                 refColumnValue_1 = deleteTable.Rows[i][searchColumnMapping.ToList()[0].dbColumn].ToString();
                                 refColumnDatatypes = from mapping in columnMappings
@@ -468,7 +484,7 @@ namespace TaskRunner
                                 else
                                     refColumnDatatype = deleteTable.Columns[searchColumnMapping.ToList()[0].dbColumn].DataType.FullName;
                                 refColumnValue_2 = ConvertValueToDbtype(refColumnValue_1, refColumnDatatype);
-                                sbInsertQuery.Append(string.Format(" WHERE [{0}] = {1}", searchColumnMapping.ToList()[0].dbColumn, refColumnValue_2));
+                                sbInsertQuery.Append(string.Format(" WHERE [{0}] = {1}", searchColumnMapping.ToList()[0].dbColumn, Placeholder(parameterValues, refColumnValue_2, ":")));
                                 dbQuery = sbInsertQuery.ToString();
                                 if (dbQuery.ToLower().Contains("[["))
                                     dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "[[", "\"");
@@ -479,6 +495,7 @@ namespace TaskRunner
                                 if (dbQuery.ToLower().Contains("]"))
                                     dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]", "\"");
                                 oracleCommand = new System.Data.OracleClient.OracleCommand(dbQuery, oracleConnection);
+                                AddDbParameters(oracleCommand, parameterValues);
                                 oracleConnection.Open();
                                 try {
                                     rec = oracleCommand.ExecuteNonQuery();
@@ -489,16 +506,17 @@ namespace TaskRunner
                             } else if (TaskRunnerGlobal.DataSourceProvider == 4) {
                                 odbcConnection = new System.Data.Odbc.OdbcConnection(connectionString);
                                 sbInsertQuery = new System.Text.StringBuilder();
+                                parameterValues = new System.Collections.Generic.List<object>();
                                 if (connectionString.ToLower().Contains("mysql odbc")) {
                                     sbInsertQuery.Append(string.Format("DELETE FROM {0}.{1}", TaskRunnerDetails.DataBaseName, TaskRunnerDetails.TableName));
                                     refColumnValue_1 = deleteTable.Rows[i][searchColumnMapping.ToList()[0].dbColumn].ToString();
                                     refColumnValue_2 = ConvertValueToDbtype(refColumnValue_1, deleteTable.Columns[searchColumnMapping.ToList()[0].dbColumn].DataType.FullName);
-                                    sbInsertQuery.Append(string.Format(" WHERE {0}.{1}.{2} = {3}", TaskRunnerDetails.DataBaseName, TaskRunnerDetails.TableName, searchColumnMapping.ToList()[0].dbColumn, refColumnValue_2));
+                                    sbInsertQuery.Append(string.Format(" WHERE {0}.{1}.{2} = {3}", TaskRunnerDetails.DataBaseName, TaskRunnerDetails.TableName, searchColumnMapping.ToList()[0].dbColumn, Placeholder(parameterValues, refColumnValue_2, "?")));
                                 } else {
                                     sbInsertQuery.Append(string.Format("DELETE FROM [{0}]", TaskRunnerDetails.TableName));
                                     refColumnValue_1 = deleteTable.Rows[i][searchColumnMapping.ToList()[0].dbColumn].ToString();
                                     refColumnValue_2 = ConvertValueToDbtype(refColumnValue_1, deleteTable.Columns[searchColumnMapping.ToList()[0].dbColumn].DataType.FullName);
-                                    sbInsertQuery.Append(string.Format(" WHERE [{0}] = {1}", searchColumnMapping.ToList()[0].dbColumn, refColumnValue_2));
+                                    sbInsertQuery.Append(string.Format(" WHERE [{0}] = {1}", searchColumnMapping.ToList()[0].dbColumn, Placeholder(parameterValues, refColumnValue_2, "?")));
                                 }
                                 dbQuery = sbInsertQuery.ToString();
                                 if (dbQuery.ToLower().Contains("[["))
@@ -506,6 +524,7 @@ namespace TaskRunner
                                 if (dbQuery.ToLower().Contains("]]"))
                                     dbQuery = Utility.ReplaceOutsideLiterals(dbQuery, "]]", "]");
                                 odbcCommand = new System.Data.Odbc.OdbcCommand(dbQuery, odbcConnection);
+                                AddDbParameters(odbcCommand, parameterValues);
                                 odbcConnection.Open();
                                 try {
                                     rec = odbcCommand.ExecuteNonQuery();

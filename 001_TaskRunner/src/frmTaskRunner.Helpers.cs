@@ -91,23 +91,12 @@ namespace TaskRunner
 
         }
         
+        /// <summary>
+        /// Converts a row value to the column's type, to go to the statement as a command parameter;
+        /// a value that does not convert goes as its text.
+        /// </summary>
         public object ConvertValueToDbtype(string fieldValue, string dbfldType)
         {
-            try
-            {
-                if (fieldValue != null)
-                {
-                    if (fieldValue.Contains("'"))
-                    {
-                        fieldValue = fieldValue.Replace("'", "''");
-                    }
-                }
-
-            }
-            catch (Exception exc)
-            {
-                AlertHandler.GetInstance().WriteToLog("GetConfiguration", "convertvaluetodbtype_singlequote", exc.Message);
-            }
             object value = fieldValue;
             try
             {
@@ -131,7 +120,6 @@ namespace TaskRunner
                         else
                         {
                             value = Encoding.ASCII.GetBytes(fieldValue);
-                            value = string.Format("'{0}'", value);
                         }
                         break;
                     case "System.Boolean":
@@ -155,13 +143,7 @@ namespace TaskRunner
                             value = System.Data.SqlTypes.SqlDateTime.Null;
                         else
                         {
-                            DateTime result = Convert.ToDateTime(fieldValue, CultureInfo.InvariantCulture);
-                            value = result.ToString("yyyy-MM-dd HH:mm:ss");
-                            value = string.Format("'{0}'", value);
-                        }
-                        if ((edc.DataSourceProvider == (int)DataSourceProvider.Oracle) || (edc.OdbcProvider.ToLower().Contains("oracle")))
-                        {
-                            value = string.Format("TO_DATE({0},'yyyy/mm/dd hh24:mi:ss')", value.ToString());
+                            value = Convert.ToDateTime(fieldValue, CultureInfo.InvariantCulture);
                         }
                         break;
                     case "System.DateTimeOffset":
@@ -169,9 +151,7 @@ namespace TaskRunner
                             value = System.Data.SqlTypes.SqlDateTime.Null;
                         else
                         {
-                            DateTime result = Convert.ToDateTime(fieldValue, CultureInfo.InvariantCulture);
-                            value = result.ToString("yyyy-MM-dd HH:mm:ss");
-                            value = string.Format("'{0}'", value);
+                            value = Convert.ToDateTime(fieldValue, CultureInfo.InvariantCulture);
                         }
                         break;
                     case "System.Decimal":
@@ -212,7 +192,6 @@ namespace TaskRunner
                         else
                         {
                             value = Single.Parse(fieldValue);
-                            value = string.Format("'{0}'", value);
                         }
                         break;
                     case "System.Int16":
@@ -233,7 +212,6 @@ namespace TaskRunner
                         else
                         {
                             value = TimeSpan.Parse(fieldValue);
-                            value = string.Format("'{0}'", value);
                         }
                         break;
                     case "System.Byte":
@@ -242,7 +220,6 @@ namespace TaskRunner
                         else
                         {
                             value = Byte.Parse(fieldValue);
-                            value = string.Format("'{0}'", value);
                         }
                         break;
                     case "System.Guid":
@@ -251,7 +228,6 @@ namespace TaskRunner
                         else
                         {
                             value = Guid.Parse(fieldValue);
-                            value = string.Format("'{0}'", value);
                         }
                         break;
                     default:
@@ -260,7 +236,6 @@ namespace TaskRunner
                         else
                         {
                             value = fieldValue;
-                            value = string.Format("'{0}'", value);
                         }
                         break;
                 }
@@ -274,6 +249,30 @@ namespace TaskRunner
             }
 
             return value;
+        }
+
+        /// <summary>
+        /// Records a row value for the statement and returns its placeholder: "@pN" for SQL Server,
+        /// ":pN" for Oracle, "?" for ODBC.
+        /// </summary>
+        private static string Placeholder(List<object> values, object value, string marker)
+        {
+            values.Add(value);
+            return marker == "?" ? marker : marker + "p" + values.Count;
+        }
+
+        /// <summary>
+        /// Adds the recorded row values to the command as its parameters, in order; a null value goes as DBNull.
+        /// </summary>
+        private static void AddDbParameters(IDbCommand command, List<object> values)
+        {
+            for (int i = 0; i < values.Count; i++)
+            {
+                IDbDataParameter parameter = command.CreateParameter();
+                parameter.ParameterName = (command is System.Data.SqlClient.SqlCommand ? "@p" : "p") + (i + 1);
+                parameter.Value = values[i] is System.Data.SqlTypes.INullable && ((System.Data.SqlTypes.INullable)values[i]).IsNull ? DBNull.Value : values[i];
+                command.Parameters.Add(parameter);
+            }
         }
 
         protected override CreateParams CreateParams

@@ -90,7 +90,7 @@ namespace TaskRunner.Tests
             string listFile = Path.Combine(site, "Lists", "Staff", "list.xml");
             File.WriteAllText(listFile,
                 "<List Title=\"Staff\" BaseTemplate=\"100\"><Fields><Field Name=\"EmpCode\" DisplayName=\"EmpCode\" Type=\"Text\"/><Field Name=\"Salary\" DisplayName=\"Salary\" Type=\"Number\"/></Fields><Items>" +
-                "<Item ID=\"1\"><Title>Ann</Title><EmpCode>E1</EmpCode><Salary>1234.5</Salary><Created>2020-01-01T00:00:00Z</Created><Modified>2020-01-01T00:00:00Z</Modified></Item>" +
+                "<Item ID=\"1\"><Title>Ann C:\\Data\\</Title><EmpCode>E1</EmpCode><Salary>1234.5</Salary><Created>2020-01-01T00:00:00Z</Created><Modified>2020-01-01T00:00:00Z</Modified></Item>" +
                 "<Item ID=\"2\"><Title>Bob</Title><EmpCode>E2</EmpCode><Salary>980.25</Salary><Created>2020-01-01T00:00:00Z</Created><Modified>2020-01-01T00:00:00Z</Modified></Item></Items></List>");
             Sql("DROP TABLE IF EXISTS runner_staff", "CREATE TABLE runner_staff (Title VARCHAR(50), EmpCode VARCHAR(10), Salary DECIMAL(10,2))",
                 "INSERT INTO runner_staff VALUES ('Zed', 'E9', 10)");
@@ -107,7 +107,8 @@ namespace TaskRunner.Tests
 
                 RunRunner("Staff to MariaDB");
 
-                Assert.Equal(new[] { "Ann|E1|1234.50", "Bob|E2|980.25" },
+                // a name with backslashes is stored exactly as the list holds it
+                Assert.Equal(new[] { "Ann C:\\Data\\|E1|1234.50", "Bob|E2|980.25" },
                     Query("SELECT Title, EmpCode, Salary FROM runner_staff ORDER BY EmpCode").Rows.Cast<System.Data.DataRow>().Select(r => r[0] + "|" + r[1] + "|" + ((decimal)r[2]).ToString(System.Globalization.CultureInfo.InvariantCulture)));
                 Dictionary<string, string> first = History(Runs("Staff to MariaDB").Single());
                 Assert.Equal(new[] { "2", "2", "1" }, new[] { first["RecordstobeModified"], first["AddedRecords"], first["DeletedRecords"] });
