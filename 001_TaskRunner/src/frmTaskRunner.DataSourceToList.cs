@@ -412,7 +412,7 @@ namespace TaskRunner
                         {
                             SP.Field mappedField = list.Fields.GetByInternalNameOrTitle(mapping.listColumn);
                             clientContext.Load(mappedField,
-                                f => f.FieldTypeKind, f => f.Title, f => f.InternalName, f => f.TypeAsString);
+                                f => f.FieldTypeKind, f => f.Title, f => f.InternalName, f => f.TypeAsString, f => f.SchemaXml);
                             clientContext.ExecuteQuery();
                             fldList.Add(mappedField);
                             #region Number type field
@@ -1057,7 +1057,7 @@ namespace TaskRunner
                                                         try
                                                         {
                                                             // this will be triggered when the SP server is 2010
-                                                            existItem[mapping.listColumn] = GetTaxonomyValueV14(clientContext, field, xmlDetails, keyValue);
+                                                            existItem[mapping.listColumn] = GetTaxonomyValueV14(clientContext, fldList.Find(f => f.InternalName == mapping.listColumn), xmlDetails, keyValue);
                                                         }
                                                         catch (Exception Ex)
                                                         {
@@ -1084,7 +1084,7 @@ namespace TaskRunner
                                                 {
                                                     try
                                                     {
-                                                        string multiValue = GetTaxonomyMultiValueV14(clientContext, field, xmlDetails, keyValue, "RunScheduledOperation()");
+                                                        string multiValue = GetTaxonomyMultiValueV14(clientContext, fldList.Find(f => f.InternalName == mapping.listColumn), xmlDetails, keyValue, "RunScheduledOperation()");
                                                         // A null result means no term resolved, so the
                                                         // column keeps its current value.
                                                         if (multiValue != null)
@@ -1217,7 +1217,7 @@ namespace TaskRunner
                                 {
                                     try
                                     {
-                                        newItem[mapping.listColumn] = GetTaxonomyValueV14(clientContext, field, xmlDetails, keyValue);
+                                        newItem[mapping.listColumn] = GetTaxonomyValueV14(clientContext, fldList.Find(f => f.InternalName == mapping.listColumn), xmlDetails, keyValue);
                                     }
                                     catch (Exception Ex)
                                     {
@@ -1244,7 +1244,7 @@ namespace TaskRunner
                                 {
                                     if (clientContext.ServerVersion.ToString().StartsWith("14.0")) // SP2010
                                     {
-                                        string multiValue = GetTaxonomyMultiValueV14(clientContext, field, xmlDetails, keyValue, "RunScheduledOperation");
+                                        string multiValue = GetTaxonomyMultiValueV14(clientContext, fldList.Find(f => f.InternalName == mapping.listColumn), xmlDetails, keyValue, "RunScheduledOperation");
                                         if (multiValue != null)
                                         {
                                             try

@@ -362,8 +362,7 @@ namespace ExternalConnector
                     ctx.Load(list);
                     ctx.ExecuteQuery();
                     // fld is reused across the mapping loop, so after the loop it still refers to
-                    // the field loaded for the last mapping that got that far. The taxonomy code
-                    // in the row loops reads its SchemaXml.
+                    // the field loaded for the last mapping that got that far.
                     Microsoft.SharePoint.Client.Field fld = null;
                     Microsoft.SharePoint.Client.Field relatedfield = null;
                     // First pass over the mapping. Each mapped list column title is resolved to
@@ -468,7 +467,7 @@ namespace ExternalConnector
                     queries = new List<string>();
                     // fields holds the loaded Field objects for the mapped columns. The
                     // plain-field branches of the row loops pick the matching one by internal name
-                    // and pass it to ConvertValueToFieldType.
+                    // and pass it to ConvertValueToFieldType; the taxonomy branches read its SchemaXml.
                     List<Microsoft.SharePoint.Client.Field> fields = new List<Microsoft.SharePoint.Client.Field>();
                     // numberFields, currencyFields and choiceFields are recreated here so they
                     // hold only this run's limits and choices, filled by the loop below.
@@ -484,7 +483,7 @@ namespace ExternalConnector
                             // that fails here is logged and left out of fields, so the plain-field
                             // branches later find no match and skip its values.
                             Microsoft.SharePoint.Client.Field field = list.Fields.GetByInternalNameOrTitle(item.listColumn);
-                            ctx.Load(field, f => f.FieldTypeKind, f => f.Title, f => f.InternalName, f => f.TypeAsString);
+                            ctx.Load(field, f => f.FieldTypeKind, f => f.Title, f => f.InternalName, f => f.TypeAsString, f => f.SchemaXml);
                             ctx.ExecuteQuery();
                             fields.Add(field);
                             if (field.FieldTypeKind == FieldType.Number)
@@ -730,10 +729,10 @@ namespace ExternalConnector
                                                                             taxClient.Credentials = new System.Net.NetworkCredential(nc.UserName, nc.Password);
                                                                         }
                                                                         // The term store and term set IDs are read from the
-                                                                        // Property elements of the schema XML held in fld.
+                                                                        // Property elements of the schema XML of the mapped field.
                                                                         // Each Property has Name and Value children, and
                                                                         // only SspId, TermSetId and TextField are kept.
-                                                                        string fldxml14 = fld.SchemaXml;
+                                                                        string fldxml14 = fields.Find(f => f.InternalName == mapping.listColumn).SchemaXml;
                                                                         string guidSSPID14 = string.Empty;
                                                                         string guidtermsetID14 = string.Empty;
                                                                         string guidtext14 = string.Empty;
@@ -839,7 +838,7 @@ namespace ExternalConnector
                                                                     {
                                                                         try
                                                                         {
-                                                                            string fldxml = fld.SchemaXml;
+                                                                            string fldxml = fields.Find(f => f.InternalName == mapping.listColumn).SchemaXml;
                                                                             string guidSSPID = string.Empty;
                                                                             string guidtermsetID = string.Empty;
                                                                             string guidtext = string.Empty;
@@ -1065,7 +1064,7 @@ namespace ExternalConnector
                                                             {
                                                                 taxClient.Credentials = new System.Net.NetworkCredential(nc.UserName, nc.Password);
                                                             }
-                                                            string fldxml14 = fld.SchemaXml;
+                                                            string fldxml14 = fields.Find(f => f.InternalName == mapping.listColumn).SchemaXml;
                                                             string guidSSPID14 = string.Empty;
                                                             string guidtermsetID14 = string.Empty;
                                                             string guidtext14 = string.Empty;
@@ -1160,7 +1159,7 @@ namespace ExternalConnector
                                                         {
                                                             try
                                                             {
-                                                                string fldxml = fld.SchemaXml;
+                                                                string fldxml = fields.Find(f => f.InternalName == mapping.listColumn).SchemaXml;
                                                                 string guidSSPID = string.Empty;
                                                                 string guidtermsetID = string.Empty;
                                                                 string guidtext = string.Empty;
@@ -1526,8 +1525,8 @@ namespace ExternalConnector
                                                                             taxClient.Credentials = new System.Net.NetworkCredential(nc.UserName, nc.Password);
                                                                         }
                                                                         // Term store and term set IDs come from the Property
-                                                                        // elements of the schema XML in fld.
-                                                                        string fldxml14 = fld.SchemaXml;
+                                                                        // elements of the schema XML of the mapped field.
+                                                                        string fldxml14 = fields.Find(f => f.InternalName == mapping.listColumn).SchemaXml;
                                                                         string guidSSPID14 = string.Empty;
                                                                         string guidtermsetID14 = string.Empty;
                                                                         string guidtext14 = string.Empty;
@@ -1622,7 +1621,7 @@ namespace ExternalConnector
                                                                     {
                                                                         try
                                                                         {
-                                                                            string fldxml = fld.SchemaXml;
+                                                                            string fldxml = fields.Find(f => f.InternalName == mapping.listColumn).SchemaXml;
                                                                             string guidSSPID = string.Empty;
                                                                             string guidtermsetID = string.Empty;
                                                                             string guidtext = string.Empty;
@@ -1818,7 +1817,7 @@ namespace ExternalConnector
                                                             {
                                                                 taxClient.Credentials = new System.Net.NetworkCredential(nc.UserName, nc.Password);
                                                             }
-                                                            string fldxml14 = fld.SchemaXml;
+                                                            string fldxml14 = fields.Find(f => f.InternalName == mapping.listColumn).SchemaXml;
                                                             string guidSSPID14 = string.Empty;
                                                             string guidtermsetID14 = string.Empty;
                                                             string guidtext14 = string.Empty;
@@ -1912,7 +1911,7 @@ namespace ExternalConnector
                                                         {
                                                             try
                                                             {
-                                                                string fldxml = fld.SchemaXml;
+                                                                string fldxml = fields.Find(f => f.InternalName == mapping.listColumn).SchemaXml;
                                                                 string guidSSPID = string.Empty;
                                                                 string guidtermsetID = string.Empty;
                                                                 string guidtext = string.Empty;
@@ -2256,8 +2255,8 @@ namespace ExternalConnector
                                                                             taxClient.Credentials = new System.Net.NetworkCredential(nc.UserName, nc.Password);
                                                                         }
                                                                         // IDs are read from the Property elements of the
-                                                                        // schema XML in fld.
-                                                                        string fldxml14 = fld.SchemaXml;
+                                                                        // schema XML of the mapped field.
+                                                                        string fldxml14 = fields.Find(f => f.InternalName == mapping.listColumn).SchemaXml;
                                                                         string guidSSPID14 = string.Empty;
                                                                         string guidtermsetID14 = string.Empty;
                                                                         string guidtext14 = string.Empty;
@@ -2350,7 +2349,7 @@ namespace ExternalConnector
                                                                     {
                                                                         try
                                                                         {
-                                                                            string fldxml = fld.SchemaXml;
+                                                                            string fldxml = fields.Find(f => f.InternalName == mapping.listColumn).SchemaXml;
                                                                             string guidSSPID = string.Empty;
                                                                             string guidtermsetID = string.Empty;
                                                                             string guidtext = string.Empty;
@@ -2543,7 +2542,7 @@ namespace ExternalConnector
                                                             {
                                                                 taxClient.Credentials = new System.Net.NetworkCredential(nc.UserName, nc.Password);
                                                             }
-                                                            string fldxml14 = fld.SchemaXml;
+                                                            string fldxml14 = fields.Find(f => f.InternalName == mapping.listColumn).SchemaXml;
                                                             string guidSSPID14 = string.Empty;
                                                             string guidtermsetID14 = string.Empty;
                                                             string guidtext14 = string.Empty;
@@ -2634,7 +2633,7 @@ namespace ExternalConnector
                                                         {
                                                             try
                                                             {
-                                                                string fldxml = fld.SchemaXml;
+                                                                string fldxml = fields.Find(f => f.InternalName == mapping.listColumn).SchemaXml;
                                                                 string guidSSPID = string.Empty;
                                                                 string guidtermsetID = string.Empty;
                                                                 string guidtext = string.Empty;
@@ -2964,8 +2963,8 @@ namespace ExternalConnector
                                                                             taxClient.Credentials = new System.Net.NetworkCredential(nc.UserName, nc.Password);
                                                                         }
                                                                         // IDs come from the Property elements of the schema
-                                                                        // XML in fld.
-                                                                        string fldxml14 = fld.SchemaXml;
+                                                                        // XML of the mapped field.
+                                                                        string fldxml14 = fields.Find(f => f.InternalName == mapping.listColumn).SchemaXml;
                                                                         string guidSSPID14 = string.Empty;
                                                                         string guidtermsetID14 = string.Empty;
                                                                         string guidtext14 = string.Empty;
@@ -3057,7 +3056,7 @@ namespace ExternalConnector
                                                                     {
                                                                         try
                                                                         {
-                                                                            string fldxml = fld.SchemaXml;
+                                                                            string fldxml = fields.Find(f => f.InternalName == mapping.listColumn).SchemaXml;
                                                                             string guidSSPID = string.Empty;
                                                                             string guidtermsetID = string.Empty;
                                                                             string guidtext = string.Empty;
@@ -3248,7 +3247,7 @@ namespace ExternalConnector
                                                             {
                                                                 taxClient.Credentials = new System.Net.NetworkCredential(nc.UserName, nc.Password);
                                                             }
-                                                            string fldxml14 = fld.SchemaXml;
+                                                            string fldxml14 = fields.Find(f => f.InternalName == mapping.listColumn).SchemaXml;
                                                             string guidSSPID14 = string.Empty;
                                                             string guidtermsetID14 = string.Empty;
                                                             string guidtext14 = string.Empty;
@@ -3339,7 +3338,7 @@ namespace ExternalConnector
                                                         {
                                                             try
                                                             {
-                                                                string fldxml = fld.SchemaXml;
+                                                                string fldxml = fields.Find(f => f.InternalName == mapping.listColumn).SchemaXml;
                                                                 string guidSSPID = string.Empty;
                                                                 string guidtermsetID = string.Empty;
                                                                 string guidtext = string.Empty;
