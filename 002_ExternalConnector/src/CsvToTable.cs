@@ -13,7 +13,7 @@ namespace ExternalConnector
         #region public methods
 
         /// <summary>
-        /// import CSV File with Headers
+        /// import CSV File with Headers; null when the file cannot be read
         /// </summary>
         /// <param name="csv_file_path">target CSV File</param>
         public DataTable csvImport(string csv_file_path)
@@ -62,6 +62,7 @@ namespace ExternalConnector
             catch (System.Exception ex)
             {
                 ErrorLogger.GetInstance().WriteToLog("CsvToTable", "GetDataTableFromCsv()", ex.Message);
+                return null;
             }
             return data;
 

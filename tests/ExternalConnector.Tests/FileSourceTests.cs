@@ -66,7 +66,7 @@ namespace ExternalConnector.Tests
             DataTable csv = new CsvToTable().csvImport("");
             DataTable xlsx = new XlsxToTable().xlsUpdate("");
 
-            Assert.Equal(0, csv.Columns.Count);
+            Assert.Null(csv);
             Assert.Null(xlsx);
             // the log file is named after the product an earlier caller set, if any
             string log = File.ReadAllText(Directory.GetFiles(Path.Combine(folder, "ErrorLog")).Single());

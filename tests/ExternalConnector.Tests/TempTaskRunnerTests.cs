@@ -310,6 +310,20 @@ namespace ExternalConnector.Tests
         }
 
         [Fact]
+        public void MissingCsvFileEndsTheRunBeforeTheListIsTouched()
+        {
+            AddList("Products", "<Field Name='Code' DisplayName='Code' Type='Text'/>", "<Item ID='1'><Title>Kept</Title><Code>P1</Code></Item>");
+            WriteTask("Missing csv", DbToSp("Products", 2, "", "Update the existing list item", autoSync: true, dataSource: Path.Combine(root, "missing.csv")));
+            WriteMappings("Missing csv", Map("Code (Text)", "Code (System.String)", "True"), Map("Title (Text)", "Name (System.String)"));
+
+            Run("Missing csv", "No");
+
+            Assert.Contains("missing.csv", Log("Missing csv"));
+            Assert.DoesNotContain("Schedule task completed", Log("Missing csv"));
+            Assert.Equal(new[] { "Kept" }, Items("Products").Select(i => Value(i, "Title")));
+        }
+
+        [Fact]
         public void ExpiredTrialStopsTheRunnerBeforeItRuns()
         {
             AddList("Customers", "", "");
