@@ -322,7 +322,7 @@ namespace ExternalConnector
                     }
                 }
             }
-            catch (Exception Exa) { Logger.WriteToLog("PullData", "PullData()", Exa.Message); }
+            catch (Exception Exa) { Logger.WriteToLog("PullData", "PullData()", Exa.Message); throw; }
             return dataTable;                    
         }
 

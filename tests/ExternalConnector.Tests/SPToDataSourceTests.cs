@@ -208,6 +208,29 @@ namespace ExternalConnector.Tests
         }
 
         [Fact]
+        public void SourceTableThatCannotBeReadIsShownWhenTheMappingLoads()
+        {
+            Ui.Run(() =>
+            {
+                Timer answers = AnswerDialogs();
+                SPToDataSource form = new SPToDataSource("", false, 0);
+                form.Show();
+                ConnectToList(form);
+                Ui.Get<ComboBox>(form, "cmbDatabaseType").SelectedIndex = 4;
+                Ui.Get<ComboBox>(form, "cmbOdbcDriver").SelectedItem = "MySQL ODBC MariaDB Driver";
+                Ui.Get<TextBox>(form, "txtDataSource").Text = "localhost";
+                Ui.Get<RadioButton>(form, "rdbSqlAuthentication").Checked = true;
+                Ui.Get<ComboBox>(form, "cmbDatabaseUserName").Text = "edcuser";
+                Ui.Get<TextBox>(form, "txtDatabasePassword").Text = "edcpass";
+                Ui.Get<ComboBox>(form, "cmbDatabaseName").Text = "edcsample";
+                Ui.Get<ComboBox>(form, "cmbTableName").Text = "sptodb_staf";
+                Ui.Click(form, "BtnNext_Click");
+                answers.Stop();
+                Assert.Contains(messages, m => m.Contains("sptodb_staf"));
+            });
+        }
+
+        [Fact]
         public void CsvExportSkipsMappingAndOperations()
         {
             Ui.Run(() =>
