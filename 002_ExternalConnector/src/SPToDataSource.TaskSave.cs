@@ -571,6 +571,7 @@ namespace ExternalConnector
                 {
                     ExceptionLogger.GetExceptionLogger().WriteToLog("ScheduleCreation", "CreateSchedule", ex.Message);
                     MessageBox.Show(ex.Message, "CreateSchedule", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                    throw;
                 }
 
                 return ts;

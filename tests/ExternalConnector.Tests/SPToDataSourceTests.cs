@@ -231,6 +231,28 @@ namespace ExternalConnector.Tests
         }
 
         [Fact]
+        public void ScheduleThatCannotBeRegisteredLeavesTheWizardOpenAndTheTaskUnsaved()
+        {
+            Ui.Run(() =>
+            {
+                Timer answers = AnswerDialogs();
+                SPToDataSource form = new SPToDataSource("", false, 0);
+                WalkToMapping(form);
+                Ui.Get<DataGridView>(form, "dgvDataMappings").Rows[1].Cells[2].Value = true;
+                Next(form, 3);
+                Next(form, 4);
+                Ui.Get<TextBox>(form, "txt_ConnName_Task").Text = "StaffDaily";
+                Ui.Get<RadioButton>(form, "optEnableTask").Checked = true;
+                Ui.Get<ComboBox>(form, "cmbScheduleType").Text = "Daily";
+                File.WriteAllText(Path.Combine(root, "scheduler"), ""); // the scheduler cannot register the task
+                Ui.Click(form, "FinishButton_Click");
+                answers.Stop();
+                Assert.NotEqual(DialogResult.OK, form.DialogResult);
+                Assert.False(File.Exists(Path.Combine(root, "data", "TaskSettings", "StaffDaily", "StaffDaily.xml")));
+            });
+        }
+
+        [Fact]
         public void CsvExportSkipsMappingAndOperations()
         {
             Ui.Run(() =>
