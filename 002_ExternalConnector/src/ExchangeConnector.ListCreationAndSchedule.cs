@@ -579,6 +579,7 @@ namespace ExternalConnector
             catch (Exception ex)
             {
                 Pelvera.Windows.Application.Log.Log.GetInstance().WriteToLog("ScheduleCreation", "CreateSchedule", ex.Message);
+                throw;
             }
             return newSchedule;
         }

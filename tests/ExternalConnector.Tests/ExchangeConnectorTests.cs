@@ -297,6 +297,24 @@ namespace ExternalConnector.Tests
         }
 
         [Fact]
+        public void ScheduleThatCannotBeRegisteredIsNotSavedAsScheduled()
+        {
+            File.WriteAllText(Path.Combine(root, "SCHEDULER_STUB_ROOT"), "a file where the registrations folder should be");
+            Ui.Run(() =>
+            {
+                ExchangeConnector form = Open("messagefolders");
+                Get<TextBox>(form, "txtConnectionName").Text = "AnnProjects";
+                Get<RadioButton>(form, "rdbSchedule").Checked = true;
+                typeof(ExchangeConnector).GetField("scheduleCredentials", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, new ScheduleTaskCredentials());
+                MethodInfo register = typeof(ExchangeConnector).GetMethod("RegisterScheduledTask", BindingFlags.NonPublic | BindingFlags.Instance);
+                Assert.IsType<IOException>(Assert.Throws<TargetInvocationException>(() => register.Invoke(form, new object[] { "AnnProjects" })).InnerException);
+                Assert.False(form.IsDisposed);
+                form.Dispose();
+            });
+            Assert.False(File.Exists(Path.Combine(data, "TaskSettings", "AnnProjects", "ScheduleDetails.xml")));
+        }
+
+        [Fact]
         public void PublicFolderTypeMappedToItsOwnListIsSavedWithTheListColumnsOfTheMappingDialog()
         {
             Ui.Run(() =>
