@@ -110,7 +110,7 @@ namespace TaskRunner
                             if (fieldValue.Contains(","))
                                 fieldValue = fieldValue.Replace(",", "");
                             if (fieldValue.Contains("."))
-                                fieldValue = fieldValue.Replace(".", "");
+                                fieldValue = fieldValue.Substring(0, fieldValue.IndexOf("."));
                             value = Int64.Parse(fieldValue);
                         }
                         break;
@@ -182,7 +182,7 @@ namespace TaskRunner
                             if (fieldValue.Contains(","))
                                 fieldValue = fieldValue.Replace(",", "");
                             if (fieldValue.Contains("."))
-                                fieldValue = fieldValue.Replace(".", "");
+                                fieldValue = fieldValue.Substring(0, fieldValue.IndexOf("."));
                             value = Int32.Parse(fieldValue);
                         }
                         break;
@@ -202,7 +202,7 @@ namespace TaskRunner
                             if (fieldValue.Contains(","))
                                 fieldValue = fieldValue.Replace(",", "");
                             if (fieldValue.Contains("."))
-                                fieldValue = fieldValue.Replace(".", "");
+                                fieldValue = fieldValue.Substring(0, fieldValue.IndexOf("."));
                             value = Int16.Parse(fieldValue);
                         }
                         break;

@@ -153,7 +153,7 @@ namespace ExternalConnector
                                 }
                                 if (fieldValue.Contains("."))
                                 {
-                                    fieldValue = fieldValue.Replace(".", "");
+                                    fieldValue = fieldValue.Substring(0, fieldValue.IndexOf("."));
                                 }
                                 strFldVal = (Convert.ToInt64(fieldValue));
                             }
@@ -269,7 +269,7 @@ namespace ExternalConnector
                                 }
                                 if (fieldValue.Contains("."))
                                 {
-                                    fieldValue = fieldValue.Replace(".", "");
+                                    fieldValue = fieldValue.Substring(0, fieldValue.IndexOf("."));
                                 }
                                 strFldVal = (Convert.ToInt32(fieldValue));
                             }
@@ -301,7 +301,7 @@ namespace ExternalConnector
                                 }
                                 if (fieldValue.Contains("."))
                                 {
-                                    fieldValue = fieldValue.Replace(".", "");
+                                    fieldValue = fieldValue.Substring(0, fieldValue.IndexOf("."));
                                 }
                                 strFldVal = (Convert.ToInt16(fieldValue));
                             }

@@ -174,12 +174,12 @@ namespace ExternalConnector.Tests
         public void SpToDbUpdatesAddsAndDeletesTableRowsByTheReferenceColumn()
         {
             string table = "runner_accounts";
-            Sql("DROP TABLE IF EXISTS " + table, "CREATE TABLE " + table + " (id INTEGER NOT NULL PRIMARY KEY, name VARCHAR(100), credit DECIMAL(10,2))",
-                "INSERT INTO " + table + " VALUES (1, 'Old', 10.00), (7, 'Gone', 1.00)");
+            Sql("DROP TABLE IF EXISTS " + table, "CREATE TABLE " + table + " (id INTEGER NOT NULL PRIMARY KEY, name VARCHAR(100), credit DECIMAL(10,2), visits INTEGER)",
+                "INSERT INTO " + table + " VALUES (1, 'Old', 10.00, 0), (7, 'Gone', 1.00, 0)");
             try
             {
-                AddList("Accounts", "<Field Name='AccountId' DisplayName='AccountId' Type='Number'/><Field Name='Credit' DisplayName='Credit' Type='Number'/>",
-                    "<Item ID='1'><Title>Alder C:\\Data\\</Title><AccountId>1</AccountId><Credit>2500.5</Credit></Item><Item ID='2'><Title>Birch's D:\\Reports\\</Title><AccountId>2</AccountId><Credit>75</Credit></Item>");
+                AddList("Accounts", "<Field Name='AccountId' DisplayName='AccountId' Type='Number'/><Field Name='Credit' DisplayName='Credit' Type='Number'/><Field Name='Visits' DisplayName='Visits' Type='Number'/>",
+                    "<Item ID='1'><Title>Alder C:\\Data\\</Title><AccountId>1</AccountId><Credit>2500.5</Credit><Visits>3.2</Visits></Item><Item ID='2'><Title>Birch's D:\\Reports\\</Title><AccountId>2</AccountId><Credit>75</Credit><Visits>12</Visits></Item>");
                 WriteTask("Accounts now", new Dictionary<string, object>
                 {
                     { "TaskType", "sptodb" }, { "DestinationUrl", SiteUrl }, { "DestSpAuthenticationType", "WindowsAuthentication" }, { "WndCredType", "Default" },
@@ -188,12 +188,12 @@ namespace ExternalConnector.Tests
                     { "OverWriteConditions", "Update the existing list item" }, { "AutoSync", false }, { "RdbDestination", "true" }, { "ExportChecked", false },
                     { "ExportPath", "localhost" }, { "MultipleList", false }, { "PerformAdd", true }, { "PerformUpdate", true }, { "PerformDelete", true }
                 }, "PerformAdd", "PerformUpdate", "PerformDelete");
-                WriteMappings("Accounts now", Map("AccountId (Number)", "id (System.Int32)", "True"), Map("Title (Text)", "name (System.String)"), Map("Credit (Number)", "credit (System.Decimal)"));
+                WriteMappings("Accounts now", Map("AccountId (Number)", "id (System.Int32)", "True"), Map("Title (Text)", "name (System.String)"), Map("Credit (Number)", "credit (System.Decimal)"), Map("Visits (Number)", "visits (System.Int32)"));
 
                 Run("Accounts now", null);
 
-                // names with backslashes and an apostrophe are stored exactly as the list holds them
-                Assert.Equal(new[] { "1|Alder C:\\Data\\|2500.50", "2|Birch's D:\\Reports\\|75.00" }, Rows("SELECT id, name, credit FROM " + table + " ORDER BY id"));
+                // names with backslashes and an apostrophe are stored exactly as the list holds them; an integer column takes the whole part of 3.2
+                Assert.Equal(new[] { "1|Alder C:\\Data\\|2500.50|3", "2|Birch's D:\\Reports\\|75.00|12" }, Rows("SELECT id, name, credit, visits FROM " + table + " ORDER BY id"));
                 XElement history = History("Accounts now");
                 Assert.Equal("1", (string)history.Element("AddedRecords"));
                 Assert.Equal("1", (string)history.Element("DeletedRecords"));
