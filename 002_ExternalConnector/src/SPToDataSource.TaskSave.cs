@@ -442,6 +442,7 @@ namespace ExternalConnector
                 catch (Exception ex)
                 {
                     ExceptionLogger.GetExceptionLogger().WriteToLog("TaskSchedule", "TaskScheduler()", ex.Message);
+                    MessageBox.Show(ex.Message, "Create Connection", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 }
 
             }
@@ -570,7 +571,6 @@ namespace ExternalConnector
                 catch (Exception ex)
                 {
                     ExceptionLogger.GetExceptionLogger().WriteToLog("ScheduleCreation", "CreateSchedule", ex.Message);
-                    MessageBox.Show(ex.Message, "CreateSchedule", MessageBoxButtons.OK, MessageBoxIcon.Error);
                     throw;
                 }
 

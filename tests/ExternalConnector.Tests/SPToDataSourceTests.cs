@@ -253,6 +253,28 @@ namespace ExternalConnector.Tests
         }
 
         [Fact]
+        public void TaskThatCannotBeWrittenIsShownAndLeavesTheWizardOpen()
+        {
+            Ui.Run(() =>
+            {
+                Timer answers = AnswerDialogs();
+                SPToDataSource form = new SPToDataSource("", false, 0);
+                WalkToMapping(form);
+                Ui.Get<DataGridView>(form, "dgvDataMappings").Rows[1].Cells[2].Value = true;
+                Next(form, 3);
+                Next(form, 4);
+                Ui.Get<TextBox>(form, "txt_ConnName_Task").Text = "StaffDaily";
+                Ui.Get<RadioButton>(form, "optEnableTask").Checked = true;
+                Ui.Get<ComboBox>(form, "cmbScheduleType").Text = "Daily";
+                File.WriteAllText(Path.Combine(root, "data", "TaskSettings"), ""); // the task folder cannot be made
+                Ui.Click(form, "FinishButton_Click");
+                answers.Stop();
+                Assert.NotEqual(DialogResult.OK, form.DialogResult);
+                Assert.Contains(messages, m => m.Contains("TaskSettings"));
+            });
+        }
+
+        [Fact]
         public void CsvExportSkipsMappingAndOperations()
         {
             Ui.Run(() =>
