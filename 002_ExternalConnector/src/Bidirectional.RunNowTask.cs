@@ -112,7 +112,7 @@ namespace ExternalConnector
                     }
                     else
                     {
-                        numDaysInterval.Value = decimal.Parse(obj.DayOfMonth);
+                        numDayOfMonth.Value = decimal.Parse(obj.DayOfMonth);
                     }
                     break;
                 case "Once":
