@@ -237,13 +237,7 @@ namespace ExternalConnector.Tests
             {
                 Timer answers = AnswerDialogs();
                 SPToDataSource form = new SPToDataSource("", false, 0);
-                WalkToMapping(form);
-                Ui.Get<DataGridView>(form, "dgvDataMappings").Rows[1].Cells[2].Value = true;
-                Next(form, 3);
-                Next(form, 4);
-                Ui.Get<TextBox>(form, "txt_ConnName_Task").Text = "StaffDaily";
-                Ui.Get<RadioButton>(form, "optEnableTask").Checked = true;
-                Ui.Get<ComboBox>(form, "cmbScheduleType").Text = "Daily";
+                WalkToDailySchedule(form);
                 File.WriteAllText(Path.Combine(root, "scheduler"), ""); // the scheduler cannot register the task
                 Ui.Click(form, "FinishButton_Click");
                 answers.Stop();
@@ -259,13 +253,7 @@ namespace ExternalConnector.Tests
             {
                 Timer answers = AnswerDialogs();
                 SPToDataSource form = new SPToDataSource("", false, 0);
-                WalkToMapping(form);
-                Ui.Get<DataGridView>(form, "dgvDataMappings").Rows[1].Cells[2].Value = true;
-                Next(form, 3);
-                Next(form, 4);
-                Ui.Get<TextBox>(form, "txt_ConnName_Task").Text = "StaffDaily";
-                Ui.Get<RadioButton>(form, "optEnableTask").Checked = true;
-                Ui.Get<ComboBox>(form, "cmbScheduleType").Text = "Daily";
+                WalkToDailySchedule(form);
                 File.WriteAllText(Path.Combine(root, "data", "TaskSettings"), ""); // the task folder cannot be made
                 Ui.Click(form, "FinishButton_Click");
                 answers.Stop();
@@ -298,6 +286,18 @@ namespace ExternalConnector.Tests
             Ui.Click(form, "Connect_Click");
             Ui.Get<ComboBox>(form, "cmbSharePointList").SelectedItem = "Staff";
             Next(form, 1);
+        }
+
+        /// <summary>Walked to the last page with EmpCode as the reference column, named StaffDaily and scheduled daily.</summary>
+        private void WalkToDailySchedule(SPToDataSource form)
+        {
+            WalkToMapping(form);
+            Ui.Get<DataGridView>(form, "dgvDataMappings").Rows[1].Cells[2].Value = true;
+            Next(form, 3);
+            Next(form, 4);
+            Ui.Get<TextBox>(form, "txt_ConnName_Task").Text = "StaffDaily";
+            Ui.Get<RadioButton>(form, "optEnableTask").Checked = true;
+            Ui.Get<ComboBox>(form, "cmbScheduleType").Text = "Daily";
         }
 
         /// <summary>Shown, pages 0 and 1 filled (the MariaDB table over ODBC), Next to the mapping, columns matched by name.</summary>
